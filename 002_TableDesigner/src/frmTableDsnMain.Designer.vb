@@ -1,0 +1,51 @@
+Partial Public Class frmTableDsnMain
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents c1fgTblView As C1.Win.C1FlexGrid.C1FlexGrid
+    Friend WithEvents Splitter1 As System.Windows.Forms.Splitter
+    Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
+    Friend WithEvents tpgData As System.Windows.Forms.TabPage
+    Friend WithEvents lblDatView As System.Windows.Forms.Label
+    Friend WithEvents pnlView As System.Windows.Forms.Panel
+    Friend WithEvents tpgStruct As System.Windows.Forms.TabPage
+    Friend WithEvents c1fgFldView As C1.Win.C1FlexGrid.C1FlexGrid
+    Friend WithEvents lblFldView As System.Windows.Forms.Label
+    Friend WithEvents ImageList1 As System.Windows.Forms.ImageList
+    Friend WithEvents C1CMenuEdit As C1.Win.C1Command.C1ContextMenu
+    Friend WithEvents editmnuCut As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents editmnuCopy As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents editmnuPaste As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CMenuFld As C1.Win.C1Command.C1ContextMenu
+    Friend WithEvents fldmnuCut As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents fldmnuCopy As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents fldmnuPaste As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents fldmnu_Spl1 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents fldmnuNewFld As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents fldmnuDelFld As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents fldmnu_Spl2 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents fldmnuFDInfo As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CMenuTbl As C1.Win.C1Command.C1ContextMenu
+    Friend WithEvents tblmnuCut As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents tblmnuCopy As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents tblmnuPaste As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents tblmnu_Spl1 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents tblmnuNewTbl As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents tblmnuDelTbl As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents tblmnu_Spl2 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents tblmnuShowSub As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents tblmnuHideSub As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents tblmnu_Spl3 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents tblmnuUpgrd As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents tblmnuDowngrd As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents tblmnu_Spl4 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents tblmnuTBInfo As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents StatusBarPanelTBName As System.Windows.Forms.StatusBarPanel
+    Friend WithEvents StatusBarPanelErrInfo As System.Windows.Forms.StatusBarPanel
+    Friend WithEvents editmnuAddRow As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents editmnuDelRow As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents cmdDataAddRow As C1.Win.C1Command.C1Command
+    Friend WithEvents cmdDataDelRow As C1.Win.C1Command.C1Command
+    Friend WithEvents StatusBar_frmmain As System.Windows.Forms.StatusBar
+    Friend WithEvents c1fgDataView As C1.Win.C1FlexGrid.C1FlexGrid
+    Friend WithEvents C1CommandLink1 As C1.Win.C1Command.C1CommandLink
+End Class

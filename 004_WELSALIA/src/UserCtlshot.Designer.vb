@@ -1,0 +1,32 @@
+Partial Public Class UserCtlshot
+    Inherits WELSALIA.UserCtrlUnit
+
+    'UserControl overrides dispose to clean up the component list.
+    Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            If Not (components Is Nothing) Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        '
+        'UserCtlshot
+        '
+        Me.BackColor = System.Drawing.Color.White
+        Me.DockPadding.All = 1
+        Me.FrameColor = System.Drawing.Color.Black
+        Me.HeadName = "开始使用"
+        Me.Name = "UserCtlshot"
+
+    End Sub
+
+End Class

@@ -1,0 +1,131 @@
+Partial Class frmReport
+    Inherits FrmMdiChild
+
+    Private components As System.ComponentModel.IContainer
+
+    Friend WithEvents UserCtrlDatacbf As WELSALIA.UserCtrlDataList
+    Friend WithEvents C1CommandHolder1 As C1.Win.C1Command.C1CommandHolder
+    Friend WithEvents C1CommandLink1 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents cmdShowshot As C1.Win.C1Command.C1Command
+    Friend WithEvents C1CommandLink2 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents cmdShowCBF As C1.Win.C1Command.C1Command
+    Friend WithEvents C1ContextMenu As C1.Win.C1Command.C1ContextMenu
+    Friend WithEvents UserCtlshotData As WELSALIA.UserCtlshot
+
+    Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            If Not (components Is Nothing) Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    ' 注意: 以下过程是Windows 窗件设计器所必需的!!!
+    ' 可以使用 Windows 窗件设计器修改本过程。
+    ' 不要使用配置编辑器修改它。
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        Dim resources As System.Resources.ResourceManager = New System.Resources.ResourceManager(GetType(frmReport))
+        Me.UserCtrlDatacbf = New WELSALIA.UserCtrlDataList
+        Me.C1ContextMenu = New C1.Win.C1Command.C1ContextMenu
+        Me.C1CommandLink2 = New C1.Win.C1Command.C1CommandLink
+        Me.cmdShowCBF = New C1.Win.C1Command.C1Command
+        Me.C1CommandLink1 = New C1.Win.C1Command.C1CommandLink
+        Me.cmdShowshot = New C1.Win.C1Command.C1Command
+        Me.C1CommandHolder1 = New C1.Win.C1Command.C1CommandHolder
+        Me.UserCtlshotData = New WELSALIA.UserCtlshot
+        CType(Me.C1CommandHolder1, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.SuspendLayout()
+        '
+        'panHead
+        '
+        Me.panHead.DockPadding.Left = 5
+        Me.panHead.Name = "panHead"
+        Me.panHead.Size = New System.Drawing.Size(624, 20)
+        '
+        'PanelTool
+        '
+        Me.PanelTool.DockPadding.Left = 4
+        Me.PanelTool.DockPadding.Right = 4
+        Me.PanelTool.Name = "PanelTool"
+        Me.PanelTool.Size = New System.Drawing.Size(624, 20)
+        '
+        'UserCtrlDatacbf
+        '
+        Me.UserCtrlDatacbf.BackColor = System.Drawing.Color.White
+        Me.UserCtrlDatacbf.DockPadding.All = 1
+        Me.UserCtrlDatacbf.FrameColor = System.Drawing.Color.Black
+        Me.UserCtrlDatacbf.HeadName = "成本法报表"
+        Me.UserCtrlDatacbf.Location = New System.Drawing.Point(16, 56)
+        Me.UserCtrlDatacbf.Name = "UserCtrlDatacbf"
+        Me.UserCtrlDatacbf.Size = New System.Drawing.Size(584, 320)
+        Me.UserCtrlDatacbf.TabIndex = 1
+        '
+        'C1ContextMenu
+        '
+        Me.C1ContextMenu.CommandLinks.Add(Me.C1CommandLink2)
+        Me.C1ContextMenu.CommandLinks.Add(Me.C1CommandLink1)
+        Me.C1ContextMenu.Font = New System.Drawing.Font("Tahoma", 11.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.World, CType(134, Byte))
+        Me.C1ContextMenu.Name = "C1ContextMenu"
+        '
+        'C1CommandLink2
+        '
+        Me.C1CommandLink2.Command = Me.cmdShowCBF
+        '
+        'cmdShowCBF
+        '
+        Me.cmdShowCBF.Name = "cmdShowCBF"
+        Me.cmdShowCBF.Text = "显示报表列表"
+        '
+        'C1CommandLink1
+        '
+        Me.C1CommandLink1.Command = Me.cmdShowshot
+        '
+        'cmdShowshot
+        '
+        Me.cmdShowshot.Name = "cmdShowshot"
+        Me.cmdShowshot.Text = "显示""控制面板"""
+        Me.cmdShowshot.Visible = False
+        '
+        'C1CommandHolder1
+        '
+        Me.C1CommandHolder1.Commands.Add(Me.C1ContextMenu)
+        Me.C1CommandHolder1.Commands.Add(Me.cmdShowshot)
+        Me.C1CommandHolder1.Commands.Add(Me.cmdShowCBF)
+        Me.C1CommandHolder1.Owner = Me
+        '
+        'UserCtlshotData
+        '
+        Me.UserCtlshotData.BackColor = System.Drawing.SystemColors.Desktop
+        Me.UserCtlshotData.DockPadding.All = 1
+        Me.UserCtlshotData.ForeColor = System.Drawing.SystemColors.HighlightText
+        Me.UserCtlshotData.FrameColor = System.Drawing.Color.Black
+        Me.UserCtlshotData.HeadName = "报表选择"
+        Me.UserCtlshotData.Location = New System.Drawing.Point(16, 56)
+        Me.UserCtlshotData.Name = "UserCtlshotData"
+        Me.UserCtlshotData.Size = New System.Drawing.Size(100, 100)
+        Me.UserCtlshotData.TabIndex = 3
+        Me.UserCtlshotData.Visible = False
+        '
+        'frmReport
+        '
+        Me.AutoScaleBaseSize = New System.Drawing.Size(7, 14)
+        Me.ClientSize = New System.Drawing.Size(624, 403)
+        Me.Controls.Add(Me.UserCtrlDatacbf)
+        Me.Controls.Add(Me.UserCtlshotData)
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
+        Me.HeadName = "报表中心"
+        Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
+        Me.MaximizeBox = False
+        Me.Name = "frmReport"
+        Me.Text = "报表中心"
+        Me.Controls.SetChildIndex(Me.panHead, 0)
+        Me.Controls.SetChildIndex(Me.PanelTool, 0)
+        Me.Controls.SetChildIndex(Me.UserCtlshotData, 0)
+        Me.Controls.SetChildIndex(Me.UserCtrlDatacbf, 0)
+        CType(Me.C1CommandHolder1, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.ResumeLayout(False)
+
+    End Sub
+
+End Class
