@@ -9,10 +9,10 @@ Imports System.IO
 ''' </summary>
 Module basCommon
     ''' <summary>
-    ''' Log file names are this folder, then today's short date, then a kind suffix, then
+    ''' Log file names are this folder, then today's date (yyyy-MM-dd), then a kind suffix, then
     ''' DEBUG_NAME.
     ''' </summary>
-    Private Const DEBUG_PATH As String = "c:\Test\"
+    Private ReadOnly DEBUG_PATH As String = Path.Combine(Path.GetTempPath(), "Test") & Path.DirectorySeparatorChar
     Private Const DEBUG_NAME As String = ".log"
     Public STR_DEBUG_ERROR As String = "_Error"
     Public STR_DEBUG_SUCCESS As String = "_Success"
@@ -212,11 +212,11 @@ Module basCommon
         Try
             Select Case intMenthod
                 Case enumDebugInfo.DebugError
-                    strFileName = DEBUG_PATH & Date.Today().ToShortDateString & STR_DEBUG_ERROR & DEBUG_NAME
+                    strFileName = DEBUG_PATH & Date.Today().ToString("yyyy-MM-dd") & STR_DEBUG_ERROR & DEBUG_NAME
                 Case enumDebugInfo.DebugInformation
-                    strFileName = DEBUG_PATH & Date.Today().ToShortDateString & STR_DEBUG_SUCCESS & DEBUG_NAME
+                    strFileName = DEBUG_PATH & Date.Today().ToString("yyyy-MM-dd") & STR_DEBUG_SUCCESS & DEBUG_NAME
                 Case enumDebugInfo.DebugUserControl
-                    strFileName = DEBUG_PATH & Date.Today().ToShortDateString & STR_DEBUG_USERCONTROL & DEBUG_NAME
+                    strFileName = DEBUG_PATH & Date.Today().ToString("yyyy-MM-dd") & STR_DEBUG_USERCONTROL & DEBUG_NAME
             End Select
             ' Appends to today's file, or creates the folder and file on the first write of the
             ' day.
@@ -252,7 +252,7 @@ Module basCommon
         Dim strFileName As String
         Dim objStream As StreamWriter
         ''首先判断是否存在存放日志文件的目录,如果存在，则判断是否今天已经建立了文件
-        strFileName = DEBUG_PATH & Date.Today().ToShortDateString & DEBUG_NAME
+        strFileName = DEBUG_PATH & Date.Today().ToString("yyyy-MM-dd") & DEBUG_NAME
         If File.Exists(strFileName) = True Then
             objStream = File.AppendText(strFileName)
         Else
