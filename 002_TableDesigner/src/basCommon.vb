@@ -4,7 +4,7 @@ Option Explicit On
 Imports System.IO
 
 Module basCommon
-    Private Const DEBUG_PATH As String = "c:\ZcpgTools\"
+    Private ReadOnly DEBUG_PATH As String = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "ZcpgTools") & System.IO.Path.DirectorySeparatorChar
     Private Const DEBUG_NAME As String = ".log"
 
     ''' <summary>

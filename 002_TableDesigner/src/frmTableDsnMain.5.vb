@@ -332,6 +332,7 @@ Partial Public Class frmTableDsnMain
         Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
         Me.Invalidate() '刷新窗口
         Me.Update() '刷新窗口
+        frmOpenTPL.TemplatePath = G_RegInfo.strTplSavePath
         objfrmOpen = New frmOpenTPL(True)
 
         If objfrmOpen.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
@@ -551,6 +552,7 @@ Partial Public Class frmTableDsnMain
         Dim tmpDataSet As DataSet
         Try
             tmpDataSet = New DataSet
+            frmOpenTPL.TemplatePath = G_RegInfo.strTplSavePath
             objfrmOpen = New frmOpenTPL(False)
             If objfrmOpen.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
                 strFileName = objfrmOpen.GetTPLName
