@@ -131,7 +131,13 @@ namespace C1.Win.C1FlexGrid
             return item;
         }
 
-        public void Remove(int index) => RemoveRange(index, 1);
+        /// <summary>Removes the row/column at index and gives it back.</summary>
+        public T Remove(int index)
+        {
+            var item = List[index];
+            RemoveRange(index, 1);
+            return item;
+        }
 
         public void RemoveRange(int index, int count)
         {
