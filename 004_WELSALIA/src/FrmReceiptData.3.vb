@@ -35,17 +35,6 @@ Partial Public Class FrmReceiptData
 
     '基础数据行主键
 
-    ''' <summary>
-    ''' ﾃﾞｰﾀ表（只读）
-    ''' </summary>
-    ''' <value></value>
-    ''' <returns>ﾃﾞｰﾀ表（DataTable)</returns>
-    ''' <remarks></remarks>
-    ReadOnly Property DataTable() As DataTable
-        Get
-            Return m_dtTable
-        End Get
-    End Property
 
 #Region " 初期化関数 "
 

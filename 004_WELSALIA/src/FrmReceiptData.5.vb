@@ -22,11 +22,6 @@ Partial Public Class FrmReceiptData
 #End Region
 
 #Region "属性定义"
-    Public ReadOnly Property DataTable() As DataTable
-        Get
-            Return m_dtTable
-        End Get
-    End Property
 
 #End Region
 

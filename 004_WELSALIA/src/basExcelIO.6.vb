@@ -7,7 +7,6 @@ Imports ExpressionParser
 Imports ExpressionParser.Expression
 Partial Friend Module basExcelIO
 #Region "常量定义"
-    Private Const XLS_COVER_INFO_DENOTE_MXB_INCOME As String = "VelsaniaZCPG_MXB_Income" '收益法明细表标记
 
 #End Region
     ''' <summary>

@@ -3,8 +3,6 @@ Imports System.IO
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
-    Private Const USQ_IMPORTDATA_ISCONTINUE As String = "导入申报表数据将会清空项目中现有数据，是否继续？"
-    Private Const USQ_CHECKCOHERENCE_ISUPDATE_PRJNO As String = "系统检测到您可能更改了该项目的文件名，这样会导致项目编号不唯一，是否需要更新项目编号以保证项目的一致性？"
 
 #Region " Windows 窗体设计器生成的代码 "
 

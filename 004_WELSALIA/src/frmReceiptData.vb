@@ -163,12 +163,6 @@ Partial Public Class FrmReceiptData
     Private Const FLEX_DATAFROM_WIDTH As Integer = 100                  '数据来源显示宽度
     Private Const ANALYSIS_ZL_MAX_YEAR As Integer = 10                  '账龄最大年限
 
-    ''' <summary>
-    ''' Color is a structure and VB allows Const only for primitive types, so these colours are
-    ''' plain fields rather than constants.
-    ''' </summary>
-    Private SUBTOTAL_BACKCOLOR As System.Drawing.Color = Color.LightYellow
-    Private TOTAL_BACKCOLOR As System.Drawing.Color = Color.GreenYellow
 
     Private Const STR_MSG_NOPRINTER As String = "检测到当前系统未安装打印机，请先安装打印机"
 

@@ -164,13 +164,6 @@ Partial Public Class frmReceiptWidth
     '账龄分析最大计算年
     Private Const ANALYSIS_ZL_MAX_YEAR As Integer = 10
 
-    '小计背景色
-    Private SUBTOTAL_BACKCOLOR As System.Drawing.Color = Color.LightYellow
-    ''' <summary>
-    ''' Color is a structure, so VB cannot declare it Const; these two colors are plain instance
-    ''' fields instead.
-    ''' </summary>
-    Private TOTAL_BACKCOLOR As System.Drawing.Color = Color.GreenYellow
 
     Private Const STR_MSG_NOPRINTER As String = "检测到当前系统未安装打印机，请先安装打印机"
 

@@ -150,10 +150,6 @@ Partial Public Class frmRptChild
     'Footer占行数
     Private Const PPC_FOOTER_ROWS As Integer = 6
 
-    '页面背景色 
-    Private DEFAULT_ROW_BACKCOLOR As Color = System.Drawing.Color.White
-    Private SUBTOTALSOURCE_ROW_BACKCOLOR As Color = System.Drawing.Color.LightGray
-    Private SUBTOTAL_ROW_BACKCOLOR As Color = System.Drawing.Color.DarkGray
 
     '报表预览
     Private Const BUZY_MSG As String = "正在生成报表，请稍候再试!!"
@@ -178,10 +174,6 @@ Partial Public Class frmRptChild
     Private Const PPV_NO_COL_WIDTH As Integer = 30
 
     Private Const PPV_SJF_NO_COL_WIDTH As Integer = 500
-    '设置流水号列的编号，设置成一个比较大的值，防止跟rowno列相同
-    '32767为16位Long的最大值；2147483647为32位Long的最大值
-    '通过c1flexgrid.extendedinfo.longtype 属性可以设置c1FlexGrid自动封装的Long类型转换为32位Long，默认为16位
-    Private Const TMP_NEW_ROWNO16 As Integer = 32767
     ''' <summary>
     ''' This is Integer.MaxValue, the largest value the 32-bit form can hold. The 16-bit form stops
     ''' at 32767.
@@ -216,12 +208,6 @@ Partial Public Class frmRptChild
     Private Const IS_INT As String = "bInt"
 
 #End Region
-
-    ''' <summary>
-    ''' Handlers for ThreadDone take no arguments, so any result has to be read from the form's own
-    ''' fields.
-    ''' </summary>
-    Public Delegate Sub ThreadDoneEventHandler()
 
     Public Event ThreadDone As ThreadDoneEventHandler '专门的线程完成事件
 
