@@ -30,7 +30,7 @@ namespace C1.ZenraFen
     [			 
     ToolboxBitmap(typeof(C1XLBook)),
 	Designer(typeof(C1XLBookDesigner)),
-	LicenseProvider(typeof(LicenseProvider))
+	LicenseProvider(typeof(C1.Win.ProviderInfo))
 	]
 	public partial class C1XLBook : System.ComponentModel.Component
 	{
@@ -188,6 +188,15 @@ namespace C1.ZenraFen
 		#region ** static helpers
 
 		static PointF _dpi = Point.Empty;
+
+		static PointF GetDpi()
+		{
+			// Screen resolution, measured once and kept in _dpi.
+			if (_dpi.IsEmpty)
+				using (Graphics g = Graphics.FromHwnd(IntPtr.Zero))
+					_dpi = new PointF(g.DpiX, g.DpiY);
+			return _dpi;
+		}
 
         /// <summary>
         /// Converts distance expressed in device-independent pixels to 

@@ -386,7 +386,7 @@ namespace C1.ZenraFen
 	//
 	// Wrapper to read/write from/to OLE storage object (.xls file)
 	//
-	internal class C1OleStorage : IDisposable
+	internal partial class C1OleStorage : IDisposable
 	{
 		// Special value for STGM
 		internal const int STGM_DIRECT				= 0x00000000;
@@ -413,22 +413,6 @@ namespace C1.ZenraFen
 		internal const int STGM_CONVERT				= 0x00020000;
 		internal const int STGM_FAILIFTHERE			= 0x00000000;
 		internal const int STGM_NOSNAPSHOT			= 0x00200000;
-
-		// Functions to create and open OLE compound document APIs.
-		[System.Runtime.InteropServices.DllImport("OLE32.DLL")]
-		private static extern int StgCreateDocfile(
-			[System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.LPWStr)] string wcsName,
-			int grfMode,
-			int reserved,	// type IntPtr.. in case of !=0
-			out UCOMIStorage storage);
-		[System.Runtime.InteropServices.DllImport("OLE32.DLL")]
-		private static extern int StgOpenStorage(
-			[System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.LPWStr)] string wcsName,
-			IntPtr pstgPriority,
-			int grfMode,
-			IntPtr snbExclude,
-			int reserved,	// type IntPtr.. in case of !=0
-			out UCOMIStorage storage);
 
 		// UCOMIStorage object.
 		private UCOMIStorage _stg = null;

@@ -43,7 +43,7 @@ namespace C1.Util.Localization
 			{
 				if (_key != null)
 				{
-					string locDescr = C1.ZenraFen.C1Localizer.GetStringDescription(_key);
+					string locDescr = C1Localizer.GetStringDescription(_key);
 					if (locDescr != null)
 					{
 						base.DescriptionValue = locDescr;
@@ -90,7 +90,7 @@ namespace C1.Util.Localization
 				return _value;
 			}
 
-			_value = C1.ZenraFen.C1Localizer.GetStringCategory(value);
+			_value = C1Localizer.GetStringCategory(value);
 			if (_value == null)
 			{
 				_value = value;
