@@ -147,6 +147,7 @@ Module basProtect
         Else    ' Error in reading string from sentinel key
             checkSNTdog = Result
         End If
+        checkSNTdog = Result
     End Function
 
     ' ========================================================================
