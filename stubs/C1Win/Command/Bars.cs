@@ -118,7 +118,7 @@ namespace C1.Win.C1Command
             {
                 item.TextImageRelation = bar.ButtonLayoutHorz == ButtonLayoutEnum.TextBelow ? TextImageRelation.ImageAboveText
                     : bar.ButtonLayoutHorz == ButtonLayoutEnum.TextBeforeImage ? TextImageRelation.TextBeforeImage : TextImageRelation.ImageBeforeText;
-                if (bar.ButtonWidth > 0 && look != ButtonLookFlags.Image)
+                if (bar.ButtonWidth > 0)
                 {
                     item.AutoSize = false;
                     item.Size = new Size(bar.ButtonWidth, Math.Max(bar.MinButtonSize, item.GetPreferredSize(Size.Empty).Height));
