@@ -2,13 +2,17 @@ Imports C1.Win.C1FlexGrid
 
 ''' <summary>
 ''' The cost-method table editor (FormStyle 5): the rows of one project table (TableInf TBUName)
-''' in a grid, edited in place. 保存 writes the table into the project file and G_DataSet.
+''' in a grid, edited in place. 保存 writes the table into the project file and G_DataSet; 查找 and
+''' 替换 open the main window's find dialog on the grid.
 ''' </summary>
 Public Class FrmDataChild
     Inherits FrmMdiChild
 
     Private Const BTN_SAVE As Integer = 1
+    Private Const BTN_FIND As Integer = 2
+    Private Const BTN_REPLACE As Integer = 3
 
+    Friend WithEvents PanelData As Panel
     Friend WithEvents cfgTableData As ExtFlexGrid
 
     Protected m_TBUID As Guid
@@ -25,13 +29,20 @@ Public Class FrmDataChild
         m_TBName = strTbName
         Me.Name = strTbName
         Me.Text = strTbName
+        ' The grid sits in a panel, as in the other table windows: frmFind reaches the window as
+        ' the grid's Parent.Parent.
+        PanelData = New Panel
+        PanelData.Dock = DockStyle.Fill
         cfgTableData = New ExtFlexGrid
         cfgTableData.Dock = DockStyle.Fill
-        Me.Controls.Add(cfgTableData)
-        cfgTableData.BringToFront()
+        PanelData.Controls.Add(cfgTableData)
+        Me.Controls.Add(PanelData)
+        PanelData.BringToFront()
         Dim row As DataRow = G_DataSet.Tables("TableInf").Rows.Find(guidUID)
         HeadName = strTbName & "  " & RTrim(CString(row("TBDescribe"), ""))
         AddMenuBtn("保存", True, BTN_SAVE)
+        AddMenuBtn("查找", True, BTN_FIND)
+        AddMenuBtn("替换", True, BTN_REPLACE)
         LoadTable()
     End Sub
 
@@ -126,10 +137,20 @@ Public Class FrmDataChild
 
     Private Sub FrmDataChild_Activated(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Activated
         If m_bReLoad Then LoadTable()
+        CType(MdiParent, frmMain).SetActiveFind()
+    End Sub
+
+    Private Sub FrmDataChild_Closed(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Closed
+        If MdiParent IsNot Nothing Then CType(MdiParent, frmMain).OneChildFormClosed()
     End Sub
 
     Private Sub FrmDataChild_Button_Click(ByVal intClick As Integer) Handles MyBase.Button_Click
-        If intClick = BTN_SAVE AndAlso IsDataChanged Then SaveData(False)
+        Select Case intClick
+            Case BTN_SAVE
+                If IsDataChanged Then SaveData(False)
+            Case BTN_FIND, BTN_REPLACE
+                CType(MdiParent, frmMain).CreateFindForm(Me, intClick = BTN_REPLACE)
+        End Select
     End Sub
 
     Private Sub FrmDataChild_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing

@@ -1,3 +1,5 @@
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' The start of WELSALIA as basSubMain.main does it: no dongle answers here, so the main window
 ''' falls to the demo version, and a command behind the licence check refuses.
