@@ -70,7 +70,17 @@ namespace C1.Win.C1FlexGrid
 
         public int Height { get => _size; set { _size = value; Grid.LayoutChanged(); } }
         internal int HeightDisplay => !Visible || HiddenByTree ? 0 : _size >= 0 ? _size : Grid.Rows.DefaultSize;
-        public Node Node => IsNode ? (_node ?? (_node = new Node(this))) : null;
+        /// <summary>The row's own node, or for a plain row the node above that holds it (null if none).</summary>
+        public Node Node
+        {
+            get
+            {
+                if (IsNode) return _node ?? (_node = new Node(this));
+                for (int i = _index - 1; i >= Grid.Rows.Fixed; i--)
+                    if (Grid.Rows[i].IsNode) return Grid.Rows[i].Node;
+                return null;
+            }
+        }
 
         public override object this[int col] { get => Grid.GetData(_index, col); set => Grid.SetData(_index, col, value); }
 
