@@ -12,7 +12,7 @@ rm -rf TestResults; mkdir -p TestResults
 rc=0
 for d in "${dlls[@]}"; do
   n=$(basename "$d" .dll)
-  ( cd "$(dirname "$d")" && timeout 1200 xvfb-run -a mono "$runner" "$(basename "$d")" -noshadow -nocolor -xml "$OLDPWD/TestResults/$n.xml" ) || rc=1
+  ( cd "$(dirname "$d")" && timeout 1200 xvfb-run -a mono "$runner" "$(basename "$d")" -noshadow -nocolor -parallel none -xml "$OLDPWD/TestResults/$n.xml" ) || rc=1
 done
 python3 - <<'PY'
 import glob, xml.etree.ElementTree as ET
