@@ -133,7 +133,14 @@ namespace C1.Win.C1FlexGrid
         public Color ForeColor { get => _fore ?? Parent?.ForeColor ?? SystemColors.WindowText; set => _fore = value; }
         public Font Font { get => _font ?? Parent?.Font; set => _font = value; }
         public TextAlignEnum TextAlign { get => _align ?? Parent?.TextAlign ?? TextAlignEnum.GeneralCenter; set => _align = value; }
-        public CellBorder Border { get => _border ?? Parent?.Border ?? (_border = new CellBorder()); }
+        public CellBorder Border
+        {
+            get
+            {
+                var from = Parent?.OwnBorder;
+                return _border ?? (_border = from == null ? new CellBorder() : new CellBorder { Color = from.Color, Width = from.Width });
+            }
+        }
         public string Format { get; set; }
         public Type DataType { get; set; }
         public string ComboList { get; set; }
@@ -143,6 +150,7 @@ namespace C1.Win.C1FlexGrid
         internal Color? OwnFore => _fore;
         internal Font OwnFont => _font;
         internal TextAlignEnum? OwnAlign => _align;
+        internal CellBorder OwnBorder => _border;
 
         /// <summary>Applies one "Prop:value" pair of the designer string form.</summary>
         internal void Apply(string key, string value)
