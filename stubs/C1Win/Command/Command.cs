@@ -51,6 +51,7 @@ namespace C1.Win.C1Command
             {
                 owner = value;
                 lock (owned) { if (!owned.Contains(this)) owned.Add(this); }
+                if (value != null) value.Disposed += (s, e) => { lock (owned) owned.Remove(this); };
                 if (!filterAdded) { filterAdded = true; Application.AddMessageFilter(new ShortcutFilter()); }
             }
         }
