@@ -221,7 +221,6 @@ namespace C1.Win.C1FlexGrid
                 if (n != "Normal") _styles[n] = new CellStyle(n, normal);
             Fixed.BackColor = SystemColors.Control;
             Fixed.ForeColor = SystemColors.ControlText;
-            Fixed.TextAlign = TextAlignEnum.CenterCenter;
             _styles["Highlight"].BackColor = SystemColors.Highlight;
             _styles["Highlight"].ForeColor = SystemColors.HighlightText;
             _styles["Frozen"].BackColor = Color.Beige;
