@@ -259,6 +259,25 @@ Partial Class frmSystemSetting
         panel.Controls.Add(Me.chkIsUnionPrj)
         panel.Controls.Add(Me.chbIsDoBkDoc)
         panel.Controls.Add(Me.GroupBox11)
+        ' OK closes with DialogResult.OK (frmMain saves then; Closing keeps the form open after a
+        ' rejected backup interval), Cancel with DialogResult.Cancel. The captions are not in the
+        ' source: every other control shows its name, and the colour labels keep a size to be
+        ' double-clicked. Each control is named after its field, as btnExplore_Click reads Name.
+        For Each p As System.Reflection.PropertyInfo In Me.GetType().GetProperties(System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.NonPublic Or System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.DeclaredOnly)
+            If GetType(System.Windows.Forms.Control).IsAssignableFrom(p.PropertyType) AndAlso p.GetIndexParameters().Length = 0 Then
+                Dim ctl As System.Windows.Forms.Control = CType(p.GetValue(Me, Nothing), System.Windows.Forms.Control)
+                If ctl IsNot Nothing Then ctl.Name = p.Name
+            End If
+        Next
+        Me.btnOk.Text = "确定"
+        Me.btnOk.DialogResult = System.Windows.Forms.DialogResult.OK
+        Me.btnCancel.Text = "取消"
+        Me.btnCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.AcceptButton = Me.btnOk
+        Me.CancelButton = Me.btnCancel
+        For Each c As System.Windows.Forms.Control In panel.Controls
+            If c.Text = "" AndAlso Not TypeOf c Is System.Windows.Forms.TextBoxBase AndAlso Not TypeOf c Is System.Windows.Forms.NumericUpDown Then c.Text = c.Name
+        Next
         Me.Controls.Add(panel)
         Me.Controls.Add(Me.tbcSysSetting)
         Me.ClientSize = New System.Drawing.Size(640, 480)
