@@ -269,6 +269,21 @@ Partial Class frmSystemSetting
                 If ctl IsNot Nothing Then ctl.Name = p.Name
             End If
         Next
+        ' Radio buttons that choose one setting share a box of their own, so that choosing one
+        ' setting leaves the others.
+        For Each group As System.Windows.Forms.RadioButton() In New System.Windows.Forms.RadioButton()() { _
+                New System.Windows.Forms.RadioButton() {Me.rbtPageFormat1, Me.rbtPageFormat2}, _
+                New System.Windows.Forms.RadioButton() {Me.rbtFen, Me.rbtYuan, Me.rbthundredYuan}, _
+                New System.Windows.Forms.RadioButton() {Me.rdbBakRec_5, Me.rdbBakRec_10, Me.rdbBakRec_20}, _
+                New System.Windows.Forms.RadioButton() {Me.RadioButtonLeft, Me.RadioButtonRight}, _
+                New System.Windows.Forms.RadioButton() {Me.RadioPGflg, Me.RadioDGflg}}
+            Dim box As New System.Windows.Forms.FlowLayoutPanel
+            box.AutoSize = True
+            box.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+            panel.Controls.Add(box)
+            panel.Controls.SetChildIndex(box, panel.Controls.GetChildIndex(group(0)))
+            box.Controls.AddRange(group)
+        Next
         Me.btnOk.Text = "确定"
         Me.btnOk.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.btnCancel.Text = "取消"

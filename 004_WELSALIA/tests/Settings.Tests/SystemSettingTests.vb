@@ -1,0 +1,98 @@
+Imports Microsoft.Win32
+
+''' <summary>
+''' 系统设置: the dialog stores its choices in G_RegInfo, the exit writes them to the registry
+''' (WriteToReg) and the next start reads them back (ReadFromReg in frmMain_Load). The registry
+''' keys the program writes are put back as they were after each test.
+''' </summary>
+Public Class SystemSettingTests
+    Inherits MainFormTest
+
+    Private Shared ReadOnly Keys() As String = {"SOFTWARE\VELSANIA\ZCPG1.5", "SOFTWARE\VELSANIA"}
+    Private ReadOnly m_Saved As New Dictionary(Of String, Dictionary(Of String, Object))
+
+    Public Sub New()
+        For Each k As String In Keys
+            Dim values As New Dictionary(Of String, Object)
+            Using key As RegistryKey = Registry.LocalMachine.CreateSubKey(k)
+                For Each n As String In key.GetValueNames()
+                    values(n) = key.GetValue(n)
+                Next
+            End Using
+            m_Saved(k) = values
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub SettingsAreSavedAndReadBackAtTheNextStart()
+        Dim dlg As New frmSystemSetting
+        dlg.Show()
+        Application.DoEvents()
+        Dim subtotal As Boolean = Not dlg.chkSubtotal.Checked
+        Dim yuan As Boolean = Not dlg.rbtYuan.Checked
+        dlg.chkSubtotal.Checked = subtotal
+        If yuan Then dlg.rbtYuan.Checked = True Else dlg.rbtFen.Checked = True
+        dlg.rdbBakRec_20.Checked = True
+        dlg.txtPGjigou.Text = "测试评估机构"
+        dlg.btnOk.PerformClick()
+        Assert.Equal(DialogResult.OK, dlg.DialogResult)
+        dlg.Dispose()
+
+        Run(m_Main, "WriteToReg")
+        m_Main.Dispose()
+        G_RegInfo = Nothing
+        StartMain()
+
+        dlg = New frmSystemSetting
+        dlg.Show()
+        Application.DoEvents()
+        Assert.Equal(subtotal, dlg.chkSubtotal.Checked)
+        Assert.Equal(yuan, dlg.rbtYuan.Checked)
+        Assert.Equal(Not yuan, dlg.rbtFen.Checked)
+        Assert.Equal("测试评估机构", dlg.txtPGjigou.Text)
+        dlg.Dispose()
+        Assert.Empty(m_Boxes)
+    End Sub
+
+    <Fact>
+    Public Sub CancelLeavesTheStoredSettings()
+        Dim before As Integer = G_RegInfo.intSysSubtotal
+        Dim dlg As New frmSystemSetting
+        dlg.Show()
+        Application.DoEvents()
+        dlg.chkSubtotal.Checked = Not dlg.chkSubtotal.Checked
+        dlg.btnCancel.PerformClick()
+        Assert.Equal(DialogResult.Cancel, dlg.DialogResult)
+        dlg.Dispose()
+        Assert.Equal(before, G_RegInfo.intSysSubtotal)
+    End Sub
+
+    <Fact>
+    Public Sub AnIntervalOutsideTenToHundredTwentyMinutesIsStoredAsTen()
+        Dim dlg As New frmSystemSetting
+        dlg.Show()
+        Application.DoEvents()
+        dlg.chbIsDuBk.Checked = True
+        dlg.txtTimeInterval.Text = "5"
+        dlg.btnOk.PerformClick()
+        Assert.True(WaitFor(Function() m_Boxes.Count > 0))
+        Assert.Equal(10, G_RegInfo.intSysBackupTimeinterval)
+        Assert.Equal("10", dlg.txtTimeInterval.Text)
+        Assert.True(CBool(Member(dlg, "m_blnClose")))
+        dlg.Dispose()
+    End Sub
+
+    Public Overrides Sub Dispose()
+        MyBase.Dispose()
+        For Each k As String In Keys
+            Using key As RegistryKey = Registry.LocalMachine.CreateSubKey(k)
+                For Each n As String In key.GetValueNames()
+                    If Not m_Saved(k).ContainsKey(n) Then key.DeleteValue(n)
+                Next
+                For Each pair As KeyValuePair(Of String, Object) In m_Saved(k)
+                    key.SetValue(pair.Key, pair.Value)
+                Next
+            End Using
+        Next
+    End Sub
+End Class
