@@ -1,0 +1,120 @@
+Imports C1.Win.C1FlexGrid
+
+''' <summary>
+''' 人员信息: frmPersonInfo shows the people of SysCommon.dat (in the working directory) and saves
+''' them back. Each test works on a copy of the SysCommon.dat the build writes into bin/.
+''' </summary>
+Public Class PersonInfoTests
+    Inherits MainFormTest
+
+    Private ReadOnly m_OldDir As String = Environment.CurrentDirectory
+    Private ReadOnly m_Dir As String = Path.Combine(Path.GetTempPath(), "Settings.Tests " & Guid.NewGuid().ToString("N"))
+
+    Public Sub New()
+        Dim root As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
+        Do Until IO.File.Exists(Path.Combine(root.FullName, "All.slnx"))
+            root = root.Parent
+        Loop
+        Directory.CreateDirectory(m_Dir)
+        IO.File.Copy(Path.Combine(root.FullName, "bin", "SysCommon.dat"), Path.Combine(m_Dir, "SysCommon.dat"))
+        Environment.CurrentDirectory = m_Dir
+    End Sub
+
+    Private Function OpenPersonInfo() As frmPersonInfo
+        m_Main.mnuPersonInf.PerformClick()
+        Application.DoEvents()
+        Return m_Main.MdiChildren.OfType(Of frmPersonInfo)().Single()
+    End Function
+
+    Private Shared Function Grid(ByVal f As frmPersonInfo) As C1FlexGrid
+        Return CType(Member(f, "cfgPerson"), C1FlexGrid)
+    End Function
+
+    ''' <summary>Types text into a cell as the grid's editor does: value, then AfterEdit.</summary>
+    Private Shared Sub Edit(ByVal f As frmPersonInfo, ByVal row As Integer, ByVal col As Integer, ByVal value As Object)
+        Dim g As C1FlexGrid = Grid(f)
+        g.Select(row, col)
+        g(row, col) = value
+        Run(f, "cfgPerson_AfterEdit", g, New RowColEventArgs(row, col))
+    End Sub
+
+    Private Function Stored() As DataTable
+        Dim ds As New DataSet
+        Dim names As New ArrayList
+        names.Add("PER_ALLPersonalInf")
+        Assert.Equal(0, basDBInOut.GetTableData(Path.Combine(m_Dir, "SysCommon.dat"), ds, names))
+        Return ds.Tables("PER_ALLPersonalInf")
+    End Function
+
+    Private Function Find(ByVal name As String) As DataRow
+        Return Stored().Select("APIName='" & name & "'").SingleOrDefault()
+    End Function
+
+    <Fact>
+    Public Sub PeopleAreAddedEditedAndDeletedInSysCommon()
+        Dim f As frmPersonInfo = OpenPersonInfo()
+        Dim g As C1FlexGrid = Grid(f)
+        Dim before As Integer = Stored().Rows.Count
+        Assert.Equal(before + 1, g.Rows.Count)
+
+        g.Rows.Add()
+        Dim row As Integer = g.Rows.Count - 1
+        g.SetCellCheck(row, 6, CheckEnum.Checked)
+        Edit(f, row, 2, "王测试")
+        Edit(f, row, 3, "010-12345678")
+        f.SaveData()
+        Dim saved As DataRow = Find("王测试")
+        Assert.Equal(2, CInt(saved("APIKind")))
+        Assert.Equal("010-12345678", CStr(saved("APIContact")).Trim())
+
+        row = Enumerable.Range(1, g.Rows.Count - 1).Single(Function(r) CStr(g(r, 2)) = "王测试")
+        g.SetCellCheck(row, 5, CheckEnum.Checked)
+        Edit(f, row, 2, "王改名")
+        f.SaveData()
+        Assert.Null(Find("王测试"))
+        Assert.Equal(3, CInt(Find("王改名")("APIKind")))
+
+        row = Enumerable.Range(1, g.Rows.Count - 1).Single(Function(r) CStr(g(r, 2)) = "王改名")
+        g.Select(row, 2)
+        Run(f, "FrmPersonInfo_Button_Click", 3)
+        f.SaveData()
+        Assert.Null(Find("王改名"))
+        Assert.Equal(before, Stored().Rows.Count)
+        Assert.Empty(m_Boxes)
+    End Sub
+
+    <Fact>
+    Public Sub ANameTakenByAnotherPersonIsRefused()
+        Dim f As frmPersonInfo = OpenPersonInfo()
+        Dim g As C1FlexGrid = Grid(f)
+        Dim taken As String = CStr(g(1, 2))
+        Dim before As Integer = Stored().Rows.Count
+
+        g.Rows.Add()
+        Edit(f, g.Rows.Count - 1, 2, taken)
+        Assert.Equal(New String() {"该人员名称已经存在！请更改名称！"}, m_Boxes.ToArray())
+        Assert.Equal("", CStr(g(g.Rows.Count - 1, 2)))
+        f.SaveData()
+        Assert.Equal(before, Stored().Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub LinkingToProjectsNeedsAnOpenProject()
+        Dim f As frmPersonInfo = OpenPersonInfo()
+        Grid(f).Select(1, 2)
+        Run(f, "FrmPersonInfo_Button_Click", 1)
+        Assert.Equal("项目尚未打开，无法关联。", m_Boxes.Last())
+    End Sub
+
+    Public Overrides Sub Dispose()
+        For Each f As Form In m_Main.MdiChildren
+            f.Dispose()
+        Next
+        MyBase.Dispose()
+        Environment.CurrentDirectory = m_OldDir
+        Try
+            Directory.Delete(m_Dir, True)
+        Catch ex As IOException
+        End Try
+    End Sub
+End Class
