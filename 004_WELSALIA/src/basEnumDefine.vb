@@ -85,7 +85,7 @@ Module basEnumDefine
 
     ''' <summary>Why a grid cell changes (m_intCellChangeCause of the income-table windows).</summary>
     Public Enum ChangeCauseFlg
-        System = 1              ' the grid is being filled from the table
+        System = 10             ' the grid is being filled from the table: CellChanged checks nothing
     End Enum
     Public Enum EnumChgRData
         CHGDATA_INITCFGTABLE = ChangeCauseFlg.System
