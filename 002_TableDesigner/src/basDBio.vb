@@ -1190,6 +1190,9 @@ Module basDBio
 		columnInf = dtField.Columns.Add("FDPrintName", GetType(System.String))
 		columnInf.MaxLength = 64
 		dtField.Columns.Add("FDPrintGroupID", GetType(System.Guid))
+		dtField.Columns.Add("FDRowAdd", GetType(Short))
+		dtField.Columns.Add("FDDisplayWidthDefault", GetType(Short))
+		dtField.Columns.Add("FDDisplayWidthPrint", GetType(Short))
 		dtField.PrimaryKey = New DataColumn() {dtField.Columns("FDUID")}
 		dtField = Nothing
 		' row define

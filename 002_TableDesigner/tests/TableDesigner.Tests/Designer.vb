@@ -1,0 +1,115 @@
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' The main window as a user drives it: a command runs its own handler, and each dialog it opens
+''' is answered by the action queued for that dialog's type. Message boxes (Mono's MessageBoxForm)
+''' are noted and answered with BoxAnswer. Templates go to a fresh temporary template folder.
+''' </summary>
+Public Class Designer
+    Implements IDisposable
+
+    Public ReadOnly Main As frmTableDsnMain
+    Public ReadOnly Folder As String
+    Public ReadOnly Boxes As New List(Of String)
+    Public BoxAnswer As DialogResult = DialogResult.OK
+    Private ReadOnly m_Answers As New List(Of KeyValuePair(Of Type, Action(Of Form)))
+    Private WithEvents m_Timer As New Timer With {.Interval = 50}
+
+    Public Sub New()
+        Folder = IO.Path.Combine(IO.Path.GetTempPath(), "td-" & Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(Folder)
+        Main = New frmTableDsnMain
+        Main.Show()
+        Application.DoEvents()
+        G_RegInfo.strTplSavePath = Folder
+        m_Timer.Start()
+    End Sub
+
+    ''' <summary>Queues the answer to the next dialog of type T.</summary>
+    Public Sub Answer(Of T As Form)(ByVal act As Action(Of T))
+        m_Answers.Add(New KeyValuePair(Of Type, Action(Of Form))(GetType(T), Sub(f) act(DirectCast(f, T))))
+    End Sub
+
+    ''' <summary>Runs a handler of the main window by name, as its command or event would.</summary>
+    Public Function Run(ByVal handler As String, ByVal ParamArray args() As Object) As Object
+        Dim m As Reflection.MethodInfo = GetType(frmTableDsnMain).GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance)
+        Dim a(m.GetParameters().Length - 1) As Object
+        args.CopyTo(a, 0)
+        Try
+            Return m.Invoke(Main, a)
+        Catch ex As Reflection.TargetInvocationException
+            Throw ex.InnerException
+        End Try
+    End Function
+
+    Private Sub m_Timer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles m_Timer.Tick
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            If Not f.Visible OrElse f Is Main Then Continue For
+            If f.GetType().Name.Contains("MessageBox") Then
+                Dim text As Reflection.FieldInfo = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                Boxes.Add(If(text Is Nothing, f.Text, CStr(text.GetValue(f))))
+                f.DialogResult = BoxAnswer
+                Continue For
+            End If
+            Dim i As Integer = m_Answers.FindIndex(Function(p) p.Key Is f.GetType())
+            If i >= 0 Then
+                Dim act As Action(Of Form) = m_Answers(i).Value
+                m_Answers.RemoveAt(i)
+                f.BeginInvoke(act, f)
+            End If
+        Next
+    End Sub
+
+    ''' <summary>File > New through frmTEInfo, as a user names the new template.</summary>
+    Public Sub NewTemplate(ByVal name As String)
+        Answer(Of frmTEInfo)(Sub(f)
+                                 f.txtTE_name.Text = name
+                                 f.btnOK.PerformClick()
+                             End Sub)
+        Run("cmdFileNew_Click")
+    End Sub
+
+    ''' <summary>Puts the table grid's cursor on a row, as a click on it does.</summary>
+    Public Sub SelectTable(ByVal row As Integer)
+        Main.c1fgTblView.Select(row, 2)
+        Run("c1fgTblView_EnterCell")
+    End Sub
+
+    ''' <summary>Table > New table through frmTBInfo.</summary>
+    Public Sub InsertTable(ByVal row As Integer, ByVal name As String)
+        SelectTable(row)
+        Answer(Of frmTBInfo)(Sub(f)
+                                 f.txtTB_name.Text = name
+                                 f.btnOK.PerformClick()
+                             End Sub)
+        Run("cmdNewTbl_Click")
+    End Sub
+
+    Public Function Table(ByVal name As String) As DataRow
+        Return m_dataSet.Tables("TableInf").Select("TBUName='" & name & "'").Single()
+    End Function
+
+    Public Function TableNames() As List(Of String)
+        Dim names As New List(Of String)
+        For r As Integer = 1 To Main.c1fgTblView.Rows.Count - 1
+            Dim s As String = CString(Main.c1fgTblView(r, 2), "")
+            If s = "" Then Exit For
+            names.Add(s)
+        Next
+        Return names
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        m_Timer.Stop()
+        Main.Dispose()
+        m_dataSet.Reset()
+        G_FromZCPGFileName = ""
+        G_FromZCPGTableId = Nothing
+        G_FromZCPGTableNm = Nothing
+        G_ReturnVal = 0
+        Try
+            IO.Directory.Delete(Folder, True)
+        Catch
+        End Try
+    End Sub
+End Class

@@ -1,0 +1,40 @@
+''' <summary>Field jobs on the structure tab.</summary>
+Public Class FieldTests
+    Implements IDisposable
+
+    Private ReadOnly d As New Designer
+
+    Private Function FieldNames() As List(Of String)
+        Dim names As New List(Of String)
+        For r As Integer = 1 To d.Main.c1fgFldView.Rows.Count - 1
+            Dim s As String = CString(d.Main.c1fgFldView(r, 2), "")
+            If s = "" Then Exit For
+            names.Add(s)
+        Next
+        Return names
+    End Function
+
+    Private Sub SelectField(ByVal row As Integer)
+        d.Main.c1fgFldView.Select(row, 2)
+    End Sub
+
+    <Fact>
+    Public Sub InsertedFieldPushesTheLaterFieldsDown()
+        d.NewTemplate("T1")
+        d.SelectTable(1)
+        SelectField(2)
+        d.Answer(Of frmFDInfo)(Sub(f)
+                                   f.txtFD_Name.Text = "新字段"
+                                   f.btnOK.PerformClick()
+                               End Sub)
+        d.Run("cmdNewFld_Click")
+
+        Assert.Equal({"项目", "新字段", "账面价值", "调整后账面值", "评估价值", "增值额", "增值率%"}, FieldNames())
+        Assert.Equal(Enumerable.Range(1, 7), FieldNames().Select(Function(n) CInt(m_dataSet.Tables("FieldInf").Select("FDName='" & n & "' AND TBUID='" & CString(d.Main.c1fgTblView(1, 1), "") & "'").Single()("FDDisplayNo"))))
+        Assert.Empty(d.Boxes)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        d.Dispose()
+    End Sub
+End Class
