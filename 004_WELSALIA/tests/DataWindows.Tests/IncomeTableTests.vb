@@ -1,0 +1,58 @@
+Imports C1.Win.C1Command
+Imports C1.Win.C1FlexGrid
+
+''' <summary>Income method: the table list frmData(13) and the table editor FrmReceiptData.</summary>
+Public Class IncomeTableTests
+    Inherits ProjectFixture
+
+    Private Function OpenIncomeTable() As FrmReceiptData
+        Main.mnuProceed.PerformClick()
+        Application.DoEvents()
+        Dim lst As frmData = Main.MdiChildren.OfType(Of frmData)().Single()
+        PressButton(lst, 1)  ' 全选
+        PressButton(lst, 3)  ' 打开所选表
+        Return Main.MdiChildren.OfType(Of FrmReceiptData)().Single()
+    End Function
+
+    Private Shared Sub Type(ByVal grid As C1FlexGrid, ByVal row As Integer, ByVal col As Integer, ByVal text As String)
+        grid.Select(row, col)
+        Assert.True(grid.StartEditing(row, col))
+        grid.Editor.Text = text
+        grid.FinishEditing()
+        Application.DoEvents()
+    End Sub
+
+    Private Shared Sub Run(ByVal cmd As C1Command)
+        CallPrivate(cmd, "Invoke", New Object() {Nothing})
+        Application.DoEvents()
+    End Sub
+
+    Private Shared Function Cell(ByVal frm As FrmReceiptData, ByVal row As Integer, ByVal strCol As String) As Object
+        Return frm.DataTable.Rows.Find(frm.cfgTableData(row, 1))(strCol)
+    End Function
+
+    <Fact>
+    Public Sub IncomeTableOpensWithEveryForecastYear()
+        Dim frm As FrmReceiptData = OpenIncomeTable()
+        Dim g As C1FlexGrid = frm.cfgTableData
+
+        Assert.Empty(Main.MdiChildren.OfType(Of frmData)())
+        Assert.Equal({"项目", "第1年", "第2年", "第3年", "第4年", "第5年"}, Enumerable.Range(2, 6).Select(Function(c) CStr(g(0, c))).ToArray())
+        Assert.Equal({"营业收入", "营业成本", "营业利润"}, Enumerable.Range(1, 3).Select(Function(r) CStr(g(r, 2))).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub TypedValueReachesTheTableAndUndoRedoTakeItBackAndForth()
+        Dim frm As FrmReceiptData = OpenIncomeTable()
+        Dim g As C1FlexGrid = frm.cfgTableData
+
+        Type(g, 1, 3, "1200")
+        Assert.True(frm.IsDataChanged)
+        Assert.Equal(1200.0, CDbl(Cell(frm, 1, "第1年")))
+
+        Run(frm.C1cmdUndo)
+        Assert.Equal(DBNull.Value, Cell(frm, 1, "第1年"))
+        Run(frm.C1cmdRedo)
+        Assert.Equal(1200.0, CDbl(Cell(frm, 1, "第1年")))
+    End Sub
+End Class

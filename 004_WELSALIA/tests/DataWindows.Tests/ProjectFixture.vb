@@ -1,0 +1,102 @@
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' The main window as basSubMain.main starts it (no key: demo version), with a new project made
+''' from the shipped template by the steps of frmMain.zcpgGetNew and opened by MenuOpenClick_Sub.
+''' Message boxes that come up are noted and closed.
+''' </summary>
+Public MustInherit Class ProjectFixture
+    Implements IDisposable
+
+    Protected ReadOnly Main As frmMain
+    Protected ReadOnly Boxes As New List(Of String)
+    Protected ReadOnly DataDir As String
+    Private WithEvents m_BoxCloser As New Timer With {.Interval = 50}
+
+    Protected Sub New()
+        Dim dir As String = Path.GetDirectoryName(GetType(ProjectFixture).Assembly.Location)
+        Do Until File.Exists(Path.Combine(dir, "All.slnx"))
+            dir = Path.GetDirectoryName(dir)
+        Loop
+        ' SysCommon.dat and the templates lie beside WELSALIA.exe; the program reads them from
+        ' the working directory.
+        Environment.CurrentDirectory = Path.Combine(dir, "bin")
+        DataDir = Path.Combine(Path.GetTempPath(), "dw" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(DataDir)
+
+        G_intVersion = 1
+        G_MainForm = New frmMain
+        Main = G_MainForm
+        Main.Show()
+        Application.DoEvents()
+        G_RegInfo.strSysDataPath = DataDir
+        G_RegInfo.strTemplatePath = Path.Combine(Environment.CurrentDirectory, "Template")
+
+        Dim tpl As String = Directory.GetFiles(G_RegInfo.strTemplatePath, "*.tpl")(0)
+        Dim prj As String = Path.Combine(DataDir, "T01.zpg")
+        Dim ds As New DataSet
+        AddBasicPrjTables(ds, "T01")
+        File.Copy(tpl, prj)
+        AddWidthColumn(prj)
+        Assert.Equal(0, GetTableData(prj, ds, New ArrayList({"TemplateInf", "TableInf", "FieldInf", "RowInf", "RelationInf", "PrintGroupInf"})))
+        AddColumn(prj)
+        AddMorePrjTables(ds)
+        AddData(ds)
+        AddSJ_MarPrjObjectTables(ds)
+        AddReceiptTable(ds)
+        Assert.Equal(0, NewDB(prj, ds, False))
+        G_PrjUsedTemplate = tpl
+        GetType(frmMain).GetMethod("MenuOpenClick_Sub", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Main, {prj, "", ""})
+        Assert.Equal(prj, G_ProjectFileName)
+        m_BoxCloser.Start()
+    End Sub
+
+    ''' <summary>Reopens the project file into a fresh data set, as MenuOpenClick_Sub reads it.</summary>
+    Protected Function ReadTable(ByVal strTable As String) As DataTable
+        Dim ds As New DataSet
+        Assert.Equal(0, GetTableData(G_ProjectFileName, ds, New ArrayList({strTable})))
+        Return ds.Tables(strTable)
+    End Function
+
+    ''' <summary>Presses a button of a child window's toolbar (FrmMdiChild.AddMenuBtn).</summary>
+    Protected Shared Sub PressButton(ByVal frm As FrmMdiChild, ByVal intTag As Integer)
+        Dim btn As UserButton = frm.Controls.Find("PanelTool", True)(0).Controls.OfType(Of UserButton)().First(Function(b) CInt(b.Tag) = intTag)
+        GetType(FrmMdiChild).GetMethod("BtnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
+            .Invoke(frm, {btn, New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0)})
+        Application.DoEvents()
+    End Sub
+
+    Protected Shared Function CallPrivate(ByVal obj As Object, ByVal strName As String, ParamArray args() As Object) As Object
+        Dim t As Type = obj.GetType()
+        Do
+            Dim m As Reflection.MethodInfo = t.GetMethods(Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.DeclaredOnly) _
+                .FirstOrDefault(Function(x) x.Name = strName AndAlso x.GetParameters().Length = args.Length)
+            If m IsNot Nothing Then Return m.Invoke(obj, args)
+            t = t.BaseType
+        Loop
+    End Function
+
+    Private Sub m_BoxCloser_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles m_BoxCloser.Tick
+        For Each f As Form In New List(Of Form)(Application.OpenForms.Cast(Of Form)())
+            If f.GetType().Name.Contains("MessageBox") Then
+                Dim text As Reflection.FieldInfo = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                Boxes.Add(If(text Is Nothing, f.Text, CStr(text.GetValue(f))))
+                f.Close()
+            End If
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        m_BoxCloser.Stop()
+        For Each f As Form In Main.MdiChildren
+            f.Dispose()
+        Next
+        G_ProjectFileName = ""
+        G_DataSet = Nothing
+        Main.Dispose()
+        Try
+            Directory.Delete(DataDir, True)
+        Catch
+        End Try
+    End Sub
+End Class
