@@ -55,4 +55,44 @@ Public Class IncomeTableTests
         Run(frm.C1cmdRedo)
         Assert.Equal(1200.0, CDbl(Cell(frm, 1, "第1年")))
     End Sub
+    Private Function Items(ByVal frm As FrmReceiptData) As String()
+        Dim g As C1FlexGrid = frm.cfgTableData
+        Return Enumerable.Range(1, g.Rows.Count - 1).Where(Function(r) g(r, 1) IsNot Nothing).Select(Function(r) CStr(g(r, 2))).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub FilterShowsTheMatchingRowsAndShowAllBringsTheRestBack()
+        Dim frm As FrmReceiptData = OpenIncomeTable()
+        Type(frm.cfgTableData, 1, 3, "100")
+        Type(frm.cfgTableData, 2, 3, "300")
+        WhenShown(Of frmFilter)(Sub(dlg)
+                                    dlg.cmbCol.Text = "第1年"
+                                    dlg.cmbCondition.SelectedIndex = 2  ' 大于
+                                    dlg.txtFiliter.Text = "200"
+                                    dlg.AddFilter.PerformClick()
+                                    dlg.btnOK.PerformClick()
+                                End Sub)
+        PressButton(frm, 4)  ' 筛选
+
+        Assert.Equal({"营业成本"}, Items(frm))
+        PressButton(frm, 9)  ' 全部数据
+        Assert.Equal({"营业收入", "营业成本", "营业利润"}, Items(frm))
+        Assert.Empty(Boxes)
+    End Sub
+
+    <Fact>
+    Public Sub SortOrdersTheRowsByTheChosenColumn()
+        Dim frm As FrmReceiptData = OpenIncomeTable()
+        Type(frm.cfgTableData, 1, 4, "5")
+        Type(frm.cfgTableData, 2, 4, "9")
+        Type(frm.cfgTableData, 3, 4, "7")
+        WhenShown(Of frmSort)(Sub(dlg)
+                                  dlg.cmbSort1.Text = "第2年"
+                                  dlg.cmbCondition1.SelectedIndex = 1  ' 降序
+                                  dlg.btnOK.PerformClick()
+                              End Sub)
+        PressButton(frm, 10)  ' 排序
+
+        Assert.Equal({"营业成本", "营业利润", "营业收入"}, Items(frm))
+    End Sub
 End Class

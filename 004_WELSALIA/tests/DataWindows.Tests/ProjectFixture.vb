@@ -12,6 +12,7 @@ Public MustInherit Class ProjectFixture
     Protected ReadOnly Boxes As New List(Of String)
     Protected ReadOnly DataDir As String
     Private WithEvents m_BoxCloser As New Timer With {.Interval = 50}
+    Private ReadOnly m_Dialogs As New List(Of KeyValuePair(Of Type, Action(Of Form)))
 
     Protected Sub New()
         Dim dir As String = Path.GetDirectoryName(GetType(ProjectFixture).Assembly.Location)
@@ -76,8 +77,19 @@ Public MustInherit Class ProjectFixture
         Loop
     End Function
 
+    ''' <summary>Fills in a dialog of type T once it shows, as the user would.</summary>
+    Protected Sub WhenShown(Of T As Form)(ByVal fill As Action(Of T))
+        m_Dialogs.Add(New KeyValuePair(Of Type, Action(Of Form))(GetType(T), Sub(f) fill(CType(f, T))))
+    End Sub
+
     Private Sub m_BoxCloser_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles m_BoxCloser.Tick
         For Each f As Form In New List(Of Form)(Application.OpenForms.Cast(Of Form)())
+            Dim i As Integer = m_Dialogs.FindIndex(Function(d) d.Key Is f.GetType() AndAlso f.Visible)
+            If i >= 0 Then
+                Dim fill As Action(Of Form) = m_Dialogs(i).Value
+                m_Dialogs.RemoveAt(i)
+                fill(f)
+            End If
             If f.GetType().Name.Contains("MessageBox") Then
                 Dim text As Reflection.FieldInfo = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
                 Boxes.Add(If(text Is Nothing, f.Text, CStr(text.GetValue(f))))
