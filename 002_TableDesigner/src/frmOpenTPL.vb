@@ -2,7 +2,8 @@
 ''' Template picker: lists the .tpl files of the template folder. New(True) or New() opens,
 ''' New(False) picks a template to delete. GetTPLName gives the full path of the chosen file.
 ''' Shared by TableDesigner and WELSALIA (linked there); the program sets TemplatePath to its
-''' own template folder, else the Template folder under the current directory is used.
+''' own template folder, else the Template folder under the current directory is used. Paths
+''' are joined with "\" as the programs' own code does.
 ''' </summary>
 Public Class frmOpenTPL
 
@@ -24,7 +25,7 @@ Public Class frmOpenTPL
         End If
         m_strFolder = TemplatePath
         If m_strFolder Is Nothing OrElse m_strFolder.Trim() = "" Then
-            m_strFolder = System.IO.Path.Combine(System.Environment.CurrentDirectory, "Template")
+            m_strFolder = System.Environment.CurrentDirectory & "\Template"
         End If
         lblPath.Text = m_strFolder
         If System.IO.Directory.Exists(m_strFolder) Then
@@ -44,7 +45,7 @@ Public Class frmOpenTPL
 
     Private Sub btnOk_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnOk.Click
         If lstTPL.SelectedIndex < 0 Then Exit Sub
-        m_strTPLName = System.IO.Path.Combine(m_strFolder, lstTPL.SelectedItem.ToString() & ".tpl")
+        m_strTPLName = m_strFolder.TrimEnd("\"c) & "\" & lstTPL.SelectedItem.ToString() & ".tpl"
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
     End Sub
 
