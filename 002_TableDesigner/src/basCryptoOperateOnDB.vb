@@ -45,7 +45,7 @@ Module basCryptoOperateOnDB
         clsFileCrypto = New clsFileCrypto()
 
         '生成临时文件路径
-        sDBNameEncrypted = strEnCryptFileName.Insert(InStrRev(strEnCryptFileName, "\"), "~")
+        sDBNameEncrypted = strEnCryptFileName.Insert(strEnCryptFileName.LastIndexOfAny(New Char() {"\"c, "/"c}) + 1, "~")
 
         '生成可写文件名 
         sDBName = Mid(sDBNameEncrypted, 1, Len(sDBNameEncrypted) - 4)
@@ -107,7 +107,7 @@ Module basCryptoOperateOnDB
 
         '  生成可写文件名
         '  取数据库操作对象
-        sDBNameEncrypted = strEnCryptedFileName.Insert(InStrRev(strEnCryptedFileName, "\"), "~")
+        sDBNameEncrypted = strEnCryptedFileName.Insert(strEnCryptedFileName.LastIndexOfAny(New Char() {"\"c, "/"c}) + 1, "~")
         '生成可写文件名  
         sDBName = Mid(sDBNameEncrypted, 1, Len(sDBNameEncrypted) - 4)
         clsDB.DBName = sDBName
@@ -188,7 +188,7 @@ Module basCryptoOperateOnDB
             clsFileCrypto = New clsFileCrypto
 
             '生成临时文件路径
-            sDBNameEncrypted = strEnCryptFileName.Insert(InStrRev(strEnCryptFileName, "\"), "~")
+            sDBNameEncrypted = strEnCryptFileName.Insert(strEnCryptFileName.LastIndexOfAny(New Char() {"\"c, "/"c}) + 1, "~")
 
             '生成可写文件名 
             sDBName = Mid(sDBNameEncrypted, 1, Len(sDBNameEncrypted) - 4)
@@ -277,7 +277,7 @@ Module basCryptoOperateOnDB
             clsFileCrypto = New clsFileCrypto
 
             '生成临时文件路径
-            sDBNameEncrypted = strEnCryptedFileName.Insert(InStrRev(strEnCryptedFileName, "\"), "~")
+            sDBNameEncrypted = strEnCryptedFileName.Insert(strEnCryptedFileName.LastIndexOfAny(New Char() {"\"c, "/"c}) + 1, "~")
 
             '生成可写文件名 
             sDBName = Mid(sDBNameEncrypted, 1, Len(sDBNameEncrypted) - 4)
@@ -358,7 +358,7 @@ Module basCryptoOperateOnDB
             clsFileCrypto = New clsFileCrypto
 
             '生成临时文件路径
-            sDBNameEncrypted = strEnCryptFileName.Insert(InStrRev(strEnCryptFileName, "\"), "~")
+            sDBNameEncrypted = strEnCryptFileName.Insert(strEnCryptFileName.LastIndexOfAny(New Char() {"\"c, "/"c}) + 1, "~")
 
             '生成可写文件名 
             sDBName = Mid(sDBNameEncrypted, 1, Len(sDBNameEncrypted) - 4)
