@@ -225,9 +225,9 @@ Partial Public Class frmTableDsnMain
         Dim iFdType As Integer
 
         '字段类型
-        iFdType = CInt(CString(c1fgFldView.GetData(c1fgFldView.Row, 5), ""))
-        ' Column 5 holds the field kind. Values below 1 mark original fields, which cannot be
-        ' deleted.
+        iFdType = CInteger(c1fgFldView.GetData(c1fgFldView.Row, 5), 1)
+        ' Column 5 holds the field kind (filled only under -tNM; blank counts as 1). Values below
+        ' 1 mark original fields, which cannot be deleted.
         If iFdType < 1 Then
             MsgBox("该字段是原有字段，无法删除。", MsgBoxStyle.Information, Me.Text)
             Exit Sub

@@ -34,6 +34,17 @@ Public Class FieldTests
         Assert.Empty(d.Boxes)
     End Sub
 
+    <Fact>
+    Public Sub DeletedFieldsCloseTheGapInTheNumbering()
+        d.NewTemplate("T1")
+        d.SelectTable(1)
+        d.Main.c1fgFldView.Select(2, 2, 3, 2)
+        d.Run("cmdDelFld_Click")
+
+        Assert.Equal({"项目", "评估价值", "增值额", "增值率%"}, FieldNames())
+        Assert.Equal({1, 2, 3, 4}, FieldNames().Select(Function(n) CInt(m_dataSet.Tables("FieldInf").Select("FDName='" & n & "' AND TBUID='" & CString(d.Main.c1fgTblView(1, 1), "") & "'").Single()("FDDisplayNo"))))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         d.Dispose()
     End Sub
