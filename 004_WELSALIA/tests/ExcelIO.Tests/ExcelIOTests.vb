@@ -1,0 +1,171 @@
+Imports C1.ZenraFen
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' The Excel jobs of the data menu, from behind the licence check: the main window starts as
+''' basSubMain.main starts it (no key: demo version), a project is made through 新建项目 with its
+''' dialogs answered, and each test calls what the menu handler runs once the check has passed.
+''' Files are read and changed with C1XLBook, as a user would fill them in Excel.
+''' </summary>
+Public Class ExcelIOTests
+    Implements IDisposable
+
+    Private ReadOnly m_Main As frmMain
+    Private ReadOnly m_Root As String
+    Private ReadOnly m_Boxes As New List(Of String)
+    Private ReadOnly m_Answers As New List(Of KeyValuePair(Of Type, Action(Of Form)))
+    Private ReadOnly m_Answered As New HashSet(Of Form)
+    Private WithEvents m_Driver As New Timer With {.Interval = 50}
+
+    Public Sub New()
+        Dim dir As String = Path.GetDirectoryName(GetType(ExcelIOTests).Assembly.Location)
+        Do Until File.Exists(Path.Combine(dir, "All.slnx"))
+            dir = Path.GetDirectoryName(dir)
+        Loop
+        ' The working directory holds what WELSALIA reads from it (SysCommon.dat, the export
+        ' templates), copied from bin/ so that other test runs there cannot change them.
+        Dim strBin As String = Path.Combine(dir, "bin")
+        m_Root = Path.Combine(Path.GetTempPath(), "xl" & Guid.NewGuid().ToString("N"))
+        For Each strSub As String In {"Data", "Template", "Backup"}
+            Directory.CreateDirectory(Path.Combine(m_Root, strSub))
+        Next
+        For Each strFile As String In {"SysCommon.dat", "申报表---宏模版.xls", "上报表---宏模版.xls", Path.Combine("Template", "新会计制度.tpl")}
+            File.Copy(Path.Combine(strBin, strFile), Path.Combine(m_Root, strFile))
+        Next
+        Environment.CurrentDirectory = m_Root
+        ' Projects are opened through files in the temporary folder: one of its own.
+        Directory.CreateDirectory(Path.Combine(m_Root, "Temp"))
+        Environment.SetEnvironmentVariable("TMPDIR", Path.Combine(m_Root, "Temp"))
+        G_intVersion = 1
+        G_MainForm = New frmMain
+        m_Main = G_MainForm
+        m_Main.Show()
+        Application.DoEvents()
+        G_RegInfo.strSysDataPath = Path.Combine(m_Root, "Data")
+        G_RegInfo.strTemplatePath = Path.Combine(m_Root, "Template")
+        G_RegInfo.strSysBackupPath = Path.Combine(m_Root, "Backup")
+        m_Driver.Start()
+    End Sub
+
+    Private Sub Answer(Of T As Form)(ByVal act As Action(Of T))
+        m_Answers.Add(New KeyValuePair(Of Type, Action(Of Form))(GetType(T), Sub(f) act(CType(f, T))))
+    End Sub
+
+    Private Sub m_Driver_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles m_Driver.Tick
+        For Each f As Form In New List(Of Form)(Application.OpenForms.Cast(Of Form)())
+            If Not f.Visible OrElse m_Answered.Contains(f) Then Continue For
+            If f.GetType().Name.Contains("MessageBox") Then
+                Dim text As Reflection.FieldInfo = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                m_Boxes.Add(If(text Is Nothing, f.Text, CStr(text.GetValue(f))))
+                m_Answered.Add(f)
+                f.DialogResult = DialogResult.Yes
+                Continue For
+            End If
+            Dim i As Integer = m_Answers.FindIndex(Function(a) a.Key Is f.GetType())
+            If i >= 0 Then
+                Dim act As Action(Of Form) = m_Answers(i).Value
+                m_Answers.RemoveAt(i)
+                m_Answered.Add(f)
+                f.BeginInvoke(act, f)
+            End If
+        Next
+    End Sub
+
+    ''' <summary>新建项目 as a user answers its dialogs: number, template, project information.</summary>
+    Private Sub NewProject(ByVal strNo As String)
+        Answer(Of frmNewPrj)(Sub(f)
+                                 f.txtPrjNo.Text = strNo
+                                 f.btnOk.PerformClick()
+                             End Sub)
+        Answer(Of frmOpenTPL)(Sub(f) CType(f.Controls.Find("btnOk", True)(0), Button).PerformClick())
+        Answer(Of frmPrjInfo)(Sub(f)
+                                  f.txtPI_SubjectName.Text = strNo & "公司评估"
+                                  f.txtPI_Evaluater.Text = "张三,李四"
+                                  f.btnOk.PerformClick()
+                              End Sub)
+        m_Main.mnuNewOpen.PerformClick()
+        Application.DoEvents()
+        Assert.Equal(Path.Combine(m_Root, "Data", strNo & ".zpg"), G_ProjectFileName)
+    End Sub
+
+    ''' <summary>A copy of an export template, as the menu handler makes before it exports.</summary>
+    Private Function CopyTemplate(ByVal strTemplate As String) As String
+        Dim strFile As String = Path.Combine(m_Root, Guid.NewGuid().ToString("N") & ".xls")
+        File.Copy(Path.Combine(Environment.CurrentDirectory, strTemplate), strFile)
+        Return strFile
+    End Function
+
+    Private Shared Function Book(ByVal strFile As String) As C1XLBook
+        Dim b As New C1XLBook()
+        b.Load(strFile)
+        Return b
+    End Function
+
+    Private Shared Function SheetNames(ByVal b As C1XLBook) As String()
+        Return Enumerable.Range(0, b.Sheets.Count).Select(Function(i) b.Sheets(i).Name).ToArray()
+    End Function
+
+    ''' <summary>A row of a fixed-row table by its number (表2: 1 货币资金, 3 资产总计, 4 短期借款; 表5: 3 所有者权益合计).</summary>
+    Private Shared Function TableRow(ByVal strTable As String, ByVal intRowNo As Integer) As DataRow
+        Return G_DataSet.Tables(strTable).Select("COSRowNo=" & intRowNo).Single()
+    End Function
+
+    ''' <summary>The template fields a declaration form carries (none is marked in the template).</summary>
+    Private Shared Sub DeclareFields(ByVal ParamArray strTables() As String)
+        For Each strTable As String In strTables
+            Dim gdTB As Guid = CType(G_DataSet.Tables("TableInf").Select("TBUName='" & strTable & "'")(0)("TBUID"), Guid)
+            For Each r As DataRow In G_DataSet.Tables("FieldInf").Select("TBUID='" & gdTB.ToString() & "'")
+                r("FDForDeclare") = 1
+            Next
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub DeclarationFormsExportAndFilledFormsImportWithRecalculation()
+        NewProject("P01")
+        DeclareFields("表3", "表5")
+        Dim strFile As String = CopyTemplate("申报表---宏模版.xls")
+
+        Assert.Equal(0, ToExcelDeclare(strFile, G_DataSet, New ArrayList({"表3", "表5"})))
+
+        Dim b As C1XLBook = Book(strFile)
+        Assert.Equal({"报表封面", "表3", "表5", FORMULABAK_SHEET_NAME}, SheetNames(b))
+        Assert.Equal("VelsaniaZCPG_SBB", b.Sheets(0)(0, 2).Value)
+        Assert.Equal("P01公司评估", b.Sheets(0)(6, 1).Value)
+        Dim s3 As XLSheet = b.Sheets("表3")
+        Assert.Equal({"序号", "开户银行", "账面价值", "调整后账面值", "评估价值"}, Enumerable.Range(0, 5).Select(Function(c) CStr(s3(6, c).Value)).ToArray())
+        Assert.Equal("实收资本", b.Sheets("表5")(7, 1).Value)
+
+        ' Filled in as the client would: two bank accounts, and the capital of 表5.
+        s3(7, 1).Value = "工商银行" : s3(7, 2).Value = 100.0 : s3(7, 3).Value = 100.0 : s3(7, 4).Value = 120.0
+        s3(8, 1).Value = "农业银行" : s3(8, 2).Value = 50.0 : s3(8, 3).Value = 50.0 : s3(8, 4).Value = 55.0
+        b.Sheets("表5")(7, 2).Value = 300.0
+        b.Save(strFile)
+
+        ' What PreDataIn runs once the check has passed.
+        Assert.Equal(0, FromExcelFile(strFile, G_DataSet))
+        Assert.Equal(0, SavePrj(G_ProjectFileName, G_DataSet, Nothing))
+        G_DataSet.AcceptChanges()
+        CaculateAllTable(CACULATE_MENTHOD_SB, "")
+        Assert.Equal({"工商银行", "农业银行"}, G_DataSet.Tables("表3").Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("开户银行"))).ToArray())
+        Assert.Equal(150.0, CDbl(TableRow("表2", 1)("账面价值")))
+        Assert.Equal(175.0, CDbl(TableRow("表2", 3)("评估价值")))
+        Assert.Equal(300.0, CDbl(TableRow("表5", 3)("账面价值")))
+        Assert.Empty(m_Boxes)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        m_Driver.Stop()
+        For Each f As Form In m_Main.MdiChildren
+            f.Dispose()
+        Next
+        G_ProjectFileName = ""
+        G_DataSet = Nothing
+        m_Main.Dispose()
+        Try
+            Directory.Delete(m_Root, True)
+        Catch
+        End Try
+    End Sub
+End Class
