@@ -992,7 +992,7 @@ Module basDBio
 	'//   返回：""                  - error
 	'//         strGuid             -返回的值
 	'//********************************************************************
-	Function GetGuidString(gGuid As System.Guid) As String
+	Function GetGuidString(gGuid As Object) As String
 		Dim strGuid As String
 		Try
 			strGuid = gGuid.ToString

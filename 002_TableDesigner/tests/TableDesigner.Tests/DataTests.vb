@@ -1,0 +1,89 @@
+''' <summary>Data tab: values and formulas in the cells, rows, and the checks behind them.</summary>
+Public Class DataTests
+    Implements IDisposable
+
+    Private ReadOnly d As New Designer
+
+    Public Sub New()
+        d.NewTemplate("T1")
+        d.SelectTable(1)
+        d.Main.TabControl1.SelectedIndex = 1
+    End Sub
+
+    ''' <summary>Types text into a data cell, as an in-place edit ends.</summary>
+    Private Sub Enter(ByVal row As Integer, ByVal col As Integer, ByVal text As String)
+        d.Main.c1fgDataView.Select(row, col)
+        d.Main.c1fgDataView(row, col) = text
+        d.Run("c1fgDataView_AfterEdit", d.Main.c1fgDataView, New C1.Win.C1FlexGrid.RowColEventArgs(row, col))
+    End Sub
+
+    Private Function StatusAt(ByVal row As Integer, ByVal col As Integer) As String
+        d.Main.c1fgDataView.Select(row, col)
+        d.Run("c1fgDataView_EnterCell")
+        Return d.Main.StatusBarPanelErrInfo.Text
+    End Function
+
+    Private Function Cells(ByVal col As Integer, ByVal rows As Integer) As String()
+        Return Enumerable.Range(1, rows).Select(Function(r) CString(d.Main.c1fgDataView(r, col), "")).ToArray()
+    End Function
+
+    Private Function Relations() As DataRow()
+        Return m_dataSet.Tables("RelationInf").Select()
+    End Function
+
+    <Fact>
+    Public Sub FormulasAreCheckedAndTheirErrorShowsInTheStatusBar()
+        Enter(1, 2, "100")
+        Enter(2, 4, "=[B1]*2")
+        Enter(3, 4, "=[B1]*")
+        Enter(4, 4, "=[表9!B1]")
+
+        Assert.Equal("", StatusAt(2, 4))
+        Assert.Equal(FORMULAR_ERR_DEFINE_TEXT, StatusAt(3, 4))
+        Assert.Equal(FORMULAR_ERR_NOTB_TEXT, StatusAt(4, 4))
+        Assert.Equal({"", "=[B1]*2", "=[B1]*", "=[表9!B1]"}, Cells(4, 4))
+    End Sub
+
+    <Fact>
+    Public Sub FormulaOnADeletedFieldIsDroppedOnTheRecheck()
+        Enter(1, 4, "=[C1]*2")
+        Enter(2, 4, "=[B1]")
+        d.Main.TabControl1.SelectedIndex = 0
+        d.Main.c1fgFldView.Select(3, 2)
+        d.Run("cmdDelFld_Click")
+        d.Main.TabControl1.SelectedIndex = 1
+
+        Assert.Single(Relations())
+        Assert.Equal({"", "=[B1]"}, Cells(3, 2))
+    End Sub
+
+    <Fact>
+    Public Sub InsertedAndDeletedRowsRenumberTheRest()
+        Enter(1, 2, "1")
+        Enter(2, 2, "2")
+        Enter(3, 2, "3")
+        d.Main.c1fgDataView.Select(2, 2)
+        d.Run("cmdDataDelRow_Click")
+        Assert.Equal({"1", "3", ""}, Cells(2, 3))
+
+        d.Main.c1fgDataView.Select(1, 2)
+        d.Run("cmdDataAddRow_Click")
+        Assert.Equal({"", "1", "3"}, Cells(2, 3))
+        Assert.Equal({1, 2, 3}, m_dataSet.Tables("RowInf").Select("", "RORowNo").Select(Function(r) CInt(r("RORowNo"))))
+    End Sub
+
+    <Fact>
+    Public Sub DeleteKeyClearsTheSelectedCells()
+        Enter(1, 2, "1")
+        Enter(2, 2, "=[B1]+1")
+        d.Main.c1fgDataView.Select(1, 2, 2, 2)
+        d.Run("c1fgDataView_KeyDown", d.Main.c1fgDataView, New KeyEventArgs(Keys.Delete))
+
+        Assert.Equal({"", ""}, Cells(2, 2))
+        Assert.Empty(Relations())
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        d.Dispose()
+    End Sub
+End Class
