@@ -19,7 +19,7 @@ Namespace Global.System.Data.OleDb
     Public NotInheritable Class OleDbException
         Inherits DbException
         Friend Sub New(ByVal message As String, ByVal inner As Exception)
-            MyBase.New(message, inner)
+            MyBase.New(If(message, "").Replace("SQLite error", "").TrimStart(), inner)
             HResult = -2147467259
         End Sub
     End Class
