@@ -15,9 +15,13 @@ Public Class Designer
     Private ReadOnly m_Answers As New List(Of KeyValuePair(Of Type, Action(Of Form)))
     Private WithEvents m_Timer As New Timer With {.Interval = 50}
 
-    Public Sub New()
+    ''' <summary>With a project file (and table id/name) the window starts as WELSALIA starts it.</summary>
+    Public Sub New(Optional ByVal project As String = "", Optional ByVal tableId As String = Nothing, Optional ByVal tableName As String = Nothing)
         Folder = IO.Path.Combine(IO.Path.GetTempPath(), "td-" & Guid.NewGuid().ToString("N"))
         IO.Directory.CreateDirectory(Folder)
+        G_FromZCPGFileName = project
+        G_FromZCPGTableId = tableId
+        G_FromZCPGTableNm = tableName
         Main = New frmTableDsnMain
         Main.Show()
         Application.DoEvents()
@@ -102,7 +106,8 @@ Public Class Designer
     Public Sub Dispose() Implements IDisposable.Dispose
         m_Timer.Stop()
         Main.Dispose()
-        m_dataSet.Reset()
+        ' A closed window drops the shared data set, as the program does before it ends.
+        m_dataSet = New DataSet
         G_FromZCPGFileName = ""
         G_FromZCPGTableId = Nothing
         G_FromZCPGTableNm = Nothing
