@@ -188,6 +188,7 @@ Partial Public Class frmTableDsnMain
         End Select
         Call WriteToReg()
         Me.Cursor = System.Windows.Forms.Cursors.Default
+        Me.Close()
     End Sub
     Private Sub frmTableDsnMain_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         Dim ua As MsgBoxResult

@@ -78,6 +78,20 @@ Public Class FileTests
         Assert.False(d.Main.cmdFileSave.Enabled)
     End Sub
 
+    <Fact>
+    Public Sub ExitAsksToSaveAndThenClosesTheWindow()
+        d.NewTemplate("T1")
+        d.BoxAnswer = DialogResult.Cancel
+        d.Run("cmdExit_Click")
+        Assert.False(d.Main.IsDisposed)
+
+        d.BoxAnswer = DialogResult.Yes
+        d.Run("cmdExit_Click")
+        Assert.True(d.Main.IsDisposed)
+        Assert.True(IO.File.Exists(Tpl("T1")))
+        Assert.Equal({"数据已经更改！是否保存？", "数据已经更改！是否保存？"}, d.Boxes)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         d.Dispose()
     End Sub
