@@ -95,4 +95,39 @@ Public Class IncomeTableTests
 
         Assert.Equal({"营业成本", "营业利润", "营业收入"}, Items(frm))
     End Sub
+
+    <Fact>
+    Public Sub AddedDataRowTakesInputAndDeletedRowLeavesTheTable()
+        Dim frm As FrmReceiptData = OpenIncomeTable()
+        Dim g As C1FlexGrid = frm.cfgTableData
+        g.Select(2, 3)
+        Run(frm.C1AddData)
+        Type(g, 2, 2, "其他收入")
+
+        Assert.Equal({"营业收入", "其他收入", "营业成本", "营业利润"}, Items(frm))
+        Assert.Equal("其他收入", Cell(frm, 2, "项目"))
+
+        Dim id As Object = g(3, 1)
+        g.Select(3, 3)
+        Run(frm.C1cmdDelRow)
+        Assert.Equal({"营业收入", "其他收入", "营业利润"}, Items(frm))
+        Assert.Null(frm.DataTable.Rows.Find(id))
+        Assert.Single(frm.DataTable.Select("", "", DataViewRowState.Deleted))
+    End Sub
+
+    <Fact>
+    Public Sub SubtotalRowSumsItsRowsAndFollowsTheirEdits()
+        Dim frm As FrmReceiptData = OpenIncomeTable()
+        Dim g As C1FlexGrid = frm.cfgTableData
+        Type(g, 1, 3, "100")
+        Type(g, 2, 3, "300")
+        g.Select(1, 3, 2, 3)
+        Run(frm.C1AddSubtotal)
+
+        Assert.Equal("小计", CStr(g(3, 0)))
+        Assert.Equal(400.0, CDbl(g(3, 3)))
+        Assert.Equal(1, CInt(Cell(frm, 1, "ReSubTotal")))
+        Type(g, 1, 3, "150")
+        Assert.Equal(450.0, CDbl(g(3, 3)))
+    End Sub
 End Class

@@ -33,7 +33,7 @@ Public MustInherit Class ProjectFixture
         G_RegInfo.strSysDataPath = DataDir
         G_RegInfo.strTemplatePath = Path.Combine(Environment.CurrentDirectory, "Template")
 
-        Dim tpl As String = Directory.GetFiles(G_RegInfo.strTemplatePath, "*.tpl")(0)
+        Dim tpl As String = Path.Combine(G_RegInfo.strTemplatePath, "新会计制度.tpl")
         Dim prj As String = Path.Combine(DataDir, "T01.zpg")
         Dim ds As New DataSet
         AddBasicPrjTables(ds, "T01")
