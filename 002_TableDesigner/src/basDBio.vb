@@ -924,7 +924,7 @@ Module basDBio
 				If arrKeys.Length > 0 Then
 					ReDim arrValues(arrKeys.Length - 1)
 					For iCou = 0 To arrKeys.Length - 1
-						arrValues(iCou) = CStr(objDataRow(arrKeys(iCou).ColumnName))
+						arrValues(iCou) = objDataRow(arrKeys(iCou).ColumnName).ToString()
 					Next
 					
 					'找到这个主码的记录
