@@ -104,16 +104,25 @@ Namespace Global.System.Data.OleDb
                 If m.Success Then
                     Dim strTable As String = m.Groups("t").Value
                     Dim strOp As String = m.Groups("op").Value.ToUpperInvariant()
-                    For Each strPart As String In SplitTop(m.Groups("rest").Value)
-                        Select Case strOp
-                            Case "ADD"
-                                Run(cmd, "ALTER TABLE " & strTable & " ADD COLUMN " & MapTypes(strPart))
-                            Case "DROP"
-                                Run(cmd, "ALTER TABLE " & strTable & " DROP COLUMN " & strPart)
-                            Case Else
-                                AlterColumn(cmd, Unquote(strTable), strPart)
-                        End Select
-                    Next
+                    ' One Jet statement changes the table whole or not at all.
+                    Run(cmd, "SAVEPOINT jet_alter")
+                    Try
+                        For Each strPart As String In SplitTop(m.Groups("rest").Value)
+                            Select Case strOp
+                                Case "ADD"
+                                    Run(cmd, "ALTER TABLE " & strTable & " ADD COLUMN " & MapTypes(strPart))
+                                Case "DROP"
+                                    Run(cmd, "ALTER TABLE " & strTable & " DROP COLUMN " & strPart)
+                                Case Else
+                                    AlterColumn(cmd, Unquote(strTable), strPart)
+                            End Select
+                        Next
+                    Catch
+                        Run(cmd, "ROLLBACK TO jet_alter")
+                        Run(cmd, "RELEASE jet_alter")
+                        Throw
+                    End Try
+                    Run(cmd, "RELEASE jet_alter")
                     Return 0
                 End If
                 If Regex.IsMatch(strSql, "^CREATE\s+TABLE\b", RegexOptions.IgnoreCase) Then strSql = MapTypes(strSql)

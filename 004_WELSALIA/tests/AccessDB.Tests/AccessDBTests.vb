@@ -162,8 +162,9 @@ Public Class AccessDBTests
         Assert.False(p.Columns.Contains("Coin"))
         Assert.Equal("ID", p.PrimaryKey.Single().ColumnName)
 
-        Assert.Equal(-1, m_Db.ExecSQLCmd("ALTER TABLE [Parent] ADD COLUMN [W] SMALLINT", ""))
+        Assert.Equal(-1, m_Db.ExecSQLCmd("ALTER TABLE [Parent] ADD COLUMN [X] SMALLINT,[W] SMALLINT", ""))
         Assert.NotEqual("", m_Db.ErrorMessage)
+        Assert.False(Read("SELECT * FROM [Parent]").Columns.Contains("X"))
         Assert.Equal(-1, m_Db.ExecSQLCmd("UPDATE [Nope] SET [W] = 1", "Nope"))
         Assert.Equal("Table (Nope) did not exist.", m_Db.ErrorMessage)
     End Sub
