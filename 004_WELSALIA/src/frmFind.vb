@@ -435,18 +435,18 @@ Public Class frmFind
     End Sub
 
     ''' <summary>
-    ''' The undo list goes to the grid's Parent.Parent. Its form type depends on m_intEvaluateMode.
-    ''' For any other mode nothing is recorded.
+    ''' The undo list goes to the grid's Parent.Parent. Its form type follows m_intEvaluateMode,
+    ''' the FormStyle of the window that opened the dialog. For any other mode nothing is recorded.
     ''' </summary>
     Private Sub AddUndo()
         Select Case m_intEvaluateMode
-            Case 0
+            Case FORM_TABLE_DATA
                 Dim frmTemp As FrmDataChild
                 frmTemp = m_FlexGird.Parent.Parent
                 If m_CellUndo.Count > 0 Then
                     frmTemp.AddUndo(m_CellUndo)
                 End If
-            Case 1
+            Case FORM_RECEIPT_DATA
                 Dim frmTemp As FrmReceiptData
                 frmTemp = m_FlexGird.Parent.Parent
                 If m_CellUndo.Count > 0 Then

@@ -130,4 +130,42 @@ Public Class IncomeTableTests
         Type(g, 1, 3, "150")
         Assert.Equal(450.0, CDbl(g(3, 3)))
     End Sub
+
+    <Fact>
+    Public Sub CopiedCellsPasteIntoAnotherRowAndCutEmptiesTheCell()
+        Dim frm As FrmReceiptData = OpenIncomeTable()
+        Dim g As C1FlexGrid = frm.cfgTableData
+        Type(g, 1, 3, "10")
+        Type(g, 1, 4, "20")
+        g.Select(1, 3, 1, 4)
+        Run(frm.C1cmdCopy)
+        g.Select(2, 3)
+        Run(frm.C1cmdPaste)
+
+        Assert.Equal({10.0, 20.0}, {CDbl(Cell(frm, 2, "第1年")), CDbl(Cell(frm, 2, "第2年"))})
+        g.Select(1, 4)
+        Run(frm.C1cmdCut)
+        Assert.Equal(DBNull.Value, Cell(frm, 1, "第2年"))
+        Assert.Equal("20", Clipboard.GetText().Trim())
+    End Sub
+
+    <Fact>
+    Public Sub ReplaceAllChangesEveryMatchAndUndoesInOneStep()
+        Dim frm As FrmReceiptData = OpenIncomeTable()
+        Dim g As C1FlexGrid = frm.cfgTableData
+        Type(g, 1, 3, "100")
+        g.Select(1, 2)
+        Run(frm.C1cmdReplace)
+        Dim dlg As frmFind = Application.OpenForms.OfType(Of frmFind)().Single()
+        dlg.txtFind.Text = "营业"
+        dlg.txtReplace.Text = "主营"
+        dlg.cmdReplaceAll.PerformClick()
+        Application.DoEvents()
+
+        Assert.Equal({"主营收入", "主营成本", "主营利润"}, Items(frm))
+        Assert.Equal("主营收入", Cell(frm, 1, "项目"))
+        Run(frm.C1cmdUndo)
+        Assert.Equal({"营业收入", "营业成本", "营业利润"}, Items(frm))
+        dlg.Close()
+    End Sub
 End Class
