@@ -1,6 +1,11 @@
 Partial Class frmOption
     Inherits System.Windows.Forms.Form
 
+    Public Sub New()
+        MyBase.New()
+        InitializeComponent()
+    End Sub
+
     Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
         If disposing AndAlso components IsNot Nothing Then
             components.Dispose()

@@ -83,6 +83,14 @@ Public Class DataTests
         Assert.Empty(Relations())
     End Sub
 
+    <Fact>
+    Public Sub ResizedColumnWidthIsKept()
+        d.Main.c1fgDataView.Cols(2).Width = 123
+        d.Run("c1fgDataView_AfterResizeColumn", d.Main.c1fgDataView, New C1.Win.C1FlexGrid.RowColEventArgs(-1, 2))
+
+        Assert.Equal(123, CInt(m_dataSet.Tables("FieldInf").Select("FDName='账面价值' AND TBUID='" & CString(d.Main.c1fgTblView(1, 1), "") & "'").Single()("FDDisplayWidth")))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         d.Dispose()
     End Sub

@@ -45,6 +45,18 @@ Public Class FieldTests
         Assert.Equal({1, 2, 3, 4}, FieldNames().Select(Function(n) CInt(m_dataSet.Tables("FieldInf").Select("FDName='" & n & "' AND TBUID='" & CString(d.Main.c1fgTblView(1, 1), "") & "'").Single()("FDDisplayNo"))))
     End Sub
 
+    <Fact>
+    Public Sub InGridEditRenamesAField()
+        d.NewTemplate("T1")
+        d.SelectTable(1)
+        SelectField(2)
+        d.Main.c1fgFldView(2, 2) = "原值"
+        d.Run("c1fgFldView_AfterEdit", d.Main.c1fgFldView, New C1.Win.C1FlexGrid.RowColEventArgs(2, 2))
+
+        Assert.Equal("原值", FieldNames()(1))
+        Assert.Single(m_dataSet.Tables("FieldInf").Select("FDName='原值'"))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         d.Dispose()
     End Sub

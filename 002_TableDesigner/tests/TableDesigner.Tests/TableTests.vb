@@ -63,6 +63,49 @@ Public Class TableTests
         Assert.Empty(m_dataSet.Tables("TableInf").Select("TBUName IN ('B','C')"))
     End Sub
 
+    <Fact>
+    Public Sub InGridEditsRenameAndRetypeATable()
+        d.NewTemplate("T1")
+        d.InsertTable(3, "A")
+        d.SelectTable(3)
+        d.Main.c1fgTblView(3, 2) = "B"
+        d.Main.c1fgTblView(3, 3) = "明细表（有限行）"
+        d.Main.c1fgTblView(3, 4) = "说明"
+        d.Run("c1fgTblView_AfterEdit", d.Main.c1fgTblView, New C1.Win.C1FlexGrid.RowColEventArgs(3, 2))
+
+        Assert.Equal({"表1", "表2", "B"}, d.TableNames())
+        Assert.Equal(1, CInt(d.Table("B")("TBType")))
+        Assert.Equal("说明", d.Table("B")("TBDescribe"))
+    End Sub
+
+    <Fact>
+    Public Sub TablePropertiesRenameTheTable()
+        d.NewTemplate("T1")
+        d.InsertTable(3, "A")
+        d.SelectTable(3)
+        d.Answer(Of frmTBInfo)(Sub(f)
+                                   f.txtTB_name.Text = "B"
+                                   f.btnOK.PerformClick()
+                               End Sub)
+        d.Run("cmdTBInfo_Click")
+
+        Assert.Equal({"表1", "表2", "B"}, d.TableNames())
+    End Sub
+
+    <Fact>
+    Public Sub CollapseHidesTheSubtableAndExpandShowsIt()
+        d.NewTemplate("T1")
+        d.InsertTable(3, "A")
+        d.InsertTable(4, "B")
+        d.SelectTable(4)
+        d.Run("cmdDowngrd_Click")
+        d.SelectTable(3)
+        d.Run("cmdHideSub_Click")
+        Assert.False(d.Main.c1fgTblView.Rows(3).Node.Expanded)
+        d.Run("cmdShowSub_Click")
+        Assert.True(d.Main.c1fgTblView.Rows(3).Node.Expanded)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         d.Dispose()
     End Sub

@@ -1,0 +1,83 @@
+''' <summary>Template info, printing, options and help.</summary>
+Public Class ToolTests
+    Implements IDisposable
+
+    Private ReadOnly d As New Designer
+
+    <Fact>
+    Public Sub TemplateInfoRenamesTheTemplate()
+        d.NewTemplate("T1")
+        d.Answer(Of frmTEInfo)(Sub(f)
+                                   f.txtTE_name.Text = "T2"
+                                   f.btnOK.PerformClick()
+                               End Sub)
+        d.Run("cmdTEInfo_Click")
+
+        Assert.Equal("表结构管理工具-T2", d.Main.Text)
+        Assert.Equal("T2", m_dataSet.Tables("TemplateInf").Rows(0)("TEUName"))
+    End Sub
+
+    <Fact>
+    Public Sub PrintPreviewLaysOutOnePagePerTable()
+        d.NewTemplate("T1")
+        Dim doc As Drawing.Printing.PrintDocument = CType(GetType(frmTableDsnMain).GetProperty("m_pDoc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(d.Main), Drawing.Printing.PrintDocument)
+        Dim preview As New Drawing.Printing.PreviewPrintController
+        doc.PrintController = preview
+        doc.Print()
+
+        Assert.Equal(2, preview.GetPreviewPageInfo().Length)
+    End Sub
+
+    <Fact>
+    Public Sub OptionsSetTheTemplateFolderThePickerLists()
+        Dim other As String = IO.Path.Combine(d.Folder, "other")
+        IO.Directory.CreateDirectory(other)
+        IO.File.WriteAllText(other & "\X.tpl", "")
+        d.Answer(Of frmOption)(Sub(f)
+                                   f.txtTplPath.Text = other
+                                   f.btnOk.PerformClick()
+                               End Sub)
+        d.Run("cmdOption_Click")
+        Assert.Equal(other, G_RegInfo.strTplSavePath)
+
+        Dim listed As String() = Nothing
+        d.Answer(Of frmOpenTPL)(Sub(f)
+                                    listed = f.lstTPL.Items.Cast(Of String)().ToArray()
+                                    f.btnCancel.PerformClick()
+                                End Sub)
+        d.Run("cmdFileOpen_Click")
+        Assert.Equal({"X"}, listed)
+    End Sub
+
+    <Fact>
+    Public Sub HelpCommandRecomputesTheFormulaTypes()
+        d.NewTemplate("T1")
+        d.SelectTable(1)
+        d.Main.TabControl1.SelectedIndex = 1
+        d.Main.c1fgDataView.Select(1, 2)
+        d.Main.c1fgDataView(1, 2) = "=[C0]"
+        d.Run("c1fgDataView_AfterEdit", d.Main.c1fgDataView, New C1.Win.C1FlexGrid.RowColEventArgs(1, 2))
+        Dim rel As DataRow = m_dataSet.Tables("RelationInf").Rows(0)
+        rel("REFormulaType") = 0
+        d.Run("cmdHelpInfo_Click")
+
+        Assert.Equal(FORMULAR_MY_TB_GET, CInt(rel("REFormulaType")))
+        Assert.Equal({"Done!"}, d.Boxes)
+    End Sub
+
+    <Fact>
+    Public Sub AboutShowsTheVersion()
+        G_RegInfo.strVersion = "1.0"
+        Dim text As String = Nothing
+        d.Answer(Of frmAbout)(Sub(f)
+                                  text = f.lblVer.Text
+                                  f.Close()
+                              End Sub)
+        d.Run("cmdAbout_Click")
+        Assert.EndsWith("1.0", text)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        d.Dispose()
+    End Sub
+End Class
