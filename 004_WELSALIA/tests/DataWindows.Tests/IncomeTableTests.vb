@@ -168,4 +168,37 @@ Public Class IncomeTableTests
         Assert.Equal({"营业收入", "营业成本", "营业利润"}, Items(frm))
         dlg.Close()
     End Sub
+
+    <Fact>
+    Public Sub ToolbarCommandHidesAndShowsTheWindowsToolbar()
+        Dim frm As FrmReceiptData = OpenIncomeTable()
+        Dim bar As Control = frm.Controls.Find("PanelTool", True)(0)
+        Dim before As Boolean = bar.Visible
+
+        Run(frm.cmdShowToolHead)
+        Assert.Equal(Not before, bar.Visible)
+        Assert.Equal(Not before, Main.IsMdiToolVisible)
+        Run(frm.cmdShowToolHead)
+        Assert.Equal(before, bar.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub PreparerValuerAndFillDateGoToTheTablesEvaluationRecord()
+        Dim frm As FrmReceiptData = OpenIncomeTable()
+        WhenShown(Of frmChild_SelPerson)(Sub(dlg)
+                                             dlg.clbPersonList.SetItemChecked(0, True)
+                                             dlg.btnOk.PerformClick()
+                                         End Sub)
+        CallPrivate(frm.txtFillPerson, "OnDoubleClick", EventArgs.Empty)
+        WhenShown(Of frmChild_SelPerson)(Sub(dlg)
+                                             dlg.clbPersonList.SetItemChecked(0, True)
+                                             dlg.btnOk.PerformClick()
+                                         End Sub)
+        CallPrivate(frm.txtEvaPerson, "OnDoubleClick", EventArgs.Empty)
+        frm.dtpFillDate.Value = New Date(2026, 3, 31)
+
+        Dim ei As DataRow = G_DataSet.Tables("INF_EvaluateInf").Rows.Find(frm.Tag)
+        Assert.Equal("填表人员一", frm.txtFillPerson.Text)
+        Assert.Equal({"填表人员一", "评估人员一", "2026-03-31"}, {CStr(ei("EITableFiller")), CStr(ei("EIEvaluater")), CDate(ei("EITableFillDate")).ToString("yyyy-MM-dd")})
+    End Sub
 End Class
