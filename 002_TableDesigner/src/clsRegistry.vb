@@ -153,7 +153,8 @@ Public Class clsRegistry
 
             If sBase = HCC Then
                 ' The second argument opens the key writable. A key that cannot be opened leaves
-                ' rkBase as Nothing, and the write is then skipped.
+                ' rkBase as Nothing, and the write is then skipped (HKEY_LOCAL_MACHINE keys are
+                ' created instead).
                 rkBase = Microsoft.Win32.Registry.CurrentConfig.OpenSubKey(sRkPath, True)
             ElseIf sBase = HCR Then
                 rkBase = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(sRkPath, True)
@@ -162,7 +163,7 @@ Public Class clsRegistry
             ElseIf sBase = HDD Then
                 rkBase = Microsoft.Win32.Registry.DynData.OpenSubKey(sRkPath, True)
             ElseIf sBase = HLM Then
-                rkBase = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(sRkPath, True)
+                rkBase = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(sRkPath)
             ElseIf sBase = HPD Then
                 rkBase = Microsoft.Win32.Registry.PerformanceData.OpenSubKey(sRkPath, True)
             ElseIf sBase = HUS Then
@@ -206,7 +207,7 @@ Public Class clsRegistry
             ElseIf sBase = HDD Then
                 rkBase = Microsoft.Win32.Registry.DynData.OpenSubKey(sRkPath, True)
             ElseIf sBase = HLM Then
-                rkBase = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(sRkPath, True)
+                rkBase = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(sRkPath)
             ElseIf sBase = HPD Then
                 rkBase = Microsoft.Win32.Registry.PerformanceData.OpenSubKey(sRkPath, True)
             ElseIf sBase = HUS Then
