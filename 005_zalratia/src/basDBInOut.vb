@@ -18,8 +18,8 @@ Module basDBInOut
             objDB = New clsAccessDB
 
             ' InStrRev is 1-based and Insert is 0-based, so the "~" lands just after the last
-            ' backslash. If there is no backslash, it becomes the first character.
-            strDBName = strEnCryptFileName.Insert(InStrRev(strEnCryptFileName, "\"), "~")
+            ' path separator. If there is none, it becomes the first character.
+            strDBName = strEnCryptFileName.Insert(InStrRev(strEnCryptFileName, IO.Path.DirectorySeparatorChar), "~")
             ' Drops the last four characters, e.g. "D:\a\b.xyz" -> "D:\a\~b.xyz" -> "D:\a\~b".
             ' Every function here that takes an encrypted file name derives its working path this
             ' same way.

@@ -194,25 +194,29 @@ Public Class frmMain
             ' A result of 1 is DialogResult.OK. Any other result adds nothing.
             If frmInput.ShowDialog = 1 Then
                 arycP = CType(frmInput.AllData, String())
+                Dim iNewRow As Integer = Math.Max(C1FlexGrid1.Row, 1)
                 If C1FlexGrid1.Rows.Count > 1 Then
-                    C1FlexGrid1.Rows.Insert(C1FlexGrid1.Row)
+                    C1FlexGrid1.Rows.Insert(iNewRow)
                 Else
                     C1FlexGrid1.Rows.Add()
-                    ' AllowAddNew is switched on only while Row is set to 2, so that Row - 1 below
-                    ' points at new row 1.
+                    ' AllowAddNew is switched on only while Row is set to 2. The record goes into
+                    ' iNewRow: the inserted row, or new row 1 of an empty grid.
                     C1FlexGrid1.AllowAddNew = True
                     C1FlexGrid1.Row = 2
                     C1FlexGrid1.AllowAddNew = False
                 End If
-                ' Example: lengthstr = 1 writes grid column 1 and table column 0. Only String and
-                ' Int32 columns are copied, and any other type is left empty.
+                ' Example: lengthstr = 1 writes grid column 1 and table column 0. Only String,
+                ' Int32 and Double columns are copied, and any other type is left empty.
                 For lengthstr = 1 To arycP.Length
                     If m_grdtbl.Columns(lengthstr - 1).DataType.Name = STR Then
-                        C1FlexGrid1.Rows(C1FlexGrid1.Row - 1).Item(lengthstr) = CString(arycP(lengthstr - 1), "")
+                        C1FlexGrid1.Rows(iNewRow).Item(lengthstr) = CString(arycP(lengthstr - 1), "")
                         rowNew.Item(lengthstr - 1) = CString(arycP(lengthstr - 1), "")
                     ElseIf m_grdtbl.Columns(lengthstr - 1).DataType.Name = iNT Then
-                        C1FlexGrid1.Rows(C1FlexGrid1.Row - 1).Item(lengthstr) = CInteger(arycP(lengthstr - 1), 0)
+                        C1FlexGrid1.Rows(iNewRow).Item(lengthstr) = CInteger(arycP(lengthstr - 1), 0)
                         rowNew.Item(lengthstr - 1) = CInteger(arycP(lengthstr - 1), 0)
+                    ElseIf m_grdtbl.Columns(lengthstr - 1).DataType Is GetType(Double) Then
+                        C1FlexGrid1.Rows(iNewRow).Item(lengthstr) = Val(arycP(lengthstr - 1))
+                        rowNew.Item(lengthstr - 1) = Val(arycP(lengthstr - 1))
                     End If
                 Next
                 '添加编号列值
@@ -220,7 +224,7 @@ Public Class frmMain
                 ' The key must be set before Add, because Delete and Edit find this row by the
                 ' value stored in grid column 15.
                 m_grdtbl.Rows.Add(rowNew)
-                C1FlexGrid1.Rows(C1FlexGrid1.Row - 1).Item(15) = rowNew.Item(14)
+                C1FlexGrid1.Rows(iNewRow).Item(15) = rowNew.Item(14)
                 Call ShowCol0Num("m_grdtbl")
             End If
         Catch excp As Exception
@@ -461,6 +465,9 @@ Public Class frmMain
                 ElseIf m_grdtbl.Columns(lengthstr - 1).DataType.Name = iNT Then
                     Me.C1FlexGrid1.Rows(Me.C1FlexGrid1.Row).Item(lengthstr) = CInteger(arycP(lengthstr - 1), 0)
                     rowFind.Item(lengthstr - 1) = CString(arycP(lengthstr - 1), "")
+                ElseIf m_grdtbl.Columns(lengthstr - 1).DataType Is GetType(Double) Then
+                    Me.C1FlexGrid1.Rows(Me.C1FlexGrid1.Row).Item(lengthstr) = Val(arycP(lengthstr - 1))
+                    rowFind.Item(lengthstr - 1) = Val(arycP(lengthstr - 1))
                 End If
             Next
         End If
