@@ -52,6 +52,19 @@ Public Class ProjectTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub StartedForOneTableShowsThatTablesFields()
+        Dim ds As New DataSet
+        Assert.Equal(0, OpenDB(m_Project, ds))
+        Dim id As String = ds.Tables("TableInf").Select("TBUName='表1'").Single()("TBUID").ToString()
+        Using d As New Designer(m_Project, id, "表1")
+            Assert.False(d.Main.c1fgTblView.Visible)
+            Assert.Equal("表1", d.Main.Text)
+            Assert.Equal("项目", d.Main.c1fgFldView(1, 2))
+            Assert.False(d.Main.c1fgFldView.Cols(2).AllowEditing)
+        End Using
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         IO.File.Delete(m_Project)
     End Sub
