@@ -91,6 +91,20 @@ Public Class DataTests
         Assert.Equal(123, CInt(m_dataSet.Tables("FieldInf").Select("FDName='账面价值' AND TBUID='" & CString(d.Main.c1fgTblView(1, 1), "") & "'").Single()("FDDisplayWidth")))
     End Sub
 
+    <Fact>
+    Public Sub FormulaBuilderPutsItsFormulaInTheCell()
+        d.Main.c1fgDataView.Select(1, 4)
+        d.Answer(Of frmFormula)(Sub(f)
+                                    f.txtFormula.Text = "=[B1]+[C1]"
+                                    f.cmdOK.PerformClick()
+                                End Sub)
+        d.Run("c1fgDataView_DoubleClick", d.Main.c1fgDataView, EventArgs.Empty)
+        d.Run("c1fgDataView_AfterEdit", d.Main.c1fgDataView, New C1.Win.C1FlexGrid.RowColEventArgs(1, 4))
+
+        Assert.Equal("=[B1]+[C1]", d.Main.c1fgDataView(1, 4))
+        Assert.Equal(0, CInt(Relations().Single()("REFormulaState")))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         d.Dispose()
     End Sub
