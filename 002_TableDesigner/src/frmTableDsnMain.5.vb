@@ -509,8 +509,9 @@ Partial Public Class frmTableDsnMain
                 Call System.IO.Path.GetFullPath(strNewFileFullPath)
 
                 ' The current file is copied first so the new path already holds the existing file
-                ' before SaveToDB writes the renamed DataSet into it.
-                System.IO.File.Copy(m_strTMPFileName, strNewFileFullPath)
+                ' before SaveToDB writes the renamed DataSet into it. A template never saved has no
+                ' file yet; SaveToDB then creates the new one.
+                If m_strTMPFileName <> "" Then System.IO.File.Copy(m_strTMPFileName, strNewFileFullPath)
             Catch ex As System.IO.IOException
                 ' A failed copy ends Save As here without calling SaveToDB, and m_strTMPFileName
                 ' still names the old file.
@@ -518,7 +519,7 @@ Partial Public Class frmTableDsnMain
                 Exit Sub
             End Try
             '另存，就是改变模版名称而已，模版内容不变
-            ret = SaveToDB(strNewFileFullPath, m_dataSet, False)
+            ret = SaveToDB(strNewFileFullPath, m_dataSet, m_strTMPFileName = "")
             If ret = 0 Then
                 m_dataSet.AcceptChanges()
                 m_strTMPFileName = strNewFileFullPath

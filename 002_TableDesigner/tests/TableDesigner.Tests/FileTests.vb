@@ -92,6 +92,19 @@ Public Class FileTests
         Assert.Equal({"数据已经更改！是否保存？", "数据已经更改！是否保存？"}, d.Boxes)
     End Sub
 
+    <Fact>
+    Public Sub SaveAsOfANeverSavedTemplateWritesItUnderTheNewName()
+        d.NewTemplate("T1")
+        d.Answer(Of frmSaveAs)(Sub(f)
+                                   f.txtNewTENM.Text = "T2"
+                                   f.btnOk.PerformClick()
+                               End Sub)
+        d.Run("cmdFileSaveAs_Click")
+
+        Assert.Equal({Tpl("T2")}, IO.Directory.GetFiles(d.Folder).Select(Function(p) p.Replace("/T2", "\T2")))
+        Assert.False(m_dataSet.HasChanges())
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         d.Dispose()
     End Sub
