@@ -155,6 +155,81 @@ Public Class ExcelIOTests
         Assert.Empty(m_Boxes)
     End Sub
 
+    ''' <summary>Rows typed into a detail table and saved with 全部保存 (what it does once the check passes).</summary>
+    Private Sub AddDetailRows(ByVal strTable As String, ByVal ParamArray rows()() As Object)
+        For Each values() As Object In rows
+            Dim r As DataRow = G_DataSet.Tables(strTable).NewRow()
+            r("COSRowID") = Guid.NewGuid()
+            r("COSRowNo") = G_DataSet.Tables(strTable).Rows.Count + 1
+            For i As Integer = 0 To values.Length - 1
+                r(i + 2) = values(i)
+            Next
+            G_DataSet.Tables(strTable).Rows.Add(r)
+        Next
+        Assert.Equal(0, SavePrj(G_ProjectFileName, G_DataSet, Nothing))
+        G_DataSet.AcceptChanges()
+        CaculateAllTable(CACULATE_MENTHOD_HB, "")
+        Assert.Equal(0, SavePrj(G_ProjectFileName, G_DataSet, Nothing))
+        G_DataSet.AcceptChanges()
+    End Sub
+
+    ''' <summary>What ImportCosData(0) runs once the check has passed and the file is chosen; the
+    ''' table list it shows is confirmed as offered.</summary>
+    Private Function ImportDetailTables(ByVal strFile As String) As Integer
+        Answer(Of frmTableSelect)(Sub(f) f.btnOk.PerformClick())
+        Dim tmpDs As New DataSet
+        Assert.Equal(0, GetTableData(G_ProjectFileName, tmpDs, New ArrayList({"TableInf", "FieldInf"})))
+        Dim intRet As Integer = ImportExcelFile(strFile, tmpDs)
+        If intRet <> 0 Then Return intRet
+        Assert.Equal(0, SavePrj(G_ProjectFileName, tmpDs, Nothing))
+        Dim arrTables As New ArrayList
+        For Each t As DataTable In tmpDs.Tables
+            If t.TableName <> "TableInf" AndAlso t.TableName <> "FieldInf" Then
+                G_DataSet.Tables.Remove(t.TableName)
+                arrTables.Add(t.TableName)
+            End If
+        Next
+        Assert.Equal(0, GetTableData(G_ProjectFileName, G_DataSet, arrTables))
+        G_DataSet.AcceptChanges()
+        CalcWXHImportZZLCol(arrTables)
+        CaculateAllTable(CACULATE_MENTHOD_HB, "")
+        Assert.Equal(0, SavePrj(G_ProjectFileName, G_DataSet, Nothing))
+        G_DataSet.AcceptChanges()
+        Return 0
+    End Function
+
+    <Fact>
+    Public Sub DetailTablesExportWithTheirDataAndChangedFileImportsWithRecalculation()
+        NewProject("P01")
+        AddDetailRows("表3", New Object() {"工商银行", 100.0, 100.0, 120.0}, New Object() {"农业银行", 50.0, 50.0, 55.0})
+        AddDetailRows("表4", New Object() {"建设银行", 80.0, 80.0, 80.0})
+        Dim strFile As String = CopyTemplate("申报表---宏模版.xls")
+
+        ' What frmTableSelect (明细表导出 → 成本法) runs for the ticked tables and the chosen file.
+        Assert.Equal(0, ToExcelFile(strFile, G_DataSet, New ArrayList({"表3", "表4"}), 0))
+
+        Dim b As C1XLBook = Book(strFile)
+        Assert.Equal({"报表封面", "表3", "表4"}, SheetNames(b))
+        Assert.Equal("VelsaniaZCPG_MXB", b.Sheets(0)(0, 2).Value)
+        Dim s3 As XLSheet = b.Sheets("表3")
+        Assert.Equal({"工商银行", "100", "120"}, {s3(7, 1).Value, s3(7, 2).Value, s3(7, 4).Value}.Select(Function(v) CStr(v)).ToArray())
+        Assert.Equal("农业银行", s3(8, 1).Value)
+        Assert.Equal("建设银行", b.Sheets("表4")(7, 1).Value)
+
+        ' Changed in the file: one appraised value, and a third account.
+        s3(7, 4).Value = 130.0
+        s3(9, 1).Value = "中国银行" : s3(9, 2).Value = 10.0 : s3(9, 3).Value = 10.0 : s3(9, 4).Value = 10.0
+        b.Save(strFile)
+
+        Assert.Equal(0, ImportDetailTables(strFile))
+
+        Assert.Equal({"工商银行", "农业银行", "中国银行"}, G_DataSet.Tables("表3").Select("", "COSRowNo").Select(Function(r) CStr(r("开户银行"))).ToArray())
+        Assert.Equal(130.0, CDbl(G_DataSet.Tables("表3").Select("COSRowNo=1")(0)("评估价值")))
+        Assert.Equal(195.0, CDbl(TableRow("表2", 1)("评估价值")))
+        Assert.Equal(80.0, CDbl(TableRow("表2", 4)("账面价值")))
+        Assert.Empty(m_Boxes)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         m_Driver.Stop()
         For Each f As Form In m_Main.MdiChildren
