@@ -230,6 +230,38 @@ Public Class ExcelIOTests
         Assert.Empty(m_Boxes)
     End Sub
 
+    ''' <summary>A button of a data window's tool panel, as a click on it.</summary>
+    Private Shared Sub PressButton(ByVal frm As FrmMdiChild, ByVal intTag As Integer)
+        Dim btn As UserButton = frm.Controls.Find("PanelTool", True)(0).Controls.OfType(Of UserButton)().First(Function(x) CInt(x.Tag) = intTag)
+        GetType(FrmMdiChild).GetMethod("BtnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
+            .Invoke(frm, {btn, New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0)})
+        Application.DoEvents()
+    End Sub
+
+    <Fact>
+    Public Sub IncomeTableGridExportsToAWorkbook()
+        NewProject("P01")
+        m_Main.mnuProceed.PerformClick()
+        Application.DoEvents()
+        Dim lst As frmData = m_Main.MdiChildren.OfType(Of frmData)().Single()
+        PressButton(lst, 1)  ' 全选
+        PressButton(lst, 3)  ' 打开所选表
+        Dim frm As FrmReceiptData = m_Main.MdiChildren.OfType(Of FrmReceiptData)().Single()
+        frm.cfgTableData(1, 3) = 1200.0
+        Dim strFile As String = Path.Combine(m_Root, "收益预测表.xls")
+
+        ' What 导出 runs once the file is chosen.
+        Dim m As Reflection.MethodInfo = GetType(FrmReceiptData).GetMethod("ExportDataToXls", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Assert.Equal(0, CInt(m.Invoke(frm, {strFile})))
+
+        Dim s As XLSheet = Book(strFile).Sheets(0)
+        Assert.Equal("收益预测表", s.Name)
+        Assert.Equal({"项目", "第1年", "第2年"}, Enumerable.Range(1, 3).Select(Function(c) CStr(s(6, c).Value)).ToArray())
+        Assert.Equal({"营业收入", "营业成本", "营业利润"}, Enumerable.Range(7, 3).Select(Function(r) CStr(s(r, 1).Value)).ToArray())
+        Assert.Equal(1200.0, CDbl(s(7, 2).Value))
+        Assert.Empty(m_Boxes)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         m_Driver.Stop()
         For Each f As Form In m_Main.MdiChildren
