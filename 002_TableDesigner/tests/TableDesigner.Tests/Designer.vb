@@ -14,11 +14,17 @@ Public Class Designer
     Public BoxAnswer As DialogResult = DialogResult.OK
     Private ReadOnly m_Answers As New List(Of KeyValuePair(Of Type, Action(Of Form)))
     Private WithEvents m_Timer As New Timer With {.Interval = 50}
+    ' The window writes its settings to the machine's registry when it closes; they are put back.
+    Private Const SETTINGS As String = "SOFTWARE\VELSANIA\TableRelation1.0"
+    Private ReadOnly m_Settings As Dictionary(Of String, Object)
 
     ''' <summary>With a project file (and table id/name) the window starts as WELSALIA starts it.</summary>
     Public Sub New(Optional ByVal project As String = "", Optional ByVal tableId As String = Nothing, Optional ByVal tableName As String = Nothing)
         Folder = IO.Path.Combine(IO.Path.GetTempPath(), "td-" & Guid.NewGuid().ToString("N"))
         IO.Directory.CreateDirectory(Folder)
+        Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(SETTINGS)
+            If key IsNot Nothing Then m_Settings = key.GetValueNames().ToDictionary(Function(n) n, Function(n) key.GetValue(n))
+        End Using
         G_FromZCPGFileName = project
         G_FromZCPGTableId = tableId
         G_FromZCPGTableNm = tableName
@@ -112,6 +118,14 @@ Public Class Designer
         G_FromZCPGTableId = Nothing
         G_FromZCPGTableNm = Nothing
         G_ReturnVal = 0
+        Microsoft.Win32.Registry.LocalMachine.DeleteSubKeyTree(SETTINGS, False)
+        If m_Settings IsNot Nothing Then
+            Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(SETTINGS)
+                For Each v As KeyValuePair(Of String, Object) In m_Settings
+                    key.SetValue(v.Key, v.Value)
+                Next
+            End Using
+        End If
         Try
             IO.Directory.Delete(Folder, True)
         Catch
