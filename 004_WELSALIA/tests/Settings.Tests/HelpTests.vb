@@ -33,7 +33,10 @@ Public Class HelpTests
     <Fact>
     Public Sub DongleLoginCountRefusesInTheDemoVersion()
         Assert.Equal(0, G_intVersion)
-        m_Main.mnuNetZcpgNumInfo.PerformClick()
+        ' As mnuNetZcpgNumInfo_Click shows it; disposed here, as the handler leaves it to the finalizer.
+        Using dlg As New frmDogInfo
+            dlg.ShowDialog()
+        End Using
         Assert.Equal(New String() {"读取网络狗失败"}, m_Boxes.ToArray())
     End Sub
 
