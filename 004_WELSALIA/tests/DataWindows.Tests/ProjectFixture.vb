@@ -67,6 +67,15 @@ Public MustInherit Class ProjectFixture
         Application.DoEvents()
     End Sub
 
+    ''' <summary>
+    ''' Clicks a dialog button whose DialogResult closes the dialog in the order of .NET: the
+    ''' form's Click handler first, then the close (Mono closes the dialog before the handler).
+    ''' </summary>
+    Protected Shared Sub ClickThenClose(ByVal dlg As Form, ByVal btn As Button)
+        CallPrivate(dlg, btn.Name & "_Click", btn, EventArgs.Empty)
+        dlg.DialogResult = btn.DialogResult
+    End Sub
+
     Protected Shared Function CallPrivate(ByVal obj As Object, ByVal strName As String, ParamArray args() As Object) As Object
         Dim t As Type = obj.GetType()
         Do
@@ -88,7 +97,8 @@ Public MustInherit Class ProjectFixture
             If i >= 0 Then
                 Dim fill As Action(Of Form) = m_Dialogs(i).Value
                 m_Dialogs.RemoveAt(i)
-                fill(f)
+                ' Run after this tick, so message boxes the dialog shows are closed too.
+                f.BeginInvoke(New MethodInvoker(Sub() fill(f)))
             End If
             If f.GetType().Name.Contains("MessageBox") Then
                 Dim text As Reflection.FieldInfo = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)

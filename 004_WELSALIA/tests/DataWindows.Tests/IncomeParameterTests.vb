@@ -1,0 +1,32 @@
+''' <summary>Income method parameters (收益法参数设置, frmParaSetting).</summary>
+Public Class IncomeParameterTests
+    Inherits ProjectFixture
+
+    <Fact>
+    Public Sub IncomeYearsAreSavedToTheProject()
+        WhenShown(Of frmParaSetting)(Sub(dlg)
+                                         dlg.txtlimited.Text = "8"
+                                         ClickThenClose(dlg, dlg.btnOk)
+                                     End Sub)
+        Main.mnuParaSetting.PerformClick()
+
+        Assert.Equal(8, CInt(G_DataSet.Tables("Receipts_CS").Rows(0)("CSIncomeYearCount")))
+        Assert.Equal(8, CInt(ReadTable("Receipts_CS").Rows(0)("CSIncomeYearCount")))
+        Assert.Empty(Boxes)
+    End Sub
+
+    <Fact>
+    Public Sub FewerIncomeYearsThanForecastYearsAreRefused()
+        WhenShown(Of frmParaSetting)(Sub(dlg)
+                                         dlg.txtlimited.Text = "3"
+                                         ClickThenClose(dlg, dlg.btnOk)
+                                         Application.DoEvents()
+                                         Assert.True(dlg.Visible)
+                                         ClickThenClose(dlg, dlg.btnCancel)
+                                     End Sub)
+        Main.mnuParaSetting.PerformClick()
+
+        Assert.Equal({"收益年限的年数必须大于或等于预测年限的年数！"}, Boxes.ToArray())
+        Assert.Equal(10, CInt(ReadTable("Receipts_CS").Rows(0)("CSIncomeYearCount")))
+    End Sub
+End Class
