@@ -262,6 +262,57 @@ Public Class ExcelIOTests
         Assert.Empty(m_Boxes)
     End Sub
 
+    ''' <summary>
+    ''' A dialog button whose DialogResult closes the dialog, clicked in the order of .NET: the
+    ''' Click handler first, then the close (Mono closes the dialog before the handler runs).
+    ''' </summary>
+    Private Shared Sub ClickThenClose(ByVal dlg As Form, ByVal btn As Button)
+        dlg.GetType().GetMethod(btn.Name & "_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(dlg, {btn, EventArgs.Empty})
+        dlg.DialogResult = btn.DialogResult
+    End Sub
+
+    <Fact>
+    Public Sub MergedProjectSumsTheDetailRowsOfBothAfterRecalculation()
+        NewProject("P01")
+        AddDetailRows("表3", New Object() {"工商银行", 100.0, 100.0, 120.0})
+        AddDetailRows("表4", New Object() {"交通银行", 20.0, 20.0, 20.0})
+        NewProject("P02")
+        AddDetailRows("表3", New Object() {"农业银行", 50.0, 50.0, 55.0})
+        AddDetailRows("表4", New Object() {"建设银行", 80.0, 80.0, 80.0})
+        m_Main.mnuClosePrj.PerformClick()
+        Application.DoEvents()
+        m_Boxes.Clear()
+
+        ' What UnitePrj runs once the check has passed: the merge dialog (new number, both
+        ' projects), the new project's information, then recalculation and save.
+        Answer(Of frmUnionPrj)(Sub(f)
+                                   f.txtPrjNo.Text = "P03"
+                                   f.lsbPrjList.SetSelected(f.lsbPrjList.Items.IndexOf("P01"), True)
+                                   f.lsbPrjList.SetSelected(f.lsbPrjList.Items.IndexOf("P02"), True)
+                                   ClickThenClose(f, f.btnOk)
+                               End Sub)
+        Answer(Of frmPrjInfo)(Sub(f)
+                                  f.txtPI_SubjectName.Text = "合并评估"
+                                  f.txtPI_Evaluater.Text = "张三,李四"
+                                  f.btnOk.PerformClick()
+                              End Sub)
+        Assert.Equal(DialogResult.OK, New frmUnionPrj(2).ShowDialog())
+        CreateFormularIndexTable(G_DataSet)
+        CreateReFormularIndexTable(G_DataSet)
+        G_DataSet.AcceptChanges()
+        CaculateAllTable(CACULATE_MENTHOD_HB, "")
+        Assert.Equal(0, SavePrj(G_ProjectFileName, G_DataSet, Nothing))
+
+        Assert.Equal(Path.Combine(m_Root, "Data", "P03.zpg"), G_ProjectFileName)
+        Assert.Equal({150.0, 175.0}, {CDbl(TableRow("表2", 1)("账面价值")), CDbl(TableRow("表2", 1)("评估价值"))})
+        Assert.Equal(100.0, CDbl(TableRow("表2", 4)("账面价值")))
+        ' Each source project's rows follow a note row with its name (the question was answered yes).
+        Dim ds As New DataSet
+        Assert.Equal(0, GetTableData(G_ProjectFileName, ds, New ArrayList({"表3"})))
+        Assert.Equal({"P01公司评估", "工商银行", "P02公司评估", "农业银行"}, ds.Tables("表3").Select("", "COSRowNo").Select(Function(r) CString(r("开户银行"), "")).ToArray())
+        Assert.Equal({"是否需要在新项目中添加注释行说明？"}, m_Boxes.ToArray())
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         m_Driver.Stop()
         For Each f As Form In m_Main.MdiChildren
