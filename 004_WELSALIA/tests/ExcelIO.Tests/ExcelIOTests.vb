@@ -313,6 +313,30 @@ Public Class ExcelIOTests
         Assert.Equal({"是否需要在新项目中添加注释行说明？"}, m_Boxes.ToArray())
     End Sub
 
+    <Fact>
+    Public Sub SubmissionWorkbookCarriesTheSummaryAndDetailTables()
+        NewProject("P01")
+        AddDetailRows("表3", New Object() {"工商银行", 100.0, 100.0, 120.0})
+        Dim strFile As String = CopyTemplate("上报表---宏模版.xls")
+
+        ' What frmTableSelect (上报表导出) runs for the ticked tables and the chosen file.
+        Assert.Equal(0, ToExcelFile(strFile, G_DataSet, New ArrayList({"表1", "表2", "表3"}), 4))
+
+        Dim b As C1XLBook = Book(strFile)
+        Assert.Equal({"报表封面", "表1", "表2", "表3"}, SheetNames(b))
+        Assert.Equal("资产评估1.54 上报表", b.Sheets(0)(2, 0).Value)
+        Assert.Equal("P01公司评估", b.Sheets(0)(6, 1).Value)
+        ' Row n of a table is sheet row 7 + n; its fields follow the serial number column.
+        Dim s2 As XLSheet = b.Sheets("表2")
+        Assert.Equal({"序号", "科目名称", "账面价值", "调整后账面值", "评估价值"}, Enumerable.Range(0, 5).Select(Function(c) CStr(s2(6, c).Value)).ToArray())
+        Assert.Equal({100.0, 120.0}, {CDbl(s2(7, 2).Value), CDbl(s2(7, 4).Value)})
+        Assert.Equal({100.0, 120.0}, {CDbl(b.Sheets("表1")(7, 2).Value), CDbl(b.Sheets("表1")(7, 4).Value)})
+        Assert.Equal("工商银行", b.Sheets("表3")(7, 1).Value)
+        ' 表2's second page repeats the header rows.
+        Assert.Equal("共 2 页 第 2 页", s2(51, 7).Value)
+        Assert.Empty(m_Boxes)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         m_Driver.Stop()
         For Each f As Form In m_Main.MdiChildren
