@@ -337,6 +337,33 @@ Public Class ExcelIOTests
         Assert.Empty(m_Boxes)
     End Sub
 
+    <Fact>
+    Public Sub ImportsRefuseAWrongWorkbookAndLeaveTheProjectAsItWas()
+        NewProject("P01")
+        AddDetailRows("表3", New Object() {"工商银行", 100.0, 100.0, 120.0})
+        Dim strDetail As String = CopyTemplate("申报表---宏模版.xls")
+        Assert.Equal(0, ToExcelFile(strDetail, G_DataSet, New ArrayList({"表3"}), 0))
+        DeclareFields("表3")
+        Dim strDeclare As String = CopyTemplate("申报表---宏模版.xls")
+        Assert.Equal(0, ToExcelDeclare(strDeclare, G_DataSet, New ArrayList({"表3"})))
+
+        ' Each import reads the other's workbook; then a declaration file of another template,
+        ' and one whose cover sheet is gone.
+        Assert.Equal(1, FromExcelFile(strDetail, G_DataSet))
+        Assert.Equal(1, ImportExcelFile(strDeclare, New DataSet))
+        Dim b As C1XLBook = Book(strDeclare)
+        b.Sheets(1)(1, 0).Value = Guid.NewGuid().ToString()
+        b.Save(strDeclare)
+        Assert.Equal(1, FromExcelFile(strDeclare, G_DataSet))
+        b.Sheets(0).Name = "封面"
+        b.Save(strDeclare)
+        Assert.Equal(-1, FromExcelFile(strDeclare, G_DataSet))
+
+        Assert.Equal({"并非申报表格式的Excel文件，不允许导入！", "并非明细表格式的Excel文件，不允许导入！",
+                      "申报表文件导入失败：不同模版之间不允许导入 ！", "在导入申报表文件时请不要试图打开任何Excel文件！"}, m_Boxes.ToArray())
+        Assert.Equal({"工商银行"}, G_DataSet.Tables("表3").Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("开户银行"))).ToArray())
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         m_Driver.Stop()
         For Each f As Form In m_Main.MdiChildren
