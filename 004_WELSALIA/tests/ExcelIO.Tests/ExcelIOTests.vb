@@ -364,6 +364,35 @@ Public Class ExcelIOTests
         Assert.Equal({"工商银行"}, G_DataSet.Tables("表3").Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("开户银行"))).ToArray())
     End Sub
 
+    <Fact>
+    Public Sub HiddenFinanceImportReadsTheFirstSheetIntoTheChosenTable()
+        NewProject("P01")
+        Assert.False(m_Main.mnuFinanceDataIn.Visible)
+        Assert.False(m_Main.mnuImportGZDG.Visible)
+        Dim strFile As String = Path.Combine(m_Root, "财务.xls")
+        Dim src As New C1XLBook()
+        Dim s As XLSheet = src.Sheets(0)
+        s(0, 0).Value = "银行" : s(0, 1).Value = "余额"
+        s(1, 0).Value = "工商银行" : s(1, 1).Value = 100.0
+        s(2, 0).Value = "农业银行" : s(2, 1).Value = 50.0
+        src.Save(strFile)
+
+        ' What DataImprt.xlsDataImport opens once the file and the table (表3) are chosen.
+        Dim xl As New Excel.Application()
+        Answer(Of FrmExceltoAccess)(Sub(f)
+                                        f.C1FlexGrid1(1, 1) = "银行"
+                                        f.C1FlexGrid1(2, 1) = "余额"
+                                        ClickThenClose(f, f.btnImportAccess)
+                                    End Sub)
+        Assert.Equal(DialogResult.OK, New FrmExceltoAccess("表3", strFile, xl.Workbooks.Open(strFile)).ShowDialog())
+
+        Dim ds As New DataSet
+        Assert.Equal(0, GetTableData(G_ProjectFileName, ds, New ArrayList({"表3"})))
+        Assert.Equal({"工商银行", "农业银行"}, ds.Tables("表3").Select("", "COSRowNo").Select(Function(r) CStr(r("开户银行"))).ToArray())
+        Assert.Equal({100.0, 50.0}, ds.Tables("表3").Select("", "COSRowNo").Select(Function(r) CDbl(r("账面价值"))).ToArray())
+        Assert.Equal({"导入数据成功！"}, m_Boxes.ToArray())
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         m_Driver.Stop()
         For Each f As Form In m_Main.MdiChildren
