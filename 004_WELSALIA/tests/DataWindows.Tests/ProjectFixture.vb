@@ -10,6 +10,8 @@ Public MustInherit Class ProjectFixture
 
     Protected ReadOnly Main As frmMain
     Protected ReadOnly Boxes As New List(Of String)
+    ''' <summary>The button a message box is answered with; None closes it.</summary>
+    Protected BoxAnswer As DialogResult = DialogResult.None
     Protected ReadOnly DataDir As String
     Private WithEvents m_BoxCloser As New Timer With {.Interval = 50}
     Private ReadOnly m_Dialogs As New List(Of KeyValuePair(Of Type, Action(Of Form)))
@@ -19,11 +21,13 @@ Public MustInherit Class ProjectFixture
         Do Until File.Exists(Path.Combine(dir, "All.slnx"))
             dir = Path.GetDirectoryName(dir)
         Loop
-        ' SysCommon.dat and the templates lie beside WELSALIA.exe; the program reads them from
-        ' the working directory.
-        Environment.CurrentDirectory = Path.Combine(dir, "bin")
+        ' The program reads SysCommon.dat from the working directory: each test works on its own
+        ' copy of the shipped one, beside its project.
+        Dim bin As String = Path.Combine(dir, "bin")
         DataDir = Path.Combine(Path.GetTempPath(), "dw" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(DataDir)
+        File.Copy(Path.Combine(bin, "SysCommon.dat"), Path.Combine(DataDir, "SysCommon.dat"))
+        Environment.CurrentDirectory = DataDir
 
         G_intVersion = 1
         G_MainForm = New frmMain
@@ -31,7 +35,7 @@ Public MustInherit Class ProjectFixture
         Main.Show()
         Application.DoEvents()
         G_RegInfo.strSysDataPath = DataDir
-        G_RegInfo.strTemplatePath = Path.Combine(Environment.CurrentDirectory, "Template")
+        G_RegInfo.strTemplatePath = Path.Combine(bin, "Template")
 
         Dim tpl As String = Path.Combine(G_RegInfo.strTemplatePath, "新会计制度.tpl")
         Dim prj As String = Path.Combine(DataDir, "T01.zpg")
@@ -52,10 +56,10 @@ Public MustInherit Class ProjectFixture
         m_BoxCloser.Start()
     End Sub
 
-    ''' <summary>Reopens the project file into a fresh data set, as MenuOpenClick_Sub reads it.</summary>
-    Protected Function ReadTable(ByVal strTable As String) As DataTable
+    ''' <summary>Reads a table afresh from the project file (or another data file), as MenuOpenClick_Sub reads it.</summary>
+    Protected Function ReadTable(ByVal strTable As String, Optional ByVal strFile As String = Nothing) As DataTable
         Dim ds As New DataSet
-        Assert.Equal(0, GetTableData(G_ProjectFileName, ds, New ArrayList({strTable})))
+        Assert.Equal(0, GetTableData(If(strFile, G_ProjectFileName), ds, New ArrayList({strTable})))
         Return ds.Tables(strTable)
     End Function
 
@@ -103,7 +107,7 @@ Public MustInherit Class ProjectFixture
             If f.GetType().Name.Contains("MessageBox") Then
                 Dim text As Reflection.FieldInfo = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
                 Boxes.Add(If(text Is Nothing, f.Text, CStr(text.GetValue(f))))
-                f.Close()
+                If BoxAnswer = DialogResult.None Then f.Close() Else f.DialogResult = BoxAnswer
             End If
         Next
     End Sub
