@@ -197,6 +197,15 @@ Public Class AccessDBTests
     End Sub
 
     <Fact>
+    Public Sub CreateTableEx_RunsTheCreateCommandOfAnotherTable()
+        Dim p As DataTable = Schema().Tables("Parent")
+        Assert.Equal(0, m_Db.CreateTableEx(p, m_Db.GetSqlCrateCmd(p)))
+        Assert.Equal(GetType(Single), Read("SELECT * FROM [Parent]").Columns("Ratio").DataType)
+        Assert.Equal(1, m_Db.CreateTableEx(p, m_Db.GetSqlCrateCmd(p)))
+        Assert.Equal("Table (Parent) has already existed." & vbCrLf, m_Db.ErrorMessage)
+    End Sub
+
+    <Fact>
     Public Sub CompactDatabase_ReplacesTheFileAndKeepsTheData()
         Dim ds As DataSet = Schema()
         Assert.Equal(0, m_Db.CreateTable(ds))
