@@ -33,6 +33,7 @@ Public Class AccessDBTests
         p.Columns.Add("Count", GetType(Integer))
         p.Columns.Add("Ratio", GetType(Single))
         p.Columns.Add("Memo", GetType(String)).MaxLength = 1000
+        p.Columns.Add("Pic", GetType(Object))
         p.PrimaryKey = New DataColumn() {p.Columns("ID")}
         Dim c As DataTable = ds.Tables.Add("Child")
         Dim k As DataColumn = c.Columns.Add("CID", GetType(Long))
@@ -46,7 +47,7 @@ Public Class AccessDBTests
 
     Friend Shared Function AddParent(ByVal t As DataTable, ByVal name As String, ByVal small As Short) As Guid
         Dim id As Guid = Guid.NewGuid()
-        t.Rows.Add(id, name, New DateTime(2001, 2, 3, 4, 5, 6), True, 1.5, small, CByte(7), 100000, 0.25F, New String("m"c, 600))
+        t.Rows.Add(id, name, New DateTime(2001, 2, 3, 4, 5, 6), True, 1.5, small, CByte(7), 100000, 0.25F, New String("m"c, 600), New Byte() {1, 2, 3})
         Return id
     End Function
 
@@ -74,7 +75,7 @@ Public Class AccessDBTests
         Assert.Equal(0, m_Db.CreateTable(Schema()))
         Dim p As DataTable = Read("SELECT * FROM [Parent]")
         Dim expected As Type() = {GetType(Guid), GetType(String), GetType(DateTime), GetType(Boolean), GetType(Double),
-                                  GetType(Short), GetType(Byte), GetType(Integer), GetType(Single), GetType(String)}
+                                  GetType(Short), GetType(Byte), GetType(Integer), GetType(Single), GetType(String), GetType(Byte())}
         For i As Integer = 0 To expected.Length - 1
             Assert.Equal(expected(i), p.Columns(i).DataType)
         Next
@@ -113,6 +114,7 @@ Public Class AccessDBTests
         Assert.Equal(100000, ra("Count"))
         Assert.Equal(0.25F, ra("Ratio"))
         Assert.Equal(600, CStr(ra("Memo")).Length)
+        Assert.Equal(New Byte() {1, 2, 3}, ra("Pic"))
         Dim c As DataTable = Read("SELECT * FROM [Child]")
         Assert.Equal({0, 1}, c.Rows.Cast(Of DataRow).Select(Function(r) CInt(r("CID"))).OrderBy(Function(n) n).ToArray())
 
