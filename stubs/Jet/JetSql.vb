@@ -29,9 +29,10 @@ Namespace Global.System.Data.OleDb
             Return Path.GetFullPath(strFile)
         End Function
 
-        Private Shared Function NewConnection(ByVal strFile As String) As SqliteConnection
+        Private Shared Function NewConnection(ByVal strFile As String, ByVal blnMustExist As Boolean) As SqliteConnection
             Dim b As New SqliteConnectionStringBuilder()
             b.DataSource = LocalPath(strFile)
+            b.FailIfMissing = blnMustExist
             Return New SqliteConnection(b.ConnectionString)
         End Function
 
@@ -40,7 +41,7 @@ Namespace Global.System.Data.OleDb
             If strFile = "" OrElse Not File.Exists(strFile) Then
                 Throw New OleDbException(String.Format("Could not find file '{0}'.", strFile), Nothing)
             End If
-            Dim cnn As SqliteConnection = NewConnection(strFile)
+            Dim cnn As SqliteConnection = NewConnection(strFile, True)
             Try
                 cnn.Open()
             Catch ex As SqliteException
@@ -52,7 +53,7 @@ Namespace Global.System.Data.OleDb
 
         ''' <summary>Makes an empty database file.</summary>
         Friend Shared Sub CreateFile(ByVal strFile As String)
-            Using cnn As SqliteConnection = NewConnection(strFile)
+            Using cnn As SqliteConnection = NewConnection(strFile, False)
                 cnn.Open()
                 Using cmd As SqliteCommand = cnn.CreateCommand()
                     cmd.CommandText = "PRAGMA user_version = 1"
