@@ -41,4 +41,76 @@ Public Class CostMethodTests
         Assert.Empty(Main.MdiChildren.OfType(Of FrmDataChild)())
         Assert.Equal({"您没有选择任何表！"}, Boxes.ToArray())
     End Sub
+
+    Private Shared Sub Type(ByVal grid As C1FlexGrid, ByVal row As Integer, ByVal col As Integer, ByVal text As String)
+        grid.Select(row, col)
+        Assert.True(grid.StartEditing(row, col))
+        grid.Editor.Text = text
+        grid.FinishEditing()
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Grid row and column of a cell of the cost table: row by its 科目名称, column by field name.</summary>
+    Private Shared Function At(ByVal frm As FrmDataChild, ByVal strItem As String, ByVal strField As String) As Integer()
+        Dim g As C1FlexGrid = frm.cfgTableData
+        Dim col As Integer = Enumerable.Range(1, g.Cols.Count - 1).First(Function(c) CStr(g(0, c)) = strField)
+        Dim row As Integer = Enumerable.Range(1, g.Rows.Count - 1).First(Function(r) CStr(g(r, 3)) = strItem)
+        Return {row, col}
+    End Function
+
+    Private Function FileValue(ByVal strTable As String, ByVal strItem As String, ByVal strField As String) As Object
+        Return ReadTable(strTable).Select("科目名称='" & strItem & "'")(0)(strField)
+    End Function
+
+    <Fact>
+    Public Sub TypedValueReachesTheTableAndIsSavedFromBehindTheCheck()
+        Dim frm As FrmDataChild = OpenTable("表2")
+        Dim rc() As Integer = At(frm, "固定资产", "账面价值")
+        Type(frm.cfgTableData, rc(0), rc(1), "1000")
+
+        Assert.True(frm.IsDataChanged)
+        Assert.Equal(1000.0, CDbl(frm.DataTable.Rows(rc(0) - 1)("账面价值")))
+        frm.SaveData(False)
+        Assert.Equal({MSG_DEMO_VERSION}, Boxes.ToArray())
+        Assert.Equal(DBNull.Value, FileValue("表2", "固定资产", "账面价值"))
+        ' What SaveData does once the licence check passes.
+        Assert.Equal(0, SavePrj(G_ProjectFileName, frm.DataTable))
+        Assert.Equal(1000.0, CDbl(FileValue("表2", "固定资产", "账面价值")))
+    End Sub
+
+    <Fact>
+    Public Sub TextInANumberColumnIsNotTaken()
+        Dim frm As FrmDataChild = OpenTable("表2")
+        Dim rc() As Integer = At(frm, "固定资产", "账面价值")
+        Type(frm.cfgTableData, rc(0), rc(1), "abc")
+
+        Assert.False(frm.IsDataChanged)
+        Assert.Equal("", CString(frm.cfgTableData(rc(0), rc(1)), ""))
+    End Sub
+
+    ''' <summary>
+    ''' 表2 sums 货币资金 from the 表3 rows and adds 固定资产 into 资产总计; 增值额 and 增值率% follow;
+    ''' 表1 takes 资产总计 from 表2 (CaculateAllTable, as 全部保存 runs it).
+    ''' </summary>
+    <Fact>
+    Public Sub SummaryTablesFollowTheirDetailTables()
+        Dim t3 As DataTable = G_DataSet.Tables("表3")
+        For Each v As Double() In {New Double() {300, 350}, New Double() {200, 200}}
+            Dim r As DataRow = t3.NewRow()
+            r("COSRowID") = Guid.NewGuid()
+            r("COSRowNo") = t3.Rows.Count + 1
+            r("账面价值") = v(0) : r("调整后账面值") = v(0) : r("评估价值") = v(1)
+            t3.Rows.Add(r)
+        Next
+        Dim fixedAssets As DataRow = G_DataSet.Tables("表2").Select("科目名称='固定资产'")(0)
+        fixedAssets("账面价值") = 1000 : fixedAssets("调整后账面值") = 1000 : fixedAssets("评估价值") = 1200
+
+        CaculateAllTable(CACULATE_MENTHOD_HB)
+
+        Dim cell = Function(t As String, rowNo As Integer, field As String) CDbl(G_DataSet.Tables(t).Select("COSRowNo=" & rowNo)(0)(field))
+        Assert.Equal({500.0, 550.0}, {cell("表2", 1, "调整后账面值"), cell("表2", 1, "评估价值")})     ' 货币资金
+        Assert.Equal({1500.0, 1750.0, 250.0}, {cell("表2", 3, "调整后账面值"), cell("表2", 3, "评估价值"), cell("表2", 3, "增值额")})  ' 资产总计
+        Assert.Equal(16.67, cell("表2", 3, "增值率%"), 2)
+        Assert.Equal({1750.0, 1750.0}, {cell("表1", 1, "评估价值"), cell("表1", 3, "评估价值")})      ' 资产总计, 净资产
+    End Sub
 End Class
