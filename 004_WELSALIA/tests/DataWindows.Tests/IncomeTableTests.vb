@@ -201,4 +201,18 @@ Public Class IncomeTableTests
         Assert.Equal("填表人员一", frm.txtFillPerson.Text)
         Assert.Equal({"填表人员一", "评估人员一", "2026-03-31"}, {CStr(ei("EITableFiller")), CStr(ei("EIEvaluater")), CDate(ei("EITableFillDate")).ToString("yyyy-MM-dd")})
     End Sub
+
+    <Fact>
+    Public Sub SaveWaitsForTheLicenceAndTheTableIsSavedFromBehindTheCheck()
+        Dim frm As FrmReceiptData = OpenIncomeTable()
+        Type(frm.cfgTableData, 1, 3, "1200")
+
+        frm.SaveData()
+        Assert.Equal({MSG_DEMO_VERSION}, Boxes.ToArray())
+        Assert.True(frm.IsDataChanged)
+        Assert.Equal(DBNull.Value, ReadTable("收益预测表").Select("项目='营业收入'")(0)("第1年"))
+        ' What SaveData does once the licence check passes.
+        Assert.Equal(0, SavePrj(G_ProjectFileName, frm.DataTable))
+        Assert.Equal(1200.0, CDbl(ReadTable("收益预测表").Select("项目='营业收入'")(0)("第1年")))
+    End Sub
 End Class
