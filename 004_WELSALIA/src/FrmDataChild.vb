@@ -3,7 +3,8 @@ Imports C1.Win.C1FlexGrid
 ''' <summary>
 ''' The cost-method table editor (FormStyle 5): the rows of one project table (TableInf TBUName)
 ''' in a grid, edited in place. 保存 writes the table into the project file and G_DataSet; 查找 and
-''' 替换 open the main window's find dialog on the grid.
+''' 替换 open the main window's find dialog on the grid; a table with free rows (TBType 2) also
+''' offers 添加行 and 删除行. Only the table's FieldInf fields are shown.
 ''' </summary>
 Public Class FrmDataChild
     Inherits FrmMdiChild
@@ -11,6 +12,8 @@ Public Class FrmDataChild
     Private Const BTN_SAVE As Integer = 1
     Private Const BTN_FIND As Integer = 2
     Private Const BTN_REPLACE As Integer = 3
+    Private Const BTN_ADDROW As Integer = 4
+    Private Const BTN_DELROW As Integer = 5
 
     Friend WithEvents PanelData As Panel
     Friend WithEvents cfgTableData As ExtFlexGrid
@@ -43,6 +46,10 @@ Public Class FrmDataChild
         AddMenuBtn("保存", True, BTN_SAVE)
         AddMenuBtn("查找", True, BTN_FIND)
         AddMenuBtn("替换", True, BTN_REPLACE)
+        If CInteger(row("TBType"), 0) = 2 Then
+            AddMenuBtn("添加行", True, BTN_ADDROW)
+            AddMenuBtn("删除行", True, BTN_DELROW)
+        End If
         LoadTable()
     End Sub
 
@@ -73,7 +80,10 @@ Public Class FrmDataChild
         End Get
     End Property
 
-    ''' <summary>Fills the grid from the project's copy of the table; row 0 holds the field names.</summary>
+    ''' <summary>
+    ''' Fills the grid from the project's copy of the table; row 0 holds the field names, and each
+    ''' grid row keeps its DataRow in UserData.
+    ''' </summary>
     Protected Overridable Sub LoadTable()
         m_dtTable = G_DataSet.Tables(m_TBName).Copy()
         With cfgTableData
@@ -83,32 +93,60 @@ Public Class FrmDataChild
             .Cols.Fixed = 1
             For c As Integer = 0 To m_dtTable.Columns.Count - 1
                 cfgTableData(0, c + 1) = m_dtTable.Columns(c).ColumnName
-                .Cols(c + 1).Visible = m_dtTable.Columns(c).DataType IsNot GetType(Guid)
+                .Cols(c + 1).Visible = G_DataSet.Tables("FieldInf").Select("TBUID='" & m_TBUID.ToString & "' AND FDName='" & m_dtTable.Columns(c).ColumnName.Replace("'", "''") & "'").Length > 0
             Next
-            .Rows.Count = m_dtTable.Rows.Count + 1
-            For r As Integer = 0 To m_dtTable.Rows.Count - 1
-                cfgTableData(r + 1, 0) = r + 1
-                For c As Integer = 0 To m_dtTable.Columns.Count - 1
-                    cfgTableData(r + 1, c + 1) = m_dtTable.Rows(r)(c)
-                Next
+            For Each dr As DataRow In m_dtTable.Rows
+                ShowRow(dr)
             Next
         End With
         m_bReLoad = False
     End Sub
 
+    Private Sub ShowRow(ByVal dr As DataRow)
+        Dim r As Integer = cfgTableData.Rows.Count
+        cfgTableData.Rows.Count = r + 1
+        cfgTableData.Rows(r).UserData = dr
+        cfgTableData(r, 0) = r
+        For c As Integer = 0 To m_dtTable.Columns.Count - 1
+            cfgTableData(r, c + 1) = dr(c)
+        Next
+    End Sub
+
+    ''' <summary>添加行: a new row below the last, numbered after the highest COSRowNo.</summary>
+    Private Sub AddDataRow()
+        Dim dr As DataRow = m_dtTable.NewRow()
+        dr("COSRowID") = Guid.NewGuid()
+        dr("COSRowNo") = GetMaxRowNo(m_dtTable) + 1
+        m_dtTable.Rows.Add(dr)
+        ShowRow(dr)
+        cfgTableData.Select(cfgTableData.Rows.Count - 1, cfgTableData.Col)
+    End Sub
+
+    ''' <summary>删除行: the selected rows leave the grid and are marked deleted in the table.</summary>
+    Private Sub DelDataRows()
+        For r As Integer = Math.Max(cfgTableData.Row, cfgTableData.RowSel) To Math.Max(Math.Min(cfgTableData.Row, cfgTableData.RowSel), 1) Step -1
+            CType(cfgTableData.Rows(r).UserData, DataRow).Delete()
+            cfgTableData.RemoveItem(r)
+        Next
+        For r As Integer = 1 To cfgTableData.Rows.Count - 1
+            cfgTableData(r, 0) = r
+        Next
+    End Sub
+
     Private Sub cfgTableData_AfterEdit(ByVal sender As Object, ByVal e As RowColEventArgs) Handles cfgTableData.AfterEdit
         If e.Row < 1 OrElse e.Col < 1 Then Exit Sub
         Dim dc As DataColumn = m_dtTable.Columns(e.Col - 1)
+        Dim dr As DataRow = CType(cfgTableData.Rows(e.Row).UserData, DataRow)
         Dim v As Object = cfgTableData(e.Row, e.Col)
         If v Is Nothing OrElse CStr(v) = "" Then
             v = DBNull.Value
         ElseIf dc.DataType Is GetType(Double) OrElse dc.DataType Is GetType(Decimal) OrElse dc.DataType Is GetType(Integer) Then
             If Not IsNumeric(v) Then
-                cfgTableData(e.Row, e.Col) = m_dtTable.Rows(e.Row - 1)(dc)
+                cfgTableData(e.Row, e.Col) = dr(dc)
                 Exit Sub
             End If
         End If
-        m_dtTable.Rows(e.Row - 1)(dc) = v
+        dr(dc) = v
     End Sub
 
     Public Sub SaveData(Optional ByVal blnIsSaveAllTables As Boolean = False)
@@ -150,6 +188,10 @@ Public Class FrmDataChild
                 If IsDataChanged Then SaveData(False)
             Case BTN_FIND, BTN_REPLACE
                 CType(MdiParent, frmMain).CreateFindForm(Me, intClick = BTN_REPLACE)
+            Case BTN_ADDROW
+                AddDataRow()
+            Case BTN_DELROW
+                If cfgTableData.Row > 0 Then DelDataRows()
         End Select
     End Sub
 

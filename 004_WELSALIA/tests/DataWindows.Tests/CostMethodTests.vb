@@ -113,4 +113,24 @@ Public Class CostMethodTests
         Assert.Equal(16.67, cell("表2", 3, "增值率%"), 2)
         Assert.Equal({1750.0, 1750.0}, {cell("表1", 1, "评估价值"), cell("表1", 3, "评估价值")})      ' 资产总计, 净资产
     End Sub
+
+    <Fact>
+    Public Sub FreeRowTableTakesNewRowsAndLosesDeletedOnes()
+        Dim frm As FrmDataChild = OpenTable("表3")
+        Dim g As C1FlexGrid = frm.cfgTableData
+        Dim col = Function(f As String) Enumerable.Range(1, g.Cols.Count - 1).First(Function(c) CStr(g(0, c)) = f)
+        Assert.Equal({"开户银行", "账面价值", "调整后账面值", "评估价值"}, Enumerable.Range(1, g.Cols.Count - 1).Where(Function(c) g.Cols(c).Visible).Select(Function(c) CStr(g(0, c))).ToArray())
+
+        PressButton(frm, 4)  ' 添加行
+        PressButton(frm, 4)
+        Type(g, 1, col("开户银行"), "工商银行")
+        Type(g, 2, col("开户银行"), "建设银行")
+        Type(g, 2, col("账面价值"), "200")
+        g.Select(1, 1)
+        PressButton(frm, 5)  ' 删除行
+
+        Assert.Equal(2, g.Rows.Count)
+        Assert.Equal({"建设银行"}, frm.DataTable.Select().Select(Function(r) CStr(r("开户银行"))).ToArray())
+        Assert.Equal({200.0, 2.0}, {CDbl(frm.DataTable.Select()(0)("账面价值")), CDbl(frm.DataTable.Select()(0)("COSRowNo"))})
+    End Sub
 End Class
