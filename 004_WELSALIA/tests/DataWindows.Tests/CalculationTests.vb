@@ -1,0 +1,34 @@
+''' <summary>The cell formulas of the cost tables (basCalculate.CaculateFormula over ExpressionParser).</summary>
+Public Class CalculationTests
+    Inherits ProjectFixture
+
+    ''' <summary>表2's 资产总计 账面价值: =[账面价值!货币资金]+[账面价值!固定资产], as stored in the project.</summary>
+    Private Function TotalFormula(ByRef tbuid As Guid) As String
+        Dim t2 As DataRow = G_DataSet.Tables("TableInf").Select("TBUName='表2'")(0)
+        tbuid = CType(t2("TBUID"), Guid)
+        Dim fd As Object = G_DataSet.Tables("FieldInf").Select("TBUID='" & tbuid.ToString & "' AND FDName='账面价值'")(0)("FDUID")
+        Dim ro As Object = G_DataSet.Tables("RowInf").Select("TBUID='" & tbuid.ToString & "' AND RORowNo=3")(0)("ROUID")
+        Return CStr(G_DataSet.Tables("RelationInf").Select("FDUID='" & fd.ToString & "' AND ROUID='" & ro.ToString & "'")(0)("REFormula"))
+    End Function
+
+    <Fact>
+    Public Sub FormulaAddsTheCellsItNames()
+        Dim t2 As DataTable = G_DataSet.Tables("表2")
+        t2.Select("COSRowNo=1")(0)("账面价值") = 300
+        t2.Select("COSRowNo=2")(0)("账面价值") = 1000
+        Dim tbuid As Guid
+
+        Assert.Equal(1300.0, CDbl(CaculateFormula(TotalFormula(tbuid), tbuid, 3, G_DataSet)))
+    End Sub
+
+    <Fact>
+    Public Sub BrokenFormulasGiveNothing()
+        Dim tbuid As Guid
+        Dim f As String = TotalFormula(tbuid)
+        Dim unknownField As String = "=[" & Guid.NewGuid().ToString() & "!" & f.Split("!"c)(1)
+
+        Assert.Null(CaculateFormula(unknownField, tbuid, 3, G_DataSet))
+        Assert.Null(CaculateFormula(f & "+", tbuid, 3, G_DataSet))
+        Assert.Null(CaculateFormula("资产总计", tbuid, 3, G_DataSet))
+    End Sub
+End Class
