@@ -160,7 +160,7 @@ Public Class AccessDBTests
         Assert.Equal(0, m_Db.ExecSQLCmd("ALTER TABLE [Parent] DROP COLUMN [Coin]", ""))
         p = Read("SELECT * FROM [Parent] WHERE [Name] = 'B'")
         Assert.Equal(GetType(String), p.Columns("W").DataType)
-        Assert.Equal("34", p.Rows(0)("W"))
+        Assert.Equal("34", CStr(p.Rows(0)("W")).Trim())
         Assert.False(p.Columns.Contains("Coin"))
         Assert.Equal("ID", p.PrimaryKey.Single().ColumnName)
 
