@@ -147,7 +147,6 @@ Partial Class frmDefineDialog
         '
         'btnOk
         '
-        Me.btnOk.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.btnOk.Location = New System.Drawing.Point(362, 286)
         Me.btnOk.Name = "btnOk"
         Me.btnOk.Size = New System.Drawing.Size(60, 22)
@@ -156,7 +155,6 @@ Partial Class frmDefineDialog
         '
         'btnCancel
         '
-        Me.btnCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.btnCancel.Location = New System.Drawing.Point(432, 286)
         Me.btnCancel.Name = "btnCancel"
         Me.btnCancel.Size = New System.Drawing.Size(60, 22)

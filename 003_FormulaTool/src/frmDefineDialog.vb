@@ -104,15 +104,17 @@ Cycle1:
             MessageBox.Show("输入的公式无效!", "公式检验", MessageBoxButtons.OK)
             Me.txtFormula.SelectAll()
             Me.txtFormula.Focus()
-            ' btnOk has DialogResult.OK, so the form tries to close right after this handler.
-            ' Setting these flags makes Closing cancel that close without asking.
+            ' The form then tries to close with DialogResult.OK. Setting these flags first makes
+            ' Closing cancel that close without asking.
             Me.m_bClose = False
             Me.m_sign = 0
+            Me.DialogResult = DialogResult.OK
             Exit Sub
         End If
 
         Me.m_sign = 1
         Me.m_bClose = True
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub c1fgVariable_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles c1fgVariable.DoubleClick
@@ -161,6 +163,7 @@ Cycle1:
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         Me.m_bClose = True
         Me.m_sign = 1
+        Me.DialogResult = DialogResult.Cancel
     End Sub
 
     Private Sub c1fgFormulaDefine_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles c1fgFormulaDefine.Click

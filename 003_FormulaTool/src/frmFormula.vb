@@ -960,7 +960,7 @@ err:
                     tmpDataView = New DataView(m_dsFormula.Tables("FML_FormulaTable(FT)"))
                     ' Only later formulas of the same group close the gap. With Orders 1 to 4,
                     ' deleting 2 turns 3 and 4 into 2 and 3.
-                    tmpDataView.RowFilter = "GTUID='" & DataOperate.CString(FTrow("GTUID"), "") & "' and Order>" & CInt(FTrow("Order"))
+                    tmpDataView.RowFilter = "GTUID='" & CType(FTrow("GTUID"), Guid).ToString & "' and Order>" & CInt(FTrow("Order"))
                     tmpDataView.Sort = "order desc"
                     If tmpDataView.Count > 0 Then
                         For Each tmpDataRowView In tmpDataView
