@@ -393,6 +393,20 @@ Public Class ExcelIOTests
         Assert.Equal({"导入数据成功！"}, m_Boxes.ToArray())
     End Sub
 
+    <Fact>
+    Public Sub HiddenWorkingPaperImportWarnsWithoutItsLinkDatabase()
+        NewProject("P01")
+        G_RegInfo.strIESysRunPath = m_Root
+        ' Shown as mnuImportGZDG_Click shows it, without waiting on it.
+        Dim f As New frmImpZCPG()
+        f.Show()
+        Application.DoEvents()
+
+        Assert.Equal({"未能找到工作底稿和资产评估的关联数据库！"}, m_Boxes.ToArray())
+        Assert.Equal(0, f.lstPrjList.Items.Count)
+        f.Close()
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         m_Driver.Stop()
         For Each f As Form In m_Main.MdiChildren
