@@ -407,6 +407,34 @@ Public Class ExcelIOTests
         f.Close()
     End Sub
 
+    <Fact>
+    Public Sub IncomeTablesExportAndChangedFileImports()
+        NewProject("P01")
+        Dim tbl As DataTable = G_DataSet.Tables("收益预测表")
+        tbl.Select("", "RowNo")(0)("第1年") = 1200.0
+        Assert.Equal(0, SavePrj(G_ProjectFileName, G_DataSet, Nothing))
+        G_DataSet.AcceptChanges()
+        Dim strFile As String = CopyTemplate("申报表---宏模版.xls")
+
+        ' What frmTableSelect (明细表导出 → 收益法) runs for the ticked tables and the chosen file.
+        Assert.Equal(0, ToExcelFile_Income(strFile, New ArrayList({"收益预测表"})))
+
+        Dim b As C1XLBook = Book(strFile)
+        Assert.Equal({"报表封面", "收益预测表"}, SheetNames(b))
+        Dim s As XLSheet = b.Sheets(1)
+        Dim intRow As Integer = Enumerable.Range(0, s.Rows.Count).First(Function(r) CString(s(r, 1).Value, "") = "营业收入")
+        Dim intCol As Integer = Enumerable.Range(0, s.Columns.Count).First(Function(c) CString(s(6, c).Value, "") = "第1年")
+        Assert.Equal(1200.0, CDbl(s(intRow, intCol).Value))
+        s(intRow, intCol).Value = 1500.0
+        b.Save(strFile)
+
+        ' What ImportCosData(1) runs once the check has passed and the file is chosen.
+        Answer(Of frmTableSelect)(Sub(f) f.btnOk.PerformClick())
+        Assert.Equal(0, ImportExcelFile_Income(strFile))
+
+        Assert.Equal(1500.0, CDbl(G_DataSet.Tables("收益预测表").Select("", "RowNo")(0)("第1年")))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         m_Driver.Stop()
         For Each f As Form In m_Main.MdiChildren
