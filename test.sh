@@ -8,16 +8,16 @@ dotnet build All.slnx -nologo -v q -clp:ErrorsOnly || { echo "build failed"; exi
 runner="$HOME/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 mapfile -t dlls < <(find . -path '*/tests/*' -path '*/bin/*' -name '*.Tests.dll' -not -path '*/obj/*' | sort)
 if [ ${#dlls[@]} -eq 0 ]; then echo "0 passed, 0 failed"; exit 0; fi
-rm -rf TestResults; mkdir -p TestResults
+res=$(mktemp -d)
 rc=0
 for d in "${dlls[@]}"; do
   n=$(basename "$d" .dll)
-  ( cd "$(dirname "$d")" && timeout 1200 xvfb-run -a mono "$runner" "$(basename "$d")" -noshadow -nocolor -parallel none -xml "$OLDPWD/TestResults/$n.xml" ) || rc=1
+  ( cd "$(dirname "$d")" && timeout 1200 xvfb-run -a mono "$runner" "$(basename "$d")" -noshadow -nocolor -parallel none -xml "$res/$n.xml" ) || rc=1
 done
-python3 - <<'PY'
-import glob, xml.etree.ElementTree as ET
+python3 - "$res" <<'PY'
+import glob, sys, xml.etree.ElementTree as ET
 p = f = s = 0
-for x in glob.glob('TestResults/*.xml'):
+for x in glob.glob(sys.argv[1] + '/*.xml'):
     for a in ET.parse(x).getroot().iter('assembly'):
         p += int(a.get('passed', 0)); f += int(a.get('failed', 0)) + int(a.get('errors', 0)); s += int(a.get('skipped', 0))
 print(f"{p} passed, {f} failed" + (f", {s} skipped" if s else ""))
