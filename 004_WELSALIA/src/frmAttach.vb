@@ -101,7 +101,7 @@ Public Class frmAttach
         ' Appends the project file name without its last four characters, so each project keeps
         ' its own subfolder. For example, "C:\p\house1.zcp" gives "house1" (start 5, length 15 - 4
         ' - 5 = 6).
-        strFileSavePath = System.IO.Path.Combine(strFileSavePath, G_ProjectFileName.Substring(G_ProjectFileName.LastIndexOf("\") + 1, G_ProjectFileName.Length - G_ProjectFileName.LastIndexOf("\") - 5))
+        strFileSavePath = System.IO.Path.Combine(strFileSavePath, G_ProjectFileName.Substring(G_ProjectFileName.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1, G_ProjectFileName.Length - G_ProjectFileName.LastIndexOf(IO.Path.DirectorySeparatorChar) - 5))
 
     End Sub
     Private Sub FormInit()

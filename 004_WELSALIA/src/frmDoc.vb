@@ -543,9 +543,9 @@ Public Class frmDoc
                 Dim intColumn As Integer
                 Dim strFieldName As String
 
-                ' i indexes the fixed name and description lists, so INF_ProjectInf may have at
-                ' most 10 columns besides PIUID, PISubjectLock and PIPassword. The nth remaining
-                ' column gets the nth name; the first becomes T0_XMBH.
+                ' i indexes the fixed name and description lists: the nth column besides PIUID,
+                ' PISubjectLock and PIPassword gets the nth name (the first becomes T0_XMBH); the
+                ' columns past the 10 names get no variable.
                 i = 0
                 For intColumn = 0 To G_DataSet.Tables("INF_ProjectInf").Columns.Count - 1
                     strFieldName = G_DataSet.Tables("INF_ProjectInf").Columns(intColumn).ColumnName
@@ -555,6 +555,8 @@ Public Class frmDoc
                         Continue For
                     ElseIf strFieldName = "PIPassword" Then
                         Continue For
+                    ElseIf i > UBound(arrTemName1) Then
+                        Exit For
                     End If
                     drNewVar = m_dsDoc.Tables("VAR_VarManager").NewRow
                     drNewVar("VARRowNoID") = System.Guid.NewGuid
@@ -574,7 +576,7 @@ Public Class frmDoc
                 i = 0
                 ' Count - 2 leaves out the table's last column; up to 17 columns before it are
                 ' mapped.
-                For intColumn = 0 To G_DataSet.Tables("INF_AssetFirmInf").Columns.Count - 2
+                For intColumn = 0 To Math.Min(G_DataSet.Tables("INF_AssetFirmInf").Columns.Count - 2, UBound(arrTemName2))
                     drNewVar = m_dsDoc.Tables("VAR_VarManager").NewRow
                     drNewVar("VARRowNoID") = System.Guid.NewGuid
                     drNewVar("VARName") = "T0_" & arrTemName2(i)
@@ -1167,7 +1169,7 @@ Public Class frmDoc
                     ' four characters>. For "D:\x\Demo.abc", the last "\" is at index 4, so
                     ' Substring(5, 13 - 4 - 5 = 4) gives "Demo". A name without "\" also works,
                     ' because LastIndexOf returns -1 and the start becomes 0.
-                    strDocSavePath = Path.Combine(Path.Combine(G_RegInfo.strSysDataPath, "Doc"), G_ProjectFileName.Substring(G_ProjectFileName.LastIndexOf("\") + 1, G_ProjectFileName.Length - G_ProjectFileName.LastIndexOf("\") - 5))
+                    strDocSavePath = Path.Combine(Path.Combine(G_RegInfo.strSysDataPath, "Doc"), G_ProjectFileName.Substring(G_ProjectFileName.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1, G_ProjectFileName.Length - G_ProjectFileName.LastIndexOf(IO.Path.DirectorySeparatorChar) - 5))
                     strTemName = strDocSavePath
 
                     Select Case intClick
@@ -1236,7 +1238,7 @@ Public Class frmDoc
                             If cfgDoc_Temp_Var.Row > 0 Then
                                 intRowNo = cfgDoc_Temp_Var.Row
                                 strDocPath = RTrim(CType(cfgDoc_Temp_Var.GetData(intRowNo, FD_DOC_NAME), String))
-                                strDocSavePath = Path.Combine(Path.Combine(G_RegInfo.strSysDataPath, "Doc"), G_ProjectFileName.Substring(G_ProjectFileName.LastIndexOf("\") + 1, G_ProjectFileName.Length - G_ProjectFileName.LastIndexOf("\") - 5))
+                                strDocSavePath = Path.Combine(Path.Combine(G_RegInfo.strSysDataPath, "Doc"), G_ProjectFileName.Substring(G_ProjectFileName.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1, G_ProjectFileName.Length - G_ProjectFileName.LastIndexOf(IO.Path.DirectorySeparatorChar) - 5))
                                 ' strTemName still holds strDocSavePath, set at the start of this
                                 ' case.
                                 If Not File.Exists(Path.Combine(strTemName, strDocPath)) Then
@@ -1307,7 +1309,7 @@ Public Class frmDoc
                                 intRowNo = cfgDoc_Temp_Var.Row
                                 strDocPath = RTrim(CType(cfgDoc_Temp_Var.GetData(intRowNo, FD_DOC_NAME), String))
 
-                                strDocSavePath = Path.Combine(Path.Combine(G_RegInfo.strSysDataPath, "Doc"), G_ProjectFileName.Substring(G_ProjectFileName.LastIndexOf("\") + 1, G_ProjectFileName.Length - G_ProjectFileName.LastIndexOf("\") - 5))
+                                strDocSavePath = Path.Combine(Path.Combine(G_RegInfo.strSysDataPath, "Doc"), G_ProjectFileName.Substring(G_ProjectFileName.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1, G_ProjectFileName.Length - G_ProjectFileName.LastIndexOf(IO.Path.DirectorySeparatorChar) - 5))
                                 If File.Exists(Path.Combine(strTemName, strDocPath)) Then
                                     ' The path is quoted so Explorer receives it as one argument
                                     ' even when it contains spaces.
@@ -2676,7 +2678,7 @@ Public Class frmDoc
             End If
 
             Try
-                strDocSavePath = Path.Combine(Path.Combine(G_RegInfo.strSysDataPath, "Doc"), G_ProjectFileName.Substring(G_ProjectFileName.LastIndexOf("\") + 1, G_ProjectFileName.Length - G_ProjectFileName.LastIndexOf("\") - 5))
+                strDocSavePath = Path.Combine(Path.Combine(G_RegInfo.strSysDataPath, "Doc"), G_ProjectFileName.Substring(G_ProjectFileName.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1, G_ProjectFileName.Length - G_ProjectFileName.LastIndexOf(IO.Path.DirectorySeparatorChar) - 5))
                 Dim fileString As String = strDocSavePath
                 Dim copyString As String = RTrim(CString(cfgDoc_Temp_Var.GetData(intRow, FD_DOC_NAME), ""))
                 wordPath = sfdReport.FileName

@@ -470,11 +470,11 @@ Public Class frmModel
                         Continue For
                     ElseIf columnName = "PIPassword" Then
                         Continue For
+                    ElseIf index > UBound(var_tableNames) Then
+                        Exit For
                     Else
                         ' The name arrays are positional, and index advances only for kept
-                        ' columns. The arrays must list one entry per kept column in column
-                        ' order, or the indexing throws. Here 10 columns must remain after
-                        ' skipping PIUID, PISubjectLock and PIPassword.
+                        ' columns; kept columns past the 10 names get no variable.
                         curRow = Me.m_dsDoc.Tables("VAR_VarManager").NewRow
                         curRow("VARRowNoID") = System.Guid.NewGuid()
                         curRow("VARName") = "T0_" + var_tableNames(index)
@@ -492,7 +492,7 @@ Public Class frmModel
                 index = 0 'Initialize for other table
                 ' The last column of INF_AssetFirmInf is left out (Count - 2), and the 17
                 ' names cover the others.
-                Dim lastIndex As Integer = G_DataSet.Tables("INF_AssetFirmInf").Columns.Count - 2
+                Dim lastIndex As Integer = Math.Min(G_DataSet.Tables("INF_AssetFirmInf").Columns.Count - 2, UBound(var_firmNames))
                 For row_index = 0 To lastIndex
 
                     curRow = Me.m_dsDoc.Tables("VAR_VarManager").NewRow
@@ -1144,7 +1144,7 @@ Public Class frmModel
                     ' folder and last four characters>. For "D:\p\abc.xyz" the length is 12
                     ' and the last "\" is at 4, so 12 - 4 - 5 = 3 characters from index 5 give
                     ' "abc".
-                    strDocSavePath = IO.Path.Combine(IO.Path.Combine(G_RegInfo.strSysDataPath, "Doc"), G_ProjectFileName.Substring(G_ProjectFileName.LastIndexOf("\") + 1, G_ProjectFileName.Length - G_ProjectFileName.LastIndexOf("\") - 5))
+                    strDocSavePath = IO.Path.Combine(IO.Path.Combine(G_RegInfo.strSysDataPath, "Doc"), G_ProjectFileName.Substring(G_ProjectFileName.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1, G_ProjectFileName.Length - G_ProjectFileName.LastIndexOf(IO.Path.DirectorySeparatorChar) - 5))
 
                     '设置生成报告的保存路径
                     strPath = strDocSavePath
@@ -2451,7 +2451,7 @@ Public Class frmModel
                         Me.Update()
 
                         Try
-                            strDocSavePath = IO.Path.Combine(IO.Path.Combine(G_RegInfo.strSysDataPath, "Doc"), G_ProjectFileName.Substring(G_ProjectFileName.LastIndexOf("\") + 1, G_ProjectFileName.Length - G_ProjectFileName.LastIndexOf("\") - 5))
+                            strDocSavePath = IO.Path.Combine(IO.Path.Combine(G_RegInfo.strSysDataPath, "Doc"), G_ProjectFileName.Substring(G_ProjectFileName.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1, G_ProjectFileName.Length - G_ProjectFileName.LastIndexOf(IO.Path.DirectorySeparatorChar) - 5))
 
                             strTemp = strDocSavePath
                             strSrcFileName = RTrim(CString(Me.cfgDoc_Temp_Var.GetData(i, 3), ""))

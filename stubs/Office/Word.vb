@@ -1,7 +1,7 @@
 ' Stand-in for Microsoft Word automation (Microsoft.Office.Interop.Word, Microsoft.Office.Core,
 ' VBIDE), which needs the Word host program. A document is kept as text and merge fields; a file
-' is read and written as UTF-8 text in which a merge field stands as «name». Documents carry no
-' tables and no macros. Only the members the program calls.
+' is read and written as UTF-8 text in which a merge field stands as «name», or as «name=result»
+' once a result is set. Documents carry no tables and no macros. Only the members the program calls.
 Imports System.IO
 Imports System.Runtime.InteropServices
 
@@ -143,7 +143,8 @@ Namespace Global.Microsoft.Office.Interop.Word
                     Exit Do
                 End If
                 If a > pos Then doc.Content.Add(New Segment With {.Text = text.Substring(pos, a - pos)})
-                doc.Content.Add(New Segment With {.FieldName = text.Substring(a + 1, b - a - 1)})
+                Dim field() As String = text.Substring(a + 1, b - a - 1).Split(New Char() {"="c}, 2)
+                doc.Content.Add(New Segment With {.FieldName = field(0), .Text = If(field.Length > 1, field(1), Nothing)})
                 pos = b + 1
             Loop
             List.Add(doc)
@@ -205,7 +206,7 @@ Namespace Global.Microsoft.Office.Interop.Word
         Public Sub SaveAs(ByRef FileName As Object, Optional ByRef FileFormat As Object = Nothing)
             Dim sb As New System.Text.StringBuilder()
             For Each s As Segment In Content
-                sb.Append(s.Shown)
+                sb.Append(If(s.FieldName IsNot Nothing AndAlso s.Text IsNot Nothing, "«" & s.FieldName & "=" & s.Text & "»", s.Shown))
             Next
             File.WriteAllText(CStr(FileName), sb.ToString(), System.Text.Encoding.UTF8)
             m_fullName = CStr(FileName)
@@ -290,7 +291,7 @@ Namespace Global.Microsoft.Office.Interop.Word
 
         Public Property Text() As String
             Get
-                If m_isCode Then Return " MERGEFIELD " & m_seg.FieldName & " "
+                If m_isCode Then Return " MERGEFIELD " & m_seg.FieldName & " \* MERGEFORMAT "
                 Return m_seg.Shown
             End Get
             Set(ByVal value As String)
