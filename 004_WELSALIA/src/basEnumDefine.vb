@@ -66,11 +66,11 @@ Module basEnumDefine
         CELLTYPE_ROWID = CELL_OBJECT
     End Enum
 
-    ''' <summary>FieldInf.FDAnalysisUsed roles of the balance-sheet fields (ANALYSIS_FD_*).</summary>
+    ''' <summary>FieldInf.FDAnalysisUsed roles of the balance-sheet fields (ANALYSIS_FD_*); RederAstDpt takes the balance sheet's 科目名称 from the 上年数 field.</summary>
     Public Enum AnalysisUsed
         期末数 = ANALYSIS_FD_ZJ
         调整后帐面值 = ANALYSIS_FD_TZZJ
-        上年数 = ANALYSIS_FD_BZ
+        上年数 = ANALYSIS_FD_KM
     End Enum
 
     ''' <summary>Receipts_Inf.RSType of the income tables.</summary>

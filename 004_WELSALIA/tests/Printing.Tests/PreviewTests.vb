@@ -1,0 +1,153 @@
+Imports System.Drawing.Printing
+Imports C1.Win.C1FlexGrid
+Imports C1.Win.C1Report
+
+''' <summary>Report centre (frmReport) → page settings (frmPrintPageSet) → preview (frmRptChild).</summary>
+Public Class PreviewTests
+    Inherits ProjectFixture
+
+    ''' <summary>What the preview's report prints: one list of detail texts for each page.</summary>
+    Protected Shared Function RenderPages(ByVal rpt As C1Report) As List(Of List(Of String))
+        Dim pages As New List(Of List(Of String))
+        Dim onSection As ReportEventHandler = Sub(s, e)
+                                                  If e.Section = SectionTypeEnum.PageHeader Then pages.Add(New List(Of String))
+                                                  If e.Section = SectionTypeEnum.Detail Then
+                                                      pages.Last().Add(String.Join("|", rpt.Sections.Detail.Fields.Where(Function(f) f.Visible).Select(Function(f) Convert.ToString(f.Value))))
+                                                  End If
+                                              End Sub
+        AddHandler rpt.PrintSection, onSection
+        Dim doc As PrintDocument = rpt.Document
+        Dim old As PrintController = doc.PrintController
+        doc.PrintController = New PreviewPrintController
+        doc.Print()
+        doc.PrintController = old
+        RemoveHandler rpt.PrintSection, onSection
+        Return pages
+    End Function
+
+    Public Sub New()
+        ' The benchmark date the project-information dialog (frmPrjInfo) stores with a new project.
+        G_DataSet.Tables("INF_ProjectInf").Rows(0)("PIBenchmark") = #12/31/2025#
+    End Sub
+
+    Protected Function OpenReportCentre(ByVal intVariety As Integer) As frmReport
+        Main.CreateChildForm(2, Nothing, intVariety, 0, 0, False, False, True)
+        Application.DoEvents()
+        Return Main.MdiChildren.OfType(Of frmReport)().Single()
+    End Function
+
+    Protected Function Preview(ByVal rpt As frmReport, ByVal strTable As String) As frmRptChild
+        Dim grid As C1FlexGrid = rpt.UserCtrlDatacbf.c1FlexData
+        grid.Row = Enumerable.Range(0, grid.Rows.Count).First(Function(r) CStr(grid(r, 2)) = strTable)
+        WhenShown(Of frmPrintPageSelect)(Sub(d) ClickThenClose(d, d.btnOk))
+        WhenShown(Of frmPrintPageSet)(Sub(d) ClickThenClose(d, d.btnOk))
+        CallPrivate(rpt, "UserCtrlDatacbf_TreeNodeSelect", grid(grid.Row, 1))
+        Application.DoEvents()
+        Return Main.MdiChildren.OfType(Of frmRptChild)().Single()
+    End Function
+
+    Private Shared Function Dump(ByVal pages As List(Of List(Of String))) As String
+        Return String.Join(" / ", pages.Select(Function(p) String.Join(";", p)))
+    End Function
+
+    <Fact>
+    Public Sub ProjectPrintOfACostTableShowsItsValuesOnItsPages()
+        G_DataSet.Tables("表2").Select("科目名称='固定资产'")(0)("账面价值") = 1000
+        Dim frm As frmRptChild = Preview(OpenReportCentre(1), "表2")
+
+        ' 表2 is paged after its 资产总计 row.
+        Assert.Equal("1|货币资金|||||;2|固定资产|1000||||;3|资产总计||||| / 4|短期借款|||||;5|负债总计|||||;6|净资产|||||",
+                     Dump(RenderPages(frm.c1rMainReport)))
+        Assert.Same(frm.c1rMainReport.Document, frm.ppv.Document)
+        Assert.Empty(Boxes)
+    End Sub
+
+    <Fact>
+    Public Sub BlankFormPrintLeavesTheValuesOut()
+        G_DataSet.Tables("表2").Select("科目名称='固定资产'")(0)("账面价值") = 1000
+        Main.CreateChildForm(2, Nothing, 1, 0, 0, True, False, True)
+        Application.DoEvents()
+        Dim frm As frmRptChild = Preview(Main.MdiChildren.OfType(Of frmReport)().Single(), "表2")
+
+        Dim text As String = Dump(RenderPages(frm.c1rMainReport))
+        Assert.DoesNotContain("1000", text)
+        Assert.Contains("货币资金", text)
+    End Sub
+
+    <Fact>
+    Public Sub IncomeTablePrintShowsTheForecastTable()
+        Dim frm As frmRptChild = Preview(OpenReportCentre(3), "收益预测表")
+        Assert.Equal("收益法-收益预测表", frm.HeadName)
+        Assert.NotEmpty(RenderPages(frm.c1rMainReport).SelectMany(Function(p) p))
+    End Sub
+
+    <Fact>
+    Public Sub PreviewPagesZoomsAndShowsOneOrTwoPages()
+        Dim frm As frmRptChild = Preview(OpenReportCentre(1), "表2")
+        frm.ppv.Refresh()     ' the preview lays out its pages when it paints
+        PressButton(frm, 5)   ' 后一页
+        Assert.Equal(1, frm.ppv.StartPage)
+        PressButton(frm, 5)   ' 表2 has two pages: stays on the last
+        Assert.Equal(1, frm.ppv.StartPage)
+        PressButton(frm, 4)   ' 前一页
+        Assert.Equal(0, frm.ppv.StartPage)
+
+        frm.ppv.Zoom = 1
+        PressButton(frm, 2)   ' 放大
+        Assert.Equal(1.05, frm.ppv.Zoom, 3)
+        PressButton(frm, 3)   ' 缩小
+        PressButton(frm, 3)
+        Assert.Equal(0.95, frm.ppv.Zoom, 3)
+        CallPrivate(frm, "c1cmdZoom200_Click", Nothing, Nothing)
+        PressButton(frm, 2)   ' no further than 200%
+        Assert.Equal(2.0, frm.ppv.Zoom, 3)
+        CallPrivate(frm, "c1cmdZoom25_Click", Nothing, Nothing)
+        PressButton(frm, 3)
+        Assert.Equal(0.25, frm.ppv.Zoom, 3)
+        CallPrivate(frm, "c1cmdFitWindow_Click", Nothing, Nothing)
+        Assert.True(frm.ppv.AutoZoom)
+        CallPrivate(frm, "c1cmdTwoPage_Click", Nothing, Nothing)
+        Assert.Equal(2, frm.ppv.Columns)
+        CallPrivate(frm, "c1cmdOnePage_Click", Nothing, Nothing)
+        Assert.Equal(1, frm.ppv.Columns)
+    End Sub
+
+    <Fact>
+    Public Sub SecondSelectedTableFollowsOnNextPage()
+        Dim rpt As frmReport = OpenReportCentre(1)
+        Dim grid As C1FlexGrid = rpt.UserCtrlDatacbf.c1FlexData
+        For Each name As String In {"表3", "表4"}
+            grid.Row = Enumerable.Range(0, grid.Rows.Count).First(Function(r) CStr(grid(r, 2)) = name)
+            grid(grid.Row, G_RegInfo.intChkDagouflg) = True
+            CallPrivate(rpt, "UserCtrlDatacbf_TreeNodeCheckChanged", grid(grid.Row, 1))
+        Next
+        WhenShown(Of frmPrintPageSet)(Sub(d) ClickThenClose(d, d.btnOk))
+        PressButton(rpt, 1)   ' 查看报表
+        Dim frm As frmRptChild = Main.MdiChildren.OfType(Of frmRptChild)().Single()
+        Assert.Contains("货币资金", frm.HeadName)
+
+        PressButton(frm, 5)
+        Assert.Contains("短期借款", frm.HeadName)
+        PressButton(frm, 4)
+        Assert.Contains("货币资金", frm.HeadName)
+    End Sub
+
+    <Fact>
+    Public Sub DefaultWidthsPutBackThePrintWidthsAndSaveThem()
+        Dim frm As frmRptChild = Preview(OpenReportCentre(1), "表3")
+        Dim bank As DataRow = G_DataSet.Tables("FieldInf").Select("FDName='开户银行'")(0)
+        bank("FDDisplayWidthPrint") = 40
+        PressButton(frm, 11)  ' 默认列宽
+
+        Assert.Equal(120, CInt(bank("FDDisplayWidthPrint")))
+        Assert.Equal(120, CInt(ReadTable("FieldInf").Select("FDName='开户银行'")(0)("FDDisplayWidthPrint")))
+    End Sub
+
+    <Fact>
+    Public Sub ColumnWidthButtonOpensTheWidthWindowOfTheTable()
+        Dim frm As frmRptChild = Preview(OpenReportCentre(1), "表3")
+        PressButton(frm, 9)   ' 列宽调整
+        Dim w As FrmWidthChild = Main.MdiChildren.OfType(Of FrmWidthChild)().Single()
+        Assert.Equal("表3", w.Name)
+    End Sub
+End Class
