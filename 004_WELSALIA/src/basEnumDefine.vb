@@ -8,6 +8,7 @@ Module basEnumDefine
     Public Enum FORMSTYLE
         TB_Print = 2            ' 报表中心 (frmReport)
         TABLE = 5               ' 成本法表格填制 (FrmDataChild)
+        Asset_BalSht = 5        ' 资产负债表: frmRptChild's report type 5; the data refresh and 清查调整汇总 close windows of this style
         Asset_Dpt = 6           ' 资产负债表 预览 (frmRptChild)
         AFFIXMANAGE = 9         ' 附件管理
         Reassessment = 10       ' 评估报告生成 (frmDoc)
@@ -15,7 +16,6 @@ Module basEnumDefine
         QUERY = 14              ' 收益法填表 (FrmReceiptData)
         MODELEDIT = 16          ' 报告模板编辑 (frmModel)
         ' Styles no window of this program takes.
-        Asset_BalSht = 30
         TB_PkHs = 31
         GROUPUNITS = 32
         RELATION = 33
