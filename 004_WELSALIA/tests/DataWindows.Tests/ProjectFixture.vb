@@ -13,6 +13,7 @@ Public MustInherit Class ProjectFixture
     ''' <summary>The button a message box is answered with; None closes it.</summary>
     Protected BoxAnswer As DialogResult = DialogResult.None
     Protected ReadOnly DataDir As String
+    Private Shared ReadOnly s_Temp As String = Path.GetTempPath()
     Private WithEvents m_BoxCloser As New Timer With {.Interval = 50}
     Private ReadOnly m_Dialogs As New List(Of KeyValuePair(Of Type, Action(Of Form)))
 
@@ -24,10 +25,12 @@ Public MustInherit Class ProjectFixture
         ' The program reads SysCommon.dat from the working directory: each test works on its own
         ' copy of the shipped one, beside its project.
         Dim bin As String = Path.Combine(dir, "bin")
-        DataDir = Path.Combine(Path.GetTempPath(), "dw" & Guid.NewGuid().ToString("N"))
+        DataDir = Path.Combine(s_Temp, "dw" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(DataDir)
         File.Copy(Path.Combine(bin, "SysCommon.dat"), Path.Combine(DataDir, "SysCommon.dat"))
         Environment.CurrentDirectory = DataDir
+        ' Data files are decrypted to "~<name>" in the temporary folder: keep this test's apart.
+        Environment.SetEnvironmentVariable("TMPDIR", DataDir)
 
         G_intVersion = 1
         G_MainForm = New frmMain
@@ -38,9 +41,11 @@ Public MustInherit Class ProjectFixture
         G_RegInfo.strTemplatePath = Path.Combine(bin, "Template")
 
         Dim tpl As String = Path.Combine(G_RegInfo.strTemplatePath, "新会计制度.tpl")
-        Dim prj As String = Path.Combine(DataDir, "T01.zpg")
+        ' The project is decrypted to a temporary file named after it: each test takes its own number.
+        Dim no As String = "DW" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim prj As String = Path.Combine(DataDir, no & ".zpg")
         Dim ds As New DataSet
-        AddBasicPrjTables(ds, "T01")
+        AddBasicPrjTables(ds, no)
         File.Copy(tpl, prj)
         AddWidthColumn(prj)
         Assert.Equal(0, GetTableData(prj, ds, New ArrayList({"TemplateInf", "TableInf", "FieldInf", "RowInf", "RelationInf", "PrintGroupInf"})))
@@ -119,6 +124,7 @@ Public MustInherit Class ProjectFixture
         Next
         G_ProjectFileName = ""
         G_DataSet = Nothing
+        Environment.SetEnvironmentVariable("TMPDIR", s_Temp)
         Main.Dispose()
         Try
             Directory.Delete(DataDir, True)
