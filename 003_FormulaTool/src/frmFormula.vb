@@ -1152,12 +1152,6 @@ err:
         If saveFileDlg.ShowDialog() = Windows.Forms.DialogResult.OK Then        '输出Excel文件
             strFileName = saveFileDlg.FileName
 
-            ' AcceptChanges commits pending edits in memory without writing them to the database.
-            ' HasChanges then turns false, so closing no longer offers to save, and rows marked
-            ' Deleted are dropped before export.
-            m_dsFormula.Tables("FML_GroupingTable(GT)").AcceptChanges()
-            m_dsFormula.Tables("FML_FormulaTable(FT)").AcceptChanges()
-
             ExportToExcel(strFileName, m_dsFormula)    '导出文件
         End If
     End Sub
