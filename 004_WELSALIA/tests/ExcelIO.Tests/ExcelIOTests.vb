@@ -17,6 +17,7 @@ Public Class ExcelIOTests
     Private ReadOnly m_Answers As New List(Of KeyValuePair(Of Type, Action(Of Form)))
     Private ReadOnly m_Answered As New HashSet(Of Form)
     Private WithEvents m_Driver As New Timer With {.Interval = 50}
+    Private ReadOnly m_strTmpDir As String = Environment.GetEnvironmentVariable("TMPDIR")
 
     Public Sub New()
         Dim dir As String = Path.GetDirectoryName(GetType(ExcelIOTests).Assembly.Location)
@@ -443,6 +444,7 @@ Public Class ExcelIOTests
         G_ProjectFileName = ""
         G_DataSet = Nothing
         m_Main.Dispose()
+        Environment.SetEnvironmentVariable("TMPDIR", m_strTmpDir)
         Try
             Directory.Delete(m_Root, True)
         Catch
