@@ -64,14 +64,14 @@ Public Class PreviewTests
 
     <Fact>
     Public Sub BlankFormPrintLeavesTheValuesOut()
-        G_DataSet.Tables("表2").Select("科目名称='固定资产'")(0)("账面价值") = 1000
+        G_DataSet.Tables("表5").Select("科目名称='实收资本'")(0)("账面价值") = 1000
         Main.CreateChildForm(2, Nothing, 1, 0, 0, True, False, True)
         Application.DoEvents()
-        Dim frm As frmRptChild = Preview(Main.MdiChildren.OfType(Of frmReport)().Single(), "表2")
+        Dim frm As frmRptChild = Preview(Main.MdiChildren.OfType(Of frmReport)().Single(), "表5")
 
         Dim text As String = Dump(RenderPages(frm.c1rMainReport))
         Assert.DoesNotContain("1000", text)
-        Assert.Contains("货币资金", text)
+        Assert.Contains("实收资本", text)
     End Sub
 
     <Fact>
