@@ -1,0 +1,100 @@
+Imports C1.Win.C1FlexGrid
+
+''' <summary>
+''' 报告模板编辑 (frmModel) on a project made from the shipped template, opened the way its handler
+''' does once the licence check has passed. Closing the window saves its lists to SysCommon.dat.
+''' </summary>
+Public Class TemplateTests
+    Inherits ProjectFixture
+
+    Private Const BTN_ADD As Integer = 1, BTN_DEL As Integer = 2, BTN_EDIT As Integer = 3, BTN_BACKUP As Integer = 8
+    Private Const SAMPLE As String = "新会计制度_报告样板.doc"
+
+    Private Function OpenModel() As frmModel
+        G_RegInfo.strDocumentPath = Path.Combine(DataDir, "Document")
+        Main.CreateChildForm(FORMSTYLE.MODELEDIT, Nothing, 0, 0, 0, False, False, True)
+        Application.DoEvents()
+        Return Main.MdiChildren.OfType(Of frmModel)().Single()
+    End Function
+
+    Private Shared Function Names(ByVal f As Form) As String()
+        Dim g As C1FlexGrid = CType(f.Controls.Find("cfgDoc_Temp_Var", True)(0), C1FlexGrid)
+        Return Enumerable.Range(1, g.Rows.Count - 1).Select(Function(r) CStr(g(r, 2)).Trim()).ToArray()
+    End Function
+
+    Private Shared Sub SelectRow(ByVal f As Form, ByVal strName As String)
+        Dim g As C1FlexGrid = CType(f.Controls.Find("cfgDoc_Temp_Var", True)(0), C1FlexGrid)
+        g.Select(Array.IndexOf(Names(f), strName) + 1, 2)
+    End Sub
+
+    Private Function TemFolder() As String
+        Return Path.Combine(DataDir, "Document", "Tem", "新会计制度")
+    End Function
+
+    ''' <summary>Cancels the next file dialog.</summary>
+    Private Shared Function CancelFileDialog() As Timer
+        Dim t As New Timer With {.Interval = 50}
+        AddHandler t.Tick,
+            Sub()
+                Dim frm As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.GetType().Name = "DialogForm" AndAlso x.Visible)
+                If frm Is Nothing Then Return
+                t.Stop()
+                Dim dlg As Object = frm.GetType().GetField("owner", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm)
+                CType(GetType(FileDialog).GetField("cancelButton", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(dlg), Button).PerformClick()
+            End Sub
+        t.Start()
+        Return t
+    End Function
+
+    <Fact>
+    Public Sub RestoreCopiesTheSystemSampleIntoTheTemplateFolder()
+        Dim f As frmModel = OpenModel()
+        Assert.Equal({SAMPLE}, Names(f))
+        BoxAnswer = DialogResult.Yes
+        CallPrivate(f, "frmDoc_Button_Click", BTN_BACKUP)
+        Assert.Equal(File.ReadAllText(Path.Combine(G_RegInfo.strTemplatePath, SAMPLE)), File.ReadAllText(Path.Combine(TemFolder(), SAMPLE)))
+        Assert.Equal({"确定要复原报告样板吗？", "报告样板复原成功!"}, Boxes)
+        ' The system sample cannot be deleted.
+        SelectRow(f, SAMPLE)
+        CallPrivate(f, "frmDoc_Button_Click", BTN_DEL)
+        Assert.Equal({SAMPLE}, Names(f))
+        Assert.Equal("样板报告不能删除!", Boxes.Last())
+    End Sub
+
+    <Fact>
+    Public Sub AddedTemplateIsListedSavedAndDeletedWithItsFile()
+        Dim f As frmModel = OpenModel()
+        WhenShown(Of frmNewDocTemplate)(
+            Sub(d)
+                d.txtTemplateName.Text = "审计报告"
+                ClickThenClose(d, d.cmdOK)
+            End Sub)
+        Using CancelFileDialog()
+            CallPrivate(f, "frmDoc_Button_Click", BTN_ADD)
+        End Using
+        Assert.Equal({SAMPLE, "审计报告.doc"}, Names(f))
+        Assert.True(File.Exists(Path.Combine(TemFolder(), "审计报告.doc")))
+        Assert.Equal("新建了空模板!", Boxes.Last())
+
+        ' 编辑 stamps the date and opens the file in the program for .doc; there is none here.
+        SelectRow(f, "审计报告.doc")
+        CallPrivate(f, "frmDoc_Button_Click", BTN_EDIT)
+        Assert.Equal("编辑模板出错！", Boxes.Last())
+
+        BoxAnswer = DialogResult.Yes
+        f.Close()
+        Application.DoEvents()
+        Dim saved As DataTable = ReadTable("TEM_TemManager", Path.Combine(DataDir, "SysCommon.dat"))
+        Assert.Equal(New String() {SAMPLE, "审计报告.doc"}, saved.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("TEMName")).Trim()).OrderByDescending(Function(s) s.Length).ToArray())
+
+        f = OpenModel()
+        Assert.Equal({SAMPLE, "审计报告.doc"}, Names(f))
+        SelectRow(f, "审计报告.doc")
+        CallPrivate(f, "frmDoc_Button_Click", BTN_DEL)
+        Assert.Equal({SAMPLE}, Names(f))
+        f.Close()
+        Application.DoEvents()
+        Assert.False(File.Exists(Path.Combine(TemFolder(), "审计报告.doc")))
+        Assert.Equal(New String() {SAMPLE}, ReadTable("TEM_TemManager", Path.Combine(DataDir, "SysCommon.dat")).Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("TEMName")).Trim()).ToArray())
+    End Sub
+End Class
