@@ -30,6 +30,23 @@ Public Class PreviewTests
         G_DataSet.Tables("INF_ProjectInf").Rows(0)("PIBenchmark") = #12/31/2025#
     End Sub
 
+    ''' <summary>Presses OK in the next print dialog (Mono's common-dialog form) that shows; gives its title.</summary>
+    Private Function AcceptPrintDialog() As Func(Of String)
+        Dim title As String = Nothing
+        Dim tm As New Timer With {.Interval = 100}
+        AddHandler tm.Tick, Sub()
+                                For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                    If f.GetType().Namespace = "System.Windows.Forms" AndAlso f.AcceptButton IsNot Nothing Then
+                                        tm.Stop()
+                                        title = f.Text
+                                        CType(f.AcceptButton, Button).PerformClick()
+                                    End If
+                                Next
+                            End Sub
+        tm.Start()
+        Return Function() title
+    End Function
+
     Protected Function OpenReportCentre(ByVal intVariety As Integer) As frmReport
         Main.CreateChildForm(2, Nothing, intVariety, 0, 0, False, False, True)
         Application.DoEvents()
@@ -149,5 +166,35 @@ Public Class PreviewTests
         PressButton(frm, 9)   ' 列宽调整
         Dim w As FrmWidthChild = Main.MdiChildren.OfType(Of FrmWidthChild)().Single()
         Assert.Equal("表3", w.Name)
+    End Sub
+    <Fact>
+    Public Sub PrintButtonPrintsTheTableWithTheChosenPrinter()
+        Dim frm As frmRptChild = Preview(OpenReportCentre(1), "表5")
+        Dim out As String = Path.Combine(DataDir, "out.ps")
+        Main.GetPrinterSettings.PrintToFile = True
+        Main.GetPrinterSettings.PrintFileName = out
+        Dim dialog As Func(Of String) = AcceptPrintDialog()
+        PressButton(frm, 7)   ' 打印: the printing runs on its own thread
+        Dim t As DateTime = DateTime.Now
+        Do Until (File.Exists(out) AndAlso frm.Visible) OrElse (DateTime.Now - t).TotalSeconds > 20
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+
+        Assert.NotNull(dialog())
+        Assert.True(New FileInfo(out).Length > 0)
+        Assert.True(frm.Visible)
+        Assert.Empty(Boxes)
+    End Sub
+
+    <Fact>
+    Public Sub PrinterSettingsDialogKeepsTheChoice()
+        Dim dialog As Func(Of String) = AcceptPrintDialog()
+        Main.GetPrinterSettings.PrintRange = Drawing.Printing.PrintRange.SomePages
+        Main.mnuPrintDialog.PerformClick()
+
+        Assert.NotNull(dialog())
+        Assert.Equal(Drawing.Printing.PrintRange.AllPages, Main.GetPrinterSettings.PrintRange)
+        Assert.Equal(Drawing.Printing.PrinterSettings.InstalledPrinters(0), Main.GetPrinterSettings.PrinterName)
     End Sub
 End Class
