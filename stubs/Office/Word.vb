@@ -108,6 +108,9 @@ Namespace Global.Microsoft.Office.Interop.Word
         End Sub
 
         Public Sub Quit(Optional ByVal SaveChanges As Object = Nothing, Optional ByVal OriginalFormat As Object = Nothing, Optional ByVal RouteDocument As Object = Nothing)
+            For Each doc As Document In Documents.List
+                doc.Closed = True
+            Next
             Documents.List.Clear()
         End Sub
     End Class
@@ -160,6 +163,8 @@ Namespace Global.Microsoft.Office.Interop.Word
         Friend ReadOnly App As Application
         Friend ReadOnly Content As New List(Of Segment)
         Private m_fullName As String
+        ''' <summary>A closed document (or one of a Word that quit) is gone: reading it throws, as in Word.</summary>
+        Friend Closed As Boolean
         Public ReadOnly VBProject As New VBIDE.VBProject()
 
         Friend Sub New(ByVal app As Application, ByVal fullName As String)
@@ -169,12 +174,14 @@ Namespace Global.Microsoft.Office.Interop.Word
 
         Public ReadOnly Property Name() As String
             Get
+                If Closed Then Throw New COMException("The object has been deleted.")
                 Return System.IO.Path.GetFileName(m_fullName)
             End Get
         End Property
 
         Public ReadOnly Property Path() As String
             Get
+                If Closed Then Throw New COMException("The object has been deleted.")
                 Return System.IO.Path.GetDirectoryName(m_fullName)
             End Get
         End Property
@@ -215,6 +222,7 @@ Namespace Global.Microsoft.Office.Interop.Word
         Public Sub Close(Optional ByRef SaveChanges As Object = Nothing, Optional ByRef OriginalFormat As Object = Nothing, Optional ByRef RouteDocument As Object = Nothing)
             If TypeOf SaveChanges Is Boolean AndAlso CBool(SaveChanges) Then Save()
             App.Documents.List.Remove(Me)
+            Closed = True
         End Sub
     End Class
 

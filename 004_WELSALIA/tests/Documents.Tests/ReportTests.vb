@@ -8,7 +8,7 @@ Public Class ReportTests
     Inherits ProjectFixture
 
     Private Const BTN_ADD As Integer = 1, BTN_DEL As Integer = 2, BTN_DOC As Integer = 4, BTN_TEMPLATE As Integer = 5
-    Private Const BTN_BACKUP As Integer = 8, BTN_UPDATE As Integer = 13
+    Private Const BTN_BACKUP As Integer = 8, BTN_OUTPUT As Integer = 10, BTN_FOLDER_REPORT As Integer = 11, BTN_UPDATE As Integer = 13
 
     Private Function OpenDoc() As frmDoc
         G_RegInfo.strDocumentPath = Path.Combine(DataDir, "Document")
@@ -20,6 +20,49 @@ Public Class ReportTests
     Private Shared Function Grid(ByVal f As Form) As C1FlexGrid
         Return CType(f.Controls.Find("cfgDoc_Temp_Var", True)(0), C1FlexGrid)
     End Function
+
+    ''' <summary>Restores the system sample into the template folder and selects its report row.</summary>
+    Private Function OpenDocWithSample() As frmDoc
+        Dim f As frmDoc = OpenDoc()
+        BoxAnswer = DialogResult.Yes
+        CallPrivate(f, "frmDoc_Button_Click", BTN_TEMPLATE)
+        CallPrivate(f, "frmDoc_Button_Click", BTN_BACKUP)
+        CallPrivate(f, "frmDoc_Button_Click", BTN_DOC)
+        Grid(f).Select(1, 2)
+        Boxes.Clear()
+        Return f
+    End Function
+
+    Private Function ReportFile(ByVal f As Form) As String
+        Return Path.Combine(DataDir, "Doc", Path.GetFileNameWithoutExtension(G_ProjectFileName), CStr(Grid(f)(1, 2)).Trim())
+    End Function
+
+    <Fact>
+    Public Sub RegenerationKeepsTheUsersEditsAndTakesNewValues_DeleteRemovesTheReport()
+        Dim info As DataRow = G_DataSet.Tables("INF_ProjectInf").Rows(0)
+        info("PIClient") = "华东控股公司"
+        Dim f As frmDoc = OpenDocWithSample()
+        ' Export and the report folder need a generated report.
+        CallPrivate(f, "frmDoc_Button_Click", BTN_OUTPUT)
+        CallPrivate(f, "frmDoc_Button_Click", BTN_FOLDER_REPORT)
+        Assert.Equal({"对不起，您要导出的评估报告还未生成！请先生成评估报告。", "对不起，您要打开的评估报告文件夹还未生成！请先生成评估报告。"}, Boxes)
+
+        CallPrivate(f, "frmDoc_Button_Click", BTN_ADD)
+        Dim report As String = ReportFile(f)
+        File.AppendAllText(report, "用户补充的说明" & vbLf)
+        info("PIClient") = "华南控股公司"
+        CallPrivate(f, "frmDoc_Button_Click", BTN_UPDATE)
+        Dim text As String = File.ReadAllText(report)
+        Assert.Contains("用户补充的说明", text)
+        Assert.Contains("华南控股公司", text)
+        Assert.DoesNotContain("华东控股公司", text)
+        Assert.Equal("报告成功生成!", Boxes.Last())
+
+        CallPrivate(f, "frmDoc_Button_Click", BTN_DEL)
+        Assert.False(File.Exists(report))
+        Dim ds As DataSet = GetType(frmDoc).GetField("m_dsDoc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)
+        Assert.Empty(ds.Tables("DOC_DocManager").Select())
+    End Sub
 
     <Fact>
     Public Sub GeneratedReportHoldsTheProjectValuesInPlaceOfItsVariables()
