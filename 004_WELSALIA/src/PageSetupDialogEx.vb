@@ -16,10 +16,14 @@ Public NotInheritable Class PageSetupDialogEx
 			Dim sb As New System.Text.StringBuilder(10)
 			' get the user's LCID
 
+			' Where there is no Kernel32 (Mono on Linux) the calls fail and i stays 0.
+			Try
 			Dim lcid As Integer = GetUserDefaultLCID()
 
 			' get locale information for the user's LCID
 			i = GetLocaleInfo(lcid, LOCALE_IMEASURE, sb, sb.Capacity)
+			Catch ex As DllNotFoundException
+			End Try
 
 			' if 'i' is 0, the API call was unsuccessful (error value is 122), so attempt a
 			' slower, but safe function. otherwise, judge the buffer contents.

@@ -197,4 +197,18 @@ Public Class PreviewTests
         Assert.Equal(Drawing.Printing.PrintRange.AllPages, Main.GetPrinterSettings.PrintRange)
         Assert.Equal(Drawing.Printing.PrinterSettings.InstalledPrinters(0), Main.GetPrinterSettings.PrinterName)
     End Sub
+    <Fact>
+    Public Sub PageSetupSetsTheReportMargins()
+        Dim frm As frmRptChild = Preview(OpenReportCentre(1), "表5")
+        frm.c1rMainReport.Document.DefaultPageSettings.Margins = New Drawing.Printing.Margins(80, 80, 60, 60)
+        Dim dialog As Func(Of String) = AcceptPrintDialog()
+        PressButton(frm, 6)   ' 页面设置
+
+        ' The report is laid out again with the margins the dialog stored (hundredths of an inch).
+        Dim m As Drawing.Printing.Margins = frm.c1rMainReport.Document.DefaultPageSettings.Margins
+        Assert.NotNull(dialog())
+        Assert.Equal(1440 * m.Left / 100, frm.c1rMainReport.Layout.MarginLeft, 1)
+        Assert.Equal(1440 * m.Top / 100, frm.c1rMainReport.Layout.MarginTop, 1)
+        Assert.NotEqual(720.0, frm.c1rMainReport.Layout.MarginLeft, 1)
+    End Sub
 End Class
