@@ -13,7 +13,19 @@ Public MustInherit Class ProjectFixture
     ''' <summary>The button a message box is answered with; None closes it.</summary>
     Protected BoxAnswer As DialogResult = DialogResult.None
     Protected ReadOnly DataDir As String
-    Private Shared ReadOnly s_Temp As String = Path.GetTempPath()
+    Private Shared ReadOnly s_Temp As String = OwnTempPath()
+
+    ''' <summary>
+    ''' The program decrypts each data file to %TEMP%\~&lt;name&gt; (SysCommon.dat to ~SysCommon): this test
+    ''' process takes a temporary folder of its own, before the runtime first reads TMPDIR.
+    ''' </summary>
+    Private Shared Function OwnTempPath() As String
+        Dim dir As String = Environment.GetEnvironmentVariable("TMPDIR")
+        dir = Path.Combine(If(String.IsNullOrEmpty(dir), "/tmp", dir), "dw" & Process.GetCurrentProcess().Id)
+        Directory.CreateDirectory(dir)
+        Environment.SetEnvironmentVariable("TMPDIR", dir)
+        Return Path.GetTempPath()
+    End Function
     Private WithEvents m_BoxCloser As New Timer With {.Interval = 50}
     Private ReadOnly m_Dialogs As New List(Of KeyValuePair(Of Type, Action(Of Form)))
 
@@ -29,19 +41,18 @@ Public MustInherit Class ProjectFixture
         Directory.CreateDirectory(DataDir)
         File.Copy(Path.Combine(bin, "SysCommon.dat"), Path.Combine(DataDir, "SysCommon.dat"))
         Environment.CurrentDirectory = DataDir
-        ' Data files are decrypted to "~<name>" in the temporary folder: keep this test's apart.
-        Environment.SetEnvironmentVariable("TMPDIR", DataDir)
 
         G_intVersion = 1
         G_MainForm = New frmMain
         Main = G_MainForm
         Main.Show()
         Application.DoEvents()
+        m_BoxCloser.Start()
         G_RegInfo.strSysDataPath = DataDir
         G_RegInfo.strTemplatePath = Path.Combine(bin, "Template")
 
         Dim tpl As String = Path.Combine(G_RegInfo.strTemplatePath, "新会计制度.tpl")
-        ' The project is decrypted to a temporary file named after it: each test takes its own number.
+        ' The project is decrypted to %TEMP%\~<number>: each test takes its own number.
         Dim no As String = "DW" & Guid.NewGuid().ToString("N").Substring(0, 8)
         Dim prj As String = Path.Combine(DataDir, no & ".zpg")
         Dim ds As New DataSet
@@ -58,7 +69,7 @@ Public MustInherit Class ProjectFixture
         G_PrjUsedTemplate = tpl
         GetType(frmMain).GetMethod("MenuOpenClick_Sub", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Main, {prj, "", ""})
         Assert.Equal(prj, G_ProjectFileName)
-        m_BoxCloser.Start()
+        Assert.Empty(Boxes)
     End Sub
 
     ''' <summary>Reads a table afresh from the project file (or another data file), as MenuOpenClick_Sub reads it.</summary>
@@ -124,7 +135,6 @@ Public MustInherit Class ProjectFixture
         Next
         G_ProjectFileName = ""
         G_DataSet = Nothing
-        Environment.SetEnvironmentVariable("TMPDIR", s_Temp)
         Main.Dispose()
         Try
             Directory.Delete(DataDir, True)
