@@ -161,13 +161,6 @@ Public Class PreviewTests
     End Sub
 
     <Fact>
-    Public Sub ColumnWidthButtonOpensTheWidthWindowOfTheTable()
-        Dim frm As frmRptChild = Preview(OpenReportCentre(1), "表3")
-        PressButton(frm, 9)   ' 列宽调整
-        Dim w As FrmWidthChild = Main.MdiChildren.OfType(Of FrmWidthChild)().Single()
-        Assert.Equal("表3", w.Name)
-    End Sub
-    <Fact>
     Public Sub PrintButtonPrintsTheTableWithTheChosenPrinter()
         Dim frm As frmRptChild = Preview(OpenReportCentre(1), "表5")
         Dim out As String = Path.Combine(DataDir, "out.ps")
@@ -210,5 +203,26 @@ Public Class PreviewTests
         Assert.Equal(1440 * m.Left / 100, frm.c1rMainReport.Layout.MarginLeft, 1)
         Assert.Equal(1440 * m.Top / 100, frm.c1rMainReport.Layout.MarginTop, 1)
         Assert.NotEqual(720.0, frm.c1rMainReport.Layout.MarginLeft, 1)
+    End Sub
+    <Fact>
+    Public Sub WidthsSetInTheWidthWindowAreSavedAndWidenThePreviewColumn()
+        Dim frm As frmRptChild = Preview(OpenReportCentre(1), "表3")
+        Dim ratio As Func(Of Double) = Function() frm.c1rMainReport.Sections.Detail.Fields("FldDetailCol1").Width / frm.c1rMainReport.Sections.Detail.Fields("FldDetailCol2").Width
+        Dim before As Double = ratio()
+        PressButton(frm, 9)   ' 列宽调整
+        Dim w As FrmWidthChild = Main.MdiChildren.OfType(Of FrmWidthChild)().Single()
+        Dim g As C1FlexGrid = w.cfgTableData
+        Dim c As Integer = Enumerable.Range(1, g.Cols.Count - 1).First(Function(i) CStr(g(0, i)) = "开户银行")
+        g.Cols(c).Width = 240
+        CallPrivate(w, "cfgTableData_AfterResizeColumn", g, New RowColEventArgs(0, c))
+        PressButton(w, 1)     ' 保存: refused in the demo
+        Assert.Equal({MSG_DEMO_VERSION}, Boxes.ToArray())
+        Assert.Equal(120, CInt(ReadTable("FieldInf").Select("FDName='开户银行'")(0)("FDDisplayWidthPrint")))
+        ' What 保存 does once the licence check passes.
+        Assert.Equal(0, SavePrj(G_ProjectFileName, G_DataSet.Tables("FieldInf")))
+        Assert.Equal(240, CInt(ReadTable("FieldInf").Select("FDName='开户银行'")(0)("FDDisplayWidthPrint")))
+
+        PressButton(frm, 10)  ' 刷新
+        Assert.True(ratio() > before * 1.5)
     End Sub
 End Class
