@@ -122,4 +122,17 @@ Public Class MarketMethodTests
 
         Assert.Contains("因素1", ReadTable("MAR_Elements", "SysCommon.dat").Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("MEName"))))
     End Sub
+
+    <Fact>
+    Public Sub RenamedCharacteristicIsSavedToTheSystemData()
+        Dim frm As frmTrial_Market = OpenMarket()
+        WhenShown(Of frmTMar_SpeciesSet)(Sub(dlg)
+                                             Type(dlg.cfgSJ_SpeciesList, 1, 2, "商业地产")
+                                             ClickThenClose(dlg, dlg.btnOk)
+                                         End Sub)
+        PressButton(frm, 13)  ' 特性设定
+
+        Assert.Equal({"商业地产"}, ReadTable("MAR_Species", "SysCommon.dat").Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("MSName")).Trim()).ToArray())
+        Assert.Equal("商业地产", CStr(frm.cfgSJ_SpeciesList(2, 1)).Trim())
+    End Sub
 End Class
