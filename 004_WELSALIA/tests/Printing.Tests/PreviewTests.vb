@@ -225,4 +225,26 @@ Public Class PreviewTests
         PressButton(frm, 10)  ' 刷新
         Assert.True(ratio() > before * 1.5)
     End Sub
+    <Fact>
+    Public Sub MarketObjectPrintShowsItsCalculationTable()
+        Main.mnuEvaluateMAR.PerformClick()
+        Application.DoEvents()
+        WhenShown(Of frmTMar_AddObjGuide)(Sub(dlg)
+                                              dlg.txtObjName.Text = "商铺A"
+                                              dlg.btnNext.PerformClick()
+                                              dlg.cbxSelSpecies.SelectedIndex = 0
+                                              dlg.btnNext.PerformClick()
+                                              dlg.btnNext.PerformClick()
+                                              ClickThenClose(dlg, dlg.btnNext)
+                                          End Sub)
+        PressButton(Main.MdiChildren.OfType(Of frmTrial_Market)().Single(), 3)  ' 添加评估对象
+        Main.MdiChildren.OfType(Of frmTrial_Market)().Single().Close()
+
+        Dim frm As frmRptChild = Preview(OpenReportCentre(2), "商铺A")
+        Assert.Equal("商铺A  项目预览", frm.HeadName)
+        Dim text As String = Dump(RenderPages(frm.c1rMainReport))
+        Assert.StartsWith("1|交易价格|", text)
+        Assert.Contains("8|权重|0.33|0.33|0.33", text)
+        Assert.Empty(Boxes)
+    End Sub
 End Class
