@@ -157,7 +157,7 @@ Public Class frmAttach
                     odlg.RestoreDirectory = True
                     If odlg.ShowDialog = DialogResult.OK Then
                         strFileNamePath = odlg.FileName
-                        intIndex = strFileNamePath.LastIndexOf("\")
+                        intIndex = strFileNamePath.LastIndexOf(IO.Path.DirectorySeparatorChar)
                         Dim iFileName As String = strFileNamePath.Substring(intIndex + 1, strFileNamePath.Length - intIndex - 1)
                         strFileSavePath = System.IO.Path.Combine(strFileSavePath, iFileName)
                         If blnExit = IO.File.Exists(strFileSavePath) Then

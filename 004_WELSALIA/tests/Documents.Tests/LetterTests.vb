@@ -1,7 +1,6 @@
 ''' <summary>
-''' 承诺函 (frmCNHSetting): the letter copied from its template in the template folder is filled
-''' with the values of the dialog. Mono's save dialog takes no typed path from a test, so the test
-''' does what btnOk_Click does once a file is chosen: copy the template there and fill it (AddValue).
+''' 承诺函 (frmCNHSetting): the letter is written from its template in the template folder to the
+''' file chosen, with the values of the dialog, which are saved to the project.
 ''' </summary>
 Public Class LetterTests
     Inherits ProjectFixture
@@ -9,7 +8,7 @@ Public Class LetterTests
     <Theory>
     <InlineData("资产评估机构及注册资产评估师承诺函")>
     <InlineData("资产评估委托方承诺函")>
-    Public Sub LetterHoldsTheDialogValuesInPlaceOfItsFields(ByVal strTitle As String)
+    Public Sub LetterHoldsTheDialogValuesAndTheyAreSavedToTheProject(ByVal strTitle As String)
         G_DataSet.Tables("INF_ProjectInf").Rows(0)("PIInstitution") = "正信资产评估有限公司"
         Dim f As New frmCNHSetting With {.Text = strTitle}
         f.Show()
@@ -19,8 +18,9 @@ Public Class LetterTests
         f.txtCNH_PGMD.Text = "股权转让"
         f.dtpPI_cnh.Value = New Date(2026, 6, 30)
         Dim letter As String = Path.Combine(DataDir, "承诺函.doc")
-        File.Copy(Path.Combine(G_RegInfo.strTemplatePath, strTitle & ".doc"), letter)
-        Assert.Equal(0, CallPrivate(f, "AddValue", letter))
+        Using AnswerFileDialog(letter)
+            CallPrivate(f, "btnOk_Click", f.btnOk, EventArgs.Empty)
+        End Using
         f.Dispose()
 
         Dim text As String = File.ReadAllText(letter)
@@ -28,5 +28,8 @@ Public Class LetterTests
             Assert.Contains(s, text)
         Next
         Assert.DoesNotContain("«", text)
+        Dim row As DataRow = ReadTable("TabCNHInf").Rows(0)
+        Assert.Equal({"市国资委", "华东控股公司", "股权转让"}, {row("CNHPGBM"), row("CNHWTF"), row("CNHPGMD")})
+        Assert.Equal(New Date(2026, 6, 30), CDate(row("CNHDate")).Date)
     End Sub
 End Class
