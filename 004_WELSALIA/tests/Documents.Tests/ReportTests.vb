@@ -38,7 +38,7 @@ Public Class ReportTests
     End Function
 
     <Fact>
-    Public Sub RegenerationKeepsTheUsersEditsAndTakesNewValues_DeleteRemovesTheReport()
+    Public Sub RegenerationKeepsTheUsersEditsAndTakesNewValues_ExportCopiesAndDeleteRemovesTheReport()
         Dim info As DataRow = G_DataSet.Tables("INF_ProjectInf").Rows(0)
         info("PIClient") = "华东控股公司"
         Dim f As frmDoc = OpenDocWithSample()
@@ -58,10 +58,31 @@ Public Class ReportTests
         Assert.DoesNotContain("华东控股公司", text)
         Assert.Equal("报告成功生成!", Boxes.Last())
 
+        Dim exported As String = Path.Combine(DataDir, "导出.doc")
+        Using AnswerFileDialog(exported)
+            CallPrivate(f, "frmDoc_Button_Click", BTN_OUTPUT)
+        End Using
+        Assert.Equal(text, File.ReadAllText(exported))
+        Assert.Equal("导出评估报告成功！", Boxes.Last())
+
         CallPrivate(f, "frmDoc_Button_Click", BTN_DEL)
         Assert.False(File.Exists(report))
         Dim ds As DataSet = GetType(frmDoc).GetField("m_dsDoc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)
         Assert.Empty(ds.Tables("DOC_DocManager").Select())
+    End Sub
+
+    <Fact>
+    Public Sub MissingTemplateFailsGenerationAndRestore()
+        Dim f As frmDoc = OpenDocWithSample()
+        File.Delete(Path.Combine(DataDir, "Document", "Tem", "新会计制度", "新会计制度_报告样板.doc"))
+        CallPrivate(f, "frmDoc_Button_Click", BTN_ADD)
+        Assert.StartsWith("报告生成失败!", Boxes.Last())
+        Assert.Empty(Directory.GetFiles(Path.GetDirectoryName(ReportFile(f))))
+
+        G_RegInfo.strTemplatePath = DataDir
+        CallPrivate(f, "frmDoc_Button_Click", BTN_TEMPLATE)
+        CallPrivate(f, "frmDoc_Button_Click", BTN_BACKUP)
+        Assert.Equal("报告样板不存在，无法复原!", Boxes.Last())
     End Sub
 
     <Fact>

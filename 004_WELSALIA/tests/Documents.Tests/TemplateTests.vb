@@ -31,21 +31,6 @@ Public Class TemplateTests
         Return Path.Combine(DataDir, "Document", "Tem", "新会计制度")
     End Function
 
-    ''' <summary>Cancels the next file dialog.</summary>
-    Private Shared Function CancelFileDialog() As Timer
-        Dim t As New Timer With {.Interval = 50}
-        AddHandler t.Tick,
-            Sub()
-                Dim frm As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.GetType().Name = "DialogForm" AndAlso x.Visible)
-                If frm Is Nothing Then Return
-                t.Stop()
-                Dim dlg As Object = frm.GetType().GetField("owner", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm)
-                CType(GetType(FileDialog).GetField("cancelButton", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(dlg), Button).PerformClick()
-            End Sub
-        t.Start()
-        Return t
-    End Function
-
     <Fact>
     Public Sub RestoreCopiesTheSystemSampleIntoTheTemplateFolder()
         Dim f As frmModel = OpenModel()
@@ -69,12 +54,15 @@ Public Class TemplateTests
                 d.txtTemplateName.Text = "审计报告"
                 ClickThenClose(d, d.cmdOK)
             End Sub)
-        Using CancelFileDialog()
+        ' The new template starts from 标准模板.doc and takes the content of the document chosen next.
+        Dim source As String = Path.Combine(DataDir, "审计.doc")
+        File.WriteAllText(source, "审计报告：«T0_XMMC»")
+        Using AnswerFileDialog(source)
             CallPrivate(f, "frmDoc_Button_Click", BTN_ADD)
         End Using
         Assert.Equal({SAMPLE, "审计报告.doc"}, Names(f))
-        Assert.True(File.Exists(Path.Combine(TemFolder(), "审计报告.doc")))
-        Assert.Equal("新建了空模板!", Boxes.Last())
+        Assert.Equal("审计报告：«T0_XMMC»", File.ReadAllText(Path.Combine(TemFolder(), "审计报告.doc")))
+        Assert.Equal("导入模板成功", Boxes.Last())
 
         ' 编辑 stamps the date and opens the file in the program for .doc; there is none here.
         SelectRow(f, "审计报告.doc")
