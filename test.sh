@@ -12,7 +12,8 @@ res=$(mktemp -d)
 rc=0
 for d in "${dlls[@]}"; do
   n=$(basename "$d" .dll)
-  ( cd "$(dirname "$d")" && timeout 1200 xvfb-run -a mono "$runner" "$(basename "$d")" -noshadow -nocolor -parallel none -xml "$res/$n.xml" ) || rc=1
+  ( cd "$(dirname "$d")" && timeout 600 xvfb-run -a mono "$runner" "$(basename "$d")" -noshadow -nocolor -parallel none -xml "$res/$n.xml" ) || rc=1
+  [ -s "$res/$n.xml" ] || { echo "$n: no result (crashed or timed out)"; touch "$res/$n.missing"; }
 done
 python3 - "$res" <<'PY'
 import glob, sys, xml.etree.ElementTree as ET
@@ -20,6 +21,7 @@ p = f = s = 0
 for x in glob.glob(sys.argv[1] + '/*.xml'):
     for a in ET.parse(x).getroot().iter('assembly'):
         p += int(a.get('passed', 0)); f += int(a.get('failed', 0)) + int(a.get('errors', 0)); s += int(a.get('skipped', 0))
+f += len(glob.glob(sys.argv[1] + '/*.missing'))
 print(f"{p} passed, {f} failed" + (f", {s} skipped" if s else ""))
 PY
 exit $rc
