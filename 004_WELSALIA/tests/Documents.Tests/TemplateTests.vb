@@ -7,7 +7,7 @@ Imports C1.Win.C1FlexGrid
 Public Class TemplateTests
     Inherits ProjectFixture
 
-    Private Const BTN_ADD As Integer = 1, BTN_DEL As Integer = 2, BTN_EDIT As Integer = 3, BTN_BACKUP As Integer = 8
+    Private Const BTN_ADD As Integer = 1, BTN_DEL As Integer = 2, BTN_EDIT As Integer = 3, BTN_VARIABLE As Integer = 6, BTN_BACKUP As Integer = 8
     Private Const SAMPLE As String = "新会计制度_报告样板.doc"
 
     Private Function OpenModel() As frmModel
@@ -84,5 +84,42 @@ Public Class TemplateTests
         Application.DoEvents()
         Assert.False(File.Exists(Path.Combine(TemFolder(), "审计报告.doc")))
         Assert.Equal(New String() {SAMPLE}, ReadTable("TEM_TemManager", Path.Combine(DataDir, "SysCommon.dat")).Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("TEMName")).Trim()).ToArray())
+    End Sub
+    <Fact>
+    Public Sub VariableAddedFromATableCellIsSavedAndDeleted_SystemVariableIsKept()
+        Dim f As frmModel = OpenModel()
+        CallPrivate(f, "frmDoc_Button_Click", BTN_VARIABLE)
+        Assert.Contains("T0_XMMC", Names(f))
+        WhenShown(Of frmVarFormula)(
+            Sub(d)
+                d.txtVarName.Text = "ZCZJ"
+                d.txtFormula.Text = ""
+                d.txtRow.Text = "1"
+                CallPrivate(d, "cmdAddFD_Click", d.cmdAddFD, EventArgs.Empty)
+                ClickThenClose(d, d.cmdOK)
+            End Sub)
+        CallPrivate(f, "frmDoc_Button_Click", BTN_ADD)
+        Assert.Equal(Of String)({}, Boxes)
+        Assert.Equal("ZCZJ", Names(f).Last())
+
+        BoxAnswer = DialogResult.Yes
+        SelectRow(f, "T0_XMMC")
+        CallPrivate(f, "frmDoc_Button_Click", BTN_DEL)
+        Assert.Contains("T0_XMMC", Names(f))
+        Assert.Equal("此变量是系统变量不能删除！", Boxes.Last())
+
+        f.Close()
+        Application.DoEvents()
+        Dim saved As DataRow = ReadTable("VAR_VarManager", Path.Combine(DataDir, "SysCommon.dat")).Select("VARName='ZCZJ'").Single()
+        Assert.StartsWith("=[", CStr(saved("VARFomula")))
+
+        f = OpenModel()
+        CallPrivate(f, "frmDoc_Button_Click", BTN_VARIABLE)
+        SelectRow(f, "ZCZJ")
+        CallPrivate(f, "frmDoc_Button_Click", BTN_DEL)
+        Assert.DoesNotContain("ZCZJ", Names(f))
+        f.Close()
+        Application.DoEvents()
+        Assert.Empty(ReadTable("VAR_VarManager", Path.Combine(DataDir, "SysCommon.dat")).Select("VARName='ZCZJ'"))
     End Sub
 End Class
