@@ -7,7 +7,7 @@ Imports C1.Win.C1FlexGrid
 Public Class ReportTests
     Inherits ProjectFixture
 
-    Private Const BTN_ADD As Integer = 1, BTN_DEL As Integer = 2, BTN_DOC As Integer = 4, BTN_TEMPLATE As Integer = 5
+    Private Const BTN_ADD As Integer = 1, BTN_DEL As Integer = 2, BTN_EDIT As Integer = 3, BTN_DOC As Integer = 4, BTN_TEMPLATE As Integer = 5
     Private Const BTN_BACKUP As Integer = 8, BTN_OUTPUT As Integer = 10, BTN_FOLDER_REPORT As Integer = 11, BTN_UPDATE As Integer = 13
 
     Private Function OpenDoc() As frmDoc
@@ -57,6 +57,10 @@ Public Class ReportTests
         Assert.Contains("华南控股公司", text)
         Assert.DoesNotContain("华东控股公司", text)
         Assert.Equal("报告成功生成!", Boxes.Last())
+
+        ' 编辑 hands the report to the program for .doc; there is none here.
+        CallPrivate(f, "frmDoc_Button_Click", BTN_EDIT)
+        Assert.Equal("编辑文档出错！", Boxes.Last())
 
         Dim exported As String = Path.Combine(DataDir, "导出.doc")
         Using AnswerFileDialog(exported)
