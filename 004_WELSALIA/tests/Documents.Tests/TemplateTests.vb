@@ -7,7 +7,7 @@ Imports C1.Win.C1FlexGrid
 Public Class TemplateTests
     Inherits ProjectFixture
 
-    Private Const BTN_ADD As Integer = 1, BTN_DEL As Integer = 2, BTN_EDIT As Integer = 3, BTN_VARIABLE As Integer = 6, BTN_BACKUP As Integer = 8
+    Private Const BTN_ADD As Integer = 1, BTN_DEL As Integer = 2, BTN_EDIT As Integer = 3, BTN_TEMPLATE As Integer = 5, BTN_VARIABLE As Integer = 6, BTN_BACKUP As Integer = 8
     Private Const SAMPLE As String = "新会计制度_报告样板.doc"
 
     Private Function OpenModel() As frmModel
@@ -121,5 +121,47 @@ Public Class TemplateTests
         f.Close()
         Application.DoEvents()
         Assert.Empty(ReadTable("VAR_VarManager", Path.Combine(DataDir, "SysCommon.dat")).Select("VARName='ZCZJ'"))
+    End Sub
+    <Fact>
+    Public Sub ReportFromANewTemplateHoldsTheValueOfATableCellVariable()
+        Dim tb As DataRow = G_DataSet.Tables("TableInf").Select("TBUName='表1'")(0)
+        Dim fd As DataRow = G_DataSet.Tables("FieldInf").Select("TBUID='" & tb("TBUID").ToString() & "'", "FDDisplayNo")(0)
+        G_DataSet.Tables("表1").Select("COSRowNo=1")(0)(CStr(fd("FDName")).Trim()) = 12345.67
+
+        Dim f As frmModel = OpenModel()
+        CallPrivate(f, "frmDoc_Button_Click", BTN_VARIABLE)
+        WhenShown(Of frmVarFormula)(
+            Sub(d)
+                d.txtVarName.Text = "ZCZJ"
+                d.txtFormula.Text = ""
+                d.txtRow.Text = "1"
+                CallPrivate(d, "cmdAddFD_Click", d.cmdAddFD, EventArgs.Empty)
+                ClickThenClose(d, d.cmdOK)
+            End Sub)
+        CallPrivate(f, "frmDoc_Button_Click", BTN_ADD)
+        CallPrivate(f, "frmDoc_Button_Click", BTN_TEMPLATE)
+        WhenShown(Of frmNewDocTemplate)(
+            Sub(d)
+                d.txtTemplateName.Text = "资产总计"
+                ClickThenClose(d, d.cmdOK)
+            End Sub)
+        Dim source As String = Path.Combine(DataDir, "资产总计.doc")
+        File.WriteAllText(source, "资产总计：«ZCZJ»元")
+        Using AnswerFileDialog(source)
+            CallPrivate(f, "frmDoc_Button_Click", BTN_ADD)
+        End Using
+        BoxAnswer = DialogResult.Yes
+        f.Close()
+        Application.DoEvents()
+
+        Main.CreateChildForm(FORMSTYLE.Reassessment, Nothing, 0, 0, 0, False, False, True)
+        Application.DoEvents()
+        Dim doc As frmDoc = Main.MdiChildren.OfType(Of frmDoc)().Single()
+        Dim g As C1FlexGrid = CType(doc.Controls.Find("cfgDoc_Temp_Var", True)(0), C1FlexGrid)
+        Dim row As Integer = Enumerable.Range(1, g.Rows.Count - 1).Single(Function(r) CStr(g(r, 3)).Trim() = "资产总计.doc")
+        g.Select(row, 2)
+        CallPrivate(doc, "frmDoc_Button_Click", BTN_ADD)
+        Dim report As String = Path.Combine(DataDir, "Doc", Path.GetFileNameWithoutExtension(G_ProjectFileName), CStr(g(row, 2)).Trim())
+        Assert.Equal("资产总计：«ZCZJ=12,345.67»元", File.ReadAllText(report))
     End Sub
 End Class
