@@ -1,7 +1,7 @@
 ' Stand-in for Microsoft Excel automation (the Excel interop types, here in namespace Excel, which
 ' the files reach as Excel.X or through Imports Excel), needing the Excel host program. It keeps workbooks, sheets, cell values and formats in memory; Workbooks.Open,
 ' Workbook.Save and Workbook.SaveAs read and write real .xls files (cell values, column widths,
-' merged cells) through the project's own C1.ZenraFen C1XLBook. Only the members the program calls.
+' merged cells, hidden rows and columns) through the project's own C1.ZenraFen C1XLBook. Only the members the program calls.
 Imports System.Runtime.InteropServices
 Imports C1.ZenraFen
 
@@ -109,6 +109,12 @@ Namespace Global.Excel
                 For Each cr As XLCellRange In xs.MergedCells
                     ws.Merged.Add(New Integer() {cr.RowFrom + 1, cr.ColumnFrom + 1, cr.RowTo + 1, cr.ColumnTo + 1})
                 Next
+                For r As Integer = 0 To xs.Rows.Count - 1
+                    If Not xs.Rows(r).Visible Then ws.HiddenRows.Add(r + 1)
+                Next
+                For c As Integer = 0 To xs.Columns.Count - 1
+                    If Not xs.Columns(c).Visible Then ws.HiddenCols.Add(c + 1)
+                Next
             Next
             List.Add(wb)
             Return wb
@@ -173,6 +179,12 @@ Namespace Global.Excel
                 Next
                 For Each m As Integer() In ws.Merged
                     xs.MergedCells.Add(m(0) - 1, m(1) - 1, m(2) - m(0) + 1, m(3) - m(1) + 1)
+                Next
+                For Each r As Integer In ws.HiddenRows
+                    xs.Rows(r - 1).Visible = False
+                Next
+                For Each c As Integer In ws.HiddenCols
+                    xs.Columns(c - 1).Visible = False
                 Next
             Next
             If book.Sheets.Count = 0 Then book.Sheets.Add("Sheet1")

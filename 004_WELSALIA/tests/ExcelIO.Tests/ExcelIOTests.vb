@@ -17,7 +17,6 @@ Public Class ExcelIOTests
     Private ReadOnly m_Answers As New List(Of KeyValuePair(Of Type, Action(Of Form)))
     Private ReadOnly m_Answered As New HashSet(Of Form)
     Private WithEvents m_Driver As New Timer With {.Interval = 50}
-    Private ReadOnly m_strTmpDir As String = Environment.GetEnvironmentVariable("TMPDIR")
 
     Public Sub New()
         Dim dir As String = Path.GetDirectoryName(GetType(ExcelIOTests).Assembly.Location)
@@ -35,9 +34,6 @@ Public Class ExcelIOTests
             File.Copy(Path.Combine(strBin, strFile), Path.Combine(m_Root, strFile))
         Next
         Environment.CurrentDirectory = m_Root
-        ' Projects are opened through files in the temporary folder: one of its own.
-        Directory.CreateDirectory(Path.Combine(m_Root, "Temp"))
-        Environment.SetEnvironmentVariable("TMPDIR", Path.Combine(m_Root, "Temp"))
         G_intVersion = 1
         G_MainForm = New frmMain
         m_Main = G_MainForm
@@ -137,6 +133,8 @@ Public Class ExcelIOTests
         Dim s3 As XLSheet = b.Sheets("表3")
         Assert.Equal({"序号", "开户银行", "账面价值", "调整后账面值", "评估价值"}, Enumerable.Range(0, 5).Select(Function(c) CStr(s3(6, c).Value)).ToArray())
         Assert.Equal("实收资本", b.Sheets("表5")(7, 1).Value)
+        ' Rows 1 and 2 carry the table and field ids for the import, hidden from the client.
+        Assert.Equal({False, False, True}, {s3.Rows(0).Visible, s3.Rows(1).Visible, s3.Rows(6).Visible})
 
         ' Filled in as the client would: two bank accounts, and the capital of 表5.
         s3(7, 1).Value = "工商银行" : s3(7, 2).Value = 100.0 : s3(7, 3).Value = 100.0 : s3(7, 4).Value = 120.0
@@ -444,7 +442,6 @@ Public Class ExcelIOTests
         G_ProjectFileName = ""
         G_DataSet = Nothing
         m_Main.Dispose()
-        Environment.SetEnvironmentVariable("TMPDIR", m_strTmpDir)
         Try
             Directory.Delete(m_Root, True)
         Catch
