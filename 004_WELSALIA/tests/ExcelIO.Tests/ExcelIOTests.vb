@@ -18,6 +18,20 @@ Public Class ExcelIOTests
     Private ReadOnly m_Answered As New HashSet(Of Form)
     Private WithEvents m_Driver As New Timer With {.Interval = 50}
 
+    Private Shared ReadOnly s_Temp As String = OwnTempPath()
+
+    ''' <summary>
+    ''' The program decrypts each data file to %TEMP%\~name, shared with other processes: this test
+    ''' process takes a temporary folder of its own, before the runtime first reads TMPDIR.
+    ''' </summary>
+    Private Shared Function OwnTempPath() As String
+        Dim dir As String = Environment.GetEnvironmentVariable("TMPDIR")
+        dir = Path.Combine(If(String.IsNullOrEmpty(dir), "/tmp", dir), "xl" & Process.GetCurrentProcess().Id)
+        Directory.CreateDirectory(dir)
+        Environment.SetEnvironmentVariable("TMPDIR", dir)
+        Return Path.GetTempPath()
+    End Function
+
     Public Sub New()
         Dim dir As String = Path.GetDirectoryName(GetType(ExcelIOTests).Assembly.Location)
         Do Until File.Exists(Path.Combine(dir, "All.slnx"))
@@ -26,7 +40,7 @@ Public Class ExcelIOTests
         ' The working directory holds what WELSALIA reads from it (SysCommon.dat, the export
         ' templates), copied from bin/ so that other test runs there cannot change them.
         Dim strBin As String = Path.Combine(dir, "bin")
-        m_Root = Path.Combine(Path.GetTempPath(), "xl" & Guid.NewGuid().ToString("N"))
+        m_Root = Path.Combine(s_Temp, Guid.NewGuid().ToString("N"))
         For Each strSub As String In {"Data", "Template", "Backup"}
             Directory.CreateDirectory(Path.Combine(m_Root, strSub))
         Next
@@ -442,6 +456,9 @@ Public Class ExcelIOTests
         G_ProjectFileName = ""
         G_DataSet = Nothing
         m_Main.Dispose()
+        ' Connections the program leaves to the finalizer let go of the files before the next test.
+        GC.Collect()
+        GC.WaitForPendingFinalizers()
         Try
             Directory.Delete(m_Root, True)
         Catch
