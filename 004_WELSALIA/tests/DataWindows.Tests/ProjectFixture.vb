@@ -13,19 +13,7 @@ Public MustInherit Class ProjectFixture
     ''' <summary>The button a message box is answered with; None closes it.</summary>
     Protected BoxAnswer As DialogResult = DialogResult.None
     Protected ReadOnly DataDir As String
-    Private Shared ReadOnly s_Temp As String = OwnTempPath()
-
-    ''' <summary>
-    ''' The program decrypts each data file to %TEMP%\~&lt;name&gt; (SysCommon.dat to ~SysCommon): this test
-    ''' process takes a temporary folder of its own, before the runtime first reads TMPDIR.
-    ''' </summary>
-    Private Shared Function OwnTempPath() As String
-        Dim dir As String = Environment.GetEnvironmentVariable("TMPDIR")
-        dir = Path.Combine(If(String.IsNullOrEmpty(dir), "/tmp", dir), "dw" & Process.GetCurrentProcess().Id)
-        Directory.CreateDirectory(dir)
-        Environment.SetEnvironmentVariable("TMPDIR", dir)
-        Return Path.GetTempPath()
-    End Function
+    Private Shared ReadOnly s_Temp As String = Path.GetTempPath()
     Private WithEvents m_BoxCloser As New Timer With {.Interval = 50}
     Private ReadOnly m_Dialogs As New List(Of KeyValuePair(Of Type, Action(Of Form)))
 
@@ -48,8 +36,19 @@ Public MustInherit Class ProjectFixture
         Main.Show()
         Application.DoEvents()
         m_BoxCloser.Start()
+        Try
+            OpenNewProject(Path.Combine(bin, "Template"))
+        Catch
+            ' xunit calls no Dispose after a failed constructor: stop the box closer here.
+            Dispose()
+            Throw
+        End Try
+    End Sub
+
+    ''' <summary>A new project from the shipped template, made and opened as frmMain does it.</summary>
+    Private Sub OpenNewProject(ByVal strTemplatePath As String)
         G_RegInfo.strSysDataPath = DataDir
-        G_RegInfo.strTemplatePath = Path.Combine(bin, "Template")
+        G_RegInfo.strTemplatePath = strTemplatePath
 
         Dim tpl As String = Path.Combine(G_RegInfo.strTemplatePath, "新会计制度.tpl")
         ' The project is decrypted to %TEMP%\~<number>: each test takes its own number.
@@ -118,7 +117,18 @@ Public MustInherit Class ProjectFixture
                 Dim fill As Action(Of Form) = m_Dialogs(i).Value
                 m_Dialogs.RemoveAt(i)
                 ' Run after this tick, so message boxes the dialog shows are closed too.
-                f.BeginInvoke(New MethodInvoker(Sub() fill(f)))
+                f.BeginInvoke(New MethodInvoker(Sub()
+                                                    Try
+                                                        fill(f)
+                                                    Catch ex As Exception
+                                                        Boxes.Add(ex.Message)
+                                                    End Try
+                                                    ' A dialog left open would wait for ever: note it and end it.
+                                                    If f.Visible AndAlso f.DialogResult = DialogResult.None Then
+                                                        Boxes.Add(f.GetType().Name & " left open")
+                                                        f.Dispose()
+                                                    End If
+                                                End Sub))
             End If
             If f.GetType().Name.Contains("MessageBox") Then
                 Dim text As Reflection.FieldInfo = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
@@ -129,13 +139,13 @@ Public MustInherit Class ProjectFixture
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        m_BoxCloser.Stop()
         For Each f As Form In Main.MdiChildren
             f.Dispose()
         Next
         G_ProjectFileName = ""
         G_DataSet = Nothing
         Main.Dispose()
+        m_BoxCloser.Stop()
         Try
             Directory.Delete(DataDir, True)
         Catch
