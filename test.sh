@@ -12,7 +12,7 @@ res=$(mktemp -d)
 rc=0
 for d in "${dlls[@]}"; do
   n=$(basename "$d" .dll)
-  ( cd "$(dirname "$d")" && timeout 600 xvfb-run -a mono "$runner" "$(basename "$d")" -noshadow -nocolor -parallel none -xml "$res/$n.xml" ) || rc=1
+  ( cd "$(dirname "$d")" && export TMPDIR="$(mktemp -d)" && timeout 600 xvfb-run -a mono "$runner" "$(basename "$d")" -noshadow -nocolor -parallel none -xml "$res/$n.xml" ) || rc=1
   [ -s "$res/$n.xml" ] || { echo "$n: no result (crashed or timed out)"; touch "$res/$n.missing"; }
 done
 python3 - "$res" <<'PY'
