@@ -122,7 +122,7 @@ Public Class ExcelIOTests
         Return G_DataSet.Tables(strTable).Select("COSRowNo=" & intRowNo).Single()
     End Function
 
-    ''' <summary>The template fields a declaration form carries (none is marked in the template).</summary>
+    ''' <summary>Every field of the tables on the declaration form (the template marks only the name and book value).</summary>
     Private Shared Sub DeclareFields(ByVal ParamArray strTables() As String)
         For Each strTable As String In strTables
             Dim gdTB As Guid = CType(G_DataSet.Tables("TableInf").Select("TBUName='" & strTable & "'")(0)("TBUID"), Guid)
