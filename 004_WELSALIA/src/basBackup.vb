@@ -1221,6 +1221,8 @@ Module basBackup
             ' Starts from a copy of the in-memory G_DataSet. Only BK_of_ADJUST is taken from the
             ' project file on disk.
             dsBack = G_DataSet.Copy
+            ' GetBkUpTblDat creates DataBack.zbk when it is missing (the first backup).
+            If GetBkUpTblDat() Is Nothing Then Throw New Exception
             If GetOneTableData(G_ProjectFileName, tblPrjinf, "BK_of_ADJUST") <> 0 Then Throw New Exception
             ' Works on dtBack read fresh from DataBack.zbk, not on m_BKUPDatTbl. The new row does
             ' not appear in m_BKUPDatTbl until that table is reloaded.

@@ -273,8 +273,8 @@ CheckAgain:
     End Sub
 
     ''' <summary>
-    ''' btnOk has DialogResult OK, so a click always tries to close. m_bClose decides in the Closing
-    ''' handler whether the close is cancelled.
+    ''' The dialog closes with OK only when the checks pass and the handler sets DialogResult at its
+    ''' end.
     ''' </summary>
     Private Sub btnOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOk.Click
         Dim intSelIndex As Integer
@@ -331,10 +331,13 @@ CheckAgain:
                 '不用处理
         End Select
         m_bClose = True
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         m_bClose = True
+        ' Mono raises the close events before this handler; closing again now goes through.
+        Me.DialogResult = DialogResult.Cancel
     End Sub
 
     ''' <summary>

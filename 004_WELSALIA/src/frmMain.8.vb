@@ -132,7 +132,10 @@ Partial Public Class frmMain
                 Throw New Exception
             End If
             ' Reached only when every step above succeeded; it rebuilds G_DataSet_Default from
-            ' whatever G_PrjUsedTemplate currently holds.
+            ' the template the project was made from (named in its TemplateInf when the caller,
+            ' like the recent-file list, passes no template name).
+            If strTemplateName = "" Then strTemplateName = Trim(CString(G_DataSet.Tables("TemplateInf").Rows(0).Item("TEUName"), ""))
+            G_PrjUsedTemplate = System.IO.Path.Combine(G_RegInfo.strTemplatePath, strTemplateName & ".tpl")
             GetDefaultDataSet(G_PrjUsedTemplate)
 
 
@@ -295,6 +298,7 @@ NormExit:
         End If
 
         'generate file list
+        frmOpenTPL.TemplatePath = G_RegInfo.strTemplatePath
         frmTPL = New frmOpenTPL()
         ' 1 is DialogResult.OK; any other result abandons creation before anything is written.
         If frmTPL.ShowDialog() <> 1 Then
@@ -401,8 +405,8 @@ NormExit:
         If Not System.IO.Directory.Exists(strNewPrjDirectory) Then
             System.IO.Directory.CreateDirectory(strNewPrjDirectory)
         End If
-        ' Precondition: DataTmp.zpg must not exist, since File.Copy does not overwrite.
-        System.IO.File.Copy(Template, strNewProject)
+        ' DataTmp.zpg is this routine's own scratch copy; one left by an earlier run is replaced.
+        System.IO.File.Copy(Template, strNewProject, True)
         alTableList = New System.Collections.ArrayList
 
         alTableList.Add("TemplateInf")

@@ -73,7 +73,6 @@ Partial Class frmNewPrj
         '
         'btnOk
         '
-        Me.btnOk.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.btnOk.Location = New System.Drawing.Point(121, 41)
         Me.btnOk.Name = "btnOk"
         Me.btnOk.Size = New System.Drawing.Size(87, 22)

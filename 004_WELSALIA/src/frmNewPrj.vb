@@ -318,8 +318,8 @@ Public Class frmNewPrj
         Dim strErrorMsg As String
         Select Case m_OpenMode
             Case 3 '新建项目
-                ' btnOk carries DialogResult.OK, so clicking it starts a close. Setting m_bClose
-                ' to False makes the Closing handler cancel that close and keep the dialog open.
+                ' The dialog closes with OK only when the handler gets to its end; an invalid
+                ' number keeps it open.
                 If Not NewPrjValid() Then m_bClose = False : Exit Sub
             Case 0 '打开项目
                 m_OpenedFileName = FetchSelPrjName_ForOpen()
@@ -362,10 +362,13 @@ Public Class frmNewPrj
         End Select
 
         m_bClose = True
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         m_bClose = True
+        ' Mono raises the close events before this handler; closing again now goes through.
+        Me.DialogResult = DialogResult.Cancel
     End Sub
 
     ''' <summary>

@@ -250,7 +250,6 @@ Partial Class frmOpenPrjNew
         '
         'btnOk
         '
-        Me.btnOk.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.btnOk.Location = New System.Drawing.Point(272, 200)
         Me.btnOk.Name = "btnOk"
         Me.btnOk.Size = New System.Drawing.Size(87, 22)

@@ -324,16 +324,19 @@ Public Class frmOpenPrjNew
                 End If
         End Select
         m_bClose = True
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         m_bClose = True
+        ' Mono raises the close events before this handler; closing again now goes through.
+        Me.DialogResult = DialogResult.Cancel
     End Sub
 
     Private Sub frmOpenPrj_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
-        ' The OK button's DialogResult closes the dialog on every click, so handlers set m_bClose
-        ' to False to keep it open. Resetting it to True here means the next Cancel or close box
-        ' still closes.
+        ' btnOk_Click sets DialogResult only at its end, after its checks (Mono raises the close
+        ' events as soon as DialogResult is set). Resetting m_bClose to True here means the next
+        ' Cancel or close box still closes.
         e.Cancel = Not m_bClose
         m_bClose = True
     End Sub

@@ -58,6 +58,7 @@ Public Class frmPassword
                 End If
         End Select
         m_bClose = True
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub frmPassword_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load

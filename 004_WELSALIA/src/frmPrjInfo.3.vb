@@ -50,7 +50,8 @@ Partial Public Class frmPrjInfo
             Me.txtPI_Client.Text = Trim(CString(.Item("PIClient"), ""))
             Me.txtPI_Functionary.Text = Trim(CString(.Item("PIFunctionary"), ""))
             Me.txtPI_Evaluater.Text = Trim(CString(.Item("PIEvaluater"), ""))
-            Me.dtpPI_Benchmark.Text = Trim(CString(.Item("PIBenchmark"), ""))
+            ' Set as a date: Mono's DateTimePicker parses Text only in its display format.
+            Me.dtpPI_Benchmark.Value = CDate(CString(.Item("PIBenchmark"), Me.dtpPI_Benchmark.Value.ToString()))
             ' PIEvaluateMode holds an index into cbxPI_EvaluateMode's items.
             Me.cbxPI_EvaluateMode.SelectedIndex = CInteger(.Item("PIEvaluateMode"), 0)
 
@@ -282,6 +283,7 @@ Partial Public Class frmPrjInfo
             dr("WTRemark") = Trim(Me.txtWT_Remark.Text) + ""
             dr("WTZczb") = Trim(Me.txtWT_ZCZB.Text) + ""
             dr = Nothing
+            Me.DialogResult = DialogResult.OK
         End If
     End Sub
 
@@ -291,6 +293,8 @@ Partial Public Class frmPrjInfo
     ''' </summary>
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         m_bClose = True
+        ' Mono raises the close events before this handler; closing again now goes through.
+        Me.DialogResult = DialogResult.Cancel
     End Sub
 
     ''' <summary>
