@@ -12,8 +12,14 @@ res=$(mktemp -d)
 rc=0
 for d in "${dlls[@]}"; do
   n=$(basename "$d" .dll)
-  ( cd "$(dirname "$d")" && export TMPDIR="$(mktemp -d)" && timeout 600 xvfb-run -a mono "$runner" "$(basename "$d")" -noshadow -nocolor -parallel none -xml "$res/$n.xml" ) || rc=1
-  [ -s "$res/$n.xml" ] || { echo "$n: no result (crashed or timed out)"; touch "$res/$n.missing"; }
+  for try in 1 2; do
+    # A second try only where the first gave no result: Mono's X11 driver can crash the whole
+    # process when the report preview prints on its own thread (see README, known limits).
+    [ $try = 2 ] && echo "$n: no result (crashed or timed out), run again"
+    ( cd "$(dirname "$d")" && export TMPDIR="$(mktemp -d)" && timeout 600 xvfb-run -a mono "$runner" "$(basename "$d")" -noshadow -nocolor -parallel none -xml "$res/$n.xml" ) && break
+    [ -s "$res/$n.xml" ] && { rc=1; break; }
+  done
+  [ -s "$res/$n.xml" ] || { echo "$n: no result (crashed or timed out)"; touch "$res/$n.missing"; rc=1; }
 done
 python3 - "$res" <<'PY'
 import glob, sys, xml.etree.ElementTree as ET
