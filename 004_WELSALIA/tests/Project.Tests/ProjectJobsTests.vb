@@ -320,6 +320,43 @@ Public Class ProjectJobsTests
         Assert.Empty(m_Boxes)
     End Sub
 
+    <Fact>
+    Public Sub ExitAsksClosesTheProjectAndWritesTheSettings()
+        Const KEY As String = "SOFTWARE\VELSANIA\ZCPG1.5"
+        NewProject("J10A", "甲公司评估")
+        Dim saved As New Dictionary(Of String, Object)
+        Using k As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(KEY)
+            For Each n As String In k.GetValueNames()
+                saved(n) = k.GetValue(n)
+            Next
+        End Using
+        Try
+            m_BoxAnswer = DialogResult.Cancel
+            m_Main.mnuExit.PerformClick()
+            Assert.True(m_Main.Visible)
+            Assert.Equal(DataFile("J10A"), G_ProjectFileName)
+
+            m_BoxAnswer = DialogResult.OK
+            m_Main.mnuExit.PerformClick()
+
+            Assert.Equal({"确定要退出本系统吗？", "确定要退出本系统吗？"}, m_Boxes.ToArray())
+            Assert.False(m_Main.Visible)
+            Assert.Equal("", G_ProjectFileName)
+            Using k As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(KEY)
+                Assert.Equal(DataFile("J10A"), CStr(k.GetValue("RecentlyUsedFileList1")))
+            End Using
+        Finally
+            Using k As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(KEY)
+                For Each n As String In k.GetValueNames()
+                    If Not saved.ContainsKey(n) Then k.DeleteValue(n)
+                Next
+                For Each pair As KeyValuePair(Of String, Object) In saved
+                    k.SetValue(pair.Key, pair.Value)
+                Next
+            End Using
+        End Try
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         m_Driver.Stop()
         For Each f As Form In m_Main.MdiChildren
