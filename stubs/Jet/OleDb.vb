@@ -590,7 +590,10 @@ Namespace Global.System.Data.OleDb
             End Set
         End Property
 
+        ' The builder reuses a command's parameters for the next row, whose changed columns may differ:
+        ' the type SQLite took from the last value is dropped, so each takes its own value's type.
         Protected Overrides Sub ApplyParameterInfo(ByVal parameter As DbParameter, ByVal datarow As DataRow, ByVal statementType As StatementType, ByVal whereClause As Boolean)
+            parameter.ResetDbType()
         End Sub
 
         Protected Overrides Function GetParameterName(ByVal parameterOrdinal As Integer) As String

@@ -126,6 +126,23 @@ Public Class AccessDBTests
     End Sub
 
     <Fact>
+    Public Sub SetData_UpdatesEveryRowWhoseChangedColumnsDiffer()
+        Dim ds As DataSet = Schema()
+        Assert.Equal(0, m_Db.CreateTable(ds))
+        Dim a As Guid = AddParent(ds.Tables("Parent"), "A", 1)
+        Dim b As Guid = AddParent(ds.Tables("Parent"), "B", 2)
+        Assert.Equal(0, m_Db.SetData(ds.Tables("Parent")))
+        Dim p As DataTable = Read("SELECT * FROM [Parent]")
+        p.Rows.Find(a)("Name") = "A2"
+        p.Rows.Find(b)("Score") = 2.5
+        p.Rows.Find(b)("Name") = "B2"
+        Assert.Equal(0, m_Db.SetData(p))
+        p = Read("SELECT * FROM [Parent]")
+        Assert.Equal({"A2", "B2"}, {p.Rows.Find(a)("Name"), p.Rows.Find(b)("Name")})
+        Assert.Equal(2.5, p.Rows.Find(b)("Score"))
+    End Sub
+
+    <Fact>
     Public Sub GetData_ManyTables_AppendsTheConditionToEach()
         Dim ds As DataSet = Schema()
         Assert.Equal(0, m_Db.CreateTable(ds))

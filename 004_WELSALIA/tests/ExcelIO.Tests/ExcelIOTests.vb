@@ -317,11 +317,13 @@ Public Class ExcelIOTests
         Assert.Equal(0, SavePrj(G_ProjectFileName, G_DataSet, Nothing))
 
         Assert.Equal(Path.Combine(m_Root, "Data", "P03.zpg"), G_ProjectFileName)
-        Assert.Equal({150.0, 175.0}, {CDbl(TableRow("表2", 1)("账面价值")), CDbl(TableRow("表2", 1)("评估价值"))})
-        Assert.Equal(100.0, CDbl(TableRow("表2", 4)("账面价值")))
-        ' Each source project's rows follow a note row with its name (the question was answered yes).
+        ' The sums as saved in the project file.
         Dim ds As New DataSet
-        Assert.Equal(0, GetTableData(G_ProjectFileName, ds, New ArrayList({"表3"})))
+        Assert.Equal(0, GetTableData(G_ProjectFileName, ds, New ArrayList({"表2", "表3"})))
+        Dim r1 As DataRow = ds.Tables("表2").Select("COSRowNo=1").Single()
+        Assert.Equal({150.0, 175.0}, {CDbl(r1("账面价值")), CDbl(r1("评估价值"))})
+        Assert.Equal(100.0, CDbl(ds.Tables("表2").Select("COSRowNo=4").Single()("账面价值")))
+        ' Each source project's rows follow a note row with its name (the question was answered yes).
         Assert.Equal({"P01公司评估", "工商银行", "P02公司评估", "农业银行"}, ds.Tables("表3").Select("", "COSRowNo").Select(Function(r) CString(r("开户银行"), "")).ToArray())
         Assert.Equal({"是否需要在新项目中添加注释行说明？"}, m_Boxes.ToArray())
     End Sub
