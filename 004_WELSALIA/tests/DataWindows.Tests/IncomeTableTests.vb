@@ -11,7 +11,7 @@ Public Class IncomeTableTests
         Dim lst As frmData = Main.MdiChildren.OfType(Of frmData)().Single()
         PressButton(lst, 1)  ' 全选
         PressButton(lst, 3)  ' 打开所选表
-        Return Main.MdiChildren.OfType(Of FrmReceiptData)().Single()
+        Return Main.MdiChildren.OfType(Of FrmReceiptData)().Single(Function(f) f.HeadName = "收益预测表")
     End Function
 
     Private Shared Sub Type(ByVal grid As C1FlexGrid, ByVal row As Integer, ByVal col As Integer, ByVal text As String)

@@ -259,7 +259,7 @@ Public Class ExcelIOTests
         Dim lst As frmData = m_Main.MdiChildren.OfType(Of frmData)().Single()
         PressButton(lst, 1)  ' 全选
         PressButton(lst, 3)  ' 打开所选表
-        Dim frm As FrmReceiptData = m_Main.MdiChildren.OfType(Of FrmReceiptData)().Single()
+        Dim frm As FrmReceiptData = m_Main.MdiChildren.OfType(Of FrmReceiptData)().Single(Function(f) f.HeadName = "收益预测表")
         frm.cfgTableData(1, 3) = 1200.0
         Dim strFile As String = Path.Combine(m_Root, "收益预测表.xls")
 

@@ -1,0 +1,116 @@
+Imports C1.Win.C1Command
+Imports C1.Win.C1FlexGrid
+
+''' <summary>
+''' Income method, the type-2 table 收益录入表 of SysCommon.dat: 收入 takes child items (a new project
+''' gives it five, basNewPrj.AddReceiptData), 利润 is the formula [收入!4]-[成本!4] of the year column
+''' (Receipts_RelationInf, read through ExpressionParser by FrmReceiptData.Autocaculate).
+''' </summary>
+Public Class IncomeChildItemTests
+    Inherits ProjectFixture
+
+    ''' <summary>Opens the table as the table list does (frmMain.CreateChildForm style 14).</summary>
+    Private Function OpenInputTable() As FrmReceiptData
+        Main.CreateChildForm(14, TableId())
+        Application.DoEvents()
+        Return Main.MdiChildren.OfType(Of FrmReceiptData)().Single()
+    End Function
+
+    Private Shared Function TableId() As Guid
+        Return CType(G_DataSet.Tables("Receipts_Inf").Select("RSName='收益录入表'")(0)("RSUID"), Guid)
+    End Function
+
+    ''' <summary>The project's row of an item, as a saved project holds it.</summary>
+    Private Shared Function Stored(ByVal strItem As String) As DataRow
+        Return G_DataSet.Tables("收益录入表").Select("项目='" & strItem & "'")(0)
+    End Function
+
+    Private Shared Function RowOf(ByVal g As C1FlexGrid, ByVal strItem As String) As Integer
+        Return Enumerable.Range(1, g.Rows.Count - 1).First(Function(r) CStr(g(r, 2)) = strItem)
+    End Function
+
+    Private Shared Function Items(ByVal g As C1FlexGrid) As String()
+        Return Enumerable.Range(1, g.Rows.Count - 1).Where(Function(r) g(r, 1) IsNot Nothing).Select(Function(r) CStr(g(r, 2))).ToArray()
+    End Function
+
+    Private Shared Sub Run(ByVal cmd As C1Command)
+        CallPrivate(cmd, "Invoke", New Object() {Nothing})
+        Application.DoEvents()
+    End Sub
+
+    <Fact>
+    Public Sub AddedChildItemJoinsItsParentsSumAndDeletingItTakesItOut()
+        Stored("新增子项目1")("第1年") = 20.0
+        Dim frm As FrmReceiptData = OpenInputTable()
+        Dim g As C1FlexGrid = frm.cfgTableData
+        Dim parent As Integer = RowOf(g, "收入")
+        Dim before As String() = Items(g)
+        g.Select(parent, 2)
+        Run(frm.C1cmdAddChildRow)
+
+        Dim child As Integer = RowOf(g, "新增子项目6")
+        Assert.Equal(parent + 6, child)
+        Assert.Equal(g(parent, 1), frm.DataTable.Rows.Find(g(child, 1))("UpLevelRow"))
+        Assert.Equal(20.0, CDbl(frm.DataTable.Rows.Find(g(parent, 1))("第1年")))
+
+        Dim id As Object = g(child, 1)
+        frm.DataTable.Rows.Find(id)("第1年") = 100.0
+        g.Select(child, 2)
+        Run(frm.C1cmdDelChildRow)
+        Assert.Equal(before, Items(g))
+        Assert.Null(frm.DataTable.Rows.Find(id))
+        Assert.Equal(20.0, CDbl(frm.DataTable.Rows.Find(g(parent, 1))("第1年")))
+        Assert.Empty(Boxes)
+    End Sub
+
+    ''' <summary>What CellChanged runs after a year cell of 成本 is edited.</summary>
+    Private Shared Sub Recalculate(ByVal frm As FrmReceiptData)
+        frm.Autocaculate(CType(frm.cfgTableData(RowOf(frm.cfgTableData, "成本"), 1), Guid), 4, frm.cfgTableData)
+    End Sub
+
+    <Fact>
+    Public Sub FormulaRowTakesTheFormulasResultInTheEditedYear()
+        Stored("收入")("第1年") = 100.0
+        Stored("成本")("第1年") = 30.0
+        Dim frm As FrmReceiptData = OpenInputTable()
+        Dim g As C1FlexGrid = frm.cfgTableData
+        Recalculate(frm)
+
+        Assert.Equal(70.0, CDbl(g(RowOf(g, "利润"), 4)))
+        Assert.Null(g(RowOf(g, "利润"), 5))
+        Assert.False(g.Rows(RowOf(g, "利润")).AllowEditing)
+    End Sub
+
+    <Fact>
+    Public Sub BadFormulaEmptiesTheResultWithoutAMessage()
+        Dim rt As DataRow = G_DataSet.Tables("Receipts_RelationInf").Select("RTFormulaUse=1 AND RTCol=4")(0)
+        rt("RTFormula") = CStr(rt("RTFormula")) & "-"
+        Stored("成本")("第1年") = 30.0
+        Stored("利润")("第1年") = 5.0
+        Dim frm As FrmReceiptData = OpenInputTable()
+        Dim g As C1FlexGrid = frm.cfgTableData
+        Recalculate(frm)
+
+        Assert.Null(g(RowOf(g, "利润"), 4))
+        Assert.Empty(Boxes)
+    End Sub
+
+    <Fact>
+    Public Sub YearCellsRefuseLettersButTakeDigitsAndALeadingMinus()
+        Dim frm As FrmReceiptData = OpenInputTable()
+        Dim g As C1FlexGrid = frm.cfgTableData
+        Dim row As Integer = RowOf(g, "成本")
+        g.Select(row, 4)
+        Assert.True(g.StartEditing(row, 4))
+        Dim handled = Function(c As Char)
+                          Dim e As New KeyPressEditEventArgs(row, 4, c)
+                          CallPrivate(frm, "cfgTableData_KeyPressEdit", g, e)
+                          Return e.Handled
+                      End Function
+
+        Assert.True(handled("a"c))
+        Assert.False(handled("7"c))
+        Assert.False(handled("-"c))
+        g.FinishEditing(True)
+    End Sub
+End Class
