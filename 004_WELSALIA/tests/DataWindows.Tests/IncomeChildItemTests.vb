@@ -63,6 +63,26 @@ Public Class IncomeChildItemTests
         Assert.Empty(Boxes)
     End Sub
 
+    <Fact>
+    Public Sub TypedChildValueSumsIntoItsParentAndTypedItemLeavesTheHeaderAlone()
+        Dim frm As FrmReceiptData = OpenInputTable()
+        Dim g As C1FlexGrid = frm.cfgTableData
+        Dim header As String = CStr(g(0, 4))
+        g.Select(RowOf(g, "新增子项目1"), 4)
+        Assert.True(g.StartEditing(RowOf(g, "新增子项目1"), 4))
+        g.Editor.Text = "25"
+        g.FinishEditing()
+        g.Select(RowOf(g, "成本"), 4)
+        Assert.True(g.StartEditing(RowOf(g, "成本"), 4))
+        g.Editor.Text = "5"
+        g.FinishEditing()
+        Application.DoEvents()
+
+        Assert.Equal(header, CStr(g(0, 4)))
+        Assert.Equal(25.0, CDbl(g(RowOf(g, "收入"), 4)))
+        Assert.Equal(20.0, CDbl(g(RowOf(g, "利润"), 4)))
+    End Sub
+
     ''' <summary>What CellChanged runs after a year cell of 成本 is edited.</summary>
     Private Shared Sub Recalculate(ByVal frm As FrmReceiptData)
         frm.Autocaculate(CType(frm.cfgTableData(RowOf(frm.cfgTableData, "成本"), 1), Guid), 4, frm.cfgTableData)
