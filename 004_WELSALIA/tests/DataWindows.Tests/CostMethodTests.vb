@@ -42,14 +42,6 @@ Public Class CostMethodTests
         Assert.Equal({"您没有选择任何表！"}, Boxes.ToArray())
     End Sub
 
-    Private Shared Sub Type(ByVal grid As C1FlexGrid, ByVal row As Integer, ByVal col As Integer, ByVal text As String)
-        grid.Select(row, col)
-        Assert.True(grid.StartEditing(row, col))
-        grid.Editor.Text = text
-        grid.FinishEditing()
-        Application.DoEvents()
-    End Sub
-
     ''' <summary>Grid row and column of a cell of the cost table: row by its 科目名称, column by field name.</summary>
     Private Shared Function At(ByVal frm As FrmDataChild, ByVal strItem As String, ByVal strField As String) As Integer()
         Dim g As C1FlexGrid = frm.cfgTableData

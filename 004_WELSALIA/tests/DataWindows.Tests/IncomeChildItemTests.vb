@@ -1,4 +1,3 @@
-Imports C1.Win.C1Command
 Imports C1.Win.C1FlexGrid
 
 ''' <summary>
@@ -33,11 +32,6 @@ Public Class IncomeChildItemTests
         Return Enumerable.Range(1, g.Rows.Count - 1).Where(Function(r) g(r, 1) IsNot Nothing).Select(Function(r) CStr(g(r, 2))).ToArray()
     End Function
 
-    Private Shared Sub Run(ByVal cmd As C1Command)
-        CallPrivate(cmd, "Invoke", New Object() {Nothing})
-        Application.DoEvents()
-    End Sub
-
     <Fact>
     Public Sub AddedChildItemJoinsItsParentsSumAndDeletingItTakesItOut()
         Stored("新增子项目1")("第1年") = 20.0
@@ -68,15 +62,8 @@ Public Class IncomeChildItemTests
         Dim frm As FrmReceiptData = OpenInputTable()
         Dim g As C1FlexGrid = frm.cfgTableData
         Dim header As String = CStr(g(0, 4))
-        g.Select(RowOf(g, "新增子项目1"), 4)
-        Assert.True(g.StartEditing(RowOf(g, "新增子项目1"), 4))
-        g.Editor.Text = "25"
-        g.FinishEditing()
-        g.Select(RowOf(g, "成本"), 4)
-        Assert.True(g.StartEditing(RowOf(g, "成本"), 4))
-        g.Editor.Text = "5"
-        g.FinishEditing()
-        Application.DoEvents()
+        Type(g, RowOf(g, "新增子项目1"), 4, "25")
+        Type(g, RowOf(g, "成本"), 4, "5")
 
         Assert.Equal(header, CStr(g(0, 4)))
         Assert.Equal(25.0, CDbl(g(RowOf(g, "收入"), 4)))

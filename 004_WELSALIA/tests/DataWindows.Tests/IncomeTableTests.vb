@@ -1,4 +1,3 @@
-Imports C1.Win.C1Command
 Imports C1.Win.C1FlexGrid
 
 ''' <summary>Income method: the table list frmData(13) and the table editor FrmReceiptData.</summary>
@@ -13,19 +12,6 @@ Public Class IncomeTableTests
         PressButton(lst, 3)  ' 打开所选表
         Return Main.MdiChildren.OfType(Of FrmReceiptData)().Single(Function(f) f.HeadName = "收益预测表")
     End Function
-
-    Private Shared Sub Type(ByVal grid As C1FlexGrid, ByVal row As Integer, ByVal col As Integer, ByVal text As String)
-        grid.Select(row, col)
-        Assert.True(grid.StartEditing(row, col))
-        grid.Editor.Text = text
-        grid.FinishEditing()
-        Application.DoEvents()
-    End Sub
-
-    Private Shared Sub Run(ByVal cmd As C1Command)
-        CallPrivate(cmd, "Invoke", New Object() {Nothing})
-        Application.DoEvents()
-    End Sub
 
     Private Shared Function Cell(ByVal frm As FrmReceiptData, ByVal row As Integer, ByVal strCol As String) As Object
         Return frm.DataTable.Rows.Find(frm.cfgTableData(row, 1))(strCol)

@@ -25,14 +25,6 @@ Public Class MarketMethodTests
         PressButton(frm, 3)
     End Sub
 
-    Private Shared Sub Type(ByVal grid As C1FlexGrid, ByVal row As Integer, ByVal col As Integer, ByVal text As String)
-        grid.Select(row, col)
-        Assert.True(grid.StartEditing(row, col))
-        grid.Editor.Text = text
-        grid.FinishEditing()
-        Application.DoEvents()
-    End Sub
-
     Private Shared Function ProjectData(ByVal frm As frmTrial_Market) As DataSet
         Return CType(GetType(frmTrial_Market).GetField("m_dsSJ_PrjInf", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm), DataSet)
     End Function

@@ -4,45 +4,63 @@
 ''' The main window as basSubMain.main starts it (no key: demo version), with a new project made
 ''' from the shipped template by the steps of frmMain.zcpgGetNew and opened by MenuOpenClick_Sub.
 ''' Message boxes that come up are noted and closed.
+''' Without a project (blnOpenProject False) the data folder holds Data, Template (a copy of the
+''' shipped template) and Backup folders of its own, set in G_RegInfo for the project jobs.
 ''' </summary>
 Public MustInherit Class ProjectFixture
     Implements IDisposable
 
-    Protected ReadOnly Main As frmMain
+    Protected Main As frmMain
     Protected ReadOnly Boxes As New List(Of String)
     ''' <summary>The button a message box is answered with; None closes it.</summary>
     Protected BoxAnswer As DialogResult = DialogResult.None
     Protected ReadOnly DataDir As String
+    ''' <summary>The build's bin folder, with the shipped SysCommon.dat and templates.</summary>
+    Protected ReadOnly BinDir As String
     Private Shared ReadOnly s_Temp As String = Path.GetTempPath()
     Private WithEvents m_BoxCloser As New Timer With {.Interval = 50}
     Private ReadOnly m_Dialogs As New List(Of KeyValuePair(Of Type, Action(Of Form)))
 
-    Protected Sub New()
+    Protected Sub New(Optional ByVal blnOpenProject As Boolean = True)
         Dim dir As String = Path.GetDirectoryName(GetType(ProjectFixture).Assembly.Location)
         Do Until File.Exists(Path.Combine(dir, "All.slnx"))
             dir = Path.GetDirectoryName(dir)
         Loop
         ' The program reads SysCommon.dat from the working directory: each test works on its own
         ' copy of the shipped one, beside its project.
-        Dim bin As String = Path.Combine(dir, "bin")
+        BinDir = Path.Combine(dir, "bin")
         DataDir = Path.Combine(s_Temp, "dw" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(DataDir)
-        File.Copy(Path.Combine(bin, "SysCommon.dat"), Path.Combine(DataDir, "SysCommon.dat"))
+        File.Copy(Path.Combine(BinDir, "SysCommon.dat"), Path.Combine(DataDir, "SysCommon.dat"))
         Environment.CurrentDirectory = DataDir
 
-        G_intVersion = 1
-        G_MainForm = New frmMain
-        Main = G_MainForm
-        Main.Show()
-        Application.DoEvents()
+        StartMain()
         m_BoxCloser.Start()
         Try
-            OpenNewProject(Path.Combine(bin, "Template"))
+            If blnOpenProject Then
+                OpenNewProject(Path.Combine(BinDir, "Template"))
+            Else
+                For Each strSub As String In {"Data", "Template", "Backup"}
+                    Directory.CreateDirectory(Path.Combine(DataDir, strSub))
+                Next
+                File.Copy(Path.Combine(BinDir, "Template", "新会计制度.tpl"), Path.Combine(DataDir, "Template", "新会计制度.tpl"))
+                G_RegInfo.strSysDataPath = Path.Combine(DataDir, "Data")
+                G_RegInfo.strTemplatePath = Path.Combine(DataDir, "Template")
+                G_RegInfo.strSysBackupPath = Path.Combine(DataDir, "Backup")
+            End If
         Catch
             ' xunit calls no Dispose after a failed constructor: stop the box closer here.
             Dispose()
             Throw
         End Try
+    End Sub
+
+    Protected Sub StartMain()
+        G_intVersion = 1
+        G_MainForm = New frmMain
+        Main = G_MainForm
+        Main.Show()
+        Application.DoEvents()
     End Sub
 
     ''' <summary>A new project from the shipped template, made and opened as frmMain does it.</summary>
@@ -105,6 +123,53 @@ Public MustInherit Class ProjectFixture
         Loop
     End Function
 
+    Protected Shared Function Member(ByVal target As Object, ByVal name As String) As Object
+        Dim f As Reflection.FieldInfo = target.GetType().GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        If f IsNot Nothing Then Return f.GetValue(target)
+        Return target.GetType().GetProperty(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(target, Nothing)
+    End Function
+
+    ''' <summary>Types text into a grid cell through its editor, as the user does.</summary>
+    Protected Shared Sub Type(ByVal grid As C1.Win.C1FlexGrid.C1FlexGrid, ByVal row As Integer, ByVal col As Integer, ByVal text As String)
+        grid.Select(row, col)
+        Assert.True(grid.StartEditing(row, col))
+        grid.Editor.Text = text
+        grid.FinishEditing()
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Runs a command as its menu item or toolbar button does.</summary>
+    Protected Shared Sub Run(ByVal cmd As C1.Win.C1Command.C1Command)
+        CallPrivate(cmd, "Invoke", New Object() {Nothing})
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Pumps messages until the condition holds or fifteen seconds pass.</summary>
+    Protected Shared Function WaitFor(ByVal condition As Func(Of Boolean)) As Boolean
+        Dim until As Date = Now.AddSeconds(15)
+        Do Until condition() OrElse Now > until
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+        Return condition()
+    End Function
+
+    ''' <summary>
+    ''' A script under a helper program's name in the working directory, which writes its
+    ''' arguments down (one a line) and ends with the exit code given.
+    ''' </summary>
+    Protected Sub Helper(ByVal name As String, ByVal exitCode As Integer)
+        Dim file As String = Path.Combine(DataDir, name)
+        IO.File.WriteAllText(file, "#!/bin/sh" & vbLf & "printf '%s\n' ""$@"" > """ & file & ".args""" & vbLf & "exit " & exitCode & vbLf)
+        Process.Start("chmod", "+x """ & file & """").WaitForExit()
+    End Sub
+
+    Protected Function ArgsOf(ByVal name As String) As String()
+        Dim file As String = Path.Combine(DataDir, name & ".args")
+        Assert.True(WaitFor(Function() IO.File.Exists(file) AndAlso New FileInfo(file).Length > 0), name & " was not started")
+        Return IO.File.ReadAllLines(file)
+    End Function
+
     ''' <summary>Fills in a dialog of type T once it shows, as the user would.</summary>
     Protected Sub WhenShown(Of T As Form)(ByVal fill As Action(Of T))
         m_Dialogs.Add(New KeyValuePair(Of Type, Action(Of Form))(GetType(T), Sub(f) fill(CType(f, T))))
@@ -138,7 +203,7 @@ Public MustInherit Class ProjectFixture
         Next
     End Sub
 
-    Public Sub Dispose() Implements IDisposable.Dispose
+    Public Overridable Sub Dispose() Implements IDisposable.Dispose
         For Each f As Form In Main.MdiChildren
             f.Dispose()
         Next
