@@ -5,25 +5,16 @@ Imports C1.Win.C1FlexGrid
 ''' them back. Each test works on a copy of the SysCommon.dat the build writes into bin/.
 ''' </summary>
 Public Class PersonInfoTests
-    Inherits MainFormTest
-
-    Private ReadOnly m_OldDir As String = Environment.CurrentDirectory
-    Private ReadOnly m_Dir As String = Path.Combine(Path.GetTempPath(), "Settings.Tests " & Guid.NewGuid().ToString("N"))
+    Inherits ProjectFixture
 
     Public Sub New()
-        Dim root As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
-        Do Until IO.File.Exists(Path.Combine(root.FullName, "All.slnx"))
-            root = root.Parent
-        Loop
-        Directory.CreateDirectory(m_Dir)
-        IO.File.Copy(Path.Combine(root.FullName, "bin", "SysCommon.dat"), Path.Combine(m_Dir, "SysCommon.dat"))
-        Environment.CurrentDirectory = m_Dir
+        MyBase.New(False)
     End Sub
 
     Private Function OpenPersonInfo() As frmPersonInfo
-        m_Main.mnuPersonInf.PerformClick()
+        Main.mnuPersonInf.PerformClick()
         Application.DoEvents()
-        Return m_Main.MdiChildren.OfType(Of frmPersonInfo)().Single()
+        Return Main.MdiChildren.OfType(Of frmPersonInfo)().Single()
     End Function
 
     Private Shared Function Grid(ByVal f As frmPersonInfo) As C1FlexGrid
@@ -35,14 +26,14 @@ Public Class PersonInfoTests
         Dim g As C1FlexGrid = Grid(f)
         g.Select(row, col)
         g(row, col) = value
-        Run(f, "cfgPerson_AfterEdit", g, New RowColEventArgs(row, col))
+        CallPrivate(f, "cfgPerson_AfterEdit", g, New RowColEventArgs(row, col))
     End Sub
 
     Private Function Stored() As DataTable
         Dim ds As New DataSet
         Dim names As New ArrayList
         names.Add("PER_ALLPersonalInf")
-        Assert.Equal(0, basDBInOut.GetTableData(Path.Combine(m_Dir, "SysCommon.dat"), ds, names))
+        Assert.Equal(0, basDBInOut.GetTableData(Path.Combine(DataDir, "SysCommon.dat"), ds, names))
         Return ds.Tables("PER_ALLPersonalInf")
     End Function
 
@@ -76,11 +67,11 @@ Public Class PersonInfoTests
 
         row = Enumerable.Range(1, g.Rows.Count - 1).Single(Function(r) CStr(g(r, 2)) = "王改名")
         g.Select(row, 2)
-        Run(f, "FrmPersonInfo_Button_Click", 3)
+        CallPrivate(f, "FrmPersonInfo_Button_Click", 3)
         f.SaveData()
         Assert.Null(Find("王改名"))
         Assert.Equal(before, Stored().Rows.Count)
-        Assert.Empty(m_Boxes)
+        Assert.Empty(Boxes)
     End Sub
 
     <Fact>
@@ -92,7 +83,7 @@ Public Class PersonInfoTests
 
         g.Rows.Add()
         Edit(f, g.Rows.Count - 1, 2, taken)
-        Assert.Equal(New String() {"该人员名称已经存在！请更改名称！"}, m_Boxes.ToArray())
+        Assert.Equal(New String() {"该人员名称已经存在！请更改名称！"}, Boxes.ToArray())
         Assert.Equal("", CStr(g(g.Rows.Count - 1, 2)))
         f.SaveData()
         Assert.Equal(before, Stored().Rows.Count)
@@ -102,19 +93,7 @@ Public Class PersonInfoTests
     Public Sub LinkingToProjectsNeedsAnOpenProject()
         Dim f As frmPersonInfo = OpenPersonInfo()
         Grid(f).Select(1, 2)
-        Run(f, "FrmPersonInfo_Button_Click", 1)
-        Assert.Equal("项目尚未打开，无法关联。", m_Boxes.Last())
-    End Sub
-
-    Public Overrides Sub Dispose()
-        For Each f As Form In m_Main.MdiChildren
-            f.Dispose()
-        Next
-        MyBase.Dispose()
-        Environment.CurrentDirectory = m_OldDir
-        Try
-            Directory.Delete(m_Dir, True)
-        Catch ex As IOException
-        End Try
+        CallPrivate(f, "FrmPersonInfo_Button_Click", 1)
+        Assert.Equal("项目尚未打开，无法关联。", Boxes.Last())
     End Sub
 End Class

@@ -6,12 +6,13 @@ Imports Microsoft.Win32
 ''' keys the program writes are put back as they were after each test.
 ''' </summary>
 Public Class SystemSettingTests
-    Inherits MainFormTest
+    Inherits ProjectFixture
 
     Private Shared ReadOnly Keys() As String = {"SOFTWARE\VELSANIA\ZCPG1.5", "SOFTWARE\VELSANIA"}
     Private ReadOnly m_Saved As New Dictionary(Of String, Dictionary(Of String, Object))
 
     Public Sub New()
+        MyBase.New(False)
         For Each k As String In Keys
             Dim values As New Dictionary(Of String, Object)
             Using key As RegistryKey = Registry.LocalMachine.CreateSubKey(k)
@@ -38,8 +39,8 @@ Public Class SystemSettingTests
         Assert.Equal(DialogResult.OK, dlg.DialogResult)
         dlg.Dispose()
 
-        Run(m_Main, "WriteToReg")
-        m_Main.Dispose()
+        CallPrivate(Main, "WriteToReg")
+        Main.Dispose()
         G_RegInfo = Nothing
         StartMain()
 
@@ -51,7 +52,7 @@ Public Class SystemSettingTests
         Assert.Equal(Not yuan, dlg.rbtFen.Checked)
         Assert.Equal("测试评估机构", dlg.txtPGjigou.Text)
         dlg.Dispose()
-        Assert.Empty(m_Boxes)
+        Assert.Empty(Boxes)
     End Sub
 
     <Fact>
@@ -75,7 +76,7 @@ Public Class SystemSettingTests
         dlg.chbIsDuBk.Checked = True
         dlg.txtTimeInterval.Text = "5"
         dlg.btnOk.PerformClick()
-        Assert.True(WaitFor(Function() m_Boxes.Count > 0))
+        Assert.True(WaitFor(Function() Boxes.Count > 0))
         Assert.Equal(10, G_RegInfo.intSysBackupTimeinterval)
         Assert.Equal("10", dlg.txtTimeInterval.Text)
         Assert.True(CBool(Member(dlg, "m_blnClose")))

@@ -6,38 +6,18 @@ Imports C1.Win.C1FlexGrid
 ''' handler does once the check has passed (CreateChildForm 98).
 ''' </summary>
 Public Class TableEditTests
-    Inherits MainFormTest
+    Inherits ProjectFixture
 
-    Private ReadOnly m_OldDir As String = Environment.CurrentDirectory
-    Private ReadOnly m_ToolDir As String = Path.Combine(Path.GetTempPath(), "Settings.Tests tools " & Guid.NewGuid().ToString("N"))
-    Private ReadOnly m_Prj As String
+    Private ReadOnly m_Prj As String = G_ProjectFileName
 
     Public Sub New()
-        Try
-            m_Prj = OpenProject()
-        Catch
-            ' xunit disposes no test whose constructor fails; its box closer would take the next
-            ' tests' message boxes.
-            Dispose()
-            Throw
-        End Try
-        Directory.CreateDirectory(m_ToolDir)
-        Environment.CurrentDirectory = m_ToolDir
-        Dim file As String = Path.Combine(m_ToolDir, "TableDesigner.exe")
-        IO.File.WriteAllText(file, "#!/bin/sh" & vbLf & "printf '%s\n' ""$@"" > """ & file & ".args""" & vbLf & "exit 1" & vbLf)
-        Process.Start("chmod", "+x """ & file & """").WaitForExit()
+        Helper("TableDesigner.exe", 1)
     End Sub
 
-    Private Function DesignerArgs() As String()
-        Dim file As String = Path.Combine(m_ToolDir, "TableDesigner.exe.args")
-        Assert.True(WaitFor(Function() IO.File.Exists(file) AndAlso New FileInfo(file).Length > 0), "TableDesigner was not started")
-        Return IO.File.ReadAllLines(file)
-    End Function
-
     Private Function OpenTableEdit(ByRef row As Integer) As frmTableEdit
-        m_Main.CreateChildForm(98, Nothing, 0, 0, 0, False, False, True)
+        Main.CreateChildForm(98, Nothing, 0, 0, 0, False, False, True)
         Application.DoEvents()
-        Dim f As frmTableEdit = m_Main.MdiChildren.OfType(Of frmTableEdit)().Single()
+        Dim f As frmTableEdit = Main.MdiChildren.OfType(Of frmTableEdit)().Single()
         Dim g As C1FlexGrid = f.UserCtrlDatacbf.c1FlexData
         Dim detail As DataRow = G_DataSet.Tables("TableInf").Select("TBType<>0")(0)
         row = Enumerable.Range(0, g.Rows.Count).Single(Function(r) Equals(g(r, 1), detail("TBUID")))
@@ -70,14 +50,14 @@ Public Class TableEditTests
         changes.Rows.Add(Nothing, changed("TBUID"), changed("TBUID"), 1, 0, "", "设计器改过")
         Assert.Equal(0, NewTable(m_Prj, changes))
 
-        Run(f, "frmTableEdit_Button_Click", 3)
-        Assert.Equal(New String() {m_Prj, "-tID=" & g(row, 1).ToString(), "-tNM=" & CStr(g(row, 2)).Trim()}, DesignerArgs())
-        Assert.True(WaitFor(Function() Member(m_Main, "m_ProcessTBDSN") Is Nothing))
-        Assert.Equal(1, CInt(Member(m_Main, "m_ProcTBDSNRet")))
+        CallPrivate(f, "frmTableEdit_Button_Click", 3)
+        Assert.Equal(New String() {m_Prj, "-tID=" & g(row, 1).ToString(), "-tNM=" & CStr(g(row, 2)).Trim()}, ArgsOf("TableDesigner.exe"))
+        Assert.True(WaitFor(Function() Member(Main, "m_ProcessTBDSN") Is Nothing))
+        Assert.Equal(1, CInt(Member(Main, "m_ProcTBDSNRet")))
 
-        Run(m_Main, "frmMain_Activated", m_Main, EventArgs.Empty)
-        Assert.Equal(0, CInt(Member(m_Main, "m_ProcTBDSNRet")))
-        Assert.True(m_Main.Enabled)
+        CallPrivate(Main, "frmMain_Activated", Main, EventArgs.Empty)
+        Assert.Equal(0, CInt(Member(Main, "m_ProcTBDSNRet")))
+        Assert.True(Main.Enabled)
         Assert.Equal("设计器改过", CStr(G_DataSet.Tables("TableInf").Select("TBUID='" & g(row, 1).ToString() & "'")(0)("TBDescribe")).Trim())
     End Sub
 
@@ -86,14 +66,14 @@ Public Class TableEditTests
         Dim row As Integer
         Dim f As frmTableEdit = OpenTableEdit(row)
         Dim id As String = f.UserCtrlDatacbf.c1FlexData(row, 1).ToString()
-        m_Fill(GetType(frmTitleEdit)) = Sub(dlg)
-                                            CType(dlg, frmTitleEdit).txtName.Text = "新表名"
-                                            CType(dlg, frmTitleEdit).btnOK.PerformClick()
-                                        End Sub
+        WhenShown(Of frmTitleEdit)(Sub(dlg)
+                                       dlg.txtName.Text = "新表名"
+                                       dlg.btnOK.PerformClick()
+                                   End Sub)
 
-        Run(f, "frmTableEdit_Button_Click", 5)
+        CallPrivate(f, "frmTableEdit_Button_Click", 5)
 
-        Assert.Equal(New String() {"表名已更改，汇总表中的相关项目请手动进行调整。"}, m_Boxes.ToArray())
+        Assert.Equal(New String() {"表名已更改，汇总表中的相关项目请手动进行调整。"}, Boxes.ToArray())
         Assert.Equal("新表名", CStr(f.UserCtrlDatacbf.c1FlexData(row, 3)))
         Dim ds As New DataSet
         Assert.Equal(0, GetTableData(m_Prj, ds, New ArrayList({"TableInf"})))
@@ -104,8 +84,8 @@ Public Class TableEditTests
     Public Sub RestoringAnUnchangedTableSaysSoAndLeavesItAlone()
         Dim row As Integer
         Dim f As frmTableEdit = OpenTableEdit(row)
-        Run(f, "frmTableEdit_Button_Click", 4)
-        Assert.Equal(New String() {"该表结构没有被更改过。"}, m_Boxes.ToArray())
+        CallPrivate(f, "frmTableEdit_Button_Click", 4)
+        Assert.Equal(New String() {"该表结构没有被更改过。"}, Boxes.ToArray())
     End Sub
 
     <Fact>
@@ -115,16 +95,7 @@ Public Class TableEditTests
         Dim g As C1FlexGrid = f.UserCtrlDatacbf.c1FlexData
         Dim summary As DataRow = G_DataSet.Tables("TableInf").Select("TBType=0")(0)
         g.Select(Enumerable.Range(0, g.Rows.Count).Single(Function(r) Equals(g(r, 1), summary("TBUID"))), 2)
-        Run(f, "frmTableEdit_Button_Click", 5)
-        Assert.Equal(New String() {"汇总表无法更改表名。"}, m_Boxes.ToArray())
-    End Sub
-
-    Public Overrides Sub Dispose()
-        MyBase.Dispose()
-        Environment.CurrentDirectory = m_OldDir
-        Try
-            Directory.Delete(m_ToolDir, True)
-        Catch ex As IOException
-        End Try
+        CallPrivate(f, "frmTableEdit_Button_Click", 5)
+        Assert.Equal(New String() {"汇总表无法更改表名。"}, Boxes.ToArray())
     End Sub
 End Class

@@ -3,28 +3,19 @@
 ''' hidden by the code) open on a project and show its data, as their handlers show them.
 ''' </summary>
 Public Class ToolDialogTests
-    Inherits MainFormTest
-
-    Public Sub New()
-        Try
-            OpenProject()
-        Catch
-            Dispose()
-            Throw
-        End Try
-    End Sub
+    Inherits ProjectFixture
 
     <Fact>
     Public Sub UndoAdjustmentsRefusesInTheDemoAndBehindTheCheckListsNoAdjustmentsOfANewProject()
-        m_Main.mnuRestoreAdj.PerformClick()
-        Assert.Equal(New String() {MSG_DEMO_VERSION}, m_Boxes.ToArray())
+        Main.mnuRestoreAdj.PerformClick()
+        Assert.Equal(New String() {MSG_DEMO_VERSION}, Boxes.ToArray())
 
         Using dlg As New frmReArrange
             dlg.Show()
             Application.DoEvents()
             Assert.Equal(1, dlg.C1FlexTable.Rows.Count)
         End Using
-        Assert.Single(m_Boxes)
+        Assert.Single(Boxes)
     End Sub
 
     <Fact>
@@ -35,7 +26,7 @@ Public Class ToolDialogTests
             Dim names As String() = Enumerable.Range(0, dlg.cfgTableName.Rows.Count).Select(Function(r) CStr(dlg.cfgTableName(r, 2))).ToArray()
             Assert.Contains(CStr(G_DataSet.Tables("Receipts_Inf").Rows(0)("RSName")).Trim(), names.Select(Function(n) If(n, "").Trim()))
         End Using
-        Assert.Empty(m_Boxes)
+        Assert.Empty(Boxes)
     End Sub
 
     <Fact>
@@ -46,6 +37,6 @@ Public Class ToolDialogTests
             Assert.Equal(New Object() {"新会计制度"}, dlg.lstTemplateSel.Items.Cast(Of Object)().ToArray())
             Assert.Equal(0, dlg.lstTemplateSel.SelectedIndex)
         End Using
-        Assert.Empty(m_Boxes)
+        Assert.Empty(Boxes)
     End Sub
 End Class

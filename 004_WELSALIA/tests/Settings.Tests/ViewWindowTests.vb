@@ -1,44 +1,48 @@
 ''' <summary>表示 (view) and 窗口 (window) menus of the main window.</summary>
 Public Class ViewWindowTests
-    Inherits MainFormTest
+    Inherits ProjectFixture
+
+    Public Sub New()
+        MyBase.New(False)
+    End Sub
 
     <Fact>
     Public Sub ViewItemsShowAndHideToolbarStatusBarAndMenuTree()
-        Assert.False(m_Main.PanelMain.Visible)
-        m_Main.mnuDenote_BrowseMnu.PerformClick()
-        Assert.True(m_Main.mnuDenote_BrowseMnu.Checked)
-        Assert.True(m_Main.PanelMain.Visible)
-        Assert.True(m_Main.Splitter1.Visible)
+        Assert.False(Main.PanelMain.Visible)
+        Main.mnuDenote_BrowseMnu.PerformClick()
+        Assert.True(Main.mnuDenote_BrowseMnu.Checked)
+        Assert.True(Main.PanelMain.Visible)
+        Assert.True(Main.Splitter1.Visible)
 
-        m_Main.mnuDenote_ToolBar.PerformClick()
-        Assert.False(m_Main.panTool.Visible)
-        Assert.False(m_Main.mnuDenote_ToolBarText.Visible)
-        m_Main.mnuDenote_StatusBar.PerformClick()
-        Assert.False(m_Main.pnlStb_Psb.Visible)
+        Main.mnuDenote_ToolBar.PerformClick()
+        Assert.False(Main.panTool.Visible)
+        Assert.False(Main.mnuDenote_ToolBarText.Visible)
+        Main.mnuDenote_StatusBar.PerformClick()
+        Assert.False(Main.pnlStb_Psb.Visible)
 
-        m_Main.mnuDenote_ToolBar.PerformClick()
-        Assert.True(m_Main.panTool.Visible)
-        Assert.True(m_Main.mnuDenote_ToolBarText.Visible)
+        Main.mnuDenote_ToolBar.PerformClick()
+        Assert.True(Main.panTool.Visible)
+        Assert.True(Main.mnuDenote_ToolBarText.Visible)
     End Sub
 
     <Fact>
     Public Sub ToolbarCaptionsSwitchEveryButtonBetweenTextAndImage()
-        m_Main.mnuDenote_ToolBarText.PerformClick()
-        Assert.True(m_Main.mnuDenote_ToolBarText.Checked)
-        Assert.Equal(C1.Win.C1Command.ButtonLookFlags.TextAndImage, m_Main.tbrNewOpen.ButtonLook)
-        Assert.Equal(C1.Win.C1Command.ButtonLookFlags.TextAndImage, m_Main.tbrMingxiIn.ButtonLook)
-        Assert.Equal(40, m_Main.panTool.Height)
+        Main.mnuDenote_ToolBarText.PerformClick()
+        Assert.True(Main.mnuDenote_ToolBarText.Checked)
+        Assert.Equal(C1.Win.C1Command.ButtonLookFlags.TextAndImage, Main.tbrNewOpen.ButtonLook)
+        Assert.Equal(C1.Win.C1Command.ButtonLookFlags.TextAndImage, Main.tbrMingxiIn.ButtonLook)
+        Assert.Equal(40, Main.panTool.Height)
 
-        m_Main.mnuDenote_ToolBarText.PerformClick()
-        Assert.Equal(C1.Win.C1Command.ButtonLookFlags.Image, m_Main.tbrNewOpen.ButtonLook)
-        Assert.Equal(C1.Win.C1Command.ButtonLookFlags.Image, m_Main.tbrMingxiIn.ButtonLook)
-        Assert.Equal(35, m_Main.panTool.Height)
+        Main.mnuDenote_ToolBarText.PerformClick()
+        Assert.Equal(C1.Win.C1Command.ButtonLookFlags.Image, Main.tbrNewOpen.ButtonLook)
+        Assert.Equal(C1.Win.C1Command.ButtonLookFlags.Image, Main.tbrMingxiIn.ButtonLook)
+        Assert.Equal(35, Main.panTool.Height)
     End Sub
 
     Private Function Child(ByVal style As Integer) As FrmMdiChild
         Dim f As New FrmMdiChild
         f.FormStyle = style
-        f.MdiParent = m_Main
+        f.MdiParent = Main
         f.Show()
         Return f
     End Function
@@ -54,15 +58,15 @@ Public Class ViewWindowTests
         table.SetPanelToolTitleVisible(True)
         person.SetPanelToolTitleVisible(True)
 
-        m_Main.mnuSetMdiToolVis.PerformClick()
-        Assert.False(m_Main.IsMdiToolVisible)
-        Assert.Equal("显示子窗体工具栏(&S)", m_Main.mnuSetMdiToolVis.Text)
+        Main.mnuSetMdiToolVis.PerformClick()
+        Assert.False(Main.IsMdiToolVisible)
+        Assert.Equal("显示子窗体工具栏(&S)", Main.mnuSetMdiToolVis.Text)
         Assert.Equal(0, ToolHeight(table))
         Assert.Equal(20, ToolHeight(person))
 
-        m_Main.mnuSetMdiToolVis.PerformClick()
-        Assert.True(m_Main.IsMdiToolVisible)
-        Assert.Equal("隐藏子窗体工具栏(&S)", m_Main.mnuSetMdiToolVis.Text)
+        Main.mnuSetMdiToolVis.PerformClick()
+        Assert.True(Main.IsMdiToolVisible)
+        Assert.Equal("隐藏子窗体工具栏(&S)", Main.mnuSetMdiToolVis.Text)
         Assert.Equal(20, ToolHeight(table))
     End Sub
 
@@ -72,14 +76,14 @@ Public Class ViewWindowTests
         Dim query As FrmMdiChild = Child(FORMSTYLE.QUERY)
         Dim person As FrmMdiChild = Child(GetMdiChildFormStyle.frmPersonInfo)
 
-        m_Main.mnuCascade.PerformClick()
-        m_Main.mnuHorizontal_Tile.PerformClick()
-        m_Main.mnuArrangIco.PerformClick()
-        Assert.All(m_Main.MdiChildren, Sub(f) Assert.Equal(FormWindowState.Minimized, f.WindowState))
+        Main.mnuCascade.PerformClick()
+        Main.mnuHorizontal_Tile.PerformClick()
+        Main.mnuArrangIco.PerformClick()
+        Assert.All(Main.MdiChildren, Sub(f) Assert.Equal(FormWindowState.Minimized, f.WindowState))
 
-        m_Main.mnuCloseAllDataForm.PerformClick()
+        Main.mnuCloseAllDataForm.PerformClick()
         Assert.True(table.IsDisposed)
         Assert.True(query.IsDisposed)
-        Assert.Equal(New Form() {person}, m_Main.MdiChildren)
+        Assert.Equal(New Form() {person}, Main.MdiChildren)
     End Sub
 End Class
