@@ -96,6 +96,28 @@ Public MustInherit Class ProjectFixture
         Return ds.Tables(strTable)
     End Function
 
+    ''' <summary>A project file in the Data folder (started without a project).</summary>
+    Protected Function DataFile(ByVal strNo As String) As String
+        Return Path.Combine(DataDir, "Data", strNo & ".zpg")
+    End Function
+
+    ''' <summary>新建项目 as a user answers its three dialogs: number, template, project information.</summary>
+    Protected Sub NewProject(ByVal strNo As String, ByVal strName As String)
+        WhenShown(Of frmNewPrj)(Sub(f)
+                                    f.txtPrjNo.Text = strNo
+                                    f.btnOk.PerformClick()
+                                End Sub)
+        WhenShown(Of frmOpenTPL)(Sub(f) CType(f.Controls.Find("btnOk", True)(0), Button).PerformClick())
+        WhenShown(Of frmPrjInfo)(Sub(f)
+                                     f.txtPI_SubjectName.Text = strName
+                                     f.txtPI_Evaluater.Text = "张三,李四"
+                                     f.btnOk.PerformClick()
+                                 End Sub)
+        Main.mnuNewOpen.PerformClick()
+        Application.DoEvents()
+        Assert.Equal(DataFile(strNo), G_ProjectFileName)
+    End Sub
+
     ''' <summary>Presses a button of a child window's toolbar (FrmMdiChild.AddMenuBtn).</summary>
     Protected Shared Sub PressButton(ByVal frm As FrmMdiChild, ByVal intTag As Integer)
         Dim btn As UserButton = frm.Controls.Find("PanelTool", True)(0).Controls.OfType(Of UserButton)().First(Function(b) CInt(b.Tag) = intTag)
@@ -211,6 +233,9 @@ Public MustInherit Class ProjectFixture
         G_DataSet = Nothing
         Main.Dispose()
         m_BoxCloser.Stop()
+        ' Connections the program leaves to the finalizer let go of the files before the next test.
+        GC.Collect()
+        GC.WaitForPendingFinalizers()
         Try
             Directory.Delete(DataDir, True)
         Catch

@@ -18,7 +18,7 @@ Partial Public Class ProjectJobsTests
         ' An old-version project as the open dialog lists it (a plain .mdb with its TableEnviron row;
         ' Field12 1 picks the template 新会计制度), with one table mapped to 表1 (its 账面价值 of
         ' 资产总计) and no staff rows.
-        Dim strOld As String = Path.Combine(m_Root, "Data", "J10OLD.mdb")
+        Dim strOld As String = Path.Combine(DataDir, "Data", "J10OLD.mdb")
         Dim db As New clsAccessDB With {.DBName = strOld}
         Assert.Equal(0, db.CreateDatabase())
         Dim s As Type = GetType(String)
@@ -35,19 +35,19 @@ Partial Public Class ProjectJobsTests
         Assert.Equal(0, DataTransform(strOld, strNew, strErr))
 
         Assert.Equal("", strErr)
-        Assert.Equal("Ver1.54", ReadTable(strNew, "TemplateInf").Rows(0)("TEVersion"))
-        Dim prj As DataRow = ReadTable(strNew, "INF_ProjectInf").Rows(0)
+        Assert.Equal("Ver1.54", ReadTable("TemplateInf", strNew).Rows(0)("TEVersion"))
+        Dim prj As DataRow = ReadTable("INF_ProjectInf", strNew).Rows(0)
         Assert.Equal("J10OLD", prj("PISubjectNo"))
         Assert.Equal("丙公司评估", prj("PISubjectName"))
         Assert.Equal("丙公司", prj("PIClient"))
         Assert.Equal(#12/31/2005#, CDate(prj("PIBenchmark")))
         ' The current version's columns (from the template; AddWidthColumn adds any that are missing).
         Assert.True(prj.Table.Columns.Contains("PICoin"))
-        Assert.True(ReadTable(strNew, "INF_AssetFirmInf").Columns.Contains("WTZczb"))
-        Dim fields As DataTable = ReadTable(strNew, "FieldInf")
+        Assert.True(ReadTable("INF_AssetFirmInf", strNew).Columns.Contains("WTZczb"))
+        Dim fields As DataTable = ReadTable("FieldInf", strNew)
         Assert.True(fields.Columns.Contains("FDRowAdd"))
         Assert.True(fields.Columns.Contains("FDDisplayWidthDefault"))
-        Assert.Equal(1000.0, CDbl(ReadTable(strNew, "表1").Select("COSRowNo=1")(0)("账面价值")))
+        Assert.Equal(1000.0, CDbl(ReadTable("表1", strNew).Select("COSRowNo=1")(0)("账面价值")))
     End Sub
 
 End Class
