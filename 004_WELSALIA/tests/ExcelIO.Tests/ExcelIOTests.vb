@@ -1,7 +1,5 @@
 Imports C1.ZenraFen
 
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 ''' <summary>
 ''' The Excel jobs of the data menu, from behind the licence check: the main window starts as
 ''' basSubMain.main starts it (no key: demo version), a project is made through 新建项目 with its
@@ -9,100 +7,32 @@ Imports C1.ZenraFen
 ''' Files are read and changed with C1XLBook, as a user would fill them in Excel.
 ''' </summary>
 Public Class ExcelIOTests
-    Implements IDisposable
-
-    Private ReadOnly m_Main As frmMain
-    Private ReadOnly m_Root As String
-    Private ReadOnly m_Boxes As New List(Of String)
-    Private ReadOnly m_Answers As New List(Of KeyValuePair(Of Type, Action(Of Form)))
-    Private ReadOnly m_Answered As New HashSet(Of Form)
-    Private WithEvents m_Driver As New Timer With {.Interval = 50}
-
-    Private Shared ReadOnly s_Temp As String = OwnTempPath()
+    Inherits ProjectFixture
 
     ''' <summary>
     ''' The program decrypts each data file to %TEMP%\~name, shared with other processes: this test
     ''' process takes a temporary folder of its own, before the runtime first reads TMPDIR.
     ''' </summary>
-    Private Shared Function OwnTempPath() As String
+    Shared Sub New()
         Dim dir As String = Environment.GetEnvironmentVariable("TMPDIR")
         dir = Path.Combine(If(String.IsNullOrEmpty(dir), "/tmp", dir), "xl" & Process.GetCurrentProcess().Id)
         Directory.CreateDirectory(dir)
         Environment.SetEnvironmentVariable("TMPDIR", dir)
-        Return Path.GetTempPath()
-    End Function
+    End Sub
 
     Public Sub New()
-        Dim dir As String = Path.GetDirectoryName(GetType(ExcelIOTests).Assembly.Location)
-        Do Until File.Exists(Path.Combine(dir, "All.slnx"))
-            dir = Path.GetDirectoryName(dir)
-        Loop
-        ' The working directory holds what WELSALIA reads from it (SysCommon.dat, the export
-        ' templates), copied from bin/ so that other test runs there cannot change them.
-        Dim strBin As String = Path.Combine(dir, "bin")
-        m_Root = Path.Combine(s_Temp, Guid.NewGuid().ToString("N"))
-        For Each strSub As String In {"Data", "Template", "Backup"}
-            Directory.CreateDirectory(Path.Combine(m_Root, strSub))
+        MyBase.New(False)
+        BoxAnswer = DialogResult.Yes
+        ' The working directory holds the export templates WELSALIA reads from it, copied from bin/
+        ' so that other test runs there cannot change them.
+        For Each strFile As String In {"申报表---宏模版.xls", "上报表---宏模版.xls"}
+            File.Copy(Path.Combine(BinDir, strFile), Path.Combine(DataDir, strFile))
         Next
-        For Each strFile As String In {"SysCommon.dat", "申报表---宏模版.xls", "上报表---宏模版.xls", Path.Combine("Template", "新会计制度.tpl")}
-            File.Copy(Path.Combine(strBin, strFile), Path.Combine(m_Root, strFile))
-        Next
-        Environment.CurrentDirectory = m_Root
-        G_intVersion = 1
-        G_MainForm = New frmMain
-        m_Main = G_MainForm
-        m_Main.Show()
-        Application.DoEvents()
-        G_RegInfo.strSysDataPath = Path.Combine(m_Root, "Data")
-        G_RegInfo.strTemplatePath = Path.Combine(m_Root, "Template")
-        G_RegInfo.strSysBackupPath = Path.Combine(m_Root, "Backup")
-        m_Driver.Start()
-    End Sub
-
-    Private Sub Answer(Of T As Form)(ByVal act As Action(Of T))
-        m_Answers.Add(New KeyValuePair(Of Type, Action(Of Form))(GetType(T), Sub(f) act(CType(f, T))))
-    End Sub
-
-    Private Sub m_Driver_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles m_Driver.Tick
-        For Each f As Form In New List(Of Form)(Application.OpenForms.Cast(Of Form)())
-            If Not f.Visible OrElse m_Answered.Contains(f) Then Continue For
-            If f.GetType().Name.Contains("MessageBox") Then
-                Dim text As Reflection.FieldInfo = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                m_Boxes.Add(If(text Is Nothing, f.Text, CStr(text.GetValue(f))))
-                m_Answered.Add(f)
-                f.DialogResult = DialogResult.Yes
-                Continue For
-            End If
-            Dim i As Integer = m_Answers.FindIndex(Function(a) a.Key Is f.GetType())
-            If i >= 0 Then
-                Dim act As Action(Of Form) = m_Answers(i).Value
-                m_Answers.RemoveAt(i)
-                m_Answered.Add(f)
-                f.BeginInvoke(act, f)
-            End If
-        Next
-    End Sub
-
-    ''' <summary>新建项目 as a user answers its dialogs: number, template, project information.</summary>
-    Private Sub NewProject(ByVal strNo As String)
-        Answer(Of frmNewPrj)(Sub(f)
-                                 f.txtPrjNo.Text = strNo
-                                 f.btnOk.PerformClick()
-                             End Sub)
-        Answer(Of frmOpenTPL)(Sub(f) CType(f.Controls.Find("btnOk", True)(0), Button).PerformClick())
-        Answer(Of frmPrjInfo)(Sub(f)
-                                  f.txtPI_SubjectName.Text = strNo & "公司评估"
-                                  f.txtPI_Evaluater.Text = "张三,李四"
-                                  f.btnOk.PerformClick()
-                              End Sub)
-        m_Main.mnuNewOpen.PerformClick()
-        Application.DoEvents()
-        Assert.Equal(Path.Combine(m_Root, "Data", strNo & ".zpg"), G_ProjectFileName)
     End Sub
 
     ''' <summary>A copy of an export template, as the menu handler makes before it exports.</summary>
     Private Function CopyTemplate(ByVal strTemplate As String) As String
-        Dim strFile As String = Path.Combine(m_Root, Guid.NewGuid().ToString("N") & ".xls")
+        Dim strFile As String = Path.Combine(DataDir, Guid.NewGuid().ToString("N") & ".xls")
         File.Copy(Path.Combine(Environment.CurrentDirectory, strTemplate), strFile)
         Return strFile
     End Function
@@ -134,7 +64,7 @@ Public Class ExcelIOTests
 
     <Fact>
     Public Sub DeclarationFormsExportAndFilledFormsImportWithRecalculation()
-        NewProject("P01")
+        NewProject("P01", "P01公司评估")
         DeclareFields("表3", "表5")
         Dim strFile As String = CopyTemplate("申报表---宏模版.xls")
 
@@ -165,7 +95,7 @@ Public Class ExcelIOTests
         Assert.Equal(150.0, CDbl(TableRow("表2", 1)("账面价值")))
         Assert.Equal(175.0, CDbl(TableRow("表2", 3)("评估价值")))
         Assert.Equal(300.0, CDbl(TableRow("表5", 3)("账面价值")))
-        Assert.Empty(m_Boxes)
+        Assert.Empty(Boxes)
     End Sub
 
     ''' <summary>Rows typed into a detail table and saved with 全部保存 (what it does once the check passes).</summary>
@@ -189,7 +119,7 @@ Public Class ExcelIOTests
     ''' <summary>What ImportCosData(0) runs once the check has passed and the file is chosen; the
     ''' table list it shows is confirmed as offered.</summary>
     Private Function ImportDetailTables(ByVal strFile As String) As Integer
-        Answer(Of frmTableSelect)(Sub(f) f.btnOk.PerformClick())
+        WhenShown(Of frmTableSelect)(Sub(f) f.btnOk.PerformClick())
         Dim tmpDs As New DataSet
         Assert.Equal(0, GetTableData(G_ProjectFileName, tmpDs, New ArrayList({"TableInf", "FieldInf"})))
         Dim intRet As Integer = ImportExcelFile(strFile, tmpDs)
@@ -213,7 +143,7 @@ Public Class ExcelIOTests
 
     <Fact>
     Public Sub DetailTablesExportWithTheirDataAndChangedFileImportsWithRecalculation()
-        NewProject("P01")
+        NewProject("P01", "P01公司评估")
         AddDetailRows("表3", New Object() {"工商银行", 100.0, 100.0, 120.0}, New Object() {"农业银行", 50.0, 50.0, 55.0})
         AddDetailRows("表4", New Object() {"建设银行", 80.0, 80.0, 80.0})
         Dim strFile As String = CopyTemplate("申报表---宏模版.xls")
@@ -240,28 +170,20 @@ Public Class ExcelIOTests
         Assert.Equal(130.0, CDbl(G_DataSet.Tables("表3").Select("COSRowNo=1")(0)("评估价值")))
         Assert.Equal(195.0, CDbl(TableRow("表2", 1)("评估价值")))
         Assert.Equal(80.0, CDbl(TableRow("表2", 4)("账面价值")))
-        Assert.Empty(m_Boxes)
-    End Sub
-
-    ''' <summary>A button of a data window's tool panel, as a click on it.</summary>
-    Private Shared Sub PressButton(ByVal frm As FrmMdiChild, ByVal intTag As Integer)
-        Dim btn As UserButton = frm.Controls.Find("PanelTool", True)(0).Controls.OfType(Of UserButton)().First(Function(x) CInt(x.Tag) = intTag)
-        GetType(FrmMdiChild).GetMethod("BtnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
-            .Invoke(frm, {btn, New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0)})
-        Application.DoEvents()
+        Assert.Empty(Boxes)
     End Sub
 
     <Fact>
     Public Sub IncomeTableGridExportsToAWorkbook()
-        NewProject("P01")
-        m_Main.mnuProceed.PerformClick()
+        NewProject("P01", "P01公司评估")
+        Main.mnuProceed.PerformClick()
         Application.DoEvents()
-        Dim lst As frmData = m_Main.MdiChildren.OfType(Of frmData)().Single()
+        Dim lst As frmData = Main.MdiChildren.OfType(Of frmData)().Single()
         PressButton(lst, 1)  ' 全选
         PressButton(lst, 3)  ' 打开所选表
-        Dim frm As FrmReceiptData = m_Main.MdiChildren.OfType(Of FrmReceiptData)().Single(Function(f) f.HeadName = "收益预测表")
+        Dim frm As FrmReceiptData = Main.MdiChildren.OfType(Of FrmReceiptData)().Single(Function(f) f.HeadName = "收益预测表")
         frm.cfgTableData(1, 3) = 1200.0
-        Dim strFile As String = Path.Combine(m_Root, "收益预测表.xls")
+        Dim strFile As String = Path.Combine(DataDir, "收益预测表.xls")
 
         ' What 导出 runs once the file is chosen.
         Dim m As Reflection.MethodInfo = GetType(FrmReceiptData).GetMethod("ExportDataToXls", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
@@ -272,39 +194,30 @@ Public Class ExcelIOTests
         Assert.Equal({"项目", "第1年", "第2年"}, Enumerable.Range(1, 3).Select(Function(c) CStr(s(6, c).Value)).ToArray())
         Assert.Equal({"营业收入", "营业成本", "营业利润"}, Enumerable.Range(7, 3).Select(Function(r) CStr(s(r, 1).Value)).ToArray())
         Assert.Equal(1200.0, CDbl(s(7, 2).Value))
-        Assert.Empty(m_Boxes)
-    End Sub
-
-    ''' <summary>
-    ''' A dialog button whose DialogResult closes the dialog, clicked in the order of .NET: the
-    ''' Click handler first, then the close (Mono closes the dialog before the handler runs).
-    ''' </summary>
-    Private Shared Sub ClickThenClose(ByVal dlg As Form, ByVal btn As Button)
-        dlg.GetType().GetMethod(btn.Name & "_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(dlg, {btn, EventArgs.Empty})
-        dlg.DialogResult = btn.DialogResult
+        Assert.Empty(Boxes)
     End Sub
 
     <Fact>
     Public Sub MergedProjectSumsTheDetailRowsOfBothAfterRecalculation()
-        NewProject("P01")
+        NewProject("P01", "P01公司评估")
         AddDetailRows("表3", New Object() {"工商银行", 100.0, 100.0, 120.0})
         AddDetailRows("表4", New Object() {"交通银行", 20.0, 20.0, 20.0})
-        NewProject("P02")
+        NewProject("P02", "P02公司评估")
         AddDetailRows("表3", New Object() {"农业银行", 50.0, 50.0, 55.0})
         AddDetailRows("表4", New Object() {"建设银行", 80.0, 80.0, 80.0})
-        m_Main.mnuClosePrj.PerformClick()
+        Main.mnuClosePrj.PerformClick()
         Application.DoEvents()
-        m_Boxes.Clear()
+        Boxes.Clear()
 
         ' What UnitePrj runs once the check has passed: the merge dialog (new number, both
         ' projects), the new project's information, then recalculation and save.
-        Answer(Of frmUnionPrj)(Sub(f)
+        WhenShown(Of frmUnionPrj)(Sub(f)
                                    f.txtPrjNo.Text = "P03"
                                    f.lsbPrjList.SetSelected(f.lsbPrjList.Items.IndexOf("P01"), True)
                                    f.lsbPrjList.SetSelected(f.lsbPrjList.Items.IndexOf("P02"), True)
                                    ClickThenClose(f, f.btnOk)
                                End Sub)
-        Answer(Of frmPrjInfo)(Sub(f)
+        WhenShown(Of frmPrjInfo)(Sub(f)
                                   f.txtPI_SubjectName.Text = "合并评估"
                                   f.txtPI_Evaluater.Text = "张三,李四"
                                   f.btnOk.PerformClick()
@@ -316,7 +229,7 @@ Public Class ExcelIOTests
         CaculateAllTable(CACULATE_MENTHOD_HB, "")
         Assert.Equal(0, SavePrj(G_ProjectFileName, G_DataSet, Nothing))
 
-        Assert.Equal(Path.Combine(m_Root, "Data", "P03.zpg"), G_ProjectFileName)
+        Assert.Equal(DataFile("P03"), G_ProjectFileName)
         ' The sums as saved in the project file.
         Dim ds As New DataSet
         Assert.Equal(0, GetTableData(G_ProjectFileName, ds, New ArrayList({"表2", "表3"})))
@@ -325,12 +238,12 @@ Public Class ExcelIOTests
         Assert.Equal(100.0, CDbl(ds.Tables("表2").Select("COSRowNo=4").Single()("账面价值")))
         ' Each source project's rows follow a note row with its name (the question was answered yes).
         Assert.Equal({"P01公司评估", "工商银行", "P02公司评估", "农业银行"}, ds.Tables("表3").Select("", "COSRowNo").Select(Function(r) CString(r("开户银行"), "")).ToArray())
-        Assert.Equal({"是否需要在新项目中添加注释行说明？"}, m_Boxes.ToArray())
+        Assert.Equal({"是否需要在新项目中添加注释行说明？"}, Boxes.ToArray())
     End Sub
 
     <Fact>
     Public Sub SubmissionWorkbookCarriesTheSummaryAndDetailTables()
-        NewProject("P01")
+        NewProject("P01", "P01公司评估")
         AddDetailRows("表3", New Object() {"工商银行", 100.0, 100.0, 120.0})
         Dim strFile As String = CopyTemplate("上报表---宏模版.xls")
 
@@ -349,12 +262,12 @@ Public Class ExcelIOTests
         Assert.Equal("工商银行", b.Sheets("表3")(7, 1).Value)
         ' 表2's second page repeats the header rows.
         Assert.Equal("共 2 页 第 2 页", s2(51, 7).Value)
-        Assert.Empty(m_Boxes)
+        Assert.Empty(Boxes)
     End Sub
 
     <Fact>
     Public Sub ImportsRefuseAWrongWorkbookAndLeaveTheProjectAsItWas()
-        NewProject("P01")
+        NewProject("P01", "P01公司评估")
         AddDetailRows("表3", New Object() {"工商银行", 100.0, 100.0, 120.0})
         Dim strDetail As String = CopyTemplate("申报表---宏模版.xls")
         Assert.Equal(0, ToExcelFile(strDetail, G_DataSet, New ArrayList({"表3"}), 0))
@@ -375,16 +288,16 @@ Public Class ExcelIOTests
         Assert.Equal(-1, FromExcelFile(strDeclare, G_DataSet))
 
         Assert.Equal({"并非申报表格式的Excel文件，不允许导入！", "并非明细表格式的Excel文件，不允许导入！",
-                      "申报表文件导入失败：不同模版之间不允许导入 ！", "在导入申报表文件时请不要试图打开任何Excel文件！"}, m_Boxes.ToArray())
+                      "申报表文件导入失败：不同模版之间不允许导入 ！", "在导入申报表文件时请不要试图打开任何Excel文件！"}, Boxes.ToArray())
         Assert.Equal({"工商银行"}, G_DataSet.Tables("表3").Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("开户银行"))).ToArray())
     End Sub
 
     <Fact>
     Public Sub HiddenFinanceImportReadsTheFirstSheetIntoTheChosenTable()
-        NewProject("P01")
-        Assert.False(m_Main.mnuFinanceDataIn.Visible)
-        Assert.False(m_Main.mnuImportGZDG.Visible)
-        Dim strFile As String = Path.Combine(m_Root, "财务.xls")
+        NewProject("P01", "P01公司评估")
+        Assert.False(Main.mnuFinanceDataIn.Visible)
+        Assert.False(Main.mnuImportGZDG.Visible)
+        Dim strFile As String = Path.Combine(DataDir, "财务.xls")
         Dim src As New C1XLBook()
         Dim s As XLSheet = src.Sheets(0)
         s(0, 0).Value = "银行" : s(0, 1).Value = "余额"
@@ -394,7 +307,7 @@ Public Class ExcelIOTests
 
         ' What DataImprt.xlsDataImport opens once the file and the table (表3) are chosen.
         Dim xl As New Excel.Application()
-        Answer(Of FrmExceltoAccess)(Sub(f)
+        WhenShown(Of FrmExceltoAccess)(Sub(f)
                                         f.C1FlexGrid1(1, 1) = "银行"
                                         f.C1FlexGrid1(2, 1) = "余额"
                                         ClickThenClose(f, f.btnImportAccess)
@@ -405,26 +318,26 @@ Public Class ExcelIOTests
         Assert.Equal(0, GetTableData(G_ProjectFileName, ds, New ArrayList({"表3"})))
         Assert.Equal({"工商银行", "农业银行"}, ds.Tables("表3").Select("", "COSRowNo").Select(Function(r) CStr(r("开户银行"))).ToArray())
         Assert.Equal({100.0, 50.0}, ds.Tables("表3").Select("", "COSRowNo").Select(Function(r) CDbl(r("账面价值"))).ToArray())
-        Assert.Equal({"导入数据成功！"}, m_Boxes.ToArray())
+        Assert.Equal({"导入数据成功！"}, Boxes.ToArray())
     End Sub
 
     <Fact>
     Public Sub HiddenWorkingPaperImportWarnsWithoutItsLinkDatabase()
-        NewProject("P01")
-        G_RegInfo.strIESysRunPath = m_Root
+        NewProject("P01", "P01公司评估")
+        G_RegInfo.strIESysRunPath = DataDir
         ' Shown as mnuImportGZDG_Click shows it, without waiting on it.
         Dim f As New frmImpZCPG()
         f.Show()
         Application.DoEvents()
 
-        Assert.Equal({"未能找到工作底稿和资产评估的关联数据库！"}, m_Boxes.ToArray())
+        Assert.Equal({"未能找到工作底稿和资产评估的关联数据库！"}, Boxes.ToArray())
         Assert.Equal(0, f.lstPrjList.Items.Count)
         f.Close()
     End Sub
 
     <Fact>
     Public Sub IncomeTablesExportAndChangedFileImports()
-        NewProject("P01")
+        NewProject("P01", "P01公司评估")
         Dim tbl As DataTable = G_DataSet.Tables("收益预测表")
         tbl.Select("", "RowNo")(0)("第1年") = 1200.0
         Assert.Equal(0, SavePrj(G_ProjectFileName, G_DataSet, Nothing))
@@ -444,26 +357,9 @@ Public Class ExcelIOTests
         b.Save(strFile)
 
         ' What ImportCosData(1) runs once the check has passed and the file is chosen.
-        Answer(Of frmTableSelect)(Sub(f) f.btnOk.PerformClick())
+        WhenShown(Of frmTableSelect)(Sub(f) f.btnOk.PerformClick())
         Assert.Equal(0, ImportExcelFile_Income(strFile))
 
         Assert.Equal(1500.0, CDbl(G_DataSet.Tables("收益预测表").Select("", "RowNo")(0)("第1年")))
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        m_Driver.Stop()
-        For Each f As Form In m_Main.MdiChildren
-            f.Dispose()
-        Next
-        G_ProjectFileName = ""
-        G_DataSet = Nothing
-        m_Main.Dispose()
-        ' Connections the program leaves to the finalizer let go of the files before the next test.
-        GC.Collect()
-        GC.WaitForPendingFinalizers()
-        Try
-            Directory.Delete(m_Root, True)
-        Catch
-        End Try
     End Sub
 End Class
