@@ -26,7 +26,7 @@ Public Class MarketMethodTests
     End Sub
 
     Private Shared Function ProjectData(ByVal frm As frmTrial_Market) As DataSet
-        Return CType(GetType(frmTrial_Market).GetField("m_dsSJ_PrjInf", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm), DataSet)
+        Return CType(Member(frm, "m_dsSJ_PrjInf"), DataSet)
     End Function
 
     <Fact>

@@ -84,7 +84,7 @@ Public MustInherit Class ProjectFixture
         AddReceiptTable(ds)
         Assert.Equal(0, NewDB(prj, ds, False))
         G_PrjUsedTemplate = tpl
-        GetType(frmMain).GetMethod("MenuOpenClick_Sub", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Main, {prj, "", ""})
+        CallPrivate(Main, "MenuOpenClick_Sub", prj, "", "")
         Assert.Equal(prj, G_ProjectFileName)
         Assert.Empty(Boxes)
     End Sub

@@ -71,7 +71,7 @@ Public Class ReportTests
 
         CallPrivate(f, "frmDoc_Button_Click", BTN_DEL)
         Assert.False(File.Exists(report))
-        Dim ds As DataSet = GetType(frmDoc).GetField("m_dsDoc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)
+        Dim ds As DataSet = Member(f, "m_dsDoc")
         Assert.Empty(ds.Tables("DOC_DocManager").Select())
     End Sub
 

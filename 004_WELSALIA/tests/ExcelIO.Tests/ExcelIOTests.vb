@@ -186,8 +186,7 @@ Public Class ExcelIOTests
         Dim strFile As String = Path.Combine(DataDir, "收益预测表.xls")
 
         ' What 导出 runs once the file is chosen.
-        Dim m As Reflection.MethodInfo = GetType(FrmReceiptData).GetMethod("ExportDataToXls", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-        Assert.Equal(0, CInt(m.Invoke(frm, {strFile})))
+        Assert.Equal(0, CInt(CallPrivate(frm, "ExportDataToXls", strFile)))
 
         Dim s As XLSheet = Book(strFile).Sheets(0)
         Assert.Equal("收益预测表", s.Name)

@@ -17,7 +17,7 @@ Public Class PhysicalAdjustTests
             r("清查状态") = v(3)
             t6.Rows.Add(r)
         Next
-        GetType(frmMain).GetMethod("CheckAdjustCollect", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Main, Nothing)
+        CallPrivate(Main, "CheckAdjustCollect")
         Application.DoEvents()
         Dim frm As frmAdjust = Main.MdiChildren.OfType(Of frmAdjust)().Single()
         PressButton(frm, 1)   ' 实物资产清查调整汇总

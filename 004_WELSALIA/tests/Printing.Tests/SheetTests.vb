@@ -30,7 +30,7 @@ Public Class SheetTests
     End Sub
 
     Private Function OpenAdjust() As frmAdjust
-        GetType(frmMain).GetMethod("CheckAdjustCollect", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Main, Nothing)
+        CallPrivate(Main, "CheckAdjustCollect")
         Application.DoEvents()
         Return Main.MdiChildren.OfType(Of frmAdjust)().Single()
     End Function
