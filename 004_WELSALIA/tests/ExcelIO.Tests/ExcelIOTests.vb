@@ -211,16 +211,16 @@ Public Class ExcelIOTests
         ' What UnitePrj runs once the check has passed: the merge dialog (new number, both
         ' projects), the new project's information, then recalculation and save.
         WhenShown(Of frmUnionPrj)(Sub(f)
-                                   f.txtPrjNo.Text = "P03"
-                                   f.lsbPrjList.SetSelected(f.lsbPrjList.Items.IndexOf("P01"), True)
-                                   f.lsbPrjList.SetSelected(f.lsbPrjList.Items.IndexOf("P02"), True)
-                                   ClickThenClose(f, f.btnOk)
-                               End Sub)
+                                      f.txtPrjNo.Text = "P03"
+                                      f.lsbPrjList.SetSelected(f.lsbPrjList.Items.IndexOf("P01"), True)
+                                      f.lsbPrjList.SetSelected(f.lsbPrjList.Items.IndexOf("P02"), True)
+                                      ClickThenClose(f, f.btnOk)
+                                  End Sub)
         WhenShown(Of frmPrjInfo)(Sub(f)
-                                  f.txtPI_SubjectName.Text = "合并评估"
-                                  f.txtPI_Evaluater.Text = "张三,李四"
-                                  f.btnOk.PerformClick()
-                              End Sub)
+                                     f.txtPI_SubjectName.Text = "合并评估"
+                                     f.txtPI_Evaluater.Text = "张三,李四"
+                                     f.btnOk.PerformClick()
+                                 End Sub)
         Assert.Equal(DialogResult.OK, New frmUnionPrj(2).ShowDialog())
         CreateFormularIndexTable(G_DataSet)
         CreateReFormularIndexTable(G_DataSet)
@@ -307,10 +307,10 @@ Public Class ExcelIOTests
         ' What DataImprt.xlsDataImport opens once the file and the table (表3) are chosen.
         Dim xl As New Excel.Application()
         WhenShown(Of FrmExceltoAccess)(Sub(f)
-                                        f.C1FlexGrid1(1, 1) = "银行"
-                                        f.C1FlexGrid1(2, 1) = "余额"
-                                        ClickThenClose(f, f.btnImportAccess)
-                                    End Sub)
+                                           f.C1FlexGrid1(1, 1) = "银行"
+                                           f.C1FlexGrid1(2, 1) = "余额"
+                                           ClickThenClose(f, f.btnImportAccess)
+                                       End Sub)
         Assert.Equal(DialogResult.OK, New FrmExceltoAccess("表3", strFile, xl.Workbooks.Open(strFile)).ShowDialog())
 
         Dim ds As New DataSet

@@ -29,11 +29,11 @@ Public Class ProjectJobsTests
         Dim written As Date = File.GetLastWriteTimeUtc(DataFile("J10A"))
         Dim dlgResult As DialogResult
         WhenShown(Of frmNewPrj)(Sub(f)
-                                 f.txtPrjNo.Text = "J10A"
-                                 f.btnOk.PerformClick()
-                                 dlgResult = f.DialogResult
-                                 f.btnCancel.PerformClick()
-                             End Sub)
+                                    f.txtPrjNo.Text = "J10A"
+                                    f.btnOk.PerformClick()
+                                    dlgResult = f.DialogResult
+                                    f.btnCancel.PerformClick()
+                                End Sub)
         Main.mnuNewOpen.PerformClick()
 
         Assert.Equal({"该项目编号已经存在！"}, Boxes.ToArray())
@@ -45,9 +45,9 @@ Public Class ProjectJobsTests
     ''' <summary>打开项目 as a user picks the project from the list of the data folder.</summary>
     Private Sub OpenProject(ByVal strNo As String)
         WhenShown(Of frmOpenPrjNew)(Sub(f)
-                                     f.lsbPrjList.SelectedItem = strNo
-                                     f.btnOk.PerformClick()
-                                 End Sub)
+                                        f.lsbPrjList.SelectedItem = strNo
+                                        f.btnOk.PerformClick()
+                                    End Sub)
         Main.mnuOpen.PerformClick()
         Application.DoEvents()
     End Sub
@@ -70,9 +70,9 @@ Public Class ProjectJobsTests
     Public Sub EditedInfoAndSavedValuesAreThereAfterCloseAndReopen()
         NewProject("J10A", "甲公司评估")
         WhenShown(Of frmPrjInfo)(Sub(f)
-                                  f.txtPI_SubjectName.Text = "乙公司评估"
-                                  f.btnOk.PerformClick()
-                              End Sub)
+                                     f.txtPI_SubjectName.Text = "乙公司评估"
+                                     f.btnOk.PerformClick()
+                                 End Sub)
         Main.mnuInfoPrj.PerformClick()
         Assert.Equal("乙公司评估", ReadTable("INF_ProjectInf", DataFile("J10A")).Rows(0)("PISubjectName"))
 
@@ -144,18 +144,18 @@ Public Class ProjectJobsTests
 
     Private Sub BackupDialog(ByVal mnu As MenuItem)
         WhenShown(Of frmManualBackUp)(Sub(f)
-                                       f.lstPrjName.SelectedItem = "J10A"
-                                       f.btnOk.PerformClick()
-                                       f.Close()
-                                   End Sub)
+                                          f.lstPrjName.SelectedItem = "J10A"
+                                          f.btnOk.PerformClick()
+                                          f.Close()
+                                      End Sub)
         mnu.PerformClick()
     End Sub
 
     Private Sub RenameProject(ByVal strName As String)
         WhenShown(Of frmPrjInfo)(Sub(f)
-                                  f.txtPI_SubjectName.Text = strName
-                                  f.btnOk.PerformClick()
-                              End Sub)
+                                     f.txtPI_SubjectName.Text = strName
+                                     f.btnOk.PerformClick()
+                                 End Sub)
         Main.mnuInfoPrj.PerformClick()
     End Sub
 
@@ -187,11 +187,11 @@ Public Class ProjectJobsTests
         CloseProject()
 
         WhenShown(Of FrmRenewAutoBackPrj)(Sub(f)
-                                           f.lstPrjName.SelectedItem = "J10A"
-                                           f.C1FGAutoBkPrjInfo.Row = 1
-                                           f.btnOk.PerformClick()
-                                           f.Close()
-                                       End Sub)
+                                              f.lstPrjName.SelectedItem = "J10A"
+                                              f.C1FGAutoBkPrjInfo.Row = 1
+                                              f.btnOk.PerformClick()
+                                              f.Close()
+                                          End Sub)
         Main.mnuRstAutoBkData.PerformClick()
 
         Assert.Equal("甲公司评估", ReadTable("INF_ProjectInf", DataFile("J10A")).Rows(0)("PISubjectName"))
@@ -203,10 +203,10 @@ Public Class ProjectJobsTests
         NewProject("J10A", "甲公司评估")
         NewProject("J10B", "乙公司评估")
         WhenShown(Of frmDelPrj)(Sub(f)
-                                 f.lsbPrjList.SelectedItem = "J10A"
-                                 f.btnDel.PerformClick()
-                                 f.btnCancel.PerformClick()
-                             End Sub)
+                                    f.lsbPrjList.SelectedItem = "J10A"
+                                    f.btnDel.PerformClick()
+                                    f.btnCancel.PerformClick()
+                                End Sub)
         Main.mnuDel.PerformClick()
 
         Assert.False(File.Exists(DataFile("J10A")))
@@ -219,14 +219,14 @@ Public Class ProjectJobsTests
     Public Sub ProtectLocksTheWholeProjectWithAPassword()
         NewProject("J10A", "甲公司评估")
         WhenShown(Of frmSysLock)(Sub(f)
-                                  f.rball.Checked = True
-                                  f.btnLock.PerformClick()
-                              End Sub)
+                                     f.rball.Checked = True
+                                     f.btnLock.PerformClick()
+                                 End Sub)
         WhenShown(Of frmPassword)(Sub(f)
-                                   f.txtNew1.Text = "abc"
-                                   f.txtNew2.Text = "abc"
-                                   f.btnOk.PerformClick()
-                               End Sub)
+                                      f.txtNew1.Text = "abc"
+                                      f.txtNew2.Text = "abc"
+                                      f.btnOk.PerformClick()
+                                  End Sub)
         Main.mnuProtectPrj.PerformClick()
 
         Assert.Equal(2, CInt(G_DataSet.Tables("INF_ProjectInf").Rows(0)("PISubjectLock")))
