@@ -559,6 +559,9 @@ Public Class frmNewPrj
                 rbnOpenPrj.Enabled = False
                 gbxOpenPrjList.Text = USER_INFO_WARNING
                 rbnNewPrj.Select()
+                ' Select() checks the radio button only where the runtime does it for a hidden one (not Mono):
+                ' checking it switches to new mode and enables txtPrjNo through rbnOpenPrj_CheckedChanged.
+                rbnNewPrj.Checked = True
             End If
             dsTempSet.Dispose()
             m_bClose = True

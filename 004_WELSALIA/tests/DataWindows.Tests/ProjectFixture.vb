@@ -104,7 +104,8 @@ Public MustInherit Class ProjectFixture
     ''' <summary>新建项目 as a user answers its three dialogs: number, template, project information.</summary>
     Protected Sub NewProject(ByVal strNo As String, ByVal strName As String)
         WhenShown(Of frmNewPrj)(Sub(f)
-                                    f.txtPrjNo.Text = strNo
+                                    ' A user can type the number only into an enabled box.
+                                    If f.txtPrjNo.Enabled Then f.txtPrjNo.Text = strNo
                                     f.btnOk.PerformClick()
                                 End Sub)
         WhenShown(Of frmOpenTPL)(Sub(f) CType(f.Controls.Find("btnOk", True)(0), Button).PerformClick())
