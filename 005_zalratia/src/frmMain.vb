@@ -139,7 +139,7 @@ Public Class frmMain
                 Dim rowFind As DataRow
                 ' Walks from the bottom of the selection upward, so removing a row does not shift
                 ' the rows still to be visited.
-                For i = C1FlexGrid1.RowSel To C1FlexGrid1.Row Step -1
+                For i = C1FlexGrid1.Selection.BottomRow To C1FlexGrid1.Selection.TopRow Step -1
                     '删除时按住Ctrl或Shift键可选择要删除的多行，然后调用删除函数
                     '如果指定行为空但还没删除，则跳过此次循环，否则出错
                     If C1FlexGrid1.Rows(i) Is Nothing Then

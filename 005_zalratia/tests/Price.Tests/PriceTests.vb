@@ -158,7 +158,8 @@ Public Class PriceTests
         AddRecord(f, "丙", "3")
         Press(f, "保存")
         Dim strKept As String = CStr(f.C1FlexGrid1(3, 3))
-        f.C1FlexGrid1.Select(1, 1, 2, 1)
+        ' As a user selects: a click on row 2, then Shift+click on row 1.
+        f.C1FlexGrid1.Select(2, 1, 1, 1)
         Press(f, "删除")
         Assert.Equal({strKept}, Column(f, 3))
         Assert.Equal("1", f.C1FlexGrid1.Rows(1).Caption)
