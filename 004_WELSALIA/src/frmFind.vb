@@ -77,7 +77,7 @@ Public Class frmFind
             cmdReplaceAll.Enabled = True
         End If
         ' txtFind_TextChanged re-evaluates the buttons after this assignment.
-        txtFind.Text = RTrim(m_FlexGird(m_FlexGird.Row, m_FlexGird.Col))
+        txtFind.Text = RTrim(CString(m_FlexGird(m_FlexGird.Row, m_FlexGird.Col), ""))
     End Sub
 
     ''' <summary>
@@ -96,7 +96,7 @@ Public Class frmFind
     Private Sub frmFind_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.VisibleChanged
         If Me.Visible = True Then
             ' Each time the dialog is shown, the find text is refilled from the current cell.
-            txtFind.Text = RTrim(m_FlexGird(m_FlexGird.Row, m_FlexGird.Col))
+            txtFind.Text = RTrim(CString(m_FlexGird(m_FlexGird.Row, m_FlexGird.Col), ""))
         End If
     End Sub
 
@@ -348,7 +348,7 @@ Public Class frmFind
     Private Function ReplaceOneCell(ByVal strFindStr As String) As Integer
         Dim iPos As Integer
         Dim iReturn As Integer = 1
-        Dim strText As String = RTrim(m_FlexGird(m_FlexGird.Row, m_FlexGird.Col))
+        Dim strText As String = RTrim(CString(m_FlexGird(m_FlexGird.Row, m_FlexGird.Col), ""))
         Dim udCell As basStructDefine.StructUndoCell
         udCell.intRow = m_FlexGird.Row
         udCell.intCol = m_FlexGird.Col

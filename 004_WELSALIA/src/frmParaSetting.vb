@@ -91,11 +91,11 @@ Public Class frmParaSetting
     End Sub
 
     Private Sub btnOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOk.Click
-        ' Set before SaveData because btnOk's DialogResult closes the form right after this
-        ' handler. If SaveData sets the flag to 1, Closing cancels that close and the dialog stays
-        ' open.
+        ' Set before SaveData because the DialogResult set after it closes the form. If SaveData
+        ' sets the flag to 1, Closing cancels that close and the dialog stays open.
         m_intClose = 2
         SaveData()
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     ''' <summary>
@@ -108,6 +108,7 @@ Public Class frmParaSetting
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         ' Cancel closes without the prompt, and edits in the controls are dropped.
         m_intClose = 2
+        Me.DialogResult = DialogResult.Cancel
     End Sub
 
     Private Sub frmParaSetting_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing

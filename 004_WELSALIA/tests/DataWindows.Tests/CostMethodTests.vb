@@ -125,4 +125,23 @@ Public Class CostMethodTests
         Assert.Equal({"建设银行"}, frm.DataTable.Select().Select(Function(r) CStr(r("开户银行"))).ToArray())
         Assert.Equal({200.0, 2.0}, {CDbl(frm.DataTable.Select()(0)("账面价值")), CDbl(frm.DataTable.Select()(0)("COSRowNo"))})
     End Sub
+
+    <Fact>
+    Public Sub FindOpenedOnAnEmptyCellFindsTheTypedText()
+        Dim frm As FrmDataChild = OpenTable("表3")
+        Dim g As C1FlexGrid = frm.cfgTableData
+        Dim col = Function(f As String) Enumerable.Range(1, g.Cols.Count - 1).First(Function(c) CStr(g(0, c)) = f)
+        PressButton(frm, 4)  ' 添加行
+        Type(g, 1, col("开户银行"), "工商银行")
+        g.Select(1, col("账面价值"))
+        PressButton(frm, 2)  ' 查找
+        Dim dlg As frmFind = Application.OpenForms.OfType(Of frmFind)().Single(Function(f) f.Visible)
+        dlg.chkOnlyCol.Checked = False
+        dlg.txtFind.Text = "工商"
+        dlg.cmdFindNext.PerformClick()
+
+        Assert.Equal({1, col("开户银行")}, {g.Row, g.Col})
+        Assert.Empty(Boxes)
+        dlg.Dispose()
+    End Sub
 End Class

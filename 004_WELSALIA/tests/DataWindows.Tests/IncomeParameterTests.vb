@@ -6,7 +6,7 @@ Public Class IncomeParameterTests
     Public Sub IncomeYearsAreSavedToTheProject()
         WhenShown(Of frmParaSetting)(Sub(dlg)
                                          dlg.txtlimited.Text = "8"
-                                         ClickThenClose(dlg, dlg.btnOk)
+                                         dlg.btnOk.PerformClick()
                                      End Sub)
         Main.mnuParaSetting.PerformClick()
 
@@ -19,10 +19,10 @@ Public Class IncomeParameterTests
     Public Sub FewerIncomeYearsThanForecastYearsAreRefused()
         WhenShown(Of frmParaSetting)(Sub(dlg)
                                          dlg.txtlimited.Text = "3"
-                                         ClickThenClose(dlg, dlg.btnOk)
+                                         dlg.btnOk.PerformClick()
                                          Application.DoEvents()
                                          Assert.True(dlg.Visible)
-                                         ClickThenClose(dlg, dlg.btnCancel)
+                                         dlg.btnCancel.PerformClick()
                                      End Sub)
         Main.mnuParaSetting.PerformClick()
 
