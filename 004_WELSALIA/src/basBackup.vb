@@ -465,9 +465,8 @@ Module basBackup
         Try
             Dim mstm As New System.IO.MemoryStream
             Dim mstm1 As New System.IO.MemoryStream
-            ' IgnoreSchema stores data only. On restore, ReadXml infers the schema, so column
-            ' types are not kept and tables without rows do not come back.
-            dsToXml.WriteXml(mstm, XmlWriteMode.IgnoreSchema)
+            ' The schema goes with the data, so ReadXml restores column types and empty tables.
+            dsToXml.WriteXml(mstm, XmlWriteMode.WriteSchema)
             Dim bytXMLArray() As Byte = mstm.ToArray
             Dim iXmlLen As Integer  '定义xML的长度
 

@@ -70,6 +70,7 @@ Module basDBInOut
             objAccessDB.DBName = strUnCryptFileName
             '2004/06/30  如果块储存文件存在(非新项目) 则调用解密函数解密
             If blnIsNewDataBase Then
+                Directory.CreateDirectory(Path.GetDirectoryName(strEnCryptFileName))
                 If objAccessDB.CreateDatabase <> 0 Then
                     Return 1
                 End If

@@ -174,6 +174,8 @@ Public Class ProjectJobsTests
 
         Assert.Equal("甲公司评估", ReadTable("INF_ProjectInf", DataFile("J10A")).Rows(0)("PISubjectName"))
         Assert.Equal({"项目J10A备份成功", "当前目录下找到与""J10A""相同文件名的项目文件，是否覆盖？", "项目J10A数据恢复成功"}, Boxes.ToArray())
+        OpenProject("J10A")
+        Assert.Equal(DataFile("J10A"), G_ProjectFileName)
     End Sub
 
     <Fact>
@@ -251,6 +253,8 @@ Public Class ProjectJobsTests
             Assert.Equal(DataFile("J10A"), G_ProjectFileName)
 
             BoxAnswer = DialogResult.OK
+            ' A fresh installation has no backup folder yet.
+            Directory.Delete(Path.Combine(DataDir, "Backup"), True)
             Main.mnuExit.PerformClick()
 
             Assert.Equal({"确定要退出本系统吗？", "确定要退出本系统吗？"}, Boxes.ToArray())
