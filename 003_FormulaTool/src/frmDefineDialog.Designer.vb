@@ -246,6 +246,8 @@ Partial Class frmDefineDialog
         '
         Me.AutoScaleBaseSize = New System.Drawing.Size(6, 14)
         Me.CancelButton = Me.btnCancel
+        ' Mono gives the CancelButton DialogResult.Cancel, which closes before btnCancel_Click sets its flags.
+        Me.btnCancel.DialogResult = System.Windows.Forms.DialogResult.None
         Me.ClientSize = New System.Drawing.Size(502, 317)
         Me.Controls.Add(Me.GroupBox1)
         Me.Controls.Add(Me.c1fgVariable)

@@ -1069,15 +1069,13 @@ err:
         Dim j As Integer
         Dim Style As CellStyle
 
-        ' Committing first leaves no row in the Added state. Delete then only marks each row
-        ' Deleted instead of removing it from Rows, which keeps the For Each loops below valid.
-        m_dsFormula.AcceptChanges()
-
-        For Each tmpRow In m_dsFormula.Tables("FML_GroupingTable(GT)").Rows
+        ' The loops run over a copy of the rows (Select), since Delete removes Added rows from
+        ' Rows. Pending edits stay pending, so a Save deletes the rows as they are in the file.
+        For Each tmpRow In m_dsFormula.Tables("FML_GroupingTable(GT)").Select()
             tmpRow.Delete()
         Next
 
-        For Each tmpRow In m_dsFormula.Tables("FML_FormulaTable(FT)").Rows
+        For Each tmpRow In m_dsFormula.Tables("FML_FormulaTable(FT)").Select()
             tmpRow.Delete()
         Next
 
@@ -1116,16 +1114,13 @@ err:
             intIF = MsgBox("导入公式将清除现有公式，确定要导入？", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "提示：")
             If intIF = MsgBoxResult.Yes Then
                 strFileName = openFileDlg.FileName
-                ' Committing first leaves no row in the Added state. Delete then only marks rows
-                ' Deleted rather than removing them from Rows, so the two For Each loops can
-                ' enumerate safely.
-                m_dsFormula.AcceptChanges()
-
-                For Each tmpRow In m_dsFormula.Tables("FML_GroupingTable(GT)").Rows
+                ' As in cmdClear, the loops run over a copy of the rows and pending edits stay
+                ' pending.
+                For Each tmpRow In m_dsFormula.Tables("FML_GroupingTable(GT)").Select()
                     tmpRow.Delete()
                 Next
 
-                For Each tmpRow In m_dsFormula.Tables("FML_FormulaTable(FT)").Rows
+                For Each tmpRow In m_dsFormula.Tables("FML_FormulaTable(FT)").Select()
                     tmpRow.Delete()
                 Next
 

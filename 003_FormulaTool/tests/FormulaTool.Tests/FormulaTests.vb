@@ -117,12 +117,12 @@ Public Class FormulaTests
         Return f
     End Function
 
-    Private Sub Define(ByVal f As frmFormula, ByVal iRow As Integer, ByVal strFormula As String)
+    Private Sub Define(ByVal f As frmFormula, ByVal iRow As Integer, ByVal strFormula As String, Optional ByVal bCancel As Boolean = False)
         WhenShown(Function(x) TypeOf x Is frmDefineDialog,
                   Sub(x)
                       Dim dlg = CType(x, frmDefineDialog)
                       dlg.txtFormula.Text = strFormula
-                      dlg.btnOk.PerformClick()
+                      If bCancel Then dlg.btnCancel.PerformClick() Else dlg.btnOk.PerformClick()
                   End Sub)
         f.c1fgFormulaView.Row = iRow
         GetType(Control).GetMethod("OnDoubleClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f.c1fgFormulaView, {EventArgs.Empty})
@@ -160,6 +160,16 @@ Public Class FormulaTests
         f.c1fgCompute(2, 2) = "5"
         f.btnCompute.PerformClick()
         Assert.Equal(12.0, CDbl(f.txtResult.Text))
+    End Sub
+
+    <Fact>
+    Public Sub Define_Cancel_KeepsTheFormula_WithoutAsking()
+        Dim f = StartWithOutline()
+        Define(f, 2, "[a]+1")
+        Answer(DialogResult.Yes)
+        Define(f, 2, "[b]", True)
+        Assert.Empty(m_messages)
+        Assert.Equal("=[a]+1", f.c1fgFormulaView(2, 3))
     End Sub
 
     <Fact>
@@ -243,6 +253,7 @@ Public Class FormulaTests
         f.Close()
         f = Start()
         Assert.Equal({"A", " x", "B", "C", " y"}, Outline(f))
+        TypeName(f, 1, "A2")
         Command(f, "cmdClear_Click", 1)
         Assert.Empty(Outline(f))
         Answer(DialogResult.Yes)
@@ -271,11 +282,17 @@ Public Class FormulaTests
         Assert.True(Data(f).HasChanges)
         Dim g = Start()
         TypeName(g, 1, "Old")
+        Answer(DialogResult.Yes)
+        Command(g, "cmdSave_Click", 1)
+        TypeName(g, 1, "Old2")
         WhenShown(Function(x) x.GetType().Name = "DialogForm", Sub(x) ChooseFile(x, strFile))
         Answer(DialogResult.Yes)
         Command(g, "cmdImport_Click", 1)
         Assert.Equal({"A", " x", "B", "C", " y"}, Outline(g))
         Assert.Equal("=[a]+1", g.c1fgFormulaView(2, 3))
+        Answer(DialogResult.Yes)
+        g.Close()
+        Assert.Equal({"A", " x", "B", "C", " y"}, Outline(Start()))
     End Sub
 
     ''' <summary>Types the file name into a file dialog and presses its open button.</summary>
