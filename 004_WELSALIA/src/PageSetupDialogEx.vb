@@ -49,7 +49,8 @@ Public NotInheritable Class PageSetupDialogEx
 
 			' convert the margin settings from hundredths of an inch to tenths of a millimeter
 			' PrinterUnitConvert class is a tool intended for this purpose.
-			If IsMetric Then
+			' Only the Windows dialog reads them so; Mono's dialog takes hundredths of an inch.
+			If IsMetric AndAlso Environment.OSVersion.Platform = PlatformID.Win32NT Then
 				dlg.Document.DefaultPageSettings.Margins = PrinterUnitConvert.Convert(dlg.Document.DefaultPageSettings.Margins, PrinterUnit.Display, PrinterUnit.TenthsOfAMillimeter)
 			End If
 

@@ -200,6 +200,9 @@ Public Class PreviewTests
         ' The report is laid out again with the margins the dialog stored (hundredths of an inch).
         Dim m As Drawing.Printing.Margins = frm.c1rMainReport.Document.DefaultPageSettings.Margins
         Assert.NotNull(dialog())
+        ' OK on unchanged margins keeps them (Mono's dialog rounds them to whole millimetres).
+        Assert.InRange(m.Left, 78, 80)
+        Assert.InRange(m.Top, 58, 60)
         Assert.Equal(1440 * m.Left / 100, frm.c1rMainReport.Layout.MarginLeft, 1)
         Assert.Equal(1440 * m.Top / 100, frm.c1rMainReport.Layout.MarginTop, 1)
         Assert.NotEqual(720.0, frm.c1rMainReport.Layout.MarginLeft, 1)
