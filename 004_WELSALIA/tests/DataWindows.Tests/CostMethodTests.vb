@@ -141,6 +141,11 @@ Public Class CostMethodTests
         dlg.cmdFindNext.PerformClick()
 
         Assert.Equal({1, col("开户银行")}, {g.Row, g.Col})
+        ' The found cell shows highlighted while the dialog has the focus (frmFind sets HighLight Always).
+        Dim hl As Integer = g.Styles("Highlight").BackColor.ToArgb()
+        Dim bmp As New Drawing.Bitmap(g.Width, g.Height)
+        g.DrawToBitmap(bmp, New Drawing.Rectangle(Drawing.Point.Empty, g.Size))
+        Assert.True(Enumerable.Range(0, bmp.Width * bmp.Height).Any(Function(i) bmp.GetPixel(i Mod bmp.Width, i \ bmp.Width).ToArgb() = hl))
         Assert.Empty(Boxes)
         dlg.Dispose()
     End Sub
