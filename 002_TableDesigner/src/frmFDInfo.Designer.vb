@@ -161,7 +161,6 @@ Partial Public Class frmFDInfo
         '
         'btnOK
         '
-        Me.btnOK.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.btnOK.Font = New System.Drawing.Font("宋体", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(134, Byte))
         Me.btnOK.ForeColor = System.Drawing.SystemColors.WindowText
         Me.btnOK.Location = New System.Drawing.Point(273, 92)

@@ -354,17 +354,20 @@ Partial Public Class frmFDInfo
         End If
 
         m_bClose = True
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         ' Cancel always lets the form close.
         m_bClose = True
+        ' Mono raises the close events before this handler; closing again now goes through.
+        Me.DialogResult = DialogResult.Cancel
     End Sub
 
     Private Sub frmFDInfo_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
-        ' A failed check in btnOK_Click sets m_bClose to False, which cancels the close that the
-        ' OK DialogResult triggers. The flag is then reset, so the next close attempt goes through
-        ' unless it is blocked again.
+        ' btnOK_Click closes with DialogResult OK only after its checks pass. A failed check sets
+        ' m_bClose to False, which cancels the next close once. The flag is then reset, so the
+        ' next close attempt goes through unless it is blocked again.
         e.Cancel = Not m_bClose
         m_bClose = True
     End Sub

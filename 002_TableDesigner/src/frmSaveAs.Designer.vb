@@ -53,7 +53,6 @@ Partial Class frmSaveAs
         '
         'btnOk
         '
-        Me.btnOk.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.btnOk.Location = New System.Drawing.Point(92, 41)
         Me.btnOk.Name = "btnOk"
         Me.btnOk.Size = New System.Drawing.Size(80, 22)

@@ -14,8 +14,8 @@ Public Class frmSaveAs
     Private m_strNewTEUName As String
 
     ''' <summary>
-    ''' Closing is cancelled while this is False. btnOk closes the form through its DialogResult, so
-    ''' a failed check sets this False to keep the dialog open.
+    ''' Closing is cancelled while this is False. btnOk_Click closes the form with DialogResult OK only
+    ''' after its checks pass (Mono raises the close events as soon as DialogResult is set).
     ''' </summary>
     Private m_bClose As Boolean
 
@@ -74,10 +74,13 @@ Public Class frmSaveAs
         m_strNewTEUName = RTrim(txtNewTENM.Text)
 
         m_bClose = True
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub btnCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         m_bClose = True
+        ' Mono raises the close events before this handler; closing again now goes through.
+        Me.DialogResult = DialogResult.Cancel
     End Sub
 
     Private Sub frmSaveAs_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing

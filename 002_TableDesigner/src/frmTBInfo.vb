@@ -199,7 +199,7 @@ Partial Public Class frmTBInfo
         If RTrim(txtTB_name.Text) = "" Then
             MsgBox(USW_TBNM_IS_NULL, MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly, Me.Text)
             txtTB_name.Focus()
-            ' Keeps the dialog open after the message; see frmTBInfo_Closing.
+            ' The dialog stays open after the message: DialogResult is set only at the end.
             m_bClose = False
             Exit Sub
         End If
@@ -325,13 +325,14 @@ Partial Public Class frmTBInfo
             End If
         End If
         m_bClose = True
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     '关闭时判断 |>
     Private Sub frmTBInfo_Closing(ByVal sender As Object, ByVal e As CancelEventArgs) Handles MyBase.Closing
-        ' Clicking OK closes the form through its DialogResult, so a failed check in btnOK_Click
-        ' clears m_bClose to cancel that close. The flag is set back to True here so the next
-        ' close attempt is allowed.
+        ' btnOK_Click closes the form with DialogResult OK only after its checks pass; a failed
+        ' check clears m_bClose, which cancels the next close once. The flag is set back to True
+        ' here so the close attempt after that is allowed.
         e.Cancel = Not m_bClose
         m_bClose = True
     End Sub
@@ -339,6 +340,8 @@ Partial Public Class frmTBInfo
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         ' Resets the flag so Cancel always closes, even after a failed OK.
         m_bClose = True
+        ' Mono raises the close events before this handler; closing again now goes through.
+        Me.DialogResult = DialogResult.Cancel
     End Sub
 
     Private Sub txtTB_rm_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)

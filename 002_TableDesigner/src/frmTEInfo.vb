@@ -108,18 +108,21 @@ Public Class frmTEInfo
 
         Me.Cursor = Cursors.Default
         m_bClose = True
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         m_bClose = True
+        ' Mono raises the close events before this handler; closing again now goes through.
+        Me.DialogResult = DialogResult.Cancel
     End Sub
 
 
 
     ''' <summary>
-    ''' btnOK has DialogResult.OK, so every OK click tries to close the dialog. A failed check sets
-    ''' m_bClose to False, and this keeps the dialog open. The flag is then reset so a later close
-    ''' from the title bar still works.
+    ''' btnOK_Click closes the dialog with DialogResult OK only after its checks pass. A failed check
+    ''' sets m_bClose to False, which cancels the next close once. The flag is then reset so a later
+    ''' close from the title bar still works.
     ''' </summary>
     Private Sub frmTEInfo_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         e.Cancel = Not m_bClose

@@ -278,7 +278,9 @@ Partial Public Class frmTableDsnMain
             m_intREIsCalcNull = CInt(frmTmpt.GetREInf)
             m_intROIsAllowEdit = CInt(frmTmpt.GetROInf)
             If m_strFormula <> "" Then m_bDbClick = True
-
+            ' Mono gives the focus back to the grid only after this handler, too late for the grid
+            ' to open its editor on the cell after the double click.
+            c1fgDataView.Focus()
         End If
 
     End Sub

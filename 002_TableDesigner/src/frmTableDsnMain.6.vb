@@ -396,7 +396,9 @@ Partial Public Class frmTableDsnMain
     End Sub
 
     Private Sub c1fgTblView_LostFocus(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles c1fgTblView.LostFocus
-        ' With the table grid unfocused, none of its table commands are available.
+        ' With the table grid unfocused, none of its table commands are available. Mono gives the
+        ' focus to an open menu of the main menu (another window); the commands stay for it.
+        If Form.ActiveForm IsNot Me Then Exit Sub
         cmdNewTbl.Enabled = False
         cmdDelTbl.Enabled = False
         cmdShowSub.Enabled = False

@@ -64,7 +64,9 @@ Partial Public Class frmTableDsnMain
         End If
     End Sub
     Private Sub c1fgFldView_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles c1fgFldView.LostFocus
-        ' GotFocus turns these back on only when the grid is enabled.
+        ' GotFocus turns these back on only when the grid is enabled. Mono gives the focus to an
+        ' open menu of the main menu (another window); the commands stay for it.
+        If Form.ActiveForm IsNot Me Then Exit Sub
         cmdNewFld.Enabled = False
         cmdDelFld.Enabled = False
         cmdFDInfo.Enabled = False

@@ -61,6 +61,7 @@ Partial Public Class frmTableDsnMain
 				' Pasting is refused unless the target grid is the same one the last copy or cut
 				' came from (StrComp returns 0 on a match).
 				If StrComp(Flex.Name, m_PasteFlexName) = 0 Then '名称相同，可黏贴
+					' Read as UnicodeText: Mono hands a System.String request the text narrowed to Latin-1.
 					idtobj = System.Windows.Forms.Clipboard.GetDataObject
 					If idtobj.GetDataPresent(Type.GetType("System.String")) Then
 						If StrComp(Flex.Name, "c1fgDataView") = 0 Then '数据编辑表格
@@ -69,8 +70,8 @@ Partial Public Class frmTableDsnMain
 							' holds. The selection is then collapsed to the anchor cell so the
 							' loops below count from Flex.Row and Flex.Col.
 							Flex.Select(Flex.Row, Flex.Col, Flex.Rows.Count - 1, Flex.Cols.Count - 1, False)
-							ObjValue = CStr(idtobj.GetData(Type.GetType("System.String")))
-							Flex.Clip = CStr(idtobj.GetData(Type.GetType("System.String")))
+							ObjValue = CStr(idtobj.GetData(DataFormats.UnicodeText))
+							Flex.Clip = CStr(idtobj.GetData(DataFormats.UnicodeText))
 							Flex.Select(Flex.Row, Flex.Col, False)
 
                             ' The extent comes from m_CopyRow and m_CopyCol, recorded at the last
@@ -83,7 +84,7 @@ Partial Public Class frmTableDsnMain
                             ShowDataView()
                         Else ' 表定义表格
                             Flex.Select(Flex.Row, 2, Flex.Rows.Count - 1, Flex.Cols.Count - 1, False)
-                            Flex.Clip = CStr(idtobj.GetData(Type.GetType("System.String")))
+                            Flex.Clip = CStr(idtobj.GetData(DataFormats.UnicodeText))
                             Flex.Select(Flex.Row, Flex.Col, False)
                             Select Case Flex.Name
                                 Case "c1fgFldView"

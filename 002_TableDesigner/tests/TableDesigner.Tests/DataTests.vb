@@ -93,15 +93,19 @@ Public Class DataTests
 
     <Fact>
     Public Sub FormulaBuilderPutsItsFormulaInTheCell()
-        d.Main.c1fgDataView.Select(1, 4)
+        Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = d.Main.c1fgDataView
+        grid.Focus()
+        grid.Select(1, 2)
         d.Answer(Of frmFormula)(Sub(f)
-                                    f.txtFormula.Text = "=[B1]+[C1]"
+                                    f.txtFormula.Text = "=[C1]+[D1]"
                                     f.cmdOK.PerformClick()
                                 End Sub)
-        d.Run("c1fgDataView_DoubleClick", d.Main.c1fgDataView, EventArgs.Empty)
-        d.Run("c1fgDataView_AfterEdit", d.Main.c1fgDataView, New C1.Win.C1FlexGrid.RowColEventArgs(1, 4))
+        ' A double click on the cell, then Enter to leave the cell's editor.
+        Cursor.Position = grid.PointToScreen(New Drawing.Point(grid.Cols(0).WidthDisplay + grid.Cols(1).WidthDisplay + 5, grid.Rows(0).Height + 5))
+        GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {EventArgs.Empty})
+        grid.FinishEditing()
 
-        Assert.Equal("=[B1]+[C1]", d.Main.c1fgDataView(1, 4))
+        Assert.Equal("=[C1]+[D1]", grid(1, 2))
         Assert.Equal(0, CInt(Relations().Single()("REFormulaState")))
     End Sub
 

@@ -81,8 +81,18 @@ Public Class Designer
 
     ''' <summary>Puts the table grid's cursor on a row, as a click on it does.</summary>
     Public Sub SelectTable(ByVal row As Integer)
+        Main.c1fgTblView.Focus()
         Main.c1fgTblView.Select(row, 2)
         Run("c1fgTblView_EnterCell")
+    End Sub
+
+    ''' <summary>Clicks an item of the main menu; under Mono the open menu takes the focus first.</summary>
+    Public Sub MenuClick(ByVal menu As String, ByVal item As String)
+        Dim m As ToolStripMenuItem = Main.C1MainMenu1.Items.OfType(Of ToolStripMenuItem)().Single(Function(i) i.Text.StartsWith(menu))
+        m.ShowDropDown()
+        m.DropDown.Focus()
+        m.DropDownItems.OfType(Of ToolStripMenuItem)().Single(Function(i) i.Text.StartsWith(item)).PerformClick()
+        m.HideDropDown()
     End Sub
 
     ''' <summary>Table > New table through frmTBInfo.</summary>

@@ -21,13 +21,13 @@ Public Class EditTests
     <Fact>
     Public Sub CopiedTableIsPastedUnderANewName()
         d.Main.ActiveControl = d.Main.c1fgTblView
-        d.SelectTable(3)
+        d.SelectTable(2)
         d.Run("cmdCopy_Click")
         d.SelectTable(4)
         d.Run("cmdPaste_Click")
 
-        Assert.Equal({"表1", "表2", "A", "A1"}, d.TableNames())
-        Assert.Single(m_dataSet.Tables("TableInf").Select("TBUName='A1'"))
+        Assert.Equal({"表1", "表2", "A", "表21"}, d.TableNames())
+        Assert.Single(m_dataSet.Tables("TableInf").Select("TBUName='表21'"))
     End Sub
 
     <Fact>

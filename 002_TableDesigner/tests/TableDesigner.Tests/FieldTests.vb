@@ -15,6 +15,7 @@ Public Class FieldTests
     End Function
 
     Private Sub SelectField(ByVal row As Integer)
+        d.Main.c1fgFldView.Focus()
         d.Main.c1fgFldView.Select(row, 2)
     End Sub
 
@@ -23,15 +24,20 @@ Public Class FieldTests
         d.NewTemplate("T1")
         d.SelectTable(1)
         SelectField(2)
+        Dim stayedOpen As Boolean
         d.Answer(Of frmFDInfo)(Sub(f)
+                                   f.txtFD_Name.Text = "账面价值"
+                                   f.btnOK.PerformClick()
+                                   stayedOpen = f.DialogResult = DialogResult.None
                                    f.txtFD_Name.Text = "新字段"
                                    f.btnOK.PerformClick()
                                End Sub)
-        d.Run("cmdNewFld_Click")
+        d.MenuClick("字段", "插入字段")
 
         Assert.Equal({"项目", "新字段", "账面价值", "调整后账面值", "评估价值", "增值额", "增值率%"}, FieldNames())
         Assert.Equal(Enumerable.Range(1, 7), FieldNames().Select(Function(n) CInt(m_dataSet.Tables("FieldInf").Select("FDName='" & n & "' AND TBUID='" & CString(d.Main.c1fgTblView(1, 1), "") & "'").Single()("FDDisplayNo"))))
-        Assert.Empty(d.Boxes)
+        Assert.True(stayedOpen)
+        Assert.Equal({"该字段名称已经存在！"}, d.Boxes)
     End Sub
 
     <Fact>

@@ -52,14 +52,17 @@ Public Class FileTests
         d.NewTemplate("T2")
         d.Run("cmdFileSave_Click")
         Dim oldId As Object = m_dataSet.Tables("TemplateInf").Rows(0)("TEUID")
+        Dim stayedOpen As Boolean
         d.Answer(Of frmSaveAs)(Sub(f)
                                    f.txtNewTENM.Text = "T1"
                                    f.btnOk.PerformClick()
+                                   stayedOpen = f.DialogResult = DialogResult.None
                                    f.txtNewTENM.Text = "T3"
                                    f.btnOk.PerformClick()
                                End Sub)
         d.Run("cmdFileSaveAs_Click")
 
+        Assert.True(stayedOpen)
         Assert.Equal({"该模版名称已经存在！"}, d.Boxes)
         Assert.True(IO.File.Exists(Tpl("T3")))
         Assert.Equal("表结构管理工具-T3", d.Main.Text)

@@ -32,7 +32,7 @@ Public Class TableTests
         d.SelectTable(5)
         d.Run("cmdDowngrd_Click")
         d.SelectTable(4)
-        d.Run("cmdDowngrd_Click")
+        d.MenuClick("表格", "降级")
 
         Assert.Equal(d.Table("A")("TBUID"), d.Table("B")("TBUIDUpLevel"))
         Assert.Equal(d.Table("B")("TBUID"), d.Table("C")("TBUIDUpLevel"))
@@ -83,12 +83,18 @@ Public Class TableTests
         d.NewTemplate("T1")
         d.InsertTable(3, "A")
         d.SelectTable(3)
+        Dim stayedOpen As Boolean
         d.Answer(Of frmTBInfo)(Sub(f)
+                                   f.txtTB_name.Text = ""
+                                   f.btnOK.PerformClick()
+                                   stayedOpen = f.DialogResult = DialogResult.None
                                    f.txtTB_name.Text = "B"
                                    f.btnOK.PerformClick()
                                End Sub)
         d.Run("cmdTBInfo_Click")
 
+        Assert.True(stayedOpen)
+        Assert.Equal({"表名称不能为空！"}, d.Boxes)
         Assert.Equal({"表1", "表2", "B"}, d.TableNames())
     End Sub
 

@@ -7,12 +7,18 @@ Public Class ToolTests
     <Fact>
     Public Sub TemplateInfoRenamesTheTemplate()
         d.NewTemplate("T1")
+        Dim stayedOpen As Boolean
         d.Answer(Of frmTEInfo)(Sub(f)
+                                   f.txtTE_name.Text = ""
+                                   f.btnOK.PerformClick()
+                                   stayedOpen = f.DialogResult = DialogResult.None
                                    f.txtTE_name.Text = "T2"
                                    f.btnOK.PerformClick()
                                End Sub)
         d.Run("cmdTEInfo_Click")
 
+        Assert.True(stayedOpen)
+        Assert.Equal({"模版名称不能为空！"}, d.Boxes)
         Assert.Equal("表结构管理工具-T2", d.Main.Text)
         Assert.Equal("T2", m_dataSet.Tables("TemplateInf").Rows(0)("TEUName"))
     End Sub
