@@ -232,10 +232,9 @@ Public Class frmTMar_AddObjGuide
                     StoreObjRefersToDs()
                     ShowCurPanel(pnlStep4, False)
                     ShowCurPanel(pnlStep5, True)
-                    ' Only the finish page gives Next DialogResult.OK, so earlier clicks never
-                    ' close the form.
+                    ' Only the click on the finish page closes the form: the handler sets OK at its
+                    ' end (Mono closes a dialog before the Click handler when the button carries one).
                     btnNext.Text = "完成(&O)"
-                    btnNext.DialogResult = DialogResult.OK
                 Case GUIDE_STEP_5
                     ' The label and cursor are repainted now because the save below runs on the UI
                     ' thread and blocks painting until it returns.
@@ -248,6 +247,7 @@ Public Class frmTMar_AddObjGuide
                     Me.Cursor = Cursors.Default
                     ' Set whatever NewTable and SavePrj return, so the form closes either way.
                     m_blnIsClose = True
+                    Me.DialogResult = DialogResult.OK
             End Select
 
             If m_StepNo < GUIDE_STEP_5 Then
@@ -259,8 +259,8 @@ Public Class frmTMar_AddObjGuide
                 End If
             End If
         Else
-            ' In edit modes Next carries DialogResult.OK, so every path that must keep the form
-            ' open sets m_blnIsClose False for Closing to cancel.
+            ' In edit modes Next closes the form with OK at its end; every path that must keep the
+            ' form open sets m_blnIsClose False and leaves first.
             If m_intEditTag = EDITELEMENTSTAG Then
                 intMsgBoxResult = MsgBox("由于评估对象关联因素的修改，将要重新计算该评估对象相关的数据，是否继续？", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "提示：")
                 If intMsgBoxResult = MsgBoxResult.Yes Then
@@ -292,6 +292,7 @@ Public Class frmTMar_AddObjGuide
                 Me.Cursor = Cursors.Default
             End If
             m_blnIsClose = True
+            Me.DialogResult = DialogResult.OK
         End If
 
     End Sub
@@ -873,7 +874,6 @@ Public Class frmTMar_AddObjGuide
         pnlStep4.Visible = True
         btnBack.Visible = False
         btnNext.Text = "确定(&O)"
-        btnNext.DialogResult = DialogResult.OK
         lblObjInfo.Text = "  修改评估对象参照物，可以添加、修改或删除。"
 
         trvUseRefers.Nodes.Clear()
@@ -957,7 +957,6 @@ Public Class frmTMar_AddObjGuide
         pnlStep3.Visible = True
         btnBack.Visible = False
         btnNext.Text = "确定(&O)"
-        btnNext.DialogResult = DialogResult.OK
         lblObjInfo.Text = "  修改评估对象使用的因素，可以添加，也可以删除。"
 
         '因为treeview要承受更多的内容，调整一下尺寸
@@ -1019,7 +1018,6 @@ Public Class frmTMar_AddObjGuide
                 pnlStep3.Visible = True
                 btnBack.Visible = False
                 btnNext.Text = "确定(&O)"
-                btnNext.DialogResult = DialogResult.OK
                 lblObjInfo.Text = "  为特性——（" & m_strSJCalDataTblName & "）  选择需关联的因素"
                 Me.trvSourceElements.BringToFront()
                 Me.trvUseElements.BringToFront()

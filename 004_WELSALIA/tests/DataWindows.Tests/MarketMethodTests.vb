@@ -20,7 +20,7 @@ Public Class MarketMethodTests
                                               dlg.btnAddRef.PerformClick()
                                               dlg.btnAddRef.PerformClick()
                                               dlg.btnNext.PerformClick()
-                                              ClickThenClose(dlg, dlg.btnNext)
+                                              dlg.btnNext.PerformClick()
                                           End Sub)
         PressButton(frm, 3)
     End Sub

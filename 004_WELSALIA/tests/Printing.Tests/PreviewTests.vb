@@ -238,7 +238,7 @@ Public Class PreviewTests
                                               dlg.cbxSelSpecies.SelectedIndex = 0
                                               dlg.btnNext.PerformClick()
                                               dlg.btnNext.PerformClick()
-                                              ClickThenClose(dlg, dlg.btnNext)
+                                              dlg.btnNext.PerformClick()
                                           End Sub)
         PressButton(Main.MdiChildren.OfType(Of frmTrial_Market)().Single(), 3)  ' 添加评估对象
         Main.MdiChildren.OfType(Of frmTrial_Market)().Single().Close()
