@@ -139,7 +139,9 @@ Public Class PriceTests
         AddRecord(f, "水泵", "10")
         AddRecord(f, "阀门", "20")
         Press(f, "保存")
-        f.C1FlexGrid1.Row = 1
+        f.Close()
+        ' After a start, 编辑 without a click edits the first record.
+        f = Start()
         Dim strOther As String = CStr(f.C1FlexGrid1(2, 3))
         FillRecord(Nothing, Nothing, "风机", Nothing, Nothing, "30")
         Press(f, "编辑")
