@@ -450,7 +450,9 @@ Partial Public Class frmTableDsnMain
                     m_intREIsCalcNull = CInt(frmTmpt.GetREInf)
                     m_intROIsAllowEdit = CInt(frmTmpt.GetROInf)
                     If m_strFormula <> "" Then m_bDbClick = True
-
+                    ' No cell edit follows the button, so the formula goes in through AfterEdit now
+                    ' (it waited for the next edit, of whatever cell).
+                    If m_bDbClick Then c1fgDataView_AfterEdit(c1fgDataView, New C1.Win.C1FlexGrid.RowColEventArgs(c1fgDataView.Row, c1fgDataView.Col))
                 End If
 
             End If

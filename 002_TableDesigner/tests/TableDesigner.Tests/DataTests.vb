@@ -109,6 +109,19 @@ Public Class DataTests
         Assert.Equal(0, CInt(Relations().Single()("REFormulaState")))
     End Sub
 
+    <Fact>
+    Public Sub FxButtonPutsItsFormulaInTheSelectedCell()
+        d.Main.c1fgDataView.Select(2, 3)
+        d.Answer(Of frmFormula)(Sub(f)
+                                    f.txtFormula.Text = "=[B2]*2"
+                                    f.cmdOK.PerformClick()
+                                End Sub)
+        d.Main.btnFxFor.PerformClick()
+
+        Assert.Equal("=[B2]*2", d.Main.c1fgDataView(2, 3))
+        Assert.Single(Relations())
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         d.Dispose()
     End Sub
