@@ -419,7 +419,7 @@ Cycle1:
                 ' Only text is pasted, and it replaces the name cell of the current row.
                 If iData.GetDataPresent(Type.GetType("System.String")) Then
                     Me.c1fgVariable.Select(Me.c1fgVariable.Row, 1, False)
-                    Me.c1fgVariable.Clip = CStr(iData.GetData(Type.GetType("System.String")))
+                    Me.c1fgVariable.Clip = CStr(iData.GetData(DataFormats.UnicodeText))
                     Me.c1fgVariable.Select(Me.c1fgVariable.Row, 1, True)
                 End If
         End Select

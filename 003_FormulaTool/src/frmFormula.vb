@@ -1199,7 +1199,7 @@ err:
                     ' The paste area runs from the current row, column 2, to the end of the grid,
                     ' and the clipboard text fills it from the top-left cell.
                     c1fgFormulaView.Select(c1fgFormulaView.Row, 2, c1fgFormulaView.Rows.Count - 1, c1fgFormulaView.Cols.Count - 1, False)      '覆盖原选中区域
-                    c1fgFormulaView.Clip = ido.GetData(Type.GetType("System.String"))         '粘贴所选数据到选中区域
+                    c1fgFormulaView.Clip = ido.GetData(DataFormats.UnicodeText)         '粘贴所选数据到选中区域
                     c1fgFormulaView.Select(c1fgFormulaView.Row, 2, False)           '将选中区域取消
                     Dim i As Integer
                     For i = 1 To 1

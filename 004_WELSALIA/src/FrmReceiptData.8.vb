@@ -100,7 +100,7 @@ Partial Public Class FrmReceiptData
                     iData = Windows.Forms.Clipboard.GetDataObject  '  iData 包含了粘贴内存中的数据
                     If iData.GetDataPresent(System.Type.GetType("System.String")) Then  '判断粘贴内存数据的类型是否是string类型
                         m_intCellChangeCause = 4
-                        strPastedData = iData.GetData(System.Type.GetType("System.String"))
+                        strPastedData = iData.GetData(DataFormats.UnicodeText)
                         ' Rows are split on CR. Columns are counted from tabs in the first line
                         ' only, so "1\t2\r3\t4" gives 2 rows and 2 columns.
                         str = strPastedData.Split(Chr(13))      '按行分解粘贴内存中的数据，每一个数组成员对应一个行

@@ -71,7 +71,7 @@ Partial Public Class frmReceiptWidth
                         Dim rc() As String
                         Dim rcdata() As String
                         m_intCellChangeCause = 4
-                        str = cpData1.GetData(Type.GetType("System.String"))
+                        str = cpData1.GetData(DataFormats.UnicodeText)
                         ' Rows are split on carriage return, and the column count comes from the
                         ' first row only. For example, "1\t2\r3\t4" gives 2 rows and 2 columns.
                         rc = str.Split(Chr(13))

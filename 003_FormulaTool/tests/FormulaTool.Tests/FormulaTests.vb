@@ -235,14 +235,15 @@ Public Class FormulaTests
     <Fact>
     Public Sub CopyPaste_GoesOnlyIntoAnEmptyRow_CutRemoves()
         Dim f = StartWithOutline()
+        TypeName(f, 4, "丙")
         Command(f, "cmdCopy_Click", 4)
         Answer(DialogResult.OK)
         Command(f, "cmdPaste_Click", 1)
         Assert.Equal({"不支持此功能，请在空行进行粘贴！"}, m_messages)
         Command(f, "cmdPaste_Click", 6)
-        Assert.Equal({"A", " x", "B", "C", " y", "C1"}, Outline(f))
+        Assert.Equal({"A", " x", "B", "丙", " y", "丙1"}, Outline(f))
         Command(f, "cmdCut_Click", 2)
-        Assert.Equal({"A", "B", "C", " y", "C1"}, Outline(f))
+        Assert.Equal({"A", "B", "丙", " y", "丙1"}, Outline(f))
     End Sub
 
     <Fact>

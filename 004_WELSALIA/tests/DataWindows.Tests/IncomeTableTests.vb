@@ -123,12 +123,12 @@ Public Class IncomeTableTests
         Dim g As C1FlexGrid = frm.cfgTableData
         Type(g, 1, 3, "10")
         Type(g, 1, 4, "20")
-        g.Select(1, 3, 1, 4)
+        g.Select(1, 2, 1, 4)
         Run(frm.C1cmdCopy)
-        g.Select(2, 3)
+        g.Select(2, 2)
         Run(frm.C1cmdPaste)
 
-        Assert.Equal({10.0, 20.0}, {CDbl(Cell(frm, 2, "第1年")), CDbl(Cell(frm, 2, "第2年"))})
+        Assert.Equal({"营业收入", "10", "20"}, {CStr(Cell(frm, 2, "项目")), CStr(Cell(frm, 2, "第1年")), CStr(Cell(frm, 2, "第2年"))})
         g.Select(1, 4)
         Run(frm.C1cmdCut)
         Assert.Equal(DBNull.Value, Cell(frm, 1, "第2年"))
