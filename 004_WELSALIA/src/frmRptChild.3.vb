@@ -636,8 +636,9 @@ Partial Public Class frmRptChild
 
         Finally
             ' This runs even when printing throws, so the form always comes back maximized and
-            ' visible.
-            Me.WindowState = FormWindowState.Maximized
+            ' visible. Mono lays a maximized child docked to fill (Me.Dock) out again without end:
+            ' there it comes back normal, which fills the same area.
+            Me.WindowState = If(Environment.OSVersion.Platform = PlatformID.Win32NT, FormWindowState.Maximized, FormWindowState.Normal)
             Me.Visible = True
         End Try
     End Sub

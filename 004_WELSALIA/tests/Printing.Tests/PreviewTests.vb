@@ -160,6 +160,28 @@ Public Class PreviewTests
         Assert.Equal(120, CInt(ReadTable("FieldInf").Select("FDName='开户银行'")(0)("FDDisplayWidthPrint")))
     End Sub
 
+    <Fact>
+    Public Sub BalanceSheetPrintsAndItsPreviewStaysUsable()
+        Main.mnuBalanceSheet.PerformClick()
+        Application.DoEvents()
+        Dim frm As frmRptChild = Main.MdiChildren.OfType(Of frmRptChild)().Single()
+        Dim printed As Integer = 0
+        AddHandler frm.c1rMainReport.Document.EndPrint, Sub() printed += 1
+        Dim resizes As Integer = 0
+        AddHandler frm.Resize, Sub()
+                                   resizes += 1
+                                   ' A window laid out again without end is stopped, so the test fails instead of hanging.
+                                   If resizes = 50 Then frm.WindowState = FormWindowState.Normal
+                               End Sub
+        Dim dialog As Func(Of String) = AcceptPrintDialog()
+        PressButton(frm, 7)   ' 打印
+
+        Assert.NotNull(dialog())
+        Assert.Equal(1, printed)
+        Assert.True(frm.Visible)
+        Assert.InRange(resizes, 0, 49)
+    End Sub
+
     <Fact(Skip:="Under Mono the print dialog of the preview's threaded print is now and then left unanswered and the run hangs (README, known limits)")>
     Public Sub PrintButtonPrintsTheTableWithTheChosenPrinter()
         Dim frm As frmRptChild = Preview(OpenReportCentre(1), "表5")
