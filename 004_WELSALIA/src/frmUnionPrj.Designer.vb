@@ -71,7 +71,6 @@ Partial Class frmUnionPrj
         '
         'btnOk
         '
-        Me.btnOk.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.btnOk.Location = New System.Drawing.Point(272, 253)
         Me.btnOk.Name = "btnOk"
         Me.btnOk.Size = New System.Drawing.Size(87, 22)

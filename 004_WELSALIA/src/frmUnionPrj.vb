@@ -313,15 +313,18 @@ Public Class frmUnionPrj
         End Select
 
         m_bClose = True
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         m_bClose = True
+        ' Mono raises the close events before this handler; closing again now goes through.
+        Me.DialogResult = DialogResult.Cancel
     End Sub
 
     Private Sub frmOpenPrj_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
-        ' OK has DialogResult.OK, so clicking it always starts a close, and a handler that set
-        ' m_bClose to False cancels that close here. The flag is reset to True at once so the next
+        ' btnOk_Click sets DialogResult only at its end, after its checks (Mono raises the close
+        ' events as soon as DialogResult is set). The flag is reset to True at once so the next
         ' close, by Cancel or the title bar, goes through.
         e.Cancel = Not m_bClose
         m_bClose = True

@@ -214,7 +214,7 @@ Public Class ExcelIOTests
                                       f.txtPrjNo.Text = "P03"
                                       f.lsbPrjList.SetSelected(f.lsbPrjList.Items.IndexOf("P01"), True)
                                       f.lsbPrjList.SetSelected(f.lsbPrjList.Items.IndexOf("P02"), True)
-                                      ClickThenClose(f, f.btnOk)
+                                      f.btnOk.PerformClick()
                                   End Sub)
         WhenShown(Of frmPrjInfo)(Sub(f)
                                      f.txtPI_SubjectName.Text = "合并评估"
