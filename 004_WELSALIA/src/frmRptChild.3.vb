@@ -609,6 +609,8 @@ Partial Public Class frmRptChild
                         ' Report kinds other than table and chart print the whole document once,
                         ' without a page list.
                         Report_Load(m_ALLTBUID(intTableCurrent), Nothing)
+                        ' Mono's preview (ppv) leaves its own print controller on the document: print to the printer.
+                        If c1rMainReport.Document.PrintController.IsPreview Then c1rMainReport.Document.PrintController = New StandardPrintController
                         c1rMainReport.Document.Print()
                     End If
 

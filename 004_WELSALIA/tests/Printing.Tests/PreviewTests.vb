@@ -165,8 +165,9 @@ Public Class PreviewTests
         Main.mnuBalanceSheet.PerformClick()
         Application.DoEvents()
         Dim frm As frmRptChild = Main.MdiChildren.OfType(Of frmRptChild)().Single()
+        frm.ppv.Refresh()     ' the preview lays out its page when it paints, as on screen
         Dim printed As Integer = 0
-        AddHandler frm.c1rMainReport.Document.EndPrint, Sub() printed += 1
+        AddHandler frm.c1rMainReport.Document.EndPrint, Sub() If Not frm.c1rMainReport.Document.PrintController.IsPreview Then printed += 1
         Dim resizes As Integer = 0
         AddHandler frm.Resize, Sub()
                                    resizes += 1
