@@ -6,11 +6,10 @@ Imports zalratia
 ''' show up), the grid header. Each test has its own database folder.
 ''' </summary>
 Public Class PriceTests
+    Inherits FormDriver
     Implements IDisposable
 
     Private ReadOnly m_strDir As String = Path.Combine(Path.GetTempPath(), "PriceTests_" & Guid.NewGuid().ToString("N"))
-    Private ReadOnly m_timers As New List(Of Timer)
-    Private ReadOnly m_messages As New List(Of String)
     Private m_forms As New List(Of frmMain)
 
     Public Sub New()
@@ -36,38 +35,6 @@ Public Class PriceTests
         f.Show()
         Application.DoEvents()
         Return f
-    End Function
-
-    ''' <summary>Acts once on the first visible form that fits, as soon as the program shows it.</summary>
-    Private Sub WhenShown(ByVal fits As Func(Of Form, Boolean), ByVal act As Action(Of Form))
-        Dim tm As New Timer With {.Interval = 20}
-        AddHandler tm.Tick, Sub()
-                                For Each frm As Form In Application.OpenForms
-                                    If frm.Visible AndAlso fits(frm) Then
-                                        tm.Stop()
-                                        act(frm)
-                                        Return
-                                    End If
-                                Next
-                            End Sub
-        m_timers.Add(tm)
-        tm.Start()
-    End Sub
-
-    ''' <summary>Answers the next message box and keeps its text.</summary>
-    Private Sub Answer(ByVal result As DialogResult)
-        WhenShown(Function(f) f.GetType().Name = "MessageBoxForm",
-                  Sub(f)
-                      m_messages.Add(MessageText(f))
-                      f.DialogResult = result
-                  End Sub)
-    End Sub
-
-    Private Shared Function MessageText(ByVal f As Form) As String
-        For Each fld In f.GetType().GetFields(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
-            If fld.FieldType Is GetType(String) AndAlso fld.Name.Contains("text") Then Return CStr(fld.GetValue(f))
-        Next
-        Return f.Text
     End Function
 
     Private Shared Sub Press(ByVal f As frmMain, ByVal strButton As String)
