@@ -574,9 +574,15 @@ Public Class frmDoc
 
                 '添加资产评估机构信息变量
                 i = 0
-                ' Count - 2 leaves out the table's last column; up to 17 columns before it are
-                ' mapped.
-                For intColumn = 0 To Math.Min(G_DataSet.Tables("INF_AssetFirmInf").Columns.Count - 2, UBound(arrTemName2))
+                ' Count - 2 leaves out the table's last column; the first 17 columns besides
+                ' PIUID get the 17 names, the columns past them no variable.
+                For intColumn = 0 To G_DataSet.Tables("INF_AssetFirmInf").Columns.Count - 2
+                    strFieldName = G_DataSet.Tables("INF_AssetFirmInf").Columns(intColumn).ColumnName
+                    If strFieldName = "PIUID" Then
+                        Continue For
+                    ElseIf i > UBound(arrTemName2) Then
+                        Exit For
+                    End If
                     drNewVar = m_dsDoc.Tables("VAR_VarManager").NewRow
                     drNewVar("VARRowNoID") = System.Guid.NewGuid
                     drNewVar("VARName") = "T0_" & arrTemName2(i)

@@ -490,10 +490,15 @@ Public Class frmModel
 
                 '2.将INF_AssetFirmInf表中的所有列转化为变量,并添加到Var表中：
                 index = 0 'Initialize for other table
-                ' The last column of INF_AssetFirmInf is left out (Count - 2), and the 17
-                ' names cover the others.
-                Dim lastIndex As Integer = Math.Min(G_DataSet.Tables("INF_AssetFirmInf").Columns.Count - 2, UBound(var_firmNames))
+                ' The last column of INF_AssetFirmInf is left out (Count - 2); the first 17
+                ' columns besides PIUID get the 17 names, the columns past them no variable.
+                Dim lastIndex As Integer = G_DataSet.Tables("INF_AssetFirmInf").Columns.Count - 2
                 For row_index = 0 To lastIndex
+                    If G_DataSet.Tables("INF_AssetFirmInf").Columns(row_index).ColumnName = "PIUID" Then
+                        Continue For
+                    ElseIf index > UBound(var_firmNames) Then
+                        Exit For
+                    End If
 
                     curRow = Me.m_dsDoc.Tables("VAR_VarManager").NewRow
                     curRow("VARRowNoID") = System.Guid.NewGuid()

@@ -108,4 +108,25 @@ Public Class ReportTests
         Assert.Contains("华东控股公司", text)
         Assert.Equal({"确定要复原报告样板吗？", "报告样板复原成功!", "报告成功生成!"}, Boxes)
     End Sub
+
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub GeneratedReportHoldsTheFirmInformationInItsVariables(ByVal blnModelFirst As Boolean)
+        ' The variables are made by the first of 报告模板编辑 and 评估报告生成 to open.
+        If blnModelFirst Then
+            G_RegInfo.strDocumentPath = Path.Combine(DataDir, "Document")
+            Main.CreateChildForm(FORMSTYLE.MODELEDIT, Nothing, 0, 0, 0, False, False, True)
+        End If
+        Dim firm As DataRow = G_DataSet.Tables("INF_AssetFirmInf").Rows(0)
+        firm("AFName") = "OrionFirmName"
+        firm("AFAddress") = "12StarRoad"
+        firm("AFArtificialPerson") = "ZhaoLegal"
+        firm("AFPhone") = "5551234"
+        Dim f As frmDoc = OpenDocWithSample()
+        ' The template as the user's edit in Word leaves it.
+        File.WriteAllText(Path.Combine(DataDir, "Document", "Tem", "新会计制度", "新会计制度_报告样板.doc"), "«T0_QYMC»«T0_QYDZ»«T0_FRDB»«T0_QYDH»")
+        CallPrivate(f, "frmDoc_Button_Click", BTN_ADD)
+        Assert.Equal("«T0_QYMC=OrionFirmName»«T0_QYDZ=12StarRoad»«T0_FRDB=ZhaoLegal»«T0_QYDH=5551234»", File.ReadAllText(ReportFile(f)))
+    End Sub
 End Class
