@@ -58,7 +58,6 @@ Partial Class frmNewDocTemplate
         '
         'cmdOK
         '
-        Me.cmdOK.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.cmdOK.Location = New System.Drawing.Point(136, 56)
         Me.cmdOK.Name = "cmdOK"
         Me.cmdOK.Size = New System.Drawing.Size(80, 22)

@@ -69,7 +69,14 @@ Public Class frmNewDocTemplate
                 ' FileName.
                 m_strFileName = ""
             End Try
+            Me.DialogResult = DialogResult.OK
         End If
+    End Sub
+
+    Private Sub cmdCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
+        m_bClose = True
+        ' Mono raises the close events before this handler; closing again now goes through.
+        Me.DialogResult = DialogResult.Cancel
     End Sub
 
     Public ReadOnly Property FileName() As String
@@ -79,8 +86,8 @@ Public Class frmNewDocTemplate
     End Property
 
     Private Sub frmNewDocTemplate_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
-        ' cmdOK has DialogResult.OK, so the form closes after this click; false m_bClose cancels
-        ' that close after a rejected name.
+        ' cmdOK_Click sets DialogResult only after its checks (Mono raises the close events as soon
+        ' as DialogResult is set); false m_bClose, left by a rejected name, cancels one close.
         e.Cancel = Not m_bClose
         ' Reset so a later Cancel or window close is not blocked by an earlier rejection.
         m_bClose = True

@@ -52,7 +52,7 @@ Public Class TemplateTests
         WhenShown(Of frmNewDocTemplate)(
             Sub(d)
                 d.txtTemplateName.Text = "审计报告"
-                ClickThenClose(d, d.cmdOK)
+                d.cmdOK.PerformClick()
             End Sub)
         ' The new template starts from 标准模板.doc and takes the content of the document chosen next.
         Dim source As String = Path.Combine(DataDir, "审计.doc")
@@ -143,7 +143,7 @@ Public Class TemplateTests
         WhenShown(Of frmNewDocTemplate)(
             Sub(d)
                 d.txtTemplateName.Text = "资产总计"
-                ClickThenClose(d, d.cmdOK)
+                d.cmdOK.PerformClick()
             End Sub)
         Dim source As String = Path.Combine(DataDir, "资产总计.doc")
         File.WriteAllText(source, "资产总计：«ZCZJ»元")
@@ -163,5 +163,24 @@ Public Class TemplateTests
         CallPrivate(doc, "frmDoc_Button_Click", BTN_ADD)
         Dim report As String = Path.Combine(DataDir, "Doc", Path.GetFileNameWithoutExtension(G_ProjectFileName), CStr(g(row, 2)).Trim())
         Assert.Equal("资产总计：«ZCZJ=12,345.67»元", File.ReadAllText(report))
+    End Sub
+    <Fact>
+    Public Sub NewTemplateDialogStaysOpenAfterAnEmptyName()
+        Dim f As frmModel = OpenModel()
+        Dim result As DialogResult = DialogResult.OK
+        WhenShown(Of frmNewDocTemplate)(
+            Sub(d)
+                d.cmdOK.PerformClick()
+                ' A dialog result set closes the dialog once the click is over.
+                result = d.DialogResult
+                d.txtTemplateName.Text = "审计报告"
+                d.cmdOK.PerformClick()
+            End Sub)
+        Using AnswerFileDialog(Path.Combine(G_RegInfo.strTemplatePath, "标准模板.doc"))
+            CallPrivate(f, "frmDoc_Button_Click", BTN_ADD)
+        End Using
+        Assert.Equal(DialogResult.None, result)
+        Assert.Equal({SAMPLE, "审计报告.doc"}, Names(f))
+        Assert.Equal({"模板名称不能为空！", "导入模板成功"}, Boxes)
     End Sub
 End Class
