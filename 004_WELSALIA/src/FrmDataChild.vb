@@ -133,11 +133,16 @@ Public Class FrmDataChild
         Next
     End Sub
 
-    Private Sub cfgTableData_AfterEdit(ByVal sender As Object, ByVal e As RowColEventArgs) Handles cfgTableData.AfterEdit
+    ''' <summary>
+    ''' A cell changed by typing or by 替换 goes into its DataRow, as in FrmReceiptData; a cell that
+    ''' already holds its row's value (the grid being filled, a refused text put back) changes nothing.
+    ''' </summary>
+    Private Sub cfgTableData_CellChanged(ByVal sender As Object, ByVal e As RowColEventArgs) Handles cfgTableData.CellChanged
         If e.Row < 1 OrElse e.Col < 1 Then Exit Sub
         Dim dc As DataColumn = m_dtTable.Columns(e.Col - 1)
         Dim dr As DataRow = CType(cfgTableData.Rows(e.Row).UserData, DataRow)
         Dim v As Object = cfgTableData(e.Row, e.Col)
+        If Equals(v, dr(dc)) Then Exit Sub
         If v Is Nothing OrElse CStr(v) = "" Then
             v = DBNull.Value
         ElseIf dc.DataType Is GetType(Double) OrElse dc.DataType Is GetType(Decimal) OrElse dc.DataType Is GetType(Integer) Then

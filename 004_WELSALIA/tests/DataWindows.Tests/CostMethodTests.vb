@@ -127,6 +127,26 @@ Public Class CostMethodTests
     End Sub
 
     <Fact>
+    Public Sub ReplacedTextReachesTheTableAndTheSavedFile()
+        Dim frm As FrmDataChild = OpenTable("表3")
+        Dim g As C1FlexGrid = frm.cfgTableData
+        Dim col As Integer = Enumerable.Range(1, g.Cols.Count - 1).First(Function(c) CStr(g(0, c)) = "开户银行")
+        PressButton(frm, 4)  ' 添加行
+        Type(g, 1, col, "CCB")
+        PressButton(frm, 3)  ' 替换
+        Dim dlg As frmFind = Application.OpenForms.OfType(Of frmFind)().Single(Function(f) f.Visible)
+        dlg.txtFind.Text = "CCB"
+        dlg.txtReplace.Text = "CMB"
+        dlg.cmdReplaceAll.PerformClick()
+        dlg.Dispose()
+
+        Assert.Equal("CMB", CStr(frm.DataTable.Rows(0)("开户银行")))
+        ' What SaveData does once the licence check passes.
+        Assert.Equal(0, SavePrj(G_ProjectFileName, frm.DataTable))
+        Assert.Equal("CMB", CStr(ReadTable("表3").Rows(0)("开户银行")))
+    End Sub
+
+    <Fact>
     Public Sub FindOpenedOnAnEmptyCellFindsTheTypedText()
         Dim frm As FrmDataChild = OpenTable("表3")
         Dim g As C1FlexGrid = frm.cfgTableData
