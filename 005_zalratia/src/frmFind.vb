@@ -201,8 +201,9 @@ Public Class frmFind
                     End If
                 End If
             End If
-            ' Columns of width 0 are still stepped through but never match.
-            If m_FlexGird.Cols(iCol).Width > 0 Then
+            ' Hidden columns (the record key in column 15) and columns of width 0 are still stepped
+            ' through but never match.
+            If m_FlexGird.Cols(iCol).Visible AndAlso m_FlexGird.Cols(iCol).Width > 0 Then
                 strText = RTrim(CString(m_FlexGird.Item(iRow, iCol), ""))
                 If True = m_bCellCompare Then
                     If StrComp(strText, strFindStr) = 0 Then

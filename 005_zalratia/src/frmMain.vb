@@ -322,7 +322,7 @@ Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' The replace dialog works directly on the grid cells.
+    ''' The replace dialog works directly on the grid cells; C1FlexGrid1_CellChanged takes them into m_grdtbl.
     ''' </summary>
     Private Sub tbbReplace_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles tbbReplace.Click
         '第二步:替换命令
@@ -331,11 +331,31 @@ Public Class frmMain
         '如果grid中有条记录可供替换时
         If (C1FlexGrid1.Rows.Count > 1) Then
             Dim myTable As frmFind = New frmFind
+            m_bReplace = True
             Call myTable.ShowDialog(C1FlexGrid1, True)
+            m_bReplace = False
             myTable.Dispose()
         Else
             MsgBox("无记录可以供替换！", MsgBoxStyle.OkOnly, "提示！")
         End If
+    End Sub
+
+    ''' <summary>
+    ''' While the replace dialog is open, a cell it changes goes into its record (found by the key in
+    ''' grid column 15), as 编辑 puts its values there, so 保存 and the close prompt see it.
+    ''' </summary>
+    Private Sub C1FlexGrid1_CellChanged(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.RowColEventArgs) Handles C1FlexGrid1.CellChanged
+        If Not m_bReplace Then Exit Sub
+        Dim rowFind As DataRow = m_grdtbl.Rows.Find(C1FlexGrid1(e.Row, 15))
+        Try
+            rowFind.Item(e.Col - 1) = C1FlexGrid1(e.Row, e.Col)
+        Catch excp As ArgumentException
+            ' A text the record's column refuses (no number for the price, longer than the column
+            ' allows) is not taken: the cell shows the record's value again.
+            m_bReplace = False
+            C1FlexGrid1(e.Row, e.Col) = rowFind.Item(e.Col - 1)
+            m_bReplace = True
+        End Try
     End Sub
 
     ''' <summary>

@@ -162,7 +162,7 @@ Public Class PriceTests
     End Sub
 
     <Fact>
-    Public Sub Replace_All_ChangesEveryMatchingCell()
+    Public Sub Replace_All_ChangesEveryMatchingCell_AndSaveKeepsThem()
         Dim f = Start()
         AddRecord(f, "离心泵", "1")
         AddRecord(f, "闸阀", "2")
@@ -179,7 +179,9 @@ Public Class PriceTests
                       dlg.cmdClose.PerformClick()
                   End Sub)
         Press(f, "替换")
-        Assert.Equal({"离心机", "轴流机", "闸阀"}.OrderBy(Function(s) s), Column(f, 3).OrderBy(Function(s) s))
+        Press(f, "保存")
+        f.Close()
+        Assert.Equal({"离心机", "轴流机", "闸阀"}.OrderBy(Function(s) s), Column(Start(), 3).OrderBy(Function(s) s))
     End Sub
 
     <Fact>
