@@ -521,6 +521,12 @@ Partial Public Class FrmReceiptData
         cfgTableData.DelMergedCell()
         InitTblHead()
         FillcfgTableData_Sub()
+        ' The parent's years summed again are recalculated as a typed value is (its formula rows,
+        ' such as 利润), with cause 0: InitTblHead left the cause of filling the grid.
+        m_intCellChangeCause = 0
+        For iCurrentYear = 1 To iMaxForecastYearCount
+            Autocaculate(UpLevelRowID, 3 + iCurrentYear, cfgTableData)
+        Next
     End Sub
 
 End Class

@@ -465,7 +465,12 @@ Partial Public Class FrmReceiptData
             End If
             If m_intTblType = 2 Then
                 '如果处理的是折旧分摊表,要计算引用行对应的数据
+                ' The parent row takes its children's sum as a typed value (cause 0), so it reaches
+                ' the table and its formula rows also while a paste or cut (cause 4) is running.
+                intOldCause = m_intCellChangeCause
+                m_intCellChangeCause = 0
                 CalculateChildRow(e.Row, e.Col)
+                m_intCellChangeCause = intOldCause
 
 
             End If

@@ -56,8 +56,8 @@ Partial Public Class FrmReceiptData
                     cfgTableData.Select(cfgTableData.Row, IIf(cfgTableData.Col < 2, 2, cfgTableData.Col), cfgTableData.RowSel, cfgTableData.ColSel, False)
                     Windows.Forms.Clipboard.SetDataObject(cfgTableData.Clip, False)
                 Case Keys.X '剪切
-                    ' Cut records its changes as paste (4). The cause is reset to 0 once
-                    ' recalculation is done.
+                    ' Cut records its changes as paste (4). The cause is reset to 0 before the
+                    ' recalculation, so the formula rows it writes reach the table as typed values do.
                     m_intCellChangeCause = 4 '以前是5
                     If cfgTableData.RowSel > cfgTableData.Row Then
                         intEndRow = cfgTableData.Row
@@ -82,6 +82,7 @@ Partial Public Class FrmReceiptData
                     rng.Data = Nothing
                     CopyPasteUndo(strPastedData, cfgTableData.Clip, intEndRow, intStartRowIndex, True)
                     PasteDataToDataTable(intEndRow, intStartRowIndex)
+                    m_intCellChangeCause = 0
 
                     ' Table type 1 recalculates by table UID once per column. Other tables
                     ' recalculate each row ID in each column.
@@ -94,7 +95,6 @@ Partial Public Class FrmReceiptData
                             Next j
                         End If
                     Next i
-                    m_intCellChangeCause = 0
 
                 Case Keys.V '粘贴
                     iData = Windows.Forms.Clipboard.GetDataObject  '  iData 包含了粘贴内存中的数据
@@ -144,6 +144,8 @@ Partial Public Class FrmReceiptData
                             cfgTableData.Clip = strPastedData
                             PasteDataToDataTable(cfgTableData.Row, cfgTableData.RowSel)
                         End If
+                        ' The formula rows recalculated below reach the table as typed values do.
+                        m_intCellChangeCause = 0
                         For i = cfgTableData.Col To cfgTableData.ColSel
                             If m_intTblType = 1 Then
                                 Autocaculate(m_TBUID, i, cfgTableData)    '添加预算相关的自动计算
@@ -156,7 +158,6 @@ Partial Public Class FrmReceiptData
                         Next i
                         ' Collapses the selection back to the current cell.
                         cfgTableData.Select(cfgTableData.Row, cfgTableData.Col, False)
-                        m_intCellChangeCause = 0
                     End If
 
             End Select

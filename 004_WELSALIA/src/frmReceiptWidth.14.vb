@@ -565,6 +565,12 @@ Partial Public Class frmReceiptWidth
         cfgTableData.DelMergedCell()
         Me.InitTblHead()
         FillcfgTableData_Sub()
+        ' The parent's years summed again are recalculated as a typed value is (its formula rows),
+        ' with cause 0: InitTblHead left the cause of filling the grid.
+        m_intCellChangeCause = 0
+        For i = 1 To intForecastYearCount
+            Call Autocaculate(UpLevelRowID, 3 + i, Me.cfgTableData)
+        Next
 
     End Sub
 

@@ -357,7 +357,12 @@ Partial Public Class frmReceiptWidth
                 End If
 
                 If Me.m_intTblType = 2 Then
+                    ' The parent row takes its children's sum as a typed value (cause 0), so it
+                    ' reaches the table and its formula rows also while a paste or cut (4) runs.
+                    i = m_intCellChangeCause
+                    m_intCellChangeCause = 0
                     Call CalculateChildRow(e.Row, e.Col)
+                    m_intCellChangeCause = i
                 End If
 
                 If m_RowZXLID.Equals(cfgTableData(e.Row, 1)) Then

@@ -49,6 +49,8 @@ Partial Public Class frmReceiptWidth
                     cfgTableData.Selection.Data = Nothing
                     Call Me.CopyPasteUndo(str, cfgTableData.Clip, intRow1, intRow2, True)
                     Call Me.PasteDataToDataTable(intRow1, intRow2)
+                    ' The formula rows recalculated below reach the table as typed values do.
+                    m_intCellChangeCause = 0
                     Dim j As Integer
                     For j = cfgTableData.Col To cfgTableData.ColSel
                         If m_intTblType = 1 Then
@@ -59,7 +61,6 @@ Partial Public Class frmReceiptWidth
                             Next
                         End If
                     Next
-                    m_intCellChangeCause = 0
                 Case Windows.Forms.Keys.V
 
                     Dim cpData1 As IDataObject = Clipboard.GetDataObject
@@ -119,7 +120,9 @@ Partial Public Class frmReceiptWidth
                             cfgTableData.Clip = str
                             Me.PasteDataToDataTable(cfgTableData.Row, cfgTableData.RowSel)
                         End If
-                        ' Totals are recalculated per column. Type 1 uses the table id once per
+                        m_intCellChangeCause = 0
+                        ' Totals are recalculated per column, and the formula rows they write reach
+                        ' the table as typed values do. Type 1 uses the table id once per
                         ' column, and other types use each row's id.
                         For m = cfgTableData.Col To cfgTableData.ColSel
                             If m_intTblType = 1 Then
@@ -131,7 +134,6 @@ Partial Public Class frmReceiptWidth
                             End If
                         Next
                         cfgTableData.Select(cfgTableData.Row, cfgTableData.Col, False)
-                        m_intCellChangeCause = 0
                     End If
 
             End Select

@@ -70,6 +70,45 @@ Public Class IncomeChildItemTests
         Assert.Equal(20.0, CDbl(g(RowOf(g, "利润"), 4)))
     End Sub
 
+    ''' <summary>利润 in a grid column: as the grid shows it and as the table (saved by 保存) holds it.</summary>
+    Private Shared Function Profit(ByVal frm As FrmReceiptData, ByVal col As Integer) As Double()
+        Dim g As C1FlexGrid = frm.cfgTableData
+        Dim row As Integer = RowOf(g, "利润")
+        Return {CDouble(g(row, col), 0), CDouble(frm.DataTable.Rows.Find(g(row, 1))(CStr(g(0, col))), 0)}
+    End Function
+
+    <Fact>
+    Public Sub CutAndPastedValuesReachTheFormulaRow()
+        Dim frm As FrmReceiptData = OpenInputTable()
+        Dim g As C1FlexGrid = frm.cfgTableData
+        Dim press = Sub(strItem As String, col As Integer, key As Keys)
+                        g.Select(RowOf(g, strItem), col)
+                        CallPrivate(frm, "cfgTableData_KeyDown", g, New KeyEventArgs(Keys.Control Or key))
+                    End Sub
+        Type(g, RowOf(g, "新增子项目1"), 5, "50")
+        Type(g, RowOf(g, "成本"), 5, "10")
+        ' 50 is cut from 第2年 and pasted into 第4年; 成本 is copied there too.
+        press("新增子项目1", 5, Keys.X)
+        press("新增子项目1", 7, Keys.V)
+        press("成本", 5, Keys.C)
+        press("成本", 7, Keys.V)
+
+        Assert.Equal({-10.0, -10.0}, Profit(frm, 5))
+        Assert.Equal({40.0, 40.0}, Profit(frm, 7))
+    End Sub
+
+    <Fact>
+    Public Sub DeletedChildItemLeavesTheFormulaRow()
+        Dim frm As FrmReceiptData = OpenInputTable()
+        Dim g As C1FlexGrid = frm.cfgTableData
+        Type(g, RowOf(g, "新增子项目1"), 4, "50")
+        Type(g, RowOf(g, "新增子项目2"), 4, "30")
+        g.Select(RowOf(g, "新增子项目1"), 2)
+        Run(frm.C1cmdDelChildRow)
+
+        Assert.Equal({30.0, 30.0}, Profit(frm, 4))
+    End Sub
+
     ''' <summary>What CellChanged runs after a year cell of 成本 is edited.</summary>
     Private Shared Sub Recalculate(ByVal frm As FrmReceiptData)
         frm.Autocaculate(CType(frm.cfgTableData(RowOf(frm.cfgTableData, "成本"), 1), Guid), 4, frm.cfgTableData)
