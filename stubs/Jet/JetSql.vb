@@ -36,7 +36,10 @@ Namespace Global.System.Data.OleDb
             Return New SqliteConnection(b.ConnectionString)
         End Function
 
-        ''' <summary>Opens an existing database file; a missing file is an error, as in Jet.</summary>
+        ''' <summary>
+        ''' Opens an existing database file; a missing file is an error, as in Jet. Foreign keys are
+        ''' enforced with their cascades, as in Jet (SQLite enforces them per connection).
+        ''' </summary>
         Friend Shared Function OpenFile(ByVal strFile As String) As SqliteConnection
             If strFile = "" OrElse Not File.Exists(strFile) Then
                 Throw New OleDbException(String.Format("Could not find file '{0}'.", strFile), Nothing)
@@ -44,6 +47,9 @@ Namespace Global.System.Data.OleDb
             Dim cnn As SqliteConnection = NewConnection(strFile, True)
             Try
                 cnn.Open()
+                Using cmd As SqliteCommand = cnn.CreateCommand()
+                    Run(cmd, "PRAGMA foreign_keys = ON")
+                End Using
             Catch ex As SqliteException
                 cnn.Dispose()
                 Throw New OleDbException(ex.Message, ex)
@@ -151,7 +157,21 @@ Namespace Global.System.Data.OleDb
             cmd.CommandText = "SELECT sql FROM sqlite_master WHERE type='table' AND name=@name"
             cmd.Parameters.AddWithValue("@name", strName)
             Dim strCreate As String = CStr(cmd.ExecuteScalar())
+            ' With foreign keys enforced, dropping the old table would delete the rows of other tables
+            ' that refer to it (SQLite cannot stop enforcing them within a transaction): such a table
+            ' is not rebuilt.
+            cmd.CommandText = "SELECT m.name, f.""from"" FROM sqlite_master m, pragma_foreign_key_list(m.name) f WHERE m.type='table' AND f.""table""=@name COLLATE NOCASE"
+            Dim lstRefs As New List(Of String)
+            Using r As SqliteDataReader = cmd.ExecuteReader()
+                While r.Read()
+                    lstRefs.Add("SELECT 1 FROM [" & r.GetString(0) & "] WHERE [" & r.GetString(1) & "] IS NOT NULL")
+                End While
+            End Using
             cmd.Parameters.Clear()
+            For Each strRefs As String In lstRefs
+                cmd.CommandText = strRefs
+                If cmd.ExecuteScalar() IsNot Nothing Then Throw New OleDbException(String.Format("Table '{0}' cannot be changed: rows of other tables refer to it.", strName), Nothing)
+            Next
             Dim m As Match = Regex.Match(strCreate, "^CREATE\s+TABLE\s+(""[^""]*""|\[[^\]]*\]|`[^`]*`|[^\s(]+)\s*\(", RegexOptions.IgnoreCase)
             Dim strBody As String = strCreate.Substring(m.Length, strCreate.LastIndexOf(")"c) - m.Length)
             Dim lstParts As List(Of String) = SplitTop(strBody)

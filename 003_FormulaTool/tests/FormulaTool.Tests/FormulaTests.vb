@@ -230,6 +230,23 @@ Public Class FormulaTests
     End Sub
 
     <Fact>
+    Public Sub DeleteGroup_OfALibraryFromItsFile_LeavesNoFormulaOfItInTheFile()
+        Dim f = StartWithOutline()
+        Answer(DialogResult.Yes)
+        Command(f, "cmdSave_Click", 1)
+        f.Close()
+        f = Start()
+        Answer(DialogResult.OK)
+        Command(f, "cmdDelete_Click", 4)
+        Answer(DialogResult.Yes)
+        Command(f, "cmdSave_Click", 1)
+        Dim dt As New DataTable
+        Dim db As New clsAccessDB With {.DBName = Path.Combine(m_strDir, "Formula.mdb")}
+        db.GetData("SELECT g.GTGroupName, t.FTFormulaName FROM [FML_FormulaTable(FT)] t LEFT JOIN [FML_GroupingTable(GT)] g ON t.GTUID = g.GTUID", dt, True)
+        Assert.Equal({"A x", "B y"}, dt.Rows.Cast(Of DataRow)().Select(Function(r) r(0).ToString() & " " & CStr(r(1))).OrderBy(Function(s) s).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub Close_WithChanges_Cancel_KeepsTheFormOpen()
         Dim f = Start()
         TypeName(f, 1, "A")
