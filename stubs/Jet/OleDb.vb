@@ -321,6 +321,16 @@ Namespace Global.System.Data.OleDb
             If m_cnn Is Nothing Then Throw New InvalidOperationException("ExecuteNonQuery: Connection property has not been initialized.")
             m_cmd.Connection = m_cnn.Inner
             m_cmd.Transaction = If(m_tsn Is Nothing, Nothing, m_tsn.Inner)
+            ' SQLite keeps no NaN: it stores NULL in its place. Where the command builder's WHERE
+            ' tests a column's original value, a NaN is tested as NULL, so the row is found.
+            For Each p As DbParameter In m_cmd.Parameters
+                If p.SourceColumnNullMapping Then
+                    For Each v As DbParameter In m_cmd.Parameters
+                        If Not v.SourceColumnNullMapping AndAlso v.SourceColumn = p.SourceColumn AndAlso v.SourceVersion = p.SourceVersion _
+                            AndAlso (TypeOf v.Value Is Double OrElse TypeOf v.Value Is Single) AndAlso Double.IsNaN(CDbl(v.Value)) Then p.Value = 1
+                    Next
+                End If
+            Next
             Return m_cmd
         End Function
 

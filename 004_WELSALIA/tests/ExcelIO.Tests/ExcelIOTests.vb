@@ -170,6 +170,10 @@ Public Class ExcelIOTests
         Assert.Equal(130.0, CDbl(G_DataSet.Tables("表3").Select("COSRowNo=1")(0)("评估价值")))
         Assert.Equal(195.0, CDbl(TableRow("表2", 1)("评估价值")))
         Assert.Equal(80.0, CDbl(TableRow("表2", 4)("账面价值")))
+        ' The sums as saved in the project file, whose rows were saved before with a rate of 0/0.
+        Dim t2 As DataTable = ReadTable("表2")
+        Assert.Equal(195.0, CDbl(t2.Select("COSRowNo=1")(0)("评估价值")))
+        Assert.Equal(80.0, CDbl(t2.Select("COSRowNo=4")(0)("账面价值")))
         Assert.Empty(Boxes)
     End Sub
 
