@@ -118,14 +118,15 @@ Module basEnumDefine
         YSB = 0
     End Enum
 
-    Public Enum EnumTFormulaUse
-        FORMULA_COMPUTE = 1
-    End Enum
+    ''' <summary>Receipts_RelationInf.RTFormulaUse and RTFormulaArea: constants, as the callers format them into filters as numbers.</summary>
+    Public Class EnumTFormulaUse
+        Public Const FORMULA_COMPUTE As Integer = 1
+    End Class
 
-    Public Enum EnumTFormulaArea
-        FOMULA_AREA_ROW = 1
-        FOMULA_AREA_BOTH = 2
-    End Enum
+    Public Class EnumTFormulaArea
+        Public Const FOMULA_AREA_ROW As Integer = 1
+        Public Const FOMULA_AREA_BOTH As Integer = 2
+    End Class
 
     ''' <summary>INF_ProjectInf.PISubjectLock: declared columns locked, or the whole table.</summary>
     Public Enum EnumPISubjectLock

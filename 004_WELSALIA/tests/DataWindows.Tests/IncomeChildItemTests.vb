@@ -109,6 +109,15 @@ Public Class IncomeChildItemTests
         Assert.Equal({30.0, 30.0}, Profit(frm, 4))
     End Sub
 
+    <Fact>
+    Public Sub WidthWindowShowsTheChildItems()
+        ' 列宽调整 of the table's print preview (frmRptChild) opens it so.
+        Main.CreateChildWidthForm(14, TableId(), 0, 0, 0, False, False, True)
+        Dim g As C1FlexGrid = Main.MdiChildren.OfType(Of frmReceiptWidth)().Single().cfgTableData
+
+        Assert.Equal(RowOf(g, "收入") + 1, RowOf(g, "新增子项目1"))
+    End Sub
+
     ''' <summary>What CellChanged runs after a year cell of 成本 is edited.</summary>
     Private Shared Sub Recalculate(ByVal frm As FrmReceiptData)
         frm.Autocaculate(CType(frm.cfgTableData(RowOf(frm.cfgTableData, "成本"), 1), Guid), 4, frm.cfgTableData)
