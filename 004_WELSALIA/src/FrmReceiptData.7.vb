@@ -149,8 +149,11 @@ Partial Public Class FrmReceiptData
                     ' row.
                     DelChildRow(tmpStructUndoCell.intRowSel, GetGUIDByStr(tmpStructUndoCell.objInfection2))
                 Case 11 '增加子行
-                    AddChildRow(tmpStructUndoCell.intRow, GetGUIDByStr(tmpStructUndoCell.objInfection2))
-                    cfgTableData.Select(tmpStructUndoCell.intRowSel, 2, tmpStructUndoCell.intRowSel, cfgTableData.Cols.Count - 1)
+                    ' The text goes to the row AddChildRow adds (after the parent's last child) as
+                    ' undone text (8), so it reaches the table; filling the grid left cause 10.
+                    tmpInt = AddChildRow(tmpStructUndoCell.intRow, GetGUIDByStr(tmpStructUndoCell.objInfection2))
+                    m_intCellChangeCause = 8
+                    cfgTableData.Select(tmpInt, 2, tmpInt, cfgTableData.Cols.Count - 1)
                     cfgTableData.Clip = tmpStructUndoCell.strTextBef
             End Select
         Next nCount

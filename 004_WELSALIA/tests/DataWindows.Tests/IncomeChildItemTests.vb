@@ -110,6 +110,20 @@ Public Class IncomeChildItemTests
     End Sub
 
     <Fact>
+    Public Sub UndoneChildItemDeletionPutsItsValuesBack()
+        Dim frm As FrmReceiptData = OpenInputTable()
+        Dim g As C1FlexGrid = frm.cfgTableData
+        Type(g, RowOf(g, "新增子项目1"), 4, "50")
+        Type(g, RowOf(g, "新增子项目2"), 4, "30")
+        g.Select(RowOf(g, "新增子项目1"), 2)
+        Run(frm.C1cmdDelChildRow)
+        Run(frm.C1cmdUndo)
+
+        ' 收入 is 50 + 30 again, in the grid and in the table.
+        Assert.Equal({80.0, 80.0}, Profit(frm, 4))
+    End Sub
+
+    <Fact>
     Public Sub WidthWindowShowsTheChildItems()
         ' 列宽调整 of the table's print preview (frmRptChild) opens it so.
         Main.CreateChildWidthForm(14, TableId(), 0, 0, 0, False, False, True)
