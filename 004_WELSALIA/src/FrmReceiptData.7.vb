@@ -120,12 +120,17 @@ Partial Public Class FrmReceiptData
                         intEndCol = cfgTableData.ColSel
                         intStartCol = cfgTableData.Col
                     End If
+                    ' The formula rows are recalculated as after a paste; their results reach the table
+                    ' as undone or redone values (8).
+                    m_intCellChangeCause = 8
                     For tmpInt = intEndCol To intStartCol
                         SubTotal(tmpInt)
+                        For I = tmpStructUndoCell.intRow To tmpStructUndoCell.intRowSel
+                            Autocaculate(IIf(m_intTblType = 1, m_TBUID, cfgTableData.Item(I, 1)), tmpInt, cfgTableData)
+                        Next I
                     Next tmpInt
                     cfgTableData.Select(tmpStructUndoCell.intRow, tmpStructUndoCell.intCol, False)
                     cfgTableData.ScrollPosition = ptDataPosition
-                    m_intCellChangeCause = 8
                 Case 9 ' 剪切
                     m_intCellChangeCause = 4
                     cfgTableData.Select(tmpStructUndoCell.intRow, tmpStructUndoCell.intCol, tmpStructUndoCell.intRowSel, tmpStructUndoCell.intColSel)
@@ -140,10 +145,13 @@ Partial Public Class FrmReceiptData
                         intEndCol = cfgTableData.ColSel
                         intStartCol = cfgTableData.Col
                     End If
+                    m_intCellChangeCause = 8
                     For tmpInt = intEndCol To intStartCol
                         SubTotal(tmpInt)
+                        For I = tmpStructUndoCell.intRow To tmpStructUndoCell.intRowSel
+                            Autocaculate(IIf(m_intTblType = 1, m_TBUID, cfgTableData.Item(I, 1)), tmpInt, cfgTableData)
+                        Next I
                     Next tmpInt
-                    m_intCellChangeCause = 8
                 Case 10 '删除子行
                     ' objInfection2 holds the text form of the GUID that identifies the child
                     ' row.
@@ -230,12 +238,15 @@ Partial Public Class FrmReceiptData
                     cfgTableData.Clip = tmpStructUndoCell.strTextAft
                     ' Uses the grid's RowSel after Select rather than the stored intRowSel.
                     PasteDataToDataTable(tmpStructUndoCell.intRow, cfgTableData.RowSel)
+                    m_intCellChangeCause = 8
                     For tmpInt = cfgTableData.Col To cfgTableData.ColSel
                         SubTotal(tmpInt)
+                        For I = tmpStructUndoCell.intRow To tmpStructUndoCell.intRowSel
+                            Autocaculate(IIf(m_intTblType = 1, m_TBUID, cfgTableData.Item(I, 1)), tmpInt, cfgTableData)
+                        Next I
                     Next tmpInt
                     cfgTableData.Select(tmpStructUndoCell.intRow, tmpStructUndoCell.intCol, False)
                     cfgTableData.ScrollPosition = ptDataPosition
-                    m_intCellChangeCause = 8
                 Case 9 '粘贴
                     m_intCellChangeCause = 4
                     cfgTableData.Select(tmpStructUndoCell.intRow, tmpStructUndoCell.intCol, tmpStructUndoCell.intRowSel, tmpStructUndoCell.intColSel)
@@ -250,10 +261,13 @@ Partial Public Class FrmReceiptData
                         intEndCol = cfgTableData.ColSel
                         intStartCol = cfgTableData.Col
                     End If
+                    m_intCellChangeCause = 8
                     For tmpInt = intEndCol To intStartCol
                         SubTotal(tmpInt)
+                        For I = tmpStructUndoCell.intRow To tmpStructUndoCell.intRowSel
+                            Autocaculate(IIf(m_intTblType = 1, m_TBUID, cfgTableData.Item(I, 1)), tmpInt, cfgTableData)
+                        Next I
                     Next tmpInt
-                    m_intCellChangeCause = 8
                 Case 10 '添加子行
                     AddChildRow(tmpStructUndoCell.intRow, GetGUIDByStr(tmpStructUndoCell.objInfection2))
                 Case 11 '删除子行

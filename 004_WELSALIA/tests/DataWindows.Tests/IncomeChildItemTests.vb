@@ -124,6 +124,31 @@ Public Class IncomeChildItemTests
     End Sub
 
     <Fact>
+    Public Sub UndoAndRedoOfPasteAndCutRecalculateTheFormulaRow()
+        Dim frm As FrmReceiptData = OpenInputTable()
+        Dim g As C1FlexGrid = frm.cfgTableData
+        Dim cost As Integer = RowOf(g, "成本")
+        Dim press = Sub(col As Integer, key As Keys)
+                        g.Select(cost, col)
+                        CallPrivate(frm, "cfgTableData_KeyDown", g, New KeyEventArgs(Keys.Control Or key))
+                    End Sub
+        Type(g, RowOf(g, "新增子项目1"), 4, "50")
+        Type(g, cost, 5, "10")
+        press(5, Keys.C)
+        press(4, Keys.V)
+        Run(frm.C1cmdUndo)
+        Assert.Equal({50.0, 50.0}, Profit(frm, 4))
+        Run(frm.C1cmdRedo)
+        Assert.Equal({40.0, 40.0}, Profit(frm, 4))
+
+        press(4, Keys.X)
+        Run(frm.C1cmdUndo)
+        Assert.Equal({40.0, 40.0}, Profit(frm, 4))
+        Run(frm.C1cmdRedo)
+        Assert.Equal({50.0, 50.0}, Profit(frm, 4))
+    End Sub
+
+    <Fact>
     Public Sub WidthWindowShowsTheChildItems()
         ' 列宽调整 of the table's print preview (frmRptChild) opens it so.
         Main.CreateChildWidthForm(14, TableId(), 0, 0, 0, False, False, True)
