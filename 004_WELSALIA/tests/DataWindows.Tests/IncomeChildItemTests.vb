@@ -109,6 +109,54 @@ Public Class IncomeChildItemTests
         Assert.Equal({30.0, 30.0}, Profit(frm, 4))
     End Sub
 
+    <Fact>
+    Public Sub UndoneChildItemDeletionPutsItsValuesBack()
+        Dim frm As FrmReceiptData = OpenInputTable()
+        Dim g As C1FlexGrid = frm.cfgTableData
+        Type(g, RowOf(g, "新增子项目1"), 4, "50")
+        Type(g, RowOf(g, "新增子项目2"), 4, "30")
+        g.Select(RowOf(g, "新增子项目1"), 2)
+        Run(frm.C1cmdDelChildRow)
+        Run(frm.C1cmdUndo)
+
+        ' 收入 is 50 + 30 again, in the grid and in the table.
+        Assert.Equal({80.0, 80.0}, Profit(frm, 4))
+    End Sub
+
+    <Fact>
+    Public Sub UndoAndRedoOfPasteAndCutRecalculateTheFormulaRow()
+        Dim frm As FrmReceiptData = OpenInputTable()
+        Dim g As C1FlexGrid = frm.cfgTableData
+        Dim cost As Integer = RowOf(g, "成本")
+        Dim press = Sub(col As Integer, key As Keys)
+                        g.Select(cost, col)
+                        CallPrivate(frm, "cfgTableData_KeyDown", g, New KeyEventArgs(Keys.Control Or key))
+                    End Sub
+        Type(g, RowOf(g, "新增子项目1"), 4, "50")
+        Type(g, cost, 5, "10")
+        press(5, Keys.C)
+        press(4, Keys.V)
+        Run(frm.C1cmdUndo)
+        Assert.Equal({50.0, 50.0}, Profit(frm, 4))
+        Run(frm.C1cmdRedo)
+        Assert.Equal({40.0, 40.0}, Profit(frm, 4))
+
+        press(4, Keys.X)
+        Run(frm.C1cmdUndo)
+        Assert.Equal({40.0, 40.0}, Profit(frm, 4))
+        Run(frm.C1cmdRedo)
+        Assert.Equal({50.0, 50.0}, Profit(frm, 4))
+    End Sub
+
+    <Fact>
+    Public Sub WidthWindowShowsTheChildItems()
+        ' 列宽调整 of the table's print preview (frmRptChild) opens it so.
+        Main.CreateChildWidthForm(14, TableId(), 0, 0, 0, False, False, True)
+        Dim g As C1FlexGrid = Main.MdiChildren.OfType(Of frmReceiptWidth)().Single().cfgTableData
+
+        Assert.Equal(RowOf(g, "收入") + 1, RowOf(g, "新增子项目1"))
+    End Sub
+
     ''' <summary>What CellChanged runs after a year cell of 成本 is edited.</summary>
     Private Shared Sub Recalculate(ByVal frm As FrmReceiptData)
         frm.Autocaculate(CType(frm.cfgTableData(RowOf(frm.cfgTableData, "成本"), 1), Guid), 4, frm.cfgTableData)
