@@ -59,10 +59,19 @@ Public Class ToolsTests
     End Sub
 
     <Fact>
-    Public Sub WithoutACalculatorTheCommandFailsQuietlyAndCanBeClickedAgain()
-        Main.mnuCalcTool.PerformClick()
-        Assert.Null(Member(Main, "m_ProcessCalc"))
-        Assert.True(Main.cmdCalcTool.Enabled)
+    Public Sub TheCalculatorBesideTheProgramHandsOnToTheDesktopCalculator()
+        ' The program runs in its folder, where the build puts calc.exe; the desktop's calculator is a script first on the path.
+        Helper("xcalc", 0)
+        Dim strPath As String = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", DataDir & ":" & strPath)
+        Environment.CurrentDirectory = BinDir
+        Try
+            Main.mnuCalcTool.PerformClick()
+            ArgsOf("xcalc")
+        Finally
+            Environment.SetEnvironmentVariable("PATH", strPath)
+            Environment.CurrentDirectory = DataDir
+        End Try
         Assert.Empty(Boxes)
     End Sub
 End Class
