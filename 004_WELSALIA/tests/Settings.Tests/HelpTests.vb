@@ -16,6 +16,22 @@ Public Class HelpTests
     End Sub
 
     <Fact>
+    Public Sub TheBuiltHelpFileIsHandedToTheDesktopOpener()
+        ' The desktop's opener is a script first on the path.
+        Helper("xdg-open", 0)
+        Dim strPath As String = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", DataDir & ":" & strPath)
+        G_RegInfo.strHelpPath = BinDir
+        Try
+            Main.mnuZCPGHelp.PerformClick()
+            Assert.Equal(New String() {Path.Combine(BinDir, "help", "zcpg.chm")}, ArgsOf("xdg-open"))
+        Finally
+            Environment.SetEnvironmentVariable("PATH", strPath)
+        End Try
+        Assert.Empty(Boxes)
+    End Sub
+
+    <Fact>
     Public Sub TheWebsiteIsHandedToRundll32()
         Helper("rundll32", 0)
         Main.mnuGoShpm.PerformClick()
