@@ -10,4 +10,10 @@ Partial Class frmAbout
             End Get
         End Property
     End Class
+
+    ''' <summary>The box names this program (its main window's title), where TableDesigner's designer names TableDesigner.</summary>
+    Private Sub frmAbout_Load_WELSALIA(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Me.Text = "关于资产评估系统"
+        Label1.Text = "资产评估系统"
+    End Sub
 End Class
