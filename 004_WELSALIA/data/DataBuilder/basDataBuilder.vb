@@ -57,8 +57,9 @@ Module basDataBuilder
 
     ''' <summary>
     ''' Reads the text notation: "TABLE name", "COLUMNS [*]name:type | ..." ("*" marks the primary
-    ''' key), then "ROW value | ...". Cells are trimmed, an empty cell is NULL, "#" starts a
-    ''' comment line, and "@name" stands for a GUID fixed by the name.
+    ''' key), then "ROW value | ...", and "FOREIGN child.column | parent.column" for a foreign key.
+    ''' Cells are trimmed, an empty cell is NULL, "#" starts a comment line, and "@name" stands for
+    ''' a GUID fixed by the name.
     ''' </summary>
     Private Function ReadSource(ByVal strSource As String) As DataSet
         Dim ds As New DataSet()
@@ -92,6 +93,10 @@ Module basDataBuilder
                         dr(i) = ToValue(cells(i).Trim(), dt.Columns(i).DataType)
                     Next
                     dt.Rows.Add(dr)
+                Case "FOREIGN"
+                    ' child.column | parent.column, added as the programs add theirs, so CreateTable writes it with its cascades.
+                    Dim c() As String = cells(0).Trim().Split("."c), p() As String = cells(1).Trim().Split("."c)
+                    ds.Tables(c(0)).Constraints.Add(New ForeignKeyConstraint(ds.Tables(p(0)).Columns(p(1)), ds.Tables(c(0)).Columns(c(1))))
                 Case Else
                     Throw New Exception("line " & intLine & ": unknown keyword")
             End Select
