@@ -13,8 +13,7 @@ rc=0
 for d in "${dlls[@]}"; do
   n=$(basename "$d" .dll)
   for try in 1 2; do
-    # A second try only where the first gave no result: Mono's X11 driver can crash the whole
-    # process when the report preview prints on its own thread (see README, known limits).
+    # A second try only where the first gave no result at all (the run crashed or timed out).
     [ $try = 2 ] && echo "$n: no result (crashed or timed out), run again"
     ( cd "$(dirname "$d")" && export TMPDIR="$(mktemp -d)" && timeout 600 xvfb-run -a mono "$runner" "$(basename "$d")" -noshadow -nocolor -parallel none -xml "$res/$n.xml" ) && break
     [ -s "$res/$n.xml" ] && { rc=1; break; }

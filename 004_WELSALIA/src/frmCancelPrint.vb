@@ -51,6 +51,11 @@ Public Class frmCancelPrint
     ''' clears the page label.
     ''' </summary>
     Private Sub PageDoneEventHandler(ByVal strDGName As String, ByVal intMaxPages As Integer, ByVal intPageNo As Integer) Handles frm.ThreadDone
+        ' The print thread raises the event: the box is shown and updated on the preview's own thread.
+        If frm.InvokeRequired Then
+            frm.Invoke(New frmRptChild.ThreadDoneEventHandler(AddressOf PageDoneEventHandler), strDGName, intMaxPages, intPageNo)
+            Return
+        End If
         Me.lblPrintingName.Text = "正在打印  " & strDGName
         If intMaxPages > 0 Then
             Me.lblPage.Text = "共 " & CStr(intMaxPages) & " 页  第 " & CStr(intPageNo) & " 页"

@@ -432,8 +432,11 @@ Partial Public Class frmRptChild
 
             Try
                 ' The preview stays minimized and hidden while each table is loaded and printed.
-                Me.WindowState = FormWindowState.Minimized
-                Me.Hide()
+                ' The print thread hands window calls to the window's own thread.
+                Me.Invoke(Sub()
+                              Me.WindowState = FormWindowState.Minimized
+                              Me.Hide()
+                          End Sub)
                 ' intTableCurrent itself is the loop variable below, so the current table, its
                 ' page offset and its page number are saved here and put back after the loop.
                 intTableCurrentCopy = intTableCurrent
@@ -639,9 +642,13 @@ Partial Public Class frmRptChild
         Finally
             ' This runs even when printing throws, so the form always comes back maximized and
             ' visible. Mono lays a maximized child docked to fill (Me.Dock) out again without end:
-            ' there it comes back normal, which fills the same area.
-            Me.WindowState = If(Environment.OSVersion.Platform = PlatformID.Win32NT, FormWindowState.Maximized, FormWindowState.Normal)
-            Me.Visible = True
+            ' there it comes back normal, which fills the same area. The progress box, shown on
+            ' this window's thread, goes as printing ends.
+            Me.Invoke(Sub()
+                          Me.WindowState = If(Environment.OSVersion.Platform = PlatformID.Win32NT, FormWindowState.Maximized, FormWindowState.Normal)
+                          Me.Visible = True
+                          If m_formCancelPrint IsNot Nothing Then m_formCancelPrint.Hide()
+                      End Sub)
         End Try
     End Sub
 

@@ -183,7 +183,7 @@ Public Class PreviewTests
         Assert.InRange(resizes, 0, 49)
     End Sub
 
-    <Fact(Skip:="Under Mono the print dialog of the preview's threaded print is now and then left unanswered and the run hangs (README, known limits)")>
+    <Fact>
     Public Sub PrintButtonPrintsTheTableWithTheChosenPrinter()
         Dim frm As frmRptChild = Preview(OpenReportCentre(1), "表5")
         Dim out As String = Path.Combine(DataDir, "out.ps")
@@ -200,6 +200,7 @@ Public Class PreviewTests
         Assert.NotNull(dialog())
         Assert.True(New FileInfo(out).Length > 0)
         Assert.True(frm.Visible)
+        Assert.DoesNotContain(Application.OpenForms.OfType(Of frmCancelPrint)(), Function(f) f.Visible)
         Assert.Empty(Boxes)
     End Sub
 
