@@ -198,10 +198,14 @@ Public Class PreviewTests
         Loop
 
         Assert.NotNull(dialog())
-        Assert.True(New FileInfo(out).Length > 0)
         Assert.True(frm.Visible)
         Assert.DoesNotContain(Application.OpenForms.OfType(Of frmCancelPrint)(), Function(f) f.Visible)
         Assert.Empty(Boxes)
+        ' The printed page carries the table up to its right-hand column (ghostscript comes with the CUPS PDF queue).
+        Dim gs As Process = Process.Start(New ProcessStartInfo("gs", "-q -dSAFER -dBATCH -dNOPAUSE -sDEVICE=txtwrite -sOutputFile=- """ & out & """") With {.UseShellExecute = False, .RedirectStandardOutput = True, .StandardOutputEncoding = Text.Encoding.UTF8})
+        Dim printed As String = gs.StandardOutput.ReadToEnd()
+        Assert.Contains("实收资本", printed)
+        Assert.Contains("评估价值", printed)
     End Sub
 
     <Fact>
