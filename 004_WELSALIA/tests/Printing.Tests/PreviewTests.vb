@@ -209,6 +209,21 @@ Public Class PreviewTests
     End Sub
 
     <Fact>
+    Public Sub PageSubtotalOfAnIncomeTableIsTheSumOfThePageRows()
+        Dim rows As DataRow() = G_DataSet.Tables("收益预测表").Select("", "RowNo")
+        rows(0)("第1年") = 100
+        rows(1)("第1年") = 250.5
+        Dim frm As frmRptChild = Preview(OpenReportCentre(3), "收益预测表")
+        Dim subtotal As Object = Nothing
+        AddHandler frm.c1rMainReport.PrintSection, Sub(s, e) If e.Section = SectionTypeEnum.PageFooter Then subtotal = frm.c1rMainReport.Sections.PageFooter.Fields("FldPageTotal1").Value
+
+        ' The detail rows print Index|项目|第1年|...
+        Dim page As List(Of String) = RenderPages(frm.c1rMainReport).Single()
+        Assert.Equal(350.5, page.Sum(Function(r) Val(r.Split("|"c)(2))))
+        Assert.Equal(350.5, CDbl(subtotal))
+    End Sub
+
+    <Fact>
     Public Sub PrinterSettingsDialogKeepsTheChoice()
         Dim dialog As Func(Of String) = AcceptPrintDialog()
         Main.GetPrinterSettings.PrintRange = Drawing.Printing.PrintRange.SomePages
