@@ -183,7 +183,7 @@ Public Class PreviewTests
         Assert.InRange(resizes, 0, 49)
     End Sub
 
-    <Fact(Skip:="Under Mono the print dialog of the preview's threaded print is now and then left unanswered and the run hangs (README, known limits)")>
+    <Fact>
     Public Sub PrintButtonPrintsTheTableWithTheChosenPrinter()
         Dim frm As frmRptChild = Preview(OpenReportCentre(1), "表5")
         Dim out As String = Path.Combine(DataDir, "out.ps")
@@ -198,9 +198,29 @@ Public Class PreviewTests
         Loop
 
         Assert.NotNull(dialog())
-        Assert.True(New FileInfo(out).Length > 0)
         Assert.True(frm.Visible)
+        Assert.DoesNotContain(Application.OpenForms.OfType(Of frmCancelPrint)(), Function(f) f.Visible)
         Assert.Empty(Boxes)
+        ' The printed page carries the table up to its right-hand column (ghostscript comes with the CUPS PDF queue).
+        Dim gs As Process = Process.Start(New ProcessStartInfo("gs", "-q -dSAFER -dBATCH -dNOPAUSE -sDEVICE=txtwrite -sOutputFile=- """ & out & """") With {.UseShellExecute = False, .RedirectStandardOutput = True, .StandardOutputEncoding = Text.Encoding.UTF8})
+        Dim printed As String = gs.StandardOutput.ReadToEnd()
+        Assert.Contains("实收资本", printed)
+        Assert.Contains("评估价值", printed)
+    End Sub
+
+    <Fact>
+    Public Sub PageSubtotalOfAnIncomeTableIsTheSumOfThePageRows()
+        Dim rows As DataRow() = G_DataSet.Tables("收益预测表").Select("", "RowNo")
+        rows(0)("第1年") = 100
+        rows(1)("第1年") = 250.5
+        Dim frm As frmRptChild = Preview(OpenReportCentre(3), "收益预测表")
+        Dim subtotal As Object = Nothing
+        AddHandler frm.c1rMainReport.PrintSection, Sub(s, e) If e.Section = SectionTypeEnum.PageFooter Then subtotal = frm.c1rMainReport.Sections.PageFooter.Fields("FldPageTotal1").Value
+
+        ' The detail rows print Index|项目|第1年|...
+        Dim page As List(Of String) = RenderPages(frm.c1rMainReport).Single()
+        Assert.Equal(350.5, page.Sum(Function(r) Val(r.Split("|"c)(2))))
+        Assert.Equal(350.5, CDbl(subtotal))
     End Sub
 
     <Fact>
