@@ -25,8 +25,11 @@ Public Class AttachTests
         Dim stored As String = Path.Combine(DataDir, "Attach", Path.GetFileNameWithoutExtension(G_ProjectFileName), "现场照片.jpg")
         Assert.Equal("jpg", File.ReadAllText(stored))
 
+        ' 打开 hands the file to the desktop's opener, a script in the working directory (the data folder), where Mono looks first.
+        Helper("xdg-open", 0)
         g.Select(1, 1)
         CallPrivate(f, "frmAttach_Button_Click", BTN_OPEN)
+        Assert.Equal({stored}, ArgsOf("xdg-open"))
         BoxAnswer = DialogResult.Yes
         CallPrivate(f, "frmAttach_Button_Click", BTN_DEL)
         Assert.Equal(1, g.Rows.Count)

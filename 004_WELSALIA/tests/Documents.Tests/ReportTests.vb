@@ -58,9 +58,10 @@ Public Class ReportTests
         Assert.DoesNotContain("华东控股公司", text)
         Assert.Equal("报告成功生成!", Boxes.Last())
 
-        ' 编辑 hands the report to the program for .doc; there is none here.
+        ' 编辑 hands the report to the desktop's opener (a script in the working directory, as for 附件管理's 打开).
+        Helper("xdg-open", 0)
         CallPrivate(f, "frmDoc_Button_Click", BTN_EDIT)
-        Assert.Equal("编辑文档出错！", Boxes.Last())
+        Assert.Equal({report}, ArgsOf("xdg-open"))
 
         Dim exported As String = Path.Combine(DataDir, "导出.doc")
         Using AnswerFileDialog(exported)

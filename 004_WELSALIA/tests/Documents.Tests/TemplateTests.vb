@@ -64,10 +64,11 @@ Public Class TemplateTests
         Assert.Equal("审计报告：«T0_XMMC»", File.ReadAllText(Path.Combine(TemFolder(), "审计报告.doc")))
         Assert.Equal("导入模板成功", Boxes.Last())
 
-        ' 编辑 stamps the date and opens the file in the program for .doc; there is none here.
+        ' 编辑 hands the template to the desktop's opener (a script in the working directory, as for 附件管理's 打开).
+        Helper("xdg-open", 0)
         SelectRow(f, "审计报告.doc")
         CallPrivate(f, "frmDoc_Button_Click", BTN_EDIT)
-        Assert.Equal("编辑模板出错！", Boxes.Last())
+        Assert.Equal({Path.Combine(TemFolder(), "审计报告.doc")}, ArgsOf("xdg-open"))
 
         BoxAnswer = DialogResult.Yes
         f.Close()
