@@ -224,6 +224,25 @@ Public Class PreviewTests
     End Sub
 
     <Fact>
+    Public Sub SubtotalAndTotalOfACostTableAreTheSumsOfItsRows()
+        For Each v As Double In {100, 250.5}
+            Dim dr As DataRow = G_DataSet.Tables("表3").NewRow()
+            dr("COSRowID") = Guid.NewGuid()
+            dr("COSRowNo") = G_DataSet.Tables("表3").Rows.Count + 1
+            dr("账面价值") = v
+            G_DataSet.Tables("表3").Rows.Add(dr)
+        Next
+        Dim frm As frmRptChild = Preview(OpenReportCentre(1), "表3")
+        Dim sums As Double() = Nothing
+        AddHandler frm.c1rMainReport.PrintSection, Sub(s, e) If e.Section = SectionTypeEnum.PageFooter Then sums = {"FldPageTotal2", "FldTotal2"}.Select(Function(f) CDbl(frm.c1rMainReport.Sections.PageFooter.Fields(f).Value)).ToArray()
+
+        ' The detail rows print Index|开户银行|账面价值|...; the footer's 小计 and 合计 rows sum 账面价值.
+        Dim page As List(Of String) = RenderPages(frm.c1rMainReport).Single()
+        Assert.Equal(350.5, page.Sum(Function(r) Val(r.Split("|"c)(2))))
+        Assert.Equal({350.5, 350.5}, sums)
+    End Sub
+
+    <Fact>
     Public Sub PrinterSettingsDialogKeepsTheChoice()
         Dim dialog As Func(Of String) = AcceptPrintDialog()
         Main.GetPrinterSettings.PrintRange = Drawing.Printing.PrintRange.SomePages
