@@ -192,7 +192,7 @@ Public Class FrmDataChild
             Case BTN_SAVE
                 If IsDataChanged Then SaveData(False)
             Case BTN_FIND, BTN_REPLACE
-                CType(MdiParent, frmMain).CreateFindForm(Me, intClick = BTN_REPLACE)
+                If cfgTableData.Row > 0 Then CType(MdiParent, frmMain).CreateFindForm(Me, intClick = BTN_REPLACE)
             Case BTN_ADDROW
                 AddDataRow()
             Case BTN_DELROW

@@ -169,4 +169,12 @@ Public Class CostMethodTests
         Assert.Empty(Boxes)
         dlg.Dispose()
     End Sub
+
+    <Fact>
+    Public Sub FindOnATableWithoutRowsLeavesTheProgramRunning()
+        Dim frm As FrmDataChild = OpenTable("表3")
+        PressButton(frm, 2)  ' 查找
+
+        Assert.Empty(Boxes)
+    End Sub
 End Class
