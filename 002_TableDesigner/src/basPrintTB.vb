@@ -23,6 +23,7 @@ Module basPrintTB
     Private m_iPrintAreaWidth As Integer
     Private m_iPrintAreaHeight As Integer
     Private m_iTableTop As Integer
+    Public m_bTextInPoints As Boolean
 
     Private Const HEAD_FONT_WEIGHT As Integer = 28
     Private Const ROW_HEAD_FONT_WEIGHT As Integer = 12
@@ -178,7 +179,12 @@ Module basPrintTB
                 Exit While
             End If
         End While
-        
+        ' On a printer page Mono's libgdiplus places text in points, not in the page's hundredths of an
+        ' inch, and clips it to the right area: the text goes there unclipped, in points.
+        If m_bTextInPoints Then
+            sf.FormatFlags = sf.FormatFlags Or StringFormatFlags.NoClip
+            rectf = New RectangleF(rectf.X * 0.72F, rectf.Y * 0.72F, rectf.Width * 0.72F, rectf.Height * 0.72F)
+        End If
         e.Graphics.DrawString(strPrint, fntPrint, System.Drawing.Brushes.Black, rectf, sf)
     End Sub
 

@@ -618,6 +618,9 @@ Partial Public Class frmTableDsnMain
         Try
             ' Use the same PrintDocument class as for printing:
             PPD.Document = m_pDoc
+            ' Mono's print dialog leaves its own print controller on the document, with which Mono's
+            ' preview would print to the printer instead of laying out the pages.
+            m_pDoc.PrintController = New System.Drawing.Printing.StandardPrintController
 
             PPD.ShowDialog()
 
@@ -685,6 +688,8 @@ Partial Public Class frmTableDsnMain
 
         End If
 
+        ' Mono's preview leaves its own print controller on the document: print to the printer.
+        If m_pDoc.PrintController.IsPreview Then m_pDoc.PrintController = New System.Drawing.Printing.StandardPrintController
         If PD.ShowDialog = System.Windows.Forms.DialogResult.OK Then
             m_pDoc.Print()
         End If
@@ -717,6 +722,7 @@ Partial Public Class frmTableDsnMain
             iWidth = iTmp
         End If
         basPrintTB.SetPage(iHeight, iWidth, iLeft, itop)
+        basPrintTB.m_bTextInPoints = Type.GetType("Mono.Runtime") IsNot Nothing AndAlso Not m_pDoc.PrintController.IsPreview
 
         ' An empty UID means printing starts from the first table in TableInf.
         If m_CurrentPrintTBUID = "" Then

@@ -12,7 +12,7 @@ Public Class Designer
     Public ReadOnly Folder As String
     Public ReadOnly Boxes As New List(Of String)
     Public BoxAnswer As DialogResult = DialogResult.OK
-    Private ReadOnly m_Answers As New List(Of KeyValuePair(Of Type, Action(Of Form)))
+    Private ReadOnly m_Answers As New List(Of KeyValuePair(Of Func(Of Form, Boolean), Action(Of Form)))
     Private WithEvents m_Timer As New Timer With {.Interval = 50}
     ' The window writes its settings to the machine's registry when it closes; they are put back.
     Private Const SETTINGS As String = "SOFTWARE\VELSANIA\TableRelation1.0"
@@ -37,7 +37,12 @@ Public Class Designer
 
     ''' <summary>Queues the answer to the next dialog of type T.</summary>
     Public Sub Answer(Of T As Form)(ByVal act As Action(Of T))
-        m_Answers.Add(New KeyValuePair(Of Type, Action(Of Form))(GetType(T), Sub(f) act(DirectCast(f, T))))
+        m_Answers.Add(New KeyValuePair(Of Func(Of Form, Boolean), Action(Of Form))(Function(f) f.GetType() Is GetType(T), Sub(f) act(DirectCast(f, T))))
+    End Sub
+
+    ''' <summary>Queues the answer to the next dialog of this title (Mono's own print and file dialogs).</summary>
+    Public Sub Answer(ByVal title As String, ByVal act As Action(Of Form))
+        m_Answers.Add(New KeyValuePair(Of Func(Of Form, Boolean), Action(Of Form))(Function(f) f.Text = title, act))
     End Sub
 
     ''' <summary>Runs a handler of the main window by name, as its command or event would.</summary>
@@ -61,7 +66,7 @@ Public Class Designer
                 f.DialogResult = BoxAnswer
                 Continue For
             End If
-            Dim i As Integer = m_Answers.FindIndex(Function(p) p.Key Is f.GetType())
+            Dim i As Integer = m_Answers.FindIndex(Function(p) p.Key(f))
             If i >= 0 Then
                 Dim act As Action(Of Form) = m_Answers(i).Value
                 m_Answers.RemoveAt(i)

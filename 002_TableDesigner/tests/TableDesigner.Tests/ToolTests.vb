@@ -4,6 +4,10 @@ Public Class ToolTests
 
     Private ReadOnly d As New Designer
 
+    Private Function Doc() As Drawing.Printing.PrintDocument
+        Return CType(GetType(frmTableDsnMain).GetProperty("m_pDoc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(d.Main), Drawing.Printing.PrintDocument)
+    End Function
+
     <Fact>
     Public Sub TemplateInfoRenamesTheTemplate()
         d.NewTemplate("T1")
@@ -26,12 +30,63 @@ Public Class ToolTests
     <Fact>
     Public Sub PrintPreviewLaysOutOnePagePerTable()
         d.NewTemplate("T1")
-        Dim doc As Drawing.Printing.PrintDocument = CType(GetType(frmTableDsnMain).GetProperty("m_pDoc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(d.Main), Drawing.Printing.PrintDocument)
         Dim preview As New Drawing.Printing.PreviewPrintController
-        doc.PrintController = preview
-        doc.Print()
+        Doc().PrintController = preview
+        Doc().Print()
 
         Assert.Equal(2, preview.GetPreviewPageInfo().Length)
+    End Sub
+
+    ''' <summary>文件 → 打印预览; returns whether the preview laid its pages out (not printed them).</summary>
+    Private Function Preview() As Boolean
+        Dim laidOut As Boolean
+        d.Answer(Of PrintPreviewDialog)(Sub(f)
+                                            f.PrintPreviewControl.Refresh()
+                                            laidOut = Doc().PrintController.IsPreview
+                                            f.Close()
+                                        End Sub)
+        d.Run("cmdPrintView_Click")
+        Return laidOut
+    End Function
+
+    ''' <summary>文件 → 打印 → OK with Print to file ticked; the save dialog that follows names the file.</summary>
+    Private Sub PrintToFile(ByVal out As String)
+        d.Answer("Print", Sub(f)
+                              f.Controls(0).Controls.OfType(Of CheckBox)().Single().Checked = True   ' Print to file
+                              CType(f.AcceptButton, Button).PerformClick()
+                          End Sub)
+        d.Answer("Save As", Sub(f)
+                                ' What Mono's file dialog keeps when a file is chosen; its close then counts as OK.
+                                Dim flags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+                                Dim dlg As Object = f.GetType().GetField("owner", flags).GetValue(f)
+                                GetType(FileDialog).GetField("fileNames", flags).SetValue(dlg, New String() {out})
+                                GetType(FileDialog).GetField("disable_form_closed_event", flags).SetValue(dlg, True)
+                                f.DialogResult = DialogResult.OK
+                            End Sub)
+        d.Run("cmdPrint_Click")
+    End Sub
+
+    <Fact>
+    Public Sub PrintAfterAPreviewReachesThePrinterWithTheTableText()
+        d.NewTemplate("T1")
+        Preview()
+        Dim out As String = IO.Path.Combine(d.Folder, "out.ps")
+        PrintToFile(out)
+
+        ' The printed PostScript read as text (Ghostscript): what lies on the page, in its place.
+        Dim ps As Diagnostics.Process = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("ps2ascii", out) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim text As String = ps.StandardOutput.ReadToEnd()
+        Assert.Contains("项目(A)", text)
+        Assert.Contains("共1页 第1页", text)
+    End Sub
+
+    <Fact>
+    Public Sub PreviewAfterAPrintLaysOutThePages()
+        d.NewTemplate("T1")
+        PrintToFile(IO.Path.Combine(d.Folder, "out.ps"))
+        Doc().PrinterSettings.PrintToFile = False
+
+        Assert.True(Preview())
     End Sub
 
     <Fact>
