@@ -122,6 +122,22 @@ Public Class DataTests
         Assert.Single(Relations())
     End Sub
 
+    <Fact>
+    Public Sub ReplaceAllChangesTheCellData()
+        Enter(1, 1, "apple")
+        Enter(2, 1, "apple")
+        d.Main.ActiveControl = d.Main.c1fgDataView
+        d.Answer(Of frmFind)(Sub(f)
+                                 f.txtFind.Text = "apple"
+                                 f.txtReplace.Text = "plum"
+                                 f.cmdReplaceAll.PerformClick()
+                                 f.cmdClose.PerformClick()
+                             End Sub)
+        d.Run("cmdReplace_Click")
+
+        Assert.Equal({"plum", "plum"}, Relations().Select(Function(r) CStr(r("REFormula"))))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         d.Dispose()
     End Sub
