@@ -27,6 +27,13 @@ Public Class DataTests
         Return Enumerable.Range(1, rows).Select(Function(r) CString(d.Main.c1fgDataView(r, col), "")).ToArray()
     End Function
 
+    ''' <summary>A key pressed on a control as the window system hands it over: key down, and for Enter its character.</summary>
+    Private Sub Press(ByVal c As Control, ByVal key As Keys)
+        Dim wndProc As Reflection.MethodInfo = GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        wndProc.Invoke(c, {Message.Create(c.Handle, &H100, New IntPtr(key), IntPtr.Zero)})
+        If key = Keys.Enter Then wndProc.Invoke(c, {Message.Create(c.Handle, &H102, New IntPtr(13), IntPtr.Zero)})
+    End Sub
+
     Private Function Relations() As DataRow()
         Return m_dataSet.Tables("RelationInf").Select()
     End Function
@@ -136,6 +143,26 @@ Public Class DataTests
         d.Run("cmdReplace_Click")
 
         Assert.Equal({"plum", "plum"}, Relations().Select(Function(r) CStr(r("REFormula"))))
+    End Sub
+
+    <Fact>
+    Public Sub FormulaBuilderAddsAFieldPickedWithTheKeyboard()
+        d.Main.c1fgDataView.Select(2, 3)
+        Dim formula As String = Nothing
+        d.Answer(Of frmFormula)(Sub(f)
+                                    Press(f.cmbFD, Keys.Down)   ' 项目 → 账面价值
+                                    Press(f.cmbFD, Keys.Enter)
+                                    Try
+                                        f.cmdAddFD.PerformClick()
+                                        formula = f.txtFormula.Text
+                                    Catch ex As Exception
+                                        formula = ex.GetType().Name
+                                    End Try
+                                    f.cmdCancel.PerformClick()
+                                End Sub)
+        d.Main.btnFxFor.PerformClick()
+
+        Assert.Equal("=[B0]", formula)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
