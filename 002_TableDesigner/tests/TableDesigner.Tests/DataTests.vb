@@ -27,6 +27,13 @@ Public Class DataTests
         Return Enumerable.Range(1, rows).Select(Function(r) CString(d.Main.c1fgDataView(r, col), "")).ToArray()
     End Function
 
+    ''' <summary>A key pressed on a control as the window system hands it over: key down, and for Enter its character.</summary>
+    Private Sub Press(ByVal c As Control, ByVal key As Keys)
+        Dim wndProc As Reflection.MethodInfo = GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        wndProc.Invoke(c, {Message.Create(c.Handle, &H100, New IntPtr(key), IntPtr.Zero)})
+        If key = Keys.Enter Then wndProc.Invoke(c, {Message.Create(c.Handle, &H102, New IntPtr(13), IntPtr.Zero)})
+    End Sub
+
     Private Function Relations() As DataRow()
         Return m_dataSet.Tables("RelationInf").Select()
     End Function
@@ -120,6 +127,42 @@ Public Class DataTests
 
         Assert.Equal("=[B2]*2", d.Main.c1fgDataView(2, 3))
         Assert.Single(Relations())
+    End Sub
+
+    <Fact>
+    Public Sub ReplaceAllChangesTheCellData()
+        Enter(1, 1, "apple")
+        Enter(2, 1, "apple")
+        d.Main.ActiveControl = d.Main.c1fgDataView
+        d.Answer(Of frmFind)(Sub(f)
+                                 f.txtFind.Text = "apple"
+                                 f.txtReplace.Text = "plum"
+                                 f.cmdReplaceAll.PerformClick()
+                                 f.cmdClose.PerformClick()
+                             End Sub)
+        d.Run("cmdReplace_Click")
+
+        Assert.Equal({"plum", "plum"}, Relations().Select(Function(r) CStr(r("REFormula"))))
+    End Sub
+
+    <Fact>
+    Public Sub FormulaBuilderAddsAFieldPickedWithTheKeyboard()
+        d.Main.c1fgDataView.Select(2, 3)
+        Dim formula As String = Nothing
+        d.Answer(Of frmFormula)(Sub(f)
+                                    Press(f.cmbFD, Keys.Down)   ' 项目 → 账面价值
+                                    Press(f.cmbFD, Keys.Enter)
+                                    Try
+                                        f.cmdAddFD.PerformClick()
+                                        formula = f.txtFormula.Text
+                                    Catch ex As Exception
+                                        formula = ex.GetType().Name
+                                    End Try
+                                    f.cmdCancel.PerformClick()
+                                End Sub)
+        d.Main.btnFxFor.PerformClick()
+
+        Assert.Equal("=[B0]", formula)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
