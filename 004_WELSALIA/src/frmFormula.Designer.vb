@@ -78,6 +78,7 @@ Partial Class frmFormula
         '
         'cmbTB
         '
+        Me.cmbTB.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.cmbTB.Location = New System.Drawing.Point(10, 47)
         Me.cmbTB.Name = "cmbTB"
         Me.cmbTB.Size = New System.Drawing.Size(152, 20)
@@ -85,6 +86,7 @@ Partial Class frmFormula
         '
         'cmbFD
         '
+        Me.cmbFD.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.cmbFD.Location = New System.Drawing.Point(184, 47)
         Me.cmbFD.Name = "cmbFD"
         Me.cmbFD.Size = New System.Drawing.Size(160, 20)
