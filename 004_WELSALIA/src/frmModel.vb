@@ -286,9 +286,9 @@ Public Class frmModel
                         strCopy = RTrim(CString(G_DataSet.Tables("INF_ProjectInf").Rows(0)("PISubjectNo"), ""))
                         If drs.Length > 0 Then     '如文档存在
                             Me.cfgDoc_Temp_Var(cntRows, 1) = drs(0)("DOCRowID")
-                            ' The shown name is "<PISubjectNo>_评估报告_<name>"; for example,
-                            ' subject "X01" and report "A.doc" give "X01_评估报告_A.doc".
-                            Me.cfgDoc_Temp_Var(cntRows, 2) = strCopy & "_评估报告_" & RTrim(drs(0)("DOCName"))
+                            ' DOCName holds the report name as listed when the row was made,
+                            ' "<PISubjectNo>_评估报告_<template>", e.g. "X01_评估报告_A.doc".
+                            Me.cfgDoc_Temp_Var(cntRows, 2) = RTrim(drs(0)("DOCName"))
                             Me.cfgDoc_Temp_Var(cntRows, 3) = drv("TEMName")
                             Me.cfgDoc_Temp_Var(cntRows, 4) = RTrim(CString(drs(0)("DOCDate"), ""))
                             Me.cfgDoc_Temp_Var(cntRows, 5) = RTrim(CString(drs(0)("DOCDescribe"), ""))
@@ -1173,11 +1173,11 @@ Public Class frmModel
                             For i = 1 To cfgDoc_Temp_Var.Rows.Count - 1
                                 blnCreate = False  '是否生成文档
                                 ' Only ticked rows are generated, and a row whose ID column is
-                                ' filled is overwritten only after confirmation. The report
-                                ' takes the template's file name from column 3, inside the
-                                ' project's report folder.
+                                ' filled is overwritten only after confirmation. The report is
+                                ' made from the template of column 3 under the report name of
+                                ' column 2, inside the project's report folder.
                                 If Me.cfgDoc_Temp_Var.GetData(i, 6) = True Then
-                                    strFileName = RTrim(CString(Me.cfgDoc_Temp_Var.GetData(i, 3), ""))
+                                    strFileName = RTrim(CString(Me.cfgDoc_Temp_Var.GetData(i, 2), ""))
                                     If Not (Me.cfgDoc_Temp_Var.GetData(i, 1) Is Nothing) Then
                                         Result = MessageBox.Show(strFileName & "已存在，要覆盖吗？", MESSENGE_TITLE_CULE, MessageBoxButtons.YesNo, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button2)
                                         If Result = DialogResult.Yes Then
@@ -1199,7 +1199,7 @@ Public Class frmModel
                                         ' CreateNewDoc leaves the new report open in
                                         ' m_ObjWordDocument, and AddValue fills the fields of
                                         ' that open document.
-                                        Call CreateNewDoc(IO.Path.Combine(m_strTemSavePath, strFileName), IO.Path.Combine(strPath, strFileName))
+                                        Call CreateNewDoc(IO.Path.Combine(m_strTemSavePath, RTrim(CString(Me.cfgDoc_Temp_Var.GetData(i, 3), ""))), IO.Path.Combine(strPath, strFileName))
                                         ' The date and description are set on the grid so that
                                         ' CellChanged creates or updates the DocManager row.
                                         ' The normal style marks that a report now exists.
@@ -1261,11 +1261,11 @@ Public Class frmModel
                         Case BTN_EDIT
                             If cfgDoc_Temp_Var.Row > 0 Then
                                 intRow = Me.cfgDoc_Temp_Var.Row
-                                strFileName = RTrim(Me.cfgDoc_Temp_Var.GetData(intRow, 3))
+                                strFileName = RTrim(Me.cfgDoc_Temp_Var.GetData(intRow, 2))
                                 intRow = Me.cfgDoc_Temp_Var.Rows.Count - 1
                                 If File.Exists(IO.Path.Combine(strPath, strFileName)) Then
                                     While intRow > 0
-                                        If Me.cfgDoc_Temp_Var.GetData(intRow, 3) = strFileName Then
+                                        If Me.cfgDoc_Temp_Var.GetData(intRow, 2) = strFileName Then
                                             drwsDoc = Me.cfgDoc_Temp_Var.Rows(intRow)
                                             drwsDoc(FD_DOC_DATE) = strDate    'flexgrid里编辑日期
                                             drwsDoc(FD_DOC_DESCRIBE) = ""
@@ -2445,7 +2445,7 @@ Public Class frmModel
             End If
 
             ' Each ticked row gets its own save dialog, and the generated file <report
-            ' folder>\<template file name> is copied over the chosen path. An IOException
+            ' folder>\<report name> is copied over the chosen path. An IOException
             ' shows a message and ends the whole export, so later rows are not exported.
             For i = 1 To cfgDoc_Temp_Var.Rows.Count - 1
                 If Me.cfgDoc_Temp_Var.GetData(i, 6) = True Then
@@ -2461,7 +2461,7 @@ Public Class frmModel
                             strDocSavePath = IO.Path.Combine(IO.Path.Combine(G_RegInfo.strSysDataPath, "Doc"), G_ProjectFileName.Substring(G_ProjectFileName.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1, G_ProjectFileName.Length - G_ProjectFileName.LastIndexOf(IO.Path.DirectorySeparatorChar) - 5))
 
                             strTemp = strDocSavePath
-                            strSrcFileName = RTrim(CString(Me.cfgDoc_Temp_Var.GetData(i, 3), ""))
+                            strSrcFileName = RTrim(CString(Me.cfgDoc_Temp_Var.GetData(i, 2), ""))
                             strDocSaveAs = saveFile.FileName
 
                             If File.Exists(IO.Path.Combine(strTemp, strSrcFileName)) Then

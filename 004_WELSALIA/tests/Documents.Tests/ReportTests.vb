@@ -130,4 +130,22 @@ Public Class ReportTests
         CallPrivate(f, "frmDoc_Button_Click", BTN_ADD)
         Assert.Equal("«T0_QYMC=OrionFirmName»«T0_QYDZ=12StarRoad»«T0_FRDB=ZhaoLegal»«T0_QYDH=5551234»", File.ReadAllText(ReportFile(f)))
     End Sub
+
+    <Fact>
+    Public Sub ReportTabOfTheTemplateEditorOpensTheGeneratedReport()
+        Dim f As frmDoc = OpenDocWithSample()
+        CallPrivate(f, "frmDoc_Button_Click", BTN_ADD)
+        Dim report As String = ReportFile(f)
+        f.Close()
+        Application.DoEvents()
+        ' 报告模板编辑 lists the saved report on its report tab; its 编辑 opens that file.
+        Main.CreateChildForm(FORMSTYLE.MODELEDIT, Nothing, 0, 0, 0, False, False, True)
+        Application.DoEvents()
+        Dim m As frmModel = Main.MdiChildren.OfType(Of frmModel)().Single()
+        CallPrivate(m, "frmDoc_Button_Click", BTN_DOC)
+        Grid(m).Select(1, 2)
+        Helper("xdg-open", 0)
+        CallPrivate(m, "frmDoc_Button_Click", BTN_EDIT)
+        Assert.Equal({report}, ArgsOf("xdg-open"))
+    End Sub
 End Class
