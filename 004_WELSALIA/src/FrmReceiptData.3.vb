@@ -510,6 +510,7 @@ Partial Public Class FrmReceiptData
             G_DataSet.Tables("INF_EvaluateInf").Rows.Add(drEI)
             '直接保存一次
             If SavePrj(G_ProjectFileName, G_DataSet.Tables("INF_EvaluateInf")) = 0 Then
+                drEI.AcceptChanges()
             End If
         End If
         drEI = Nothing

@@ -617,6 +617,7 @@ Public Class frmDoc
             ' The new system variables are saved at once to SysCommon.dat in the current working
             ' directory.
             basDBInOut.SavePrj(Directory.GetCurrentDirectory & "\SysCommon.dat", m_dsDoc.Tables("VAR_VarManager"))
+            m_dsDoc.Tables("VAR_VarManager").AcceptChanges()
         End If
 
         strTemClip = RTrim(m_dsDoc.Tables("TemplateInf").Rows(0)("TEUName"))

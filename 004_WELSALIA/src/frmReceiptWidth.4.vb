@@ -435,6 +435,7 @@ Partial Public Class frmReceiptWidth
             '//保存到数据库
             If SavePrj(G_ProjectFileName, G_DataSet.Tables("INF_EvaluateInf")) Then
             Else
+                dr.AcceptChanges()
 
             End If
 

@@ -186,6 +186,9 @@ Public Class IncomeTableTests
         Dim ei As DataRow = G_DataSet.Tables("INF_EvaluateInf").Rows.Find(frm.Tag)
         Assert.Equal("填表人员一", frm.txtFillPerson.Text)
         Assert.Equal({"填表人员一", "评估人员一", "2026-03-31"}, {CStr(ei("EITableFiller")), CStr(ei("EIEvaluater")), CDate(ei("EITableFillDate")).ToString("yyyy-MM-dd")})
+        ' What SaveData does with them once the licence check passes.
+        Assert.Equal(0, SavePrj(G_ProjectFileName, G_DataSet.Tables("INF_EvaluateInf")))
+        Assert.Equal("填表人员一", CStr(ReadTable("INF_EvaluateInf").Select("TBUID='" & frm.Tag.ToString() & "'").Single()("EITableFiller")))
     End Sub
 
     <Fact>

@@ -8,7 +8,7 @@ Public Class ReportTests
     Inherits ProjectFixture
 
     Private Const BTN_ADD As Integer = 1, BTN_DEL As Integer = 2, BTN_EDIT As Integer = 3, BTN_DOC As Integer = 4, BTN_TEMPLATE As Integer = 5
-    Private Const BTN_BACKUP As Integer = 8, BTN_OUTPUT As Integer = 10, BTN_FOLDER_REPORT As Integer = 11, BTN_UPDATE As Integer = 13
+    Private Const BTN_VARIABLE As Integer = 6, BTN_BACKUP As Integer = 8, BTN_OUTPUT As Integer = 10, BTN_FOLDER_REPORT As Integer = 11, BTN_UPDATE As Integer = 13
 
     Private Function OpenDoc() As frmDoc
         G_RegInfo.strDocumentPath = Path.Combine(DataDir, "Document")
@@ -108,6 +108,17 @@ Public Class ReportTests
         Assert.Contains("华东机械厂整体资产", text)
         Assert.Contains("华东控股公司", text)
         Assert.Equal({"确定要复原报告样板吗？", "报告样板复原成功!", "报告成功生成!"}, Boxes)
+    End Sub
+
+    <Fact>
+    Public Sub DescriptionTypedForASystemVariableIsSaved()
+        Dim f As frmDoc = OpenDoc()
+        CallPrivate(f, "frmDoc_Button_Click", BTN_VARIABLE)
+        Type(Grid(f), Enumerable.Range(1, Grid(f).Rows.Count - 1).First(Function(r) CStr(Grid(f)(r, 2)).Trim() = "T0_XMMC"), 4, "委托项目的名称")
+        BoxAnswer = DialogResult.Yes
+        f.Close()
+        Application.DoEvents()
+        Assert.Equal("委托项目的名称", CStr(ReadTable("VAR_VarManager", Path.Combine(DataDir, "SysCommon.dat")).Select("VARName='T0_XMMC'").Single()("TEMDescribe")).Trim())
     End Sub
 
     <Theory>
