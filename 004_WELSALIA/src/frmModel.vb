@@ -538,6 +538,7 @@ Public Class frmModel
             End If
 
             SavePrj(Directory.GetCurrentDirectory() & "\SysCommon.dat", m_dsDoc.Tables("VAR_VarManager"))
+            m_dsDoc.Tables("VAR_VarManager").AcceptChanges()
         End If
 
         strTemClip = RTrim(m_dsDoc.Tables("TemplateInf").Rows(0)("TEUName"))

@@ -124,6 +124,17 @@ Public Class TemplateTests
         Assert.Empty(ReadTable("VAR_VarManager", Path.Combine(DataDir, "SysCommon.dat")).Select("VARName='ZCZJ'"))
     End Sub
     <Fact>
+    Public Sub DescriptionTypedForASystemVariableIsSaved()
+        Dim f As frmModel = OpenModel()
+        CallPrivate(f, "frmDoc_Button_Click", BTN_VARIABLE)
+        Type(CType(f.Controls.Find("cfgDoc_Temp_Var", True)(0), C1FlexGrid), Array.IndexOf(Names(f), "T0_XMMC") + 1, 4, "委托项目的名称")
+        BoxAnswer = DialogResult.Yes
+        f.Close()
+        Application.DoEvents()
+        Assert.Equal("委托项目的名称", CStr(ReadTable("VAR_VarManager", Path.Combine(DataDir, "SysCommon.dat")).Select("VARName='T0_XMMC'").Single()("TEMDescribe")).Trim())
+    End Sub
+
+    <Fact>
     Public Sub ReportFromANewTemplateHoldsTheValueOfATableCellVariable()
         Dim tb As DataRow = G_DataSet.Tables("TableInf").Select("TBUName='表1'")(0)
         Dim fd As DataRow = G_DataSet.Tables("FieldInf").Select("TBUID='" & tb("TBUID").ToString() & "'", "FDDisplayNo")(0)
