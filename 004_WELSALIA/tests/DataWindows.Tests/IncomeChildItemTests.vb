@@ -98,7 +98,7 @@ Public Class IncomeChildItemTests
     End Sub
 
     <Fact>
-    Public Sub DeletedChildItemLeavesTheFormulaRow()
+    Public Sub DeletedChildItemAndItsUndoLeaveTheFormulaRow()
         Dim frm As FrmReceiptData = OpenInputTable()
         Dim g As C1FlexGrid = frm.cfgTableData
         Type(g, RowOf(g, "新增子项目1"), 4, "50")
@@ -107,16 +107,6 @@ Public Class IncomeChildItemTests
         Run(frm.C1cmdDelChildRow)
 
         Assert.Equal({30.0, 30.0}, Profit(frm, 4))
-    End Sub
-
-    <Fact>
-    Public Sub UndoneChildItemDeletionPutsItsValuesBack()
-        Dim frm As FrmReceiptData = OpenInputTable()
-        Dim g As C1FlexGrid = frm.cfgTableData
-        Type(g, RowOf(g, "新增子项目1"), 4, "50")
-        Type(g, RowOf(g, "新增子项目2"), 4, "30")
-        g.Select(RowOf(g, "新增子项目1"), 2)
-        Run(frm.C1cmdDelChildRow)
         Run(frm.C1cmdUndo)
 
         ' 收入 is 50 + 30 again, in the grid and in the table.
