@@ -776,4 +776,12 @@ Module basCommon
 
     End Function
 
+    ''' <summary>
+    ''' Off Windows a shell start of a document goes to xdg-open: Mono's shell start opens no document
+    ''' (it looks xdg-open up but does not start it).
+    ''' </summary>
+    Public Sub OpenWithDesktop(ByVal psi As System.Diagnostics.ProcessStartInfo)
+        If Environment.OSVersion.Platform = PlatformID.Unix Then psi.Arguments = """" & psi.FileName & """" : psi.FileName = "xdg-open"
+    End Sub
+
 End Module

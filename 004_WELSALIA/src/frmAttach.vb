@@ -221,7 +221,7 @@ Public Class frmAttach
                             End While
                             objProjectInfo.FileName = IO.Path.Combine(strFileSavePath, sFileName)
                             objProjectInfo.UseShellExecute = True
-                            If Environment.OSVersion.Platform = PlatformID.Unix Then objProjectInfo.Arguments = """" & objProjectInfo.FileName & """" : objProjectInfo.FileName = "xdg-open"
+                            OpenWithDesktop(objProjectInfo)
                             prsOpenProcess = System.Diagnostics.Process.Start(objProjectInfo)
                         Else
                             MessageBox.Show(ERROR_MESSENGE_1, MESSENGE_TITLE_ERROR, MessageBoxButtons.OK, MessageBoxIcon.Stop, MessageBoxDefaultButton.Button1)
@@ -356,7 +356,7 @@ Public Class frmAttach
                     End While
                     objProjectInfo.FileName = IO.Path.Combine(strFileSavePath, sFileName)
                     objProjectInfo.UseShellExecute = True
-                    If Environment.OSVersion.Platform = PlatformID.Unix Then objProjectInfo.Arguments = """" & objProjectInfo.FileName & """" : objProjectInfo.FileName = "xdg-open"
+                    OpenWithDesktop(objProjectInfo)
                     prsOpenProcess = System.Diagnostics.Process.Start(objProjectInfo)
                 Else
                     dlgRslt = MessageBox.Show(ERROR_MESSENGE_1, MESSENGE_TITLE_ERROR, MessageBoxButtons.OK, MessageBoxIcon.Stop, MessageBoxDefaultButton.Button1)

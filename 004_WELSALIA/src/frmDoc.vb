@@ -995,7 +995,7 @@ Public Class frmDoc
                                     ' .doc, separate from the hidden Word instance used for
                                     ' generation.
                                     psiWord.UseShellExecute = True
-                                    If Environment.OSVersion.Platform = PlatformID.Unix Then psiWord.Arguments = """" & psiWord.FileName & """" : psiWord.FileName = "xdg-open"
+                                    OpenWithDesktop(psiWord)
                                     Dim pWordwait As Process = System.Diagnostics.Process.Start(psiWord)
                                 Else
                                     Result = MessageBox.Show("对不起，您要编辑的模板不存在！", MESSENGE_TITLE_ERROR, _
@@ -1383,7 +1383,7 @@ Public Class frmDoc
                                     Dim psi As New System.Diagnostics.ProcessStartInfo
                                     psi.FileName = Path.Combine(strTemName, strDocPath)
                                     psi.UseShellExecute = True
-                                    If Environment.OSVersion.Platform = PlatformID.Unix Then psi.Arguments = """" & psi.FileName & """" : psi.FileName = "xdg-open"
+                                    OpenWithDesktop(psi)
                                     Dim p As Process = System.Diagnostics.Process.Start(psi)
 
                                 Else

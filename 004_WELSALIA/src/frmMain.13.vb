@@ -45,8 +45,7 @@ Partial Public Class frmMain
             psi.FileName = strFilePath
             psi.WindowStyle = System.Diagnostics.ProcessWindowStyle.Maximized
             psi.UseShellExecute = True
-            ' Mono's shell start opens no document (it looks xdg-open up but does not start it): the file goes to xdg-open.
-            If Environment.OSVersion.Platform = PlatformID.Unix Then psi.Arguments = """" & strFilePath & """" : psi.FileName = "xdg-open"
+            OpenWithDesktop(psi)
 
             ' An Id of 0 is remembered through m_blnZero, so the next click goes to AppActivate
             ' instead of the first-start branch.

@@ -988,7 +988,7 @@ Public Class frmModel
                                     ' associated with .doc, outside the hidden Word instance
                                     ' used by this form.
                                     psi.UseShellExecute = True
-                                    If Environment.OSVersion.Platform = PlatformID.Unix Then psi.Arguments = """" & psi.FileName & """" : psi.FileName = "xdg-open"
+                                    OpenWithDesktop(psi)
                                     Dim p As System.Diagnostics.Process = System.Diagnostics.Process.Start(psi)
                                 Else
                                     Result = MessageBox.Show("对不起，您要编辑的模板不存在！", MESSENGE_TITLE_ERROR, MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
@@ -1278,7 +1278,7 @@ Public Class frmModel
                                     Dim psi As New System.Diagnostics.ProcessStartInfo()
                                     psi.FileName = IO.Path.Combine(strPath, strFileName)
                                     psi.UseShellExecute = True
-                                    If Environment.OSVersion.Platform = PlatformID.Unix Then psi.Arguments = """" & psi.FileName & """" : psi.FileName = "xdg-open"
+                                    OpenWithDesktop(psi)
                                     Dim p As System.Diagnostics.Process = System.Diagnostics.Process.Start(psi)
                                 Else
                                     Result = MessageBox.Show("对不起，您要编辑的文档不存在！请先生成文档。", MESSENGE_TITLE_ERROR, MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
