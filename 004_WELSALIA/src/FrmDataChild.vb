@@ -160,8 +160,9 @@ Public Class FrmDataChild
             If SavePrj(G_ProjectFileName, m_dtTable) Then Exit Sub
             m_dtTable.AcceptChanges()
         End If
+        ' The window's own table goes into G_DataSet, so 全部保存's save and recalculation reach its rows.
         G_DataSet.Tables.Remove(m_TBName)
-        G_DataSet.Tables.Add(m_dtTable.Copy())
+        G_DataSet.Tables.Add(m_dtTable)
     End Sub
 
     Public Sub RejectTableDataChanges()

@@ -70,6 +70,36 @@ Public Class CostMethodTests
         Assert.Equal(1000.0, CDbl(FileValue("表2", "固定资产", "账面价值")))
     End Sub
 
+    ''' <summary>
+    ''' 全部保存, then an edit and the window's 保存: the window's rows count as saved after the whole save,
+    ''' so the edit reaches the file (the added row was sent as new again and refused).
+    ''' </summary>
+    <Fact>
+    Public Sub EditAfterSaveAllReachesTheFile()
+        Dim frm As FrmDataChild = OpenTable("表3")
+        Dim g As C1FlexGrid = frm.cfgTableData
+        Dim col = Function(f As String) Enumerable.Range(1, g.Cols.Count - 1).First(Function(c) CStr(g(0, c)) = f)
+        PressButton(frm, 4)  ' 添加行
+        Type(g, 1, col("开户银行"), "CCBY")
+        Type(g, 1, col("评估价值"), "6")
+        Main.mnuSaveAll.PerformClick()
+        Assert.Equal({MSG_DEMO_VERSION}, Boxes.ToArray())
+        ' What 全部保存 does once the licence check passes: the window's SaveData(True), then SaveAllChildData's
+        ' saves around the recalculation.
+        G_DataSet.Tables.Remove("表3") : G_DataSet.Tables.Add(frm.DataTable)
+        Assert.Equal(0, SavePrj(G_ProjectFileName, G_DataSet, Nothing))
+        G_DataSet.AcceptChanges()
+        CaculateAllTable(CACULATE_MENTHOD_HB, "")
+        Assert.Equal(0, SavePrj(G_ProjectFileName, G_DataSet, Nothing))
+        G_DataSet.AcceptChanges()
+        Assert.False(frm.IsDataChanged)
+
+        Type(g, 1, col("评估价值"), "7")
+        ' What the window's 保存 does once the licence check passes.
+        Assert.Equal(0, SavePrj(G_ProjectFileName, frm.DataTable))
+        Assert.Equal(7.0, CDbl(ReadTable("表3").Rows(0)("评估价值")))
+    End Sub
+
     <Fact>
     Public Sub TextInANumberColumnIsNotTaken()
         Dim frm As FrmDataChild = OpenTable("表2")
@@ -81,26 +111,25 @@ Public Class CostMethodTests
     End Sub
 
     ''' <summary>
-    ''' 表2 sums 货币资金 from the 表3 rows and adds 固定资产 into 资产总计; 增值额 and 增值率% follow;
-    ''' 表1 takes 资产总计 from 表2 (CaculateAllTable, as 全部保存 runs it).
+    ''' 表2 sums 货币资金 from the 表3 rows and 固定资产 from the 表6 rows into 资产总计; 增值额 and 增值率%
+    ''' follow; 表1 takes 资产总计 from 表2 (CaculateAllTable, as 全部保存 runs it).
     ''' </summary>
     <Fact>
     Public Sub SummaryTablesFollowTheirDetailTables()
-        Dim t3 As DataTable = G_DataSet.Tables("表3")
-        For Each v As Double() In {New Double() {300, 350}, New Double() {200, 200}}
-            Dim r As DataRow = t3.NewRow()
+        For Each v As Object() In {New Object() {"表3", 300, 350}, New Object() {"表3", 200, 200}, New Object() {"表6", 600, 800}, New Object() {"表6", 400, 400}}
+            Dim t As DataTable = G_DataSet.Tables(CStr(v(0)))
+            Dim r As DataRow = t.NewRow()
             r("COSRowID") = Guid.NewGuid()
-            r("COSRowNo") = t3.Rows.Count + 1
-            r("账面价值") = v(0) : r("调整后账面值") = v(0) : r("评估价值") = v(1)
-            t3.Rows.Add(r)
+            r("COSRowNo") = t.Rows.Count + 1
+            r("账面价值") = v(1) : r("调整后账面值") = v(1) : r("评估价值") = v(2)
+            t.Rows.Add(r)
         Next
-        Dim fixedAssets As DataRow = G_DataSet.Tables("表2").Select("科目名称='固定资产'")(0)
-        fixedAssets("账面价值") = 1000 : fixedAssets("调整后账面值") = 1000 : fixedAssets("评估价值") = 1200
 
         CaculateAllTable(CACULATE_MENTHOD_HB)
 
         Dim cell = Function(t As String, rowNo As Integer, field As String) CDbl(G_DataSet.Tables(t).Select("COSRowNo=" & rowNo)(0)(field))
         Assert.Equal({500.0, 550.0}, {cell("表2", 1, "调整后账面值"), cell("表2", 1, "评估价值")})     ' 货币资金
+        Assert.Equal({1000.0, 1200.0}, {cell("表2", 2, "调整后账面值"), cell("表2", 2, "评估价值")})   ' 固定资产
         Assert.Equal({1500.0, 1750.0, 250.0}, {cell("表2", 3, "调整后账面值"), cell("表2", 3, "评估价值"), cell("表2", 3, "增值额")})  ' 资产总计
         Assert.Equal(16.67, cell("表2", 3, "增值率%"), 2)
         Assert.Equal({1750.0, 1750.0}, {cell("表1", 1, "评估价值"), cell("表1", 3, "评估价值")})      ' 资产总计, 净资产
