@@ -76,8 +76,8 @@ Public Class ProjectJobsTests
         Main.mnuInfoPrj.PerformClick()
         Assert.Equal("乙公司评估", ReadTable("INF_ProjectInf", DataFile("J10A")).Rows(0)("PISubjectName"))
 
-        ' 表2 row 2 (固定资产) is typed in; row 3 (资产总计) sums it. In the demo version saving refuses.
-        TableRow("表2", 2)("账面价值") = 500
+        ' 表5 row 1 (实收资本) is typed in; row 3 (所有者权益合计) sums it. In the demo version saving refuses.
+        TableRow("表5", 1)("账面价值") = 500
         Main.mnuSaveAll.PerformClick()
         Assert.Equal({MSG_DEMO_VERSION}, Boxes.ToArray())
         Boxes.Clear()
@@ -85,7 +85,7 @@ Public Class ProjectJobsTests
         Assert.Equal(0, SavePrj(G_ProjectFileName, G_DataSet, Nothing))
         G_DataSet.AcceptChanges()
         CaculateAllTable(CACULATE_MENTHOD_HB, "")
-        Assert.Equal(500.0, CDbl(TableRow("表2", 3)("账面价值")))
+        Assert.Equal(500.0, CDbl(TableRow("表5", 3)("账面价值")))
         Assert.Equal(0, SavePrj(G_ProjectFileName, G_DataSet, Nothing))
         G_DataSet.AcceptChanges()
 
@@ -97,7 +97,7 @@ Public Class ProjectJobsTests
         Assert.Equal(DataFile("J10A"), G_ProjectFileName)
         Assert.Single(Main.MdiChildren.OfType(Of frmData)())
         Assert.Equal("乙公司评估", G_DataSet.Tables("INF_ProjectInf").Rows(0)("PISubjectName"))
-        Assert.Equal(500.0, CDbl(TableRow("表2", 2)("账面价值")))
+        Assert.Equal(500.0, CDbl(TableRow("表5", 1)("账面价值")))
     End Sub
 
     <Fact>
