@@ -42,10 +42,16 @@ Public Class CostMethodTests
         Assert.Equal({"您没有选择任何表！"}, Boxes.ToArray())
     End Sub
 
+    ''' <summary>Grid column of a field of the table window (row 0 holds the field names).</summary>
+    Private Shared Function ColumnOf(ByVal frm As FrmDataChild, ByVal strField As String) As Integer
+        Dim g As C1FlexGrid = frm.cfgTableData
+        Return Enumerable.Range(1, g.Cols.Count - 1).First(Function(c) CStr(g(0, c)) = strField)
+    End Function
+
     ''' <summary>Grid row and column of a cell of the cost table: row by its 科目名称, column by field name.</summary>
     Private Shared Function At(ByVal frm As FrmDataChild, ByVal strItem As String, ByVal strField As String) As Integer()
         Dim g As C1FlexGrid = frm.cfgTableData
-        Dim col As Integer = Enumerable.Range(1, g.Cols.Count - 1).First(Function(c) CStr(g(0, c)) = strField)
+        Dim col As Integer = ColumnOf(frm, strField)
         Dim row As Integer = Enumerable.Range(1, g.Rows.Count - 1).First(Function(r) CStr(g(r, 3)) = strItem)
         Return {row, col}
     End Function
@@ -78,10 +84,9 @@ Public Class CostMethodTests
     Public Sub EditAfterSaveAllReachesTheFile()
         Dim frm As FrmDataChild = OpenTable("表3")
         Dim g As C1FlexGrid = frm.cfgTableData
-        Dim col = Function(f As String) Enumerable.Range(1, g.Cols.Count - 1).First(Function(c) CStr(g(0, c)) = f)
         PressButton(frm, 4)  ' 添加行
-        Type(g, 1, col("开户银行"), "CCBY")
-        Type(g, 1, col("评估价值"), "6")
+        Type(g, 1, ColumnOf(frm, "开户银行"), "CCBY")
+        Type(g, 1, ColumnOf(frm, "评估价值"), "6")
         Main.mnuSaveAll.PerformClick()
         Assert.Equal({MSG_DEMO_VERSION}, Boxes.ToArray())
         ' What 全部保存 does once the licence check passes: the window's SaveData(True), then SaveAllChildData's
@@ -94,7 +99,7 @@ Public Class CostMethodTests
         G_DataSet.AcceptChanges()
         Assert.False(frm.IsDataChanged)
 
-        Type(g, 1, col("评估价值"), "7")
+        Type(g, 1, ColumnOf(frm, "评估价值"), "7")
         ' What the window's 保存 does once the licence check passes.
         Assert.Equal(0, SavePrj(G_ProjectFileName, frm.DataTable))
         Assert.Equal(7.0, CDbl(ReadTable("表3").Rows(0)("评估价值")))
@@ -139,14 +144,13 @@ Public Class CostMethodTests
     Public Sub FreeRowTableTakesNewRowsAndLosesDeletedOnes()
         Dim frm As FrmDataChild = OpenTable("表3")
         Dim g As C1FlexGrid = frm.cfgTableData
-        Dim col = Function(f As String) Enumerable.Range(1, g.Cols.Count - 1).First(Function(c) CStr(g(0, c)) = f)
         Assert.Equal({"开户银行", "账面价值", "调整后账面值", "评估价值"}, Enumerable.Range(1, g.Cols.Count - 1).Where(Function(c) g.Cols(c).Visible).Select(Function(c) CStr(g(0, c))).ToArray())
 
         PressButton(frm, 4)  ' 添加行
         PressButton(frm, 4)
-        Type(g, 1, col("开户银行"), "工商银行")
-        Type(g, 2, col("开户银行"), "建设银行")
-        Type(g, 2, col("账面价值"), "200")
+        Type(g, 1, ColumnOf(frm, "开户银行"), "工商银行")
+        Type(g, 2, ColumnOf(frm, "开户银行"), "建设银行")
+        Type(g, 2, ColumnOf(frm, "账面价值"), "200")
         g.Select(1, 1)
         PressButton(frm, 5)  ' 删除行
 
@@ -159,7 +163,7 @@ Public Class CostMethodTests
     Public Sub ReplacedTextReachesTheTableAndTheSavedFile()
         Dim frm As FrmDataChild = OpenTable("表3")
         Dim g As C1FlexGrid = frm.cfgTableData
-        Dim col As Integer = Enumerable.Range(1, g.Cols.Count - 1).First(Function(c) CStr(g(0, c)) = "开户银行")
+        Dim col As Integer = ColumnOf(frm, "开户银行")
         PressButton(frm, 4)  ' 添加行
         Type(g, 1, col, "CCB")
         PressButton(frm, 3)  ' 替换
@@ -179,17 +183,16 @@ Public Class CostMethodTests
     Public Sub FindOpenedOnAnEmptyCellFindsTheTypedText()
         Dim frm As FrmDataChild = OpenTable("表3")
         Dim g As C1FlexGrid = frm.cfgTableData
-        Dim col = Function(f As String) Enumerable.Range(1, g.Cols.Count - 1).First(Function(c) CStr(g(0, c)) = f)
         PressButton(frm, 4)  ' 添加行
-        Type(g, 1, col("开户银行"), "工商银行")
-        g.Select(1, col("账面价值"))
+        Type(g, 1, ColumnOf(frm, "开户银行"), "工商银行")
+        g.Select(1, ColumnOf(frm, "账面价值"))
         PressButton(frm, 2)  ' 查找
         Dim dlg As frmFind = Application.OpenForms.OfType(Of frmFind)().Single(Function(f) f.Visible)
         dlg.chkOnlyCol.Checked = False
         dlg.txtFind.Text = "工商"
         dlg.cmdFindNext.PerformClick()
 
-        Assert.Equal({1, col("开户银行")}, {g.Row, g.Col})
+        Assert.Equal({1, ColumnOf(frm, "开户银行")}, {g.Row, g.Col})
         ' The found cell shows highlighted while the dialog has the focus (frmFind sets HighLight Always).
         Dim hl As Integer = g.Styles("Highlight").BackColor.ToArgb()
         Dim bmp As New Drawing.Bitmap(g.Width, g.Height)
