@@ -2,7 +2,8 @@ Imports C1.Win.C1FlexGrid
 
 ''' <summary>
 ''' The cost-method table editor (FormStyle 5): the rows of one project table (TableInf TBUName)
-''' in a grid, edited in place. 保存 writes the table into the project file and G_DataSet; 查找 and
+''' in a grid, edited in place. 保存 writes the table into the project file and G_DataSet, then
+''' recalculates the cost tables and saves them, as 全部保存 does; 查找 and
 ''' 替换 open the main window's find dialog on the grid; a table with free rows (TBType 2) also
 ''' offers 添加行 and 删除行. Only the table's FieldInf fields are shown.
 ''' </summary>
@@ -163,6 +164,15 @@ Public Class FrmDataChild
         ' The window's own table goes into G_DataSet, so 全部保存's save and recalculation reach its rows.
         G_DataSet.Tables.Remove(m_TBName)
         G_DataSet.Tables.Add(m_dtTable)
+        If blnIsSaveAllTables Then Exit Sub
+        ' A window's own save recalculates the cost tables as 全部保存 does, so 表2 and 表1 follow.
+        Me.Cursor = Cursors.WaitCursor
+        G_MainForm.lblStatus2.Text = "汇总数据中..."
+        G_MainForm.lblStatus2.Refresh()
+        CaculateAllTable(CACULATE_MENTHOD_HB)
+        If SavePrj(G_ProjectFileName, G_DataSet) = 0 Then G_DataSet.AcceptChanges()
+        G_MainForm.lblStatus2.Text = ""
+        Me.Cursor = Cursors.Default
     End Sub
 
     Public Sub RejectTableDataChanges()
