@@ -71,7 +71,7 @@ Public Class CostMethodTests
         frm.SaveData(False)
         Assert.Equal({MSG_DEMO_VERSION}, Boxes.ToArray())
         Assert.Equal(DBNull.Value, FileValue("表2", "固定资产", "账面价值"))
-        ' What SaveData does once the licence check passes.
+        ' SaveData's first step once the licence check passes: the window's table into the file.
         Assert.Equal(0, SavePrj(G_ProjectFileName, frm.DataTable))
         Assert.Equal(1000.0, CDbl(FileValue("表2", "固定资产", "账面价值")))
     End Sub
@@ -100,7 +100,7 @@ Public Class CostMethodTests
         Assert.False(frm.IsDataChanged)
 
         Type(g, 1, ColumnOf(frm, "评估价值"), "7")
-        ' What the window's 保存 does once the licence check passes.
+        ' SaveData's first step once the licence check passes: the window's table into the file.
         Assert.Equal(0, SavePrj(G_ProjectFileName, frm.DataTable))
         Assert.Equal(7.0, CDbl(ReadTable("表3").Rows(0)("评估价值")))
     End Sub
@@ -174,7 +174,7 @@ Public Class CostMethodTests
         dlg.Dispose()
 
         Assert.Equal("CMB", CStr(frm.DataTable.Rows(0)("开户银行")))
-        ' What SaveData does once the licence check passes.
+        ' SaveData's first step once the licence check passes: the window's table into the file.
         Assert.Equal(0, SavePrj(G_ProjectFileName, frm.DataTable))
         Assert.Equal("CMB", CStr(ReadTable("表3").Rows(0)("开户银行")))
     End Sub
