@@ -556,6 +556,13 @@ namespace C1.ZenraFen
 			// index.
 			foreach(XLSheet sheet in Sheets)
 			{
+				// column styles
+				for (int c = 0; c < sheet.Columns.Count; c++)
+				{
+					XLColumn col = sheet.Columns[c];
+					if (col == null) continue;
+					col._ixfe = GetStyleIndex(col.Style);
+				}
 				for (int r = 0; r < sheet.Rows.Count; r++)
 				{
 					XLRow row = sheet.Rows[r];
@@ -565,14 +572,6 @@ namespace C1.ZenraFen
 					row._ixfe = GetStyleIndex(row.Style);
 					for(int c = 0; c < row._cells.Count; c++)
 					{
-						// Column styles are handled only while scanning row 0, and only for
-						// columns where row 0 has a cell slot.
-						if (r == 0)
-						{
-							// column style
-							XLColumn col = sheet.Columns[c];
-							col._ixfe = GetStyleIndex(col.Style);
-						}
 						XLCell cell = (XLCell)row._cells[c];
 						if (cell != null)
 						{
@@ -648,8 +647,8 @@ namespace C1.ZenraFen
 				d.Add((short)38, "_(#,##0_);[Red](#,##0)");
 				d.Add((short)39, "_(#,##0.00_);(#,##0.00)");
 				d.Add((short)40, "_(#,##0.00_);[Red](#,##0.00)");
-				d.Add((short)41, "_(\"$\"* #,##0_);_(\"$\"* (#,##0);_(\"$\"* \"-\"_);_(@_)");
-				d.Add((short)42, "_(* #,##0_);_(* (#,##0);_(* \"-\"_);_(@_)");
+				d.Add((short)41, "_(* #,##0_);_(* (#,##0);_(* \"-\"_);_(@_)");
+				d.Add((short)42, "_(\"$\"* #,##0_);_(\"$\"* (#,##0);_(\"$\"* \"-\"_);_(@_)");
 				d.Add((short)43, "_(* #,##0.00_);_(* \\(#,##0.00\\);_(* \"-\"??_);_(@_)");
 				d.Add((short)44, "_(\"$\"* #,##0.00_);_(\"$\"* \\(#,##0.00\\);_(\"$\"* \"-\"??_);_(@_)");
 				d.Add((short)45, "mm:ss");

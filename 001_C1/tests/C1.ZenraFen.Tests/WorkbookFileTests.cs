@@ -40,6 +40,10 @@ namespace C1.ZenraFen.Tests
 			date.Format = "yyyy-MM-dd";
 			data[1, 4].Style = date;
 			data.Columns[0].Width = 3000;
+			// a column style past the cells of row 0
+			XLStyle right = new XLStyle(book);
+			right.AlignHorz = XLAlignHorzEnum.Right;
+			data.Columns[6].Style = right;
 			XLSheet notes = book.Sheets.Add("Notes");
 			notes[2, 1].Value = "second sheet";
 			book.Save(file);
@@ -62,6 +66,7 @@ namespace C1.ZenraFen.Tests
 			Assert.Equal(XLAlignHorzEnum.Center, s.AlignHorz);
 			Assert.Equal(XLAlignVertEnum.Center, s.AlignVert);
 			Assert.InRange(d.Columns[0].Width, 2900, 3100);
+			Assert.Equal(XLAlignHorzEnum.Right, d.Columns[6].Style.AlignHorz);
 			Assert.Equal("second sheet", back.Sheets["Notes"][2, 1].Value);
 		}
 
