@@ -257,7 +257,7 @@ namespace C1.ZenraFen
 					goto case BiffCode.BLANK;
 
 				case BiffCode.LABELSST:
-					int ixsst = br.ReadUInt16();
+					int ixsst = br.ReadUInt16() | (br.ReadUInt16() << 16);
 					if (ixsst <= -1 || ixsst >= book._sst.Count)
 						goto case BiffCode.BLANK;
 					value = book._sst[ixsst];
