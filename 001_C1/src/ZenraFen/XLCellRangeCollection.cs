@@ -228,21 +228,22 @@ namespace C1.ZenraFen
         /// </summary>
         public int CompareTo(object obj)
         {
-            // Equal coordinates give 0. Otherwise the result is 1 if any coordinate of this range
-            // is smaller, and -1 if none is.
+            // Equal coordinates give 0. Otherwise ranges are ordered ascending by RowFrom, then
+            // ColumnFrom, RowTo and ColumnTo.
             if (_rowFrom  == ((XLCellRange)obj).RowFrom
                 && _colFrom == ((XLCellRange)obj).ColumnFrom
                 && _rowTo   == ((XLCellRange)obj).RowTo
                 && _colTo   == ((XLCellRange)obj).ColumnTo)
                 return 0;
             
-            if (_rowFrom    < ((XLCellRange)obj).RowFrom
-                || _colFrom < ((XLCellRange)obj).ColumnFrom
-                || _rowTo   < ((XLCellRange)obj).RowTo
-                || _colTo   < ((XLCellRange)obj).ColumnTo)
-                return 1;
+            if (_rowFrom != ((XLCellRange)obj).RowFrom)
+                return _rowFrom < ((XLCellRange)obj).RowFrom ? -1 : 1;
+            if (_colFrom != ((XLCellRange)obj).ColumnFrom)
+                return _colFrom < ((XLCellRange)obj).ColumnFrom ? -1 : 1;
+            if (_rowTo != ((XLCellRange)obj).RowTo)
+                return _rowTo < ((XLCellRange)obj).RowTo ? -1 : 1;
 
-            return -1;
+            return _colTo < ((XLCellRange)obj).ColumnTo ? -1 : 1;
         }
 
         /// <summary>
