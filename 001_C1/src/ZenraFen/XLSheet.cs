@@ -357,7 +357,7 @@ namespace C1.ZenraFen
 			bw.Close();
 
 			bw.Open(BiffCode.DEFCOLWIDTH);
-			bw.Write(_defColWidth / 256);
+			bw.Write((ushort)(_defColWidth / 256));
 			bw.Close();
 
 			bw.Open(BiffCode.STANDARDWIDTH);
