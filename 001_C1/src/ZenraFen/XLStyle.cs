@@ -845,9 +845,9 @@ namespace C1.ZenraFen
 				if (!IsTransparent(value))
 				{
 					// Palette indexes are at most 79, so they fit in the 7-bit field. The
-					// window-text index 0x7FFF does not fit and would spill into neighbouring
-					// fields.
-					_icvLeft |= (IndexFromColor(value) << 16);
+					// window-text index 0x7FFF does not fit, so it is masked to 7 bits to stay
+					// inside the field.
+					_icvLeft |= ((IndexFromColor(value) & 0x7F) << 16);
 				}
 			}
 		}
@@ -862,7 +862,7 @@ namespace C1.ZenraFen
 				_icvLeft &= ~0x3F800000;
 				if (!IsTransparent(value))
 				{
-					_icvLeft |= (IndexFromColor(value) << 23);
+					_icvLeft |= ((IndexFromColor(value) & 0x7F) << 23);
 				}
 			}
 		}
@@ -881,8 +881,8 @@ namespace C1.ZenraFen
 				if (!IsTransparent(value))
 				{
 					// The ushort cast does not mask the value. A system-colour index above 127
-					// would overwrite other fields here.
-					_icvTop |= (ushort)IndexFromColor(value);
+					// is masked to 7 bits here so it stays out of other fields.
+					_icvTop |= (ushort)(IndexFromColor(value) & 0x7F);
 				}
 			}
 		}
@@ -897,7 +897,7 @@ namespace C1.ZenraFen
 				_icvTop &= ~0x3F80;
 				if (!IsTransparent(value))
 				{
-					_icvTop |= (IndexFromColor(value) << 7);
+					_icvTop |= ((IndexFromColor(value) & 0x7F) << 7);
 				}
 			}
 		}
@@ -939,7 +939,7 @@ namespace C1.ZenraFen
 				_icvTop &= ~0x1FC000;
 				if (!IsTransparent(value))
 				{
-					_icvTop |= (IndexFromColor(value) << 14);
+					_icvTop |= ((IndexFromColor(value) & 0x7F) << 14);
 				}
 			}
 		}
@@ -1164,7 +1164,7 @@ namespace C1.ZenraFen
 			if (fmt.ToLower().IndexOfAny(_dateChars) > -1)
 			{
 				// date or datetime
-				fmt = fmt.Replace('m', 'M');
+				fmt = Regex.Replace(fmt, @"(?<![hH][^a-zA-Z]*)(?<!m)m+(?!m)(?![^a-zA-Z]*s)", new MatchEvaluator(UpperMatch));
 				fmt = fmt.Replace('D', 'd');
 				fmt = fmt.Replace('Y', 'y');
 			}
@@ -1176,6 +1176,11 @@ namespace C1.ZenraFen
 		#endregion
 
 		#region Private helpers
+
+		private static string UpperMatch(Match m)
+		{
+			return m.Value.ToUpper();
+		}
 
 		private bool IsTransparent(Color clr)
 		{
