@@ -192,7 +192,7 @@ namespace C1.ZenraFen
 			{
 				int cch = br.ReadInt32();
 				string txtmrk = ReadText(br, cch, true);
-				_link = "#" + txtmrk;
+				_link = (_link == null ? "" : _link) + "#" + txtmrk;
 			}
 		}
 		internal void Save(BiffWriter bw)
@@ -244,7 +244,7 @@ namespace C1.ZenraFen
 					bw.Write((short)nUp);	//1 provides the number of directory levels to go up.
 
 					// Parameter 4
-					byte[] lengthAndArray = System.Text.Encoding.Default.GetBytes(fileLink);
+					byte[] lengthAndArray = System.Text.Encoding.Default.GetBytes(parameter3);
 					bw.Write(lengthAndArray.Length + 1);	// pathlength
 					bw.Write(lengthAndArray);	// ANSIPath				
 					bw.Write((byte)0);		// terminating zero byte of ANSIPath
