@@ -129,7 +129,7 @@ Partial Public Class frmTableDsnMain
                 ' when the row already existed.
                 If bEdit Then
                     '年月日的重算
-                    ReCheckFormular(strTBUID, 1, False)
+                    ReCheckFormular(strTBUID, FORMULAR_ROW_ADD, False)
                     bDataChange = True
                 Else
                     c1fgDataView.SetCellStyle(intEditRow, intEditCol, cs)
@@ -319,7 +319,7 @@ Partial Public Class frmTableDsnMain
 
             strRowUID = System.Guid.NewGuid().ToString()
             Call AddNewRowUID(strRowUID, strTBUID, iCurRow)
-            ReCheckFormular(strTBUID, 1, False)
+            ReCheckFormular(strTBUID, FORMULAR_ROW_ADD, False)
 
             c1fgDataView.Rows.Insert(iCurRow)
 
@@ -391,7 +391,7 @@ Partial Public Class frmTableDsnMain
                 ' was deleted.
                 bDel = True
                 Call DataRowChange(strTBUID, iDelRow, True)
-                ReCheckFormular(strTBUID, 2, False)
+                ReCheckFormular(strTBUID, FORMULAR_ROW_DEL, False)
 
             End If
         End If

@@ -200,7 +200,7 @@ Partial Public Class frmTableDsnMain
             End If
 
             '判断关系性计算字段公式
-            Call ReCheckFormular(sTbUID, 3, False)
+            Call ReCheckFormular(sTbUID, FORMULAR_COL_ADD, False)
 
             If dlgFD.HasFDInfoChanged() = True Then
                 m_InputUndo.SetCanAdd()
@@ -269,7 +269,7 @@ Partial Public Class frmTableDsnMain
             ShowFDView()                    '只要删除前有删除动作,则回滚队列必须有相应的动作压栈
 
             '判断关系性计算字段公式
-            Call ReCheckFormular(sTbUID, 4, False)
+            Call ReCheckFormular(sTbUID, FORMULAR_COL_DEL, False)
 
             '添加回滚信息
             m_InputUndo.SetCanAdd()
@@ -407,7 +407,7 @@ Partial Public Class frmTableDsnMain
             c1fgFldView.Rows(iEditRow).Item(0) = m_iMaxFdNo
 
             '判断关系性计算字段公式
-            Call ReCheckFormular(sTbUID, 3, False)
+            Call ReCheckFormular(sTbUID, FORMULAR_COL_ADD, False)
 
             '添加回滚信息
             m_InputUndo.SetCanAdd()

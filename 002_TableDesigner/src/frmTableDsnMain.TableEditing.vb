@@ -159,7 +159,7 @@ Partial Public Class frmTableDsnMain
             ' when the dialog reports a change.
             If dlgTbInfo.ShowDialog() = Windows.Forms.DialogResult.OK Then
                 If strOldTBUID <> "" Then
-                    Call ReCheckFormular(strOldTBUID, 8, False)
+                    Call ReCheckFormular(strOldTBUID, FORMULAR_TB_TABLELVCHANGE, False)
                 End If
                 If dlgTbInfo.HasTBInfoChanged Then
                     Call m_InputUndo.SetCanAdd() '表内容变化，设置为能存储
@@ -336,7 +336,7 @@ Partial Public Class frmTableDsnMain
                     rowFd("TBType") = 0
                     rowFd("TBPreDefineWXHkm") = 0
                 End If
-                Call ReCheckFormular(strOldTBUID, 8, False)
+                Call ReCheckFormular(strOldTBUID, FORMULAR_TB_TABLELVCHANGE, False)
                 ' Unlike the new-row branch, an existing row is marked for undo only when
                 ' m_bCellChange is set.
                 If m_bCellChange Then

@@ -231,7 +231,7 @@ Partial Public Class frmTableDsnMain
             RowsLeverPositionChange(c1fgTblView.Row, False)
             '2.删除此表的所有子表
             DelChildTbl(strGUID)
-            ReCheckFormular(strUpGradeUID, 5, dbType)
+            ReCheckFormular(strUpGradeUID, FORMULAR_TB_DEL, dbType)
             AddUndo()
             '刷新显示
             ShowTBView()
@@ -566,10 +566,11 @@ Partial Public Class frmTableDsnMain
                         objDataRow("TBUIDUpLevel") = GetGUIDByStr(SearchUpGradTBUID(c1fgTblView.Rows(c1fgTblView.Row).Node.Level - 1, c1fgTblView.Row))
                         objDataRow("TBLevelPosition") = GetLeverPosition(c1fgTblView.Rows(c1fgTblView.Row).Node.Level, GetGuidString(objDataRow("TBUIDUpLevel")), c1fgTblView.Row)
 
-                        ' The old parent is rechecked with code 7 and the moved table with code 6.
-                        ReCheckFormular(strPartentUIDStr, 7, False)
+                        ' The old parent is rechecked with FORMULAR_TB_GRADECHANGE_CHECKRIGHT and the moved table
+                        ' with FORMULAR_TB_GRADECHANGE_CHECKERR.
+                        ReCheckFormular(strPartentUIDStr, FORMULAR_TB_GRADECHANGE_CHECKRIGHT, False)
 
-                        ReCheckFormular(strGUID, 6, False)
+                        ReCheckFormular(strGUID, FORMULAR_TB_GRADECHANGE_CHECKERR, False)
                         ' SetCanAdd comes before AddUndo so this grade change is recorded as an
                         ' undo step.
                         m_InputUndo.SetCanAdd()
@@ -620,9 +621,9 @@ Partial Public Class frmTableDsnMain
                         objDataRow("TBLevelPosition") = intNewPosition
 
                         SetUpGradeDBUID(strGUID, strUPGradeUIDStr, CInt(intLevelPositionStr))
-                        ReCheckFormular(strUPGradeUIDStr, 7, False)
+                        ReCheckFormular(strUPGradeUIDStr, FORMULAR_TB_GRADECHANGE_CHECKRIGHT, False)
 
-                        ReCheckFormular(strGUID, 6, False)
+                        ReCheckFormular(strGUID, FORMULAR_TB_GRADECHANGE_CHECKERR, False)
                         m_InputUndo.SetCanAdd()
                         AddUndo()
                     End If
