@@ -549,7 +549,7 @@ Partial Public Class frmTableDsnMain
 
                     '判断子表的最大级次，避免超限
                     If intLevel < 9 Then
-                        ChangeGrade(c1fgTblView, 1)
+                        ChangeGrade(c1fgTblView, FLEXGIRD_MOVEIN)
                     End If
                     ' Runs only if ChangeGrade actually moved the grid node deeper than the stored
                     ' TBLevel implies. If the level limit blocked it, nothing is backed up or
@@ -605,7 +605,7 @@ Partial Public Class frmTableDsnMain
                         ' needs the position under the old parent.
                         intLevelPositionStr = CStr(CInteger(objDataRow("TBLevelPosition"), 0))
 
-                        ChangeGrade(c1fgTblView, 0)
+                        ChangeGrade(c1fgTblView, FLEXGIRD_MOVEOUT)
                         ChangeChildGrade(strGUID, True)
 
                         ' Inverse of the mapping in SetTBRowData: the new outline level plus 1
