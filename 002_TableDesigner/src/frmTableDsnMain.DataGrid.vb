@@ -419,13 +419,13 @@ Partial Public Class frmTableDsnMain
                         cmdDataAddRow.Enabled = True
                         cmdDataDelRow.Enabled = True
                     End If
-                    SetColData(c1fgDataView, 0, "序号", 30, 1, "", "", False)
+                    SetColData(c1fgDataView, 0, "序号", 30, CELL_NUMBER, "", "", False)
                     For Each rowFd In m_dataSet.Tables("FieldInf").Select("TBUID='" & strTbuid & "'")
                         ' FDDisplayNo is used both as the grid column and, minus one, as the slot
                         ' in m_arrFDUID, so a table's fields must number 1..N with no gaps or
                         ' repeats. A value above N raises an index error, and a repeat leaves
                         ' another slot empty.
-                        SetColData(c1fgDataView, CInt(rowFd("FDDisplayNo")), RTrim(CStr(rowFd("FDName"))) & "(" & GetFormulaShowFD(GetGuidString(rowFd("FDUID"))) & ")", CDbl(rowFd("FDDisplayWidth")), 2, "", "", False)
+                        SetColData(c1fgDataView, CInt(rowFd("FDDisplayNo")), RTrim(CStr(rowFd("FDName"))) & "(" & GetFormulaShowFD(GetGuidString(rowFd("FDUID"))) & ")", CDbl(rowFd("FDDisplayWidth")), CELL_TEXTSTRING, "", "", False)
                         m_arrFDUID(CInteger(rowFd("FDDisplayNo"), 0) - 1) = GetGuidString(rowFd("FDUID"))
                     Next
 

@@ -35,12 +35,12 @@ Partial Public Class frmTableDsnMain
 
         Call basFlexGird.Initialize(c1fgTblView, 300, 5, 1, 1, 35, 0)  '初始化表头的GRID
 
-        Call basFlexGird.SetColData(c1fgTblView, 0, "序号", 30, 1, "", "", False)
-        Call basFlexGird.SetColData(c1fgTblView, 1, TB_COL_HEAD_ID, 0, 4, "", "", False)
-        Call basFlexGird.SetColData(c1fgTblView, 2, TB_COL_HEAD_NAME, 80, 2, "", "", True)
+        Call basFlexGird.SetColData(c1fgTblView, 0, "序号", 30, CELL_NUMBER, "", "", False)
+        Call basFlexGird.SetColData(c1fgTblView, 1, TB_COL_HEAD_ID, 0, CELL_HIDE, "", "", False)
+        Call basFlexGird.SetColData(c1fgTblView, 2, TB_COL_HEAD_NAME, 80, CELL_TEXTSTRING, "", "", True)
         ' Dropdown entries are separated by "|", and their order is the order shown in the list.
-        Call basFlexGird.SetColData(c1fgTblView, 3, TB_COL_HEAD_TYPE, 120, 3, "汇总表|明细表（有限行）|明细表（无限行）", "", False)
-        Call basFlexGird.SetColData(c1fgTblView, 4, TB_COL_HEAD_DES, 200, 2, "", "", False)
+        Call basFlexGird.SetColData(c1fgTblView, 3, TB_COL_HEAD_TYPE, 120, CELL_COMBO, "汇总表|明细表（有限行）|明细表（无限行）", "", False)
+        Call basFlexGird.SetColData(c1fgTblView, 4, TB_COL_HEAD_DES, 200, CELL_TEXTSTRING, "", "", False)
         c1fgTblView.Enabled = False
         ' When started from the appraisal system with a table id, the table list, main menu and
         ' command dock are hidden, and the table-info command is relabeled.
@@ -54,12 +54,12 @@ Partial Public Class frmTableDsnMain
 
         Call basFlexGird.Initialize(c1fgFldView, FIELDSVIEW_MAXROWS, 6, 1, 1, 35, 0)  '初始化字段的GRID
 
-        Call basFlexGird.SetColData(c1fgFldView, 0, "序号", 30, 1, "", "", False)
-        Call basFlexGird.SetColData(c1fgFldView, 1, FD_COL_HEAD_ID, 0, 4, "", "", False)
-        Call basFlexGird.SetColData(c1fgFldView, 2, FD_COL_HEAD_NAME, 90, 2, "", "", False)
-        Call basFlexGird.SetColData(c1fgFldView, 3, FD_COL_HEAD_TYPE, 80, 3, "整数|双精度|日期|文字", "", False)
-        Call basFlexGird.SetColData(c1fgFldView, 4, FD_COL_HEAD_DES, 200, 2, "", "", False)
-        Call basFlexGird.SetColData(c1fgFldView, 5, FD_COL_HEAD_ADD, 0, 1, "", "", False)                     '添加标记
+        Call basFlexGird.SetColData(c1fgFldView, 0, "序号", 30, CELL_NUMBER, "", "", False)
+        Call basFlexGird.SetColData(c1fgFldView, 1, FD_COL_HEAD_ID, 0, CELL_HIDE, "", "", False)
+        Call basFlexGird.SetColData(c1fgFldView, 2, FD_COL_HEAD_NAME, 90, CELL_TEXTSTRING, "", "", False)
+        Call basFlexGird.SetColData(c1fgFldView, 3, FD_COL_HEAD_TYPE, 80, CELL_COMBO, "整数|双精度|日期|文字", "", False)
+        Call basFlexGird.SetColData(c1fgFldView, 4, FD_COL_HEAD_DES, 200, CELL_TEXTSTRING, "", "", False)
+        Call basFlexGird.SetColData(c1fgFldView, 5, FD_COL_HEAD_ADD, 0, CELL_NUMBER, "", "", False)                     '添加标记
         c1fgFldView.Enabled = False
         ' Columns 0 to 4 of the field grid become read-only. Column 5, the add marker, is left as
         ' it was.
