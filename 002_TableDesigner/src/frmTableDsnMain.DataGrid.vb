@@ -414,7 +414,7 @@ Partial Public Class frmTableDsnMain
                         cmdDataAddRow.Enabled = False
                         cmdDataDelRow.Enabled = False
                     Else
-                        Initialize(c1fgDataView, 300, iTotalCols, 1, 1, 35, 0)
+                        Initialize(c1fgDataView, DATAVIEW_MAXROWS, iTotalCols, 1, 1, 35, 0)
                         c1fgDataView.AllowAddNew = True
                         cmdDataAddRow.Enabled = True
                         cmdDataDelRow.Enabled = True

@@ -33,7 +33,7 @@ Partial Public Class frmTableDsnMain
         Dim objTempStyleFocus As C1.Win.C1FlexGrid.CellStyle
 
 
-        Call basFlexGird.Initialize(c1fgTblView, 300, 5, 1, 1, 35, 0)  '初始化表头的GRID
+        Call basFlexGird.Initialize(c1fgTblView, TABLEVIEW_MAXROWS, 5, 1, 1, 35, 0)  '初始化表头的GRID
 
         Call basFlexGird.SetColData(c1fgTblView, 0, "序号", 30, CELL_NUMBER, "", "", False)
         Call basFlexGird.SetColData(c1fgTblView, 1, TB_COL_HEAD_ID, 0, CELL_HIDE, "", "", False)
