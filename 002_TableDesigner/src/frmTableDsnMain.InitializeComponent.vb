@@ -1146,7 +1146,7 @@ Partial Public Class frmTableDsnMain
         Me.TabControl1.Font = New System.Drawing.Font("宋体", 9.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(134, Byte))
         Me.TabControl1.HotTrack = True
         Me.TabControl1.ImageList = Me.ImageList1
-        Me.TabControl1.ItemSize = New System.Drawing.Size(FIELDSVIEW_MAXROWS, 20)
+        Me.TabControl1.ItemSize = New System.Drawing.Size(100, 20)
         Me.TabControl1.Location = New System.Drawing.Point(253, 0)
         Me.TabControl1.Multiline = True
         Me.TabControl1.Name = "TabControl1"
@@ -1311,7 +1311,7 @@ Partial Public Class frmTableDsnMain
         Me.Controls.Add(Me.StatusBar_frmmain)
         Me.Controls.Add(Me.C1CommandDock1)
         Me.Controls.Add(Me.C1MainMenu1)
-        Me.MinimumSize = New System.Drawing.Size(550, FIELDSVIEW_MAXROWS)
+        Me.MinimumSize = New System.Drawing.Size(550, 100)
         Me.Name = "frmTableDsnMain"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = FORM_TEXT
