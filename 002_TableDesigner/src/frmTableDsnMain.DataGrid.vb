@@ -369,8 +369,8 @@ Partial Public Class frmTableDsnMain
 
     Private Sub c1fgDataView_CellChanged(ByVal eventSender As System.Object, ByVal eventArgs As C1.Win.C1FlexGrid.RowColEventArgs) Handles c1fgDataView.CellChanged
         m_bCellChange = True
-        ' A replacement from the find dialog (on this grid, Tag 3) is taken into the data as a typed edit is.
-        If m_bReplace And m_iReplace = 3 Then c1fgDataView_AfterEdit(c1fgDataView, eventArgs)
+        ' A replacement from the find dialog (on this grid, Tag FLEXGRID_DATA) is taken into the data as a typed edit is.
+        If m_bReplace And m_iReplace = FLEXGRID_DATA Then c1fgDataView_AfterEdit(c1fgDataView, eventArgs)
     End Sub
 #End Region
 

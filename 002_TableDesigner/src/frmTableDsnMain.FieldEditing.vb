@@ -118,8 +118,8 @@ Partial Public Class frmTableDsnMain
         '处理替换的情况
         If m_bReplace Then
             ' During find/replace, each changed cell gets its own backup, write and undo step.
-            ' This only happens when the grid's Tag read at the dialog open was 2.
-            If m_iReplace = 2 Then
+            ' This only happens when the grid's Tag read at the dialog open was FLEXGRID_FIELD.
+            If m_iReplace = FLEXGRID_FIELD Then
                 '添加回滚信息
                 m_InputUndo.Backup(m_dataSet)
 

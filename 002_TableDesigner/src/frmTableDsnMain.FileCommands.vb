@@ -73,9 +73,9 @@ Partial Public Class frmTableDsnMain
 
         c1fgDataView.Enabled = False
 
-        c1fgTblView.Tag = 1
-        c1fgFldView.Tag = 2
-        c1fgDataView.Tag = 3
+        c1fgTblView.Tag = FLEXGRID_TABLE
+        c1fgFldView.Tag = FLEXGRID_FIELD
+        c1fgDataView.Tag = FLEXGRID_DATA
 
         objTempStyle = c1fgDataView.Styles.Add(DATA_STYTLE_RIGHT)
         objTempStyle.ForeColor = System.Drawing.Color.Black

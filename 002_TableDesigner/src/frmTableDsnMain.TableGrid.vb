@@ -411,10 +411,10 @@ Partial Public Class frmTableDsnMain
 
     Private Sub c1fgTblView_CellChanged(ByVal eventSender As System.Object, ByVal eventArgs As C1.Win.C1FlexGrid.RowColEventArgs) Handles c1fgTblView.CellChanged
         m_bCellChange = True
-        ' When m_bReplace is set and m_iReplace is 1, each changed cell is stored immediately as
-        ' its own undo step.
+        ' When m_bReplace is set and m_iReplace is FLEXGRID_TABLE, each changed cell is stored
+        ' immediately as its own undo step.
         If m_bReplace Then
-            If m_iReplace = 1 Then
+            If m_iReplace = FLEXGRID_TABLE Then
                 '备份此时对话框状态
                 m_InputUndo.Backup(m_dataSet)
                 Grid_EditTbl(eventArgs.Row, False)
