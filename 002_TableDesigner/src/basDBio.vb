@@ -129,7 +129,7 @@ Module basDBio
 					dsOpenFlag.Tables.Add("TemplateInf")
 					' A return of 0 from OpenDB counts as a successful read, and other files are
 					' skipped. The name match is exact after RTrim and case-sensitive.
-					If (OpenDB(strFile, dsOpenFlag, 1) = 0) Then
+					If (OpenDB(strFile, dsOpenFlag, OPEN_TABLE_TE) = 0) Then
 						If (RTrim(CStr(dsOpenFlag.Tables("TemplateInf").Rows(0).Item("TEUName"))) = strEditTEUName) Then
 							IsTEUNameExist = True
 							Exit Function

@@ -384,7 +384,7 @@ Partial Public Class frmTableDsnMain
             tmpDataSet.Tables.Add("TemplateInf")
             ' Only a zero return continues. Any other result leaves the current template as it was
             ' and shows no message.
-            If OpenDB(strFileName, tmpDataSet, 1) = 0 Then
+            If OpenDB(strFileName, tmpDataSet, OPEN_TABLE_TE) = 0 Then
                 ' A template whose TERowState is 2 is not loaded; the USW_TE_HAS_DELETED message
                 ' is shown instead.
                 If tmpDataSet.Tables("TemplateInf").Rows(0)("TERowState") <> 2 Then

@@ -90,7 +90,7 @@ Partial Public Class frmTableDsnMain
         '进行准确的清除数据的工作
         m_dataSet.Reset()
         m_strTMPFileName = strDBFileName
-        If OpenDB(strDBFileName, m_dataSet, 0) = 0 Then
+        If OpenDB(strDBFileName, m_dataSet, OPEN_ALL_TABLE) = 0 Then
             ' Freshly loaded rows are accepted so they do not count as unsaved changes for the
             ' save prompt.
             m_dataSet.AcceptChanges()
