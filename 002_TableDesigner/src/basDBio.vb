@@ -340,7 +340,7 @@ Module basDBio
 			End If
 			
 			'    默认的公式含表汇总的方式
-			intFormulaType = 1
+			intFormulaType = FORMULAR_OTHER_TB_GATHER
 			
 			varVariable = Params.GetVariables(strFormula)
 			

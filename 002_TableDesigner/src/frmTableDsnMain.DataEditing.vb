@@ -82,9 +82,9 @@ Partial Public Class frmTableDsnMain
                     End If
                 Else
                     drInsert(3) = strEditValue
-                    ' -8 marks text that failed CheckFormula, as opposed to a non-zero code
-                    ' returned by ChangeFormulaToDB.
-                    drInsert(5) = -8
+                    ' FORMULAR_ERR_DEFINE marks text that failed CheckFormula, as opposed to a
+                    ' non-zero code returned by ChangeFormulaToDB.
+                    drInsert(5) = FORMULAR_ERR_DEFINE
                     cs = c1fgDataView.Styles(DATA_STYTLE_ERR)
                 End If
 
@@ -155,7 +155,7 @@ Partial Public Class frmTableDsnMain
                         End If
                     Else
                         drValue("REFormula") = strEditValue
-                        drValue("REFormulaState") = -8
+                        drValue("REFormulaState") = FORMULAR_ERR_DEFINE
                         cs = c1fgDataView.Styles(DATA_STYTLE_ERR)
                     End If
 
