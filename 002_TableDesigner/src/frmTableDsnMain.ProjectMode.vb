@@ -299,20 +299,20 @@ Partial Public Class frmTableDsnMain
                 ' both name columns unset.
                 strNewName = "TBUID"
                 strName = "TBUName"
-                iModObject = 1
+                iModObject = DEF_MODOBJECT_TB
             Case "FieldInf"
                 strNewName = "FDUID"
                 strName = "FDName"
-                iModObject = 2
+                iModObject = DEF_MODOBJECT_FD
             Case "RelationInf"
                 strNewName = "REUID"
                 strName = ""
-                iModObject = 3
+                iModObject = DEF_MODOBJECT_RE
 
             Case "RowInf"
                 strNewName = "ROUID"
                 strName = "RORowNo"
-                iModObject = 5
+                iModObject = DEF_MODOBJECT_RO
         End Select
 
         For Each objRow In dtModifiedTable.Rows
@@ -341,13 +341,13 @@ Partial Public Class frmTableDsnMain
 
                     '目前有些表更新当作删除、增加处理，先做个变通处理。
                     Dim iRowModObject As Integer = iModObject
-                    ' A field whose FDType changed is recorded with object code 4 instead of 2,
-                    ' which separates a type change from a rename. Code 4 is not in the list above
-                    ' SetTmpModifiedTable.
-                    If iModObject = 2 Then
+                    ' A field whose FDType changed is recorded as DEF_MODOBJECT_FD_TYPE instead of
+                    ' DEF_MODOBJECT_FD, which separates a type change from a rename. Code 4 is not in
+                    ' the list above SetTmpModifiedTable.
+                    If iModObject = DEF_MODOBJECT_FD Then
                         If CInteger(objRow.Item("FDType", DataRowVersion.Original), 0) <> _
                             CInteger(objRow.Item("FDType", DataRowVersion.Current), 0) Then
-                            iRowModObject = 4
+                            iRowModObject = DEF_MODOBJECT_FD_TYPE
                         End If
                     End If
 
