@@ -271,9 +271,8 @@ Partial Public Class frmTableDsnMain
         End If
 
         frmTmpt = New frmFormula(strTBUID, RTrim(CStr(c1fgDataView(c1fgDataView.Row, c1fgDataView.Col))), strREUID)
-        ' A result of 1 is DialogResult.OK. The values are held in fields, and m_bDbClick is set
-        ' only for a non-empty formula.
-        If frmTmpt.ShowDialog() = 1 Then
+        ' The values are held in fields, and m_bDbClick is set only for a non-empty formula.
+        If frmTmpt.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
             m_strFormula = frmTmpt.GetFormula
             m_intREIsCalcNull = CInt(frmTmpt.GetREInf)
             m_intROIsAllowEdit = CInt(frmTmpt.GetROInf)
@@ -443,9 +442,9 @@ Partial Public Class frmTableDsnMain
                 End If
 
                 frmTmpt = New frmFormula(strTBUID, RTrim(CStr(c1fgDataView(c1fgDataView.Row, c1fgDataView.Col))), strREUID)
-                ' A result of 1 is DialogResult.OK. The values are held in fields, and m_bDbClick
-                ' is set only for a non-empty formula.
-                If frmTmpt.ShowDialog() = 1 Then
+                ' The values are held in fields, and m_bDbClick is set only for a non-empty
+                ' formula.
+                If frmTmpt.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
                     m_strFormula = frmTmpt.GetFormula
                     m_intREIsCalcNull = CInt(frmTmpt.GetREInf)
                     m_intROIsAllowEdit = CInt(frmTmpt.GetROInf)
