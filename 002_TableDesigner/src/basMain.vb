@@ -77,9 +77,9 @@ Module basMain
                 ' The table name is shown when one was passed; otherwise the project file name is
                 ' shown.
                 If G_FromZCPGTableNm <> "" Then
-                    MsgBox("修改表：" + G_FromZCPGTableNm + Chr(13) + "注意：修改完成后可直接关闭模版工具来保存修改！", 64, G_FromZCPGTableNm)
+                    MsgBox("修改表：" + G_FromZCPGTableNm + Chr(13) + "注意：修改完成后可直接关闭模版工具来保存修改！", MsgBoxStyle.Information, G_FromZCPGTableNm)
                 Else
-                    MsgBox("项目文件：" + G_FromZCPGFileName + "调用模版工具！" + Chr(13) + "注意：修改完成后可直接关闭模版工具来保存修改！", 64)
+                    MsgBox("项目文件：" + G_FromZCPGFileName + "调用模版工具！" + Chr(13) + "注意：修改完成后可直接关闭模版工具来保存修改！", MsgBoxStyle.Information)
                 End If
 
                 'UPD 2006/2/10: 解决项目文件名中或表名中含有空格，被去掉的问题

@@ -201,7 +201,7 @@ Partial Public Class frmFDInfo
 
         '如果输入的字段名称为空
         If RTrim(txtFD_Name.Text) = "" Then
-            MsgBox(USW_FDNM_IS_NULL, 48, Me.Text)
+            MsgBox(USW_FDNM_IS_NULL, MsgBoxStyle.Exclamation, Me.Text)
             txtFD_Name.Focus()
             m_bClose = False
             Exit Sub
@@ -209,7 +209,7 @@ Partial Public Class frmFDInfo
             Dim Tempstr As String = RTrim(txtFD_Name.Text)
 
             If Tempstr.IndexOfAny(InvalidChar) <> -1 Then
-                MsgBox(USW_FDNM_IS_NOT_VALID, 48, Me.Text)
+                MsgBox(USW_FDNM_IS_NOT_VALID, MsgBoxStyle.Exclamation, Me.Text)
                 txtFD_Name.Focus()
                 txtFD_Name.SelectAll()
                 m_bClose = False
@@ -222,7 +222,7 @@ Partial Public Class frmFDInfo
         ' an unchanged name never clashes with itself.
         If RTrim(m_strSelFDUID) = "" Or m_strFDNMChanged <> RTrim(txtFD_Name.Text) Then
             If basDBio.IsFDNameExist(m_strSelTBUID, RTrim(txtFD_Name.Text)) Then
-                MsgBox(USW_FDNM_HAS_EXISTED, 48, Me.Text)
+                MsgBox(USW_FDNM_HAS_EXISTED, MsgBoxStyle.Exclamation, Me.Text)
                 txtFD_Name.Focus()
                 txtFD_Name.SelectAll()
                 m_bClose = False
