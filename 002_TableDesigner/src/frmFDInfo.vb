@@ -402,21 +402,21 @@ Partial Public Class frmFDInfo
     Private Sub cbxFD_type_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cbxFD_type.SelectedIndexChanged
 
         Select Case cbxFD_type.SelectedIndex
-            Case 0  '整数
+            Case CMB_FDTYPE_INDEX_INT  '整数
                 Me.cmbDot.Enabled = False
                 ' Index 1 stores 0 decimals for integer fields.
                 Me.cmbDot.SelectedIndex = 1
                 Me.txtFD_TextLen.Enabled = False
                 Me.ckbFD_IsSubTotal.Enabled = True
 
-            Case 1  '实数:6位精度
+            Case CMB_FDTYPE_INDEX_DBL  '实数:6位精度
                 Me.cmbDot.Enabled = True
                 Me.txtFD_TextLen.Enabled = False
                 ' Index 3 stores 2 decimals.
                 Me.cmbDot.SelectedIndex = 3
                 Me.ckbFD_IsSubTotal.Enabled = True
 
-            Case 2  '日期
+            Case CMB_FDTYPE_INDEX_DATE  '日期
                 Me.cmbDot.Enabled = False
                 Me.cmbDot.SelectedIndex = 1
                 Me.txtFD_TextLen.Enabled = False
@@ -424,7 +424,7 @@ Partial Public Class frmFDInfo
                 Me.ckbFD_IsSubTotal.CheckState = System.Windows.Forms.CheckState.Unchecked
                 Me.ckbFD_IsSubTotal.Enabled = False
 
-            Case 3  '文本  "Character",
+            Case CMB_FDTYPE_INDEX_STR  '文本  "Character",
                 Me.cmbDot.Enabled = False
                 Me.cmbDot.SelectedIndex = 1
 
