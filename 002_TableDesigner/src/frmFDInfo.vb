@@ -74,7 +74,7 @@ Partial Public Class frmFDInfo
 
     Private Sub frmFDInfo_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim i As Integer
-        Dim intFDType As Integer
+        Dim intTBType As Integer
         Dim strPrintName As String
         Dim drGroup As DataRow()
         Dim rowI As DataRow
@@ -163,11 +163,11 @@ Partial Public Class frmFDInfo
 
         rowI = basDBio.m_dataSet.Tables("TableInf").Rows.Find(m_strSelTBUID)
         If Not rowI Is Nothing Then
-            intFDType = CInteger(rowI.Item("TBType"), 0)
+            intTBType = CInteger(rowI.Item("TBType"), 0)
         End If
-        ' intFDType holds the table's TBType here, and it stays 0 when the table row is not found.
-        ' "增值率" is kept only for type 2 tables.
-        If intFDType <> 2 Then
+        ' intTBType stays 0 when the table row is not found. "增值率" is kept only for type 2
+        ' tables.
+        If intTBType <> 2 Then
             cbxFD_FX.Items.Remove("增值率")
         End If
 
