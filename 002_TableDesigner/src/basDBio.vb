@@ -1008,12 +1008,7 @@ Module basDBio
 	'//   返回：guid类型的值
 	'//********************************************************************
 	Function GetGUIDByStr(strGuid As String) As System.Guid
-		Dim objguid As Object = Nothing
-		If objguid Is Nothing Then
-			objguid = New System.Guid
-		End If
-		
-		Dim gUid As System.Guid = CType(objguid, System.Guid)
+		Dim gUid As New System.Guid
 		
 		Try
 			' Blank or unparsable text falls back to New System.Guid instead of throwing.
