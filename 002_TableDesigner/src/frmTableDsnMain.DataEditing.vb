@@ -462,7 +462,7 @@ Partial Public Class frmTableDsnMain
 
     '解决管理数据中，公式内容被钩稽关系列表内容锁定的问题
     Private Sub C1fgDataView_BeforeEdit(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.RowColEventArgs) Handles c1fgDataView.BeforeEdit
-        CType(c1fgDataView.Cols(c1fgDataView.Col), C1.Win.C1FlexGrid.RowCol).ComboList = Nothing
+        c1fgDataView.Cols(c1fgDataView.Col).ComboList = Nothing
     End Sub
 
 #Region "窗口注册表操作"

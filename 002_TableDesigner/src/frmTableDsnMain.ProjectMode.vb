@@ -322,7 +322,7 @@ Partial Public Class frmTableDsnMain
                     objNewRow = dtTempRecordTable.NewRow
                     objNewRow.Item("TMPTBUID") = objRow.Item("TBUID")
                     objNewRow.Item("TMPModUID") = objRow.Item(strNewName)
-                    objNewRow.Item("TMPModObject") = CInt(iModObject)
+                    objNewRow.Item("TMPModObject") = iModObject
                     objNewRow.Item("TMPModType") = 1
                     If strName <> "" Then
                         objNewRow.Item("TMPModOldName") = objRow.Item(strName)
@@ -351,7 +351,7 @@ Partial Public Class frmTableDsnMain
                         End If
                     End If
 
-                    objNewRow.Item("TMPModObject") = CInt(iRowModObject)
+                    objNewRow.Item("TMPModObject") = iRowModObject
 
                     objNewRow.Item("TMPModType") = 2
                     If strName <> "" Then
@@ -374,7 +374,7 @@ Partial Public Class frmTableDsnMain
                     objNewRow = dtTempRecordTable.NewRow
                     objNewRow.Item("TMPTBUID") = objRow.Item("TBUID")
                     objNewRow.Item("TMPModUID") = objRow.Item(strNewName)
-                    objNewRow.Item("TMPModObject") = CInt(iModObject)
+                    objNewRow.Item("TMPModObject") = iModObject
                     objNewRow.Item("TMPModType") = 4
 
                     If strName <> "" Then

@@ -173,7 +173,7 @@ Partial Public Class frmTableDsnMain
         Finally
             ' Disposed in Finally, so the dialog is released on success, on exception and on Exit
             ' Sub.
-            CType(dlgTbInfo, System.ComponentModel.Component).Dispose()
+            dlgTbInfo.Dispose()
         End Try
     End Sub
     '删除子表，当本表删除时
@@ -215,7 +215,7 @@ Partial Public Class frmTableDsnMain
         Dim newTBUID As Guid
         strOldTBUID = CStr(c1fgTblView.Rows(iEditRow).Item(1)) '当前行的TBUID
 
-        If CStr(RTrim(strOldTBUID)) = "" Then
+        If RTrim(strOldTBUID) = "" Then
             '增加记录
             strTbname = RTrim(CStr(c1fgTblView.Rows(iEditRow).Item(2)))
             If strTbname = "" Then
