@@ -112,14 +112,14 @@ Partial Module basExcelIO
                 With xlSheet
                     .Unprotect()
                     '******* 写 Cover.  *******
-                    .Range(ChangCell(1, 3)).Value = XLS_COVER_INFO_DENOTE_SBB
+                    .Range(ChangCell(XLS_COVER_HIDEROW0, XLS_COVER_RPTTYPECOL)).Value = XLS_COVER_INFO_DENOTE_SBB
                     .Range(ChangCell(1, 2)).Value = intPageRows
-                    .Range(ChangCell(3, 1)).Value = "资产评估1.54 申报表"
-                    .Range(ChangCell(7, 2)).Value = RTrim(CString(G_DataSet.Tables("INF_ProjectInf").Rows(0)("PISubjectName"), ""))
-                    .Range(ChangCell(10, 2)).Value = RTrim(CString(G_DataSet.Tables("INF_ProjectInf").Rows(0)("PIClient"), ""))
-                    .Range(ChangCell(13, 2)).Value = RTrim(CString(G_DataSet.Tables("INF_ProjectInf").Rows(0)("PIAssetFirm"), ""))
-                    .Range(ChangCell(16, 2)).Value = RTrim(CString(G_DataSet.Tables("INF_ProjectInf").Rows(0)("PIBenchmark"), ""))
-                    .Range(ChangCell(19, 2)).Value = RTrim(CString(G_DataSet.Tables("INF_ProjectInf").Rows(0)("PIInstitution"), ""))
+                    .Range(ChangCell(XLS_COVER_TITLEROW, XLS_COVER_TTTLECOL)).Value = "资产评估1.54 申报表"
+                    .Range(ChangCell(XLS_COVER_PRJNAMEROW, XLS_COVER_PRJINFCOL)).Value = RTrim(CString(G_DataSet.Tables("INF_ProjectInf").Rows(0)("PISubjectName"), ""))
+                    .Range(ChangCell(XLS_COVER_PRJCLIENTROW, XLS_COVER_PRJINFCOL)).Value = RTrim(CString(G_DataSet.Tables("INF_ProjectInf").Rows(0)("PIClient"), ""))
+                    .Range(ChangCell(XLS_COVER_PRJASSETFIRMROW, XLS_COVER_PRJINFCOL)).Value = RTrim(CString(G_DataSet.Tables("INF_ProjectInf").Rows(0)("PIAssetFirm"), ""))
+                    .Range(ChangCell(XLS_COVER_PRJBENCHMARKMROW, XLS_COVER_PRJINFCOL)).Value = RTrim(CString(G_DataSet.Tables("INF_ProjectInf").Rows(0)("PIBenchmark"), ""))
+                    .Range(ChangCell(XLS_COVER_PRJINSTITUTIONROW, XLS_COVER_PRJINFCOL)).Value = RTrim(CString(G_DataSet.Tables("INF_ProjectInf").Rows(0)("PIInstitution"), ""))
                     .Protect()
                 End With
             End If
@@ -226,7 +226,7 @@ Partial Module basExcelIO
                     .Range(ChangCell(intRow, intCol), ChangCell(intRow, intColNums)).Merge()
                     .Rows(intRow).RowHeight = 30
                     ' Each header row from 3 to 7 gets the value 255 in the hidden column 255.
-                    .Range(ChangCell(intRow, 255)).Value = 255S
+                    .Range(ChangCell(intRow, XLS_ROWFLAG_NOTDATA_SAVECOL)).Value = XLS_ROWFLAG_NOTDATA
                     Call MyDebugTime(1, dtStartTestTimer, dtStartBakFileTimer, dtEndTestTimer, "表头标题")
                     '******* 表名称 *******
                     intRow = 4
@@ -235,7 +235,7 @@ Partial Module basExcelIO
                         .Value = strTBName
                         .HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
                     End With
-                    .Range(ChangCell(intRow, 255)).Value = 255S
+                    .Range(ChangCell(intRow, XLS_ROWFLAG_NOTDATA_SAVECOL)).Value = XLS_ROWFLAG_NOTDATA
                     '******* 页数 *******
                     intRow = 5
                     intCol = intColNums
@@ -243,7 +243,7 @@ Partial Module basExcelIO
                         .Value = "第 页"
                         .HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
                     End With
-                    .Range(ChangCell(intRow, 255)).Value = 255S
+                    .Range(ChangCell(intRow, XLS_ROWFLAG_NOTDATA_SAVECOL)).Value = XLS_ROWFLAG_NOTDATA
                     '******* 金额单位 *******
                     intRow = 6
                     intCol = intColNums
@@ -262,7 +262,7 @@ Partial Module basExcelIO
                         .Value = "资产占有单位（公章）"
                         .HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
                     End With
-                    .Range(ChangCell(intRow, 255)).Value = 255S
+                    .Range(ChangCell(intRow, XLS_ROWFLAG_NOTDATA_SAVECOL)).Value = XLS_ROWFLAG_NOTDATA
                     Call MyDebugTime(1, dtStartTestTimer, dtStartBakFileTimer, dtEndTestTimer, "表名称 页数 金额单位 公章")
                     frmProcess.ConvertTitle = String.Format("正在转换 ......" & vbCrLf & "({1}/{2}) {0} 表头转换", strTBName, intSheetSums + 1, cllExportTBList.Count)
                     frmProcess.ConvertSubPercent = 10
@@ -272,7 +272,7 @@ Partial Module basExcelIO
                     intCol = 2
                     intTotalWidth = 0
                     '-----------------------开始填每列-----循环开始----------------
-                    .Range(ChangCell(intRow, 255)).Value = 255S
+                    .Range(ChangCell(intRow, XLS_ROWFLAG_NOTDATA_SAVECOL)).Value = XLS_ROWFLAG_NOTDATA
                     ' intCol starts at 2 and moves forward for every field in the view, declared
                     ' or not, so each field keeps its own column.
                     For Each rowCurr In dvFieldInf

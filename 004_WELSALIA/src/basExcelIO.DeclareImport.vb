@@ -59,7 +59,7 @@ Partial Module basExcelIO
                     If XLSWS Is Nothing Then
                         Throw New Exception
                     Else
-                        If Trim(CommonModule.CString(XLSWS.Range(ChangCell(1, 3)).Value, "")) <> XLS_COVER_INFO_DENOTE_SBB Then
+                        If Trim(CommonModule.CString(XLSWS.Range(ChangCell(XLS_COVER_HIDEROW0, XLS_COVER_RPTTYPECOL)).Value, "")) <> XLS_COVER_INFO_DENOTE_SBB Then
                             MsgBox("并非申报表格式的Excel文件，不允许导入！", 48, "申报表导入")
                             Return 1
                         End If
@@ -145,7 +145,7 @@ Partial Module basExcelIO
                                     If Trim(strTemp) <> "" Then
                                         ' A row whose column 255 holds 255 is a total row and is
                                         ' not imported.
-                                        If CommonModule.CInteger(aryXLSData.GetValue(Ri, 255), 0) = 255 Then     '行合计
+                                        If CommonModule.CInteger(aryXLSData.GetValue(Ri, XLS_ROWFLAG_NOTDATA_SAVECOL), 0) = XLS_ROWFLAG_NOTDATA Then     '行合计
                                         Else
                                             ' intConvertPercent counts imported rows and becomes
                                             ' their COSRowNo, numbering them 1, 2, 3 in sheet

@@ -119,23 +119,23 @@ Partial Module basExcelIO
                 If Not (objSheet Is Nothing) Then
                     With objSheet
                         .Unprotect()
-                        .Range(ChangCell(1, 3)).Value = XLS_COVER_INFO_DENOTE_MXB
+                        .Range(ChangCell(XLS_COVER_HIDEROW0, XLS_COVER_RPTTYPECOL)).Value = XLS_COVER_INFO_DENOTE_MXB
                         ' The cover carries the rows-per-page value in cell (1,2).
                         .Range(ChangCell(1, 2)).Value = iRowMax ' 每页行数
                         If iTytle = 4 Then
-                            .Range(ChangCell(3, 1)).Value = "资产评估1.54 上报表"
+                            .Range(ChangCell(XLS_COVER_TITLEROW, XLS_COVER_TTTLECOL)).Value = "资产评估1.54 上报表"
                         Else
-                            .Range(ChangCell(3, 1)).Value = "资产评估1.54 项目导出明细表"
+                            .Range(ChangCell(XLS_COVER_TITLEROW, XLS_COVER_TTTLECOL)).Value = "资产评估1.54 项目导出明细表"
                         End If
 
                         ' The cover and every sheet read row 0 of INF_ProjectInf, so an empty
                         ' table ends the export with -1.
-                        .Range(ChangCell(7, 2)).Value = RTrim(CString(G_DataSet.Tables("INF_ProjectInf").Rows(0)("PISubjectName"), ""))
-                        .Range(ChangCell(10, 2)).Value = RTrim(CString(G_DataSet.Tables("INF_ProjectInf").Rows(0)("PIClient"), ""))
-                        .Range(ChangCell(13, 2)).Value = RTrim(CString(G_DataSet.Tables("INF_ProjectInf").Rows(0)("PIAssetFirm"), ""))
+                        .Range(ChangCell(XLS_COVER_PRJNAMEROW, XLS_COVER_PRJINFCOL)).Value = RTrim(CString(G_DataSet.Tables("INF_ProjectInf").Rows(0)("PISubjectName"), ""))
+                        .Range(ChangCell(XLS_COVER_PRJCLIENTROW, XLS_COVER_PRJINFCOL)).Value = RTrim(CString(G_DataSet.Tables("INF_ProjectInf").Rows(0)("PIClient"), ""))
+                        .Range(ChangCell(XLS_COVER_PRJASSETFIRMROW, XLS_COVER_PRJINFCOL)).Value = RTrim(CString(G_DataSet.Tables("INF_ProjectInf").Rows(0)("PIAssetFirm"), ""))
 
-                        .Range(ChangCell(16, 2)).Value = RTrim(CString(G_DataSet.Tables("INF_ProjectInf").Rows(0)("PIBenchmark"), ""))
-                        .Range(ChangCell(19, 2)).Value = RTrim(CString(G_DataSet.Tables("INF_ProjectInf").Rows(0)("PIInstitution"), ""))
+                        .Range(ChangCell(XLS_COVER_PRJBENCHMARKMROW, XLS_COVER_PRJINFCOL)).Value = RTrim(CString(G_DataSet.Tables("INF_ProjectInf").Rows(0)("PIBenchmark"), ""))
+                        .Range(ChangCell(XLS_COVER_PRJINSTITUTIONROW, XLS_COVER_PRJINFCOL)).Value = RTrim(CString(G_DataSet.Tables("INF_ProjectInf").Rows(0)("PIInstitution"), ""))
                         .Protect()
                     End With
                 End If

@@ -88,7 +88,7 @@ Partial Module basExcelIO
                 If objXlsBook.Worksheets.Count >= 2 Then
                     objXlsSheet = objXlsBook.Worksheets.Item(XLS_COVER_NAME)
                     If objXlsSheet Is Nothing Then Throw New Exception
-                    If Trim(CString(objXlsSheet.Range(ChangCell(1, 3)).Value, "")) <> XLS_COVER_INFO_DENOTE_MXB Then  '是否导出明细表格式
+                    If Trim(CString(objXlsSheet.Range(ChangCell(XLS_COVER_HIDEROW0, XLS_COVER_RPTTYPECOL)).Value, "")) <> XLS_COVER_INFO_DENOTE_MXB Then  '是否导出明细表格式
                         MsgBox("并非明细表格式的Excel文件，不允许导入！", MsgBoxStyle.Exclamation, "明细表导入")
                         ImportExcelFile = 1
                         Exit Function
@@ -228,7 +228,7 @@ Partial Module basExcelIO
                                             ' data and row 9 is blank, they become COSRowNo 1 and
                                             ' 2.
                                             If Trim(strTemp2) <> "" Then
-                                                If CInteger(arrXlSTable(lngRow, 255), 0) = 255 Then
+                                                If CInteger(arrXlSTable(lngRow, XLS_ROWFLAG_NOTDATA_SAVECOL), 0) = XLS_ROWFLAG_NOTDATA Then
                                                 Else
                                                     lngRow1 += 1
 

@@ -130,16 +130,16 @@ Partial Module basExcelIO
 
                     With SheetXls
                         .Unprotect()
-                        .Range(ChangCell(1, 3)).Value = XLS_COVER_INFO_DENOTE_MXB_INCOME
+                        .Range(ChangCell(XLS_COVER_HIDEROW0, XLS_COVER_RPTTYPECOL)).Value = XLS_COVER_INFO_DENOTE_MXB_INCOME
                         .Range(ChangCell(1, 2)).Value = intSysPercent
-                        .Range(ChangCell(3, 1)).Value = "资产评估1.54 项目导出收益法数据表"
+                        .Range(ChangCell(XLS_COVER_TITLEROW, XLS_COVER_TTTLECOL)).Value = "资产评估1.54 项目导出收益法数据表"
                         ' Reads the first project row. An empty INF_ProjectInf raises an exception
                         ' and the export returns -1.
-                        .Range(ChangCell(7, 2)).Value = RTrim(CString(G_DataSet.Tables("INF_ProjectInf").Rows(0).Item("PISubjectName"), ""))
-                        .Range(ChangCell(10, 2)).Value = RTrim(CString(G_DataSet.Tables("INF_ProjectInf").Rows(0).Item("PIClient"), ""))
-                        .Range(ChangCell(13, 2)).Value = RTrim(CString(G_DataSet.Tables("INF_ProjectInf").Rows(0).Item("PIAssetFirm"), ""))
-                        .Range(ChangCell(16, 2)).Value = RTrim(CString(G_DataSet.Tables("INF_ProjectInf").Rows(0).Item("PIBenchmark"), ""))
-                        .Range(ChangCell(19, 2)).Value = RTrim(CString(G_DataSet.Tables("INF_ProjectInf").Rows(0).Item("PIInstitution"), ""))
+                        .Range(ChangCell(XLS_COVER_PRJNAMEROW, XLS_COVER_PRJINFCOL)).Value = RTrim(CString(G_DataSet.Tables("INF_ProjectInf").Rows(0).Item("PISubjectName"), ""))
+                        .Range(ChangCell(XLS_COVER_PRJCLIENTROW, XLS_COVER_PRJINFCOL)).Value = RTrim(CString(G_DataSet.Tables("INF_ProjectInf").Rows(0).Item("PIClient"), ""))
+                        .Range(ChangCell(XLS_COVER_PRJASSETFIRMROW, XLS_COVER_PRJINFCOL)).Value = RTrim(CString(G_DataSet.Tables("INF_ProjectInf").Rows(0).Item("PIAssetFirm"), ""))
+                        .Range(ChangCell(XLS_COVER_PRJBENCHMARKMROW, XLS_COVER_PRJINFCOL)).Value = RTrim(CString(G_DataSet.Tables("INF_ProjectInf").Rows(0).Item("PIBenchmark"), ""))
+                        .Range(ChangCell(XLS_COVER_PRJINSTITUTIONROW, XLS_COVER_PRJINFCOL)).Value = RTrim(CString(G_DataSet.Tables("INF_ProjectInf").Rows(0).Item("PIInstitution"), ""))
                         .Protect()
 
 
@@ -256,7 +256,7 @@ Partial Module basExcelIO
                         .Rows(intPos).RowHeight = 30
 
                         'RF 行
-                        .Range(ChangCell(intPos, 255)).Value = 255S
+                        .Range(ChangCell(intPos, XLS_ROWFLAG_NOTDATA_SAVECOL)).Value = XLS_ROWFLAG_NOTDATA
 
 
                         '2 页码
@@ -266,7 +266,7 @@ Partial Module basExcelIO
                             .Value = "第 页"
                             .HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
                         End With
-                        .Range(ChangCell(intPos, 255)).Value = 255S
+                        .Range(ChangCell(intPos, XLS_ROWFLAG_NOTDATA_SAVECOL)).Value = XLS_ROWFLAG_NOTDATA
 
                         '2 金额单位
                         intPos = 6
@@ -293,7 +293,7 @@ Partial Module basExcelIO
                             .Value = "资产占有单位（公章）"
                             .HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
                         End With
-                        .Range(ChangCell(intPos, 255)).Value = 255S
+                        .Range(ChangCell(intPos, XLS_ROWFLAG_NOTDATA_SAVECOL)).Value = XLS_ROWFLAG_NOTDATA
 
 
                         '0 填充百分比进度
@@ -310,7 +310,7 @@ Partial Module basExcelIO
 
                         X = 0
 
-                        .Range(ChangCell(intPos, 255)).Value = 255S
+                        .Range(ChangCell(intPos, XLS_ROWFLAG_NOTDATA_SAVECOL)).Value = XLS_ROWFLAG_NOTDATA
 
 
                         If RSStruct = 3 Then

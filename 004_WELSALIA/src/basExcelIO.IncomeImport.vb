@@ -85,7 +85,7 @@ Partial Friend Module basExcelIO
                 If objWorkSheet Is Nothing Then Throw New Exception
                 ' After trimming, the cover marker must equal the income-approach marker exactly.
                 ' Any other workbook is refused here, with nothing changed.
-                If Trim(CString(objWorkSheet.Range(ChangCell(1, 3)).Value, "")) <> XLS_COVER_INFO_DENOTE_MXB_INCOME Then
+                If Trim(CString(objWorkSheet.Range(ChangCell(XLS_COVER_HIDEROW0, XLS_COVER_RPTTYPECOL)).Value, "")) <> XLS_COVER_INFO_DENOTE_MXB_INCOME Then
                     MsgBox("并非收益法明细表格式的Excel文件，不允许导入！", MsgBoxStyle.Exclamation, "收益法明细表导入")
                     Return 1
                 End If
@@ -213,7 +213,7 @@ Partial Friend Module basExcelIO
                                                 If Trim(strData) <> "" Then
                                                     ' Column 255 holding 255 marks a total row. It has
                                                     ' no table row and does not use a RowNo.
-                                                    If CInteger(MyArray.GetValue(intRows, 255), 0) = 255 Then
+                                                    If CInteger(MyArray.GetValue(intRows, XLS_ROWFLAG_NOTDATA_SAVECOL), 0) = XLS_ROWFLAG_NOTDATA Then
                                                         '说明该行为金额合计行,该行DataTable表中不存在
                                                     Else
                                                         intSelectedRow = intSelectedRow + 1
