@@ -60,17 +60,17 @@ Partial Module basExcelIO
                         Throw New Exception
                     Else
                         If Trim(CommonModule.CString(XLSWS.Range(ChangCell(XLS_COVER_HIDEROW0, XLS_COVER_RPTTYPECOL)).Value, "")) <> XLS_COVER_INFO_DENOTE_SBB Then
-                            MsgBox("并非申报表格式的Excel文件，不允许导入！", 48, "申报表导入")
+                            MsgBox("并非申报表格式的Excel文件，不允许导入！", MsgBoxStyle.Exclamation, "申报表导入")
                             Return 1
                         End If
                     End If
                     XLSWS = XLSWBs.Worksheets(2)
                     If Not guid_Curr.ToString.Equals(Trim(CommonModule.CString(XLSWS.Range(ChangCell(2, 1)).Value, ""))) Then
-                        MsgBox("申报表文件导入失败：不同模版之间不允许导入 ！", 48, "申报表导入")
+                        MsgBox("申报表文件导入失败：不同模版之间不允许导入 ！", MsgBoxStyle.Exclamation, "申报表导入")
                         Return 1
                     End If
                 Else
-                    MsgBox("并申报表文件格式的Excel文件，不允许导入！", 48, "申报表导入")
+                    MsgBox("并申报表文件格式的Excel文件，不允许导入！", MsgBoxStyle.Exclamation, "申报表导入")
                     Return 1
                 End If
                 '进度报告窗体
@@ -479,10 +479,10 @@ Partial Module basExcelIO
         Catch eC As COMException
             ' Every COMException raised by Excel during the import lands here, not only one caused
             ' by another open workbook.
-            MsgBox("在导入申报表文件时请不要试图打开任何Excel文件！", 16, "错误：")
+            MsgBox("在导入申报表文件时请不要试图打开任何Excel文件！", MsgBoxStyle.Critical, "错误：")
             Return -1
         Catch e As Exception
-            MsgBox("申报表数据导入发生错误！", 16, "申报表导入")
+            MsgBox("申报表数据导入发生错误！", MsgBoxStyle.Critical, "申报表导入")
             Return -1
         Finally
             If aryXLSData IsNot Nothing Then
