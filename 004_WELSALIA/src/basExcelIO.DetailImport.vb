@@ -188,7 +188,7 @@ Partial Module basExcelIO
                                     ' two-dimensional array indexed (row, column). Empty cells
                                     ' come back as Nothing, which the "Is Nothing" tests below
                                     ' rely on.
-                                    arrXlSTable = objXlsSheet.Range(String.Format(XLS_ARRAYRANGE_CONST, CStr("1"), intJ)).Value
+                                    arrXlSTable = objXlsSheet.Range(String.Format(XLS_ARRAYRANGE_CONST, "1", intJ)).Value
 
                                     frmProcessForm.ConvertTitle = String.Format("正在作导入准备 ......" & vbNewLine & "({1}/{2}) {0} ", strTBName, lngCount, alsStr.Count)
                                     frmProcessForm.ConvertPercent = lngCount

@@ -64,12 +64,12 @@ Partial Public Class frmMain
                 If Not (objSearch Is Nothing) Then
                     ' For an array, only its first element is used as the search key.
                     If IsArray(objSearch) Then
-                        msForm = SearchMDIChild(intstyle, CType(objSearch, System.Object)(0))
+                        msForm = SearchMDIChild(intstyle, objSearch(0))
                     Else
-                        msForm = SearchMDIChild(intstyle, CType(objSearch, System.Object))
+                        msForm = SearchMDIChild(intstyle, objSearch)
                     End If
                 Else
-                    msForm = SearchMDIChild(intstyle, CType(objSearch, System.Object))
+                    msForm = SearchMDIChild(intstyle, objSearch)
                 End If
         End Select
 
