@@ -166,9 +166,7 @@ Partial Module basExcelIO
                 If intTBType < 2 Then
                     dvFieldInf.Sort = "FDDisplayNo DESC"
                     If dvFieldInf.Count > 0 Then
-                        Dim tmp_Integer As Integer
-                        tmp_Integer = CInteger(dvFieldInf(0).Row("FDDisplayNo"), 0)
-                        dvFieldInf.RowFilter = "TBUID='" & gdTBUID.ToString & "' AND FDDisplayNo<=" & tmp_Integer
+                        dvFieldInf.RowFilter = "TBUID='" & gdTBUID.ToString & "' AND FDDisplayNo<=" & CInteger(dvFieldInf(0).Row("FDDisplayNo"), 0)
                         dvFieldInf.Sort = "FDDisplayNo"
                         intColNums = dvFieldInf.Count + 1
                     End If

@@ -106,8 +106,6 @@ Partial Public Class frmMain
 
     Private Sub StartProcPrice(Optional ByVal intOSVerPlatForm As Integer = 2)
         Dim strPricePath As String
-        Dim e2 As System.ComponentModel.Win32Exception
-        Dim eargErr As ArgumentException
         Try
             Me.Cursor = Cursors.WaitCursor
             ' The path is resolved against the current working directory, not the program's
@@ -127,7 +125,6 @@ Partial Public Class frmMain
                     Try
                         m_ProcessPrice.Start()
                     Catch ex As System.ComponentModel.Win32Exception
-                        e2 = ex
                         If (Not m_ProcessPrice Is Nothing) Then
                             m_ProcessPrice.Dispose()
                             m_ProcessPrice = Nothing
@@ -138,7 +135,6 @@ Partial Public Class frmMain
                     Try
                         AppActivate(m_ProcessPrice.Id)
                     Catch ex As ArgumentException
-                        eargErr = ex
                     End Try
                     ' End of Try 
                 End If
@@ -166,10 +162,6 @@ Partial Public Class frmMain
     ''' </summary>
     Private Sub StartFormular(Optional ByVal intOSVerPlatForm As Integer = 2)
         Dim strFormularPath As String
-        Dim e2 As ComponentModel.Win32Exception
-        Dim eAE1 As ArgumentException
-        Dim eFNFE As IO.FileNotFoundException
-        Dim expAll As Exception
         Try
             Me.Cursor = Cursors.WaitCursor
             strFormularPath = System.IO.Path.Combine(Environment.CurrentDirectory, "FormulaTool.exe")
@@ -184,19 +176,17 @@ Partial Public Class frmMain
                     Try
                         m_ProcessFormular.Start()
                     Catch ex As ComponentModel.Win32Exception
-                        e2 = ex
                         If (Not m_ProcessFormular Is Nothing) Then
                             m_ProcessFormular.Dispose()
                             m_ProcessFormular = Nothing
                         End If
-                        MsgBox(e2.Message, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, MSGTITLE_ZCPG)
+                        MsgBox(ex.Message, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, MSGTITLE_ZCPG)
                     End Try
                     ' End of Try
                 Else
                     Try
                         AppActivate(m_ProcessFormular.Id)
                     Catch ex As ArgumentException
-                        eAE1 = ex
                     End Try
                     ' End of Try
                 End If
@@ -211,11 +201,9 @@ Partial Public Class frmMain
                 End If
             End If
         Catch ex3 As IO.FileNotFoundException
-            eFNFE = ex3
-            MessageBox.Show(eFNFE.Message, MSGTITLE_ZCPG, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(ex3.Message, MSGTITLE_ZCPG, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Catch ex4 As Exception
-            expAll = ex4
-            MessageBox.Show(expAll.Message, MSGTITLE_ZCPG, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(ex4.Message, MSGTITLE_ZCPG, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             Me.Cursor = Cursors.Default
         End Try
@@ -338,9 +326,7 @@ Partial Public Class frmMain
         '定单结构！结聚符
         '-tID=01 -tNM=订单
         '当前进程启动参数数值化
-        Dim strTBDSNPath As String, tArgId As String, tArgName As String
-        tArgId = strId
-        tArgName = strName
+        Dim strTBDSNPath As String
         Try
             strTBDSNPath = System.IO.Path.Combine(Environment.CurrentDirectory, "TableDesigner.exe")
             If m_ProcessTBDSN Is Nothing Then
@@ -357,8 +343,8 @@ Partial Public Class frmMain
                     ' The table id and name follow the project path. For example, "C:\My
                     ' Prj\a.mdb" with id 01 and name 订单 gives "C:\My Prj\a.mdb" (in quotes)
                     ' -tID=01 -tNM=订单. Nothing is passed when there is no project file name.
-                    strProjectNameEX = strProjectNameEX & " -tID=" & tArgId
-                    strProjectNameEX = strProjectNameEX & " -tNM=" & tArgName
+                    strProjectNameEX = strProjectNameEX & " -tID=" & strId
+                    strProjectNameEX = strProjectNameEX & " -tNM=" & strName
                     m_ProcessTBDSN.StartInfo.Arguments = strProjectNameEX
                 End If
                 m_ProcessTBDSN.StartInfo.UseShellExecute = False
