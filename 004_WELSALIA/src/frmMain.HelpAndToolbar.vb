@@ -210,33 +210,33 @@ Partial Public Class frmMain
     Private Sub cmdPriceQuery_Click(ByVal eventSender As System.Object, ByVal eventArgs As C1.Win.C1Command.ClickEventArgs) Handles cmdPriceQuery.Click
 
         ' The flag is 1 on Win9x and 2 on NT. On any other platform it stays 0.
-        Dim ipi_exiter_flag As Integer
+        Dim intOSPlatform As Integer
 
         If System.Environment.OSVersion.Platform = PlatformID.Win32Windows Then
             'windows 95/98/ME
-            ipi_exiter_flag = 1
+            intOSPlatform = 1
 
         ElseIf System.Environment.OSVersion.Platform = PlatformID.Win32NT Then
             'this OS support win16 so we can use the OpenProcess
-            ipi_exiter_flag = 2
+            intOSPlatform = 2
         End If
-        StartProcPrice(ipi_exiter_flag)
+        StartProcPrice(intOSPlatform)
 
     End Sub
 
     Private Sub cmdFormularTool_Click(ByVal eventSender As System.Object, ByVal eventArgs As C1.Win.C1Command.ClickEventArgs) Handles cmdFormularTool.Click
 
-        Dim ipi_exiter_flag As Integer
+        Dim intOSPlatform As Integer
 
         If System.Environment.OSVersion.Platform = PlatformID.Win32Windows Then
             'windows 95/98/ME
-            ipi_exiter_flag = 1
+            intOSPlatform = 1
 
         ElseIf System.Environment.OSVersion.Platform = PlatformID.Win32NT Then
             'this OS support win16 so we can use the OpenProcess
-            ipi_exiter_flag = 2
+            intOSPlatform = 2
         End If
-        StartFormular(ipi_exiter_flag)
+        StartFormular(intOSPlatform)
 
     End Sub
 
