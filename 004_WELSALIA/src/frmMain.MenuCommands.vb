@@ -663,7 +663,7 @@ Partial Public Class frmMain
     End Sub
 #End Region
 
-    Private Sub MenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuPrintDialog.Click
+    Private Sub mnuPrintDialog_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuPrintDialog.Click
         Dim dlg As New PrintDialog
         dlg.PrinterSettings = dlgPrinterSettings
         ' Only whole-document printing is offered. The stored settings are replaced only when the

@@ -332,7 +332,7 @@ Partial Public Class frmMain
 
 
     '帮助菜单----------------------
-    Private Sub C1Command40_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdZCPGHelp.Click
+    Private Sub cmdZCPGHelp_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdZCPGHelp.Click
 
     End Sub
 
@@ -554,8 +554,8 @@ Partial Public Class frmMain
                     CheckAdjustCollect()
 
                 Case "打印机设置"
-                    ' MenuItem1_Click must accept Nothing for both sender and e.
-                    MenuItem1_Click(Nothing, Nothing)
+                    ' mnuPrintDialog_Click must accept Nothing for both sender and e.
+                    mnuPrintDialog_Click(Nothing, Nothing)
             End Select
             Me.Cursor = Cursors.Default
         End If
