@@ -300,8 +300,8 @@ NormExit:
         'generate file list
         frmOpenTPL.TemplatePath = G_RegInfo.strTemplatePath
         frmTPL = New frmOpenTPL()
-        ' 1 is DialogResult.OK; any other result abandons creation before anything is written.
-        If frmTPL.ShowDialog() <> 1 Then
+        ' Any result other than OK abandons creation before anything is written.
+        If frmTPL.ShowDialog() <> DialogResult.OK Then
             Return
         End If
 
@@ -311,7 +311,7 @@ NormExit:
 
         'shows prj information input dialog
         frmPInf = New frmPrjInfo(dsNewPrj)
-        If frmPInf.ShowDialog() = 1 Then
+        If frmPInf.ShowDialog() = DialogResult.OK Then
 
             lblStatus2.Text = "开始新建项目所需表，请稍候..."
             lblStatus2.Refresh()
