@@ -499,7 +499,7 @@ Partial Public Class frmMain
                         ' Only MDI children with FormStyle 5 are closed before importing, and all
                         ' other children stay open.
                         For Each objFrmChild In Me.MdiChildren
-                            If objFrmChild.FormStyle = 5 Then
+                            If objFrmChild.FormStyle = GetMdiChildFormStyle.FrmDataChild Then
                                 objFrmChild.Close()
                                 ' Closing a child can be cancelled by the child itself. If the
                                 ' form is still alive, the import stops here before any data is

@@ -162,7 +162,7 @@ Partial Public Class frmMain
             ' FrmDataChild.
             For Each itmMarket In MdiChildren
                 Select Case itmMarket.FormStyle
-                    Case 5
+                    Case GetMdiChildFormStyle.FrmDataChild
                         If CType(itmMarket, FrmDataChild).IsNeedClose Then
                             CType(itmMarket, FrmDataChild).Close()
                         End If

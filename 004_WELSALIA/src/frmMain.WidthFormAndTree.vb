@@ -190,7 +190,7 @@ Partial Public Class frmMain
             If Not (m_frmFindObj Is Nothing) Then
                 ' Only a style-5 active child rebinds the find window. Such a child must be a
                 ' FrmDataChild, or the cast throws.
-                If ActiveChild.FormStyle = 5 Then
+                If ActiveChild.FormStyle = GetMdiChildFormStyle.FrmDataChild Then
                     m_frmFindObj.SetGrid(CType(ActiveChild, FrmDataChild).cfgTableData, ActiveChild.HeadName)
                     m_frmFindObj.Activate()
                 End If
