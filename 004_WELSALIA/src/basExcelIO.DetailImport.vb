@@ -233,12 +233,12 @@ Partial Module basExcelIO
                                                     lngRow1 += 1
 
                                                     ' From this point lngMaxTableCol holds the dataset
-                                                    ' column count rather than the sheet value read at
-                                                    ' 191. The blank-row test for later rows therefore
-                                                    ' runs over that many sheet columns.
+                                                    ' column count rather than the value read from row 1,
+                                                    ' column 256. The blank-row test for later rows
+                                                    ' therefore runs over that many sheet columns.
                                                     lngMaxTableCol = dsImport.Tables(strTBName).Columns.Count
                                                     ' Select returns only current rows by default. Rows
-                                                    ' deleted at 178 are never matched here.
+                                                    ' deleted above are never matched here.
                                                     objRows = dsImport.Tables(strTBName).Select("COSRowNo=" & lngRow1)
                                                     If objRows Is Nothing OrElse objRows.Length < 1 Then  '找不到,就要插入
                                                         insertRow = dsImport.Tables(strTBName).NewRow
@@ -261,7 +261,7 @@ Partial Module basExcelIO
 
                                                                 ' The last field flagged 4096 sets intDisplayNo.
                                                                 ' After the rows are loaded, that column drives the
-                                                                ' CalcZL fill at 298.
+                                                                ' CalcZL fill below.
                                                                 If CInteger(objRow.Item("FDAnalysisUsed"), 0) = 4096 Then
                                                                     intDisplayNo = CInteger(objRow.Item("FDDisplayNo"), 0)
                                                                 End If
@@ -283,7 +283,7 @@ Partial Module basExcelIO
                                                                             Try
                                                                                 ' A cell that cannot be read as a date is skipped,
                                                                                 ' so the column keeps its default for the new row.
-                                                                                ' The vertical branch at 348 instead rethrows, which
+                                                                                ' The vertical branch below instead rethrows, which
                                                                                 ' aborts the whole import with -1.
                                                                                 insertRow(strFieldName) = CDate(arrXlSTable.GetValue(lngRow, lngCol))
                                                                             Catch exTmp As System.InvalidCastException
@@ -300,7 +300,7 @@ Partial Module basExcelIO
                                                                             ' of 10 and a 12-character value keep 9 characters.
                                                                             ' A limit of 0 with non-empty text gives Substring a
                                                                             ' length of -1, which throws and ends in the generic
-                                                                            ' error at 412.
+                                                                            ' error message of the outer Catch.
                                                                             If strTemp1.Length > CInteger(objRow.Item("FDTextLength"), 0) Then
                                                                                 strTemp1 = strTemp1.Substring(0, CInteger(objRow.Item("FDTextLength"), 0) - 1)
                                                                             End If
