@@ -41,6 +41,8 @@ Partial Public Class frmMain
             objReg.GetRegKeyInt32("HKEY_LOCAL_MACHINE\SOFTWARE\VELSANIA\ZCPG1.5", "WindowHeight", G_RegInfo.intWindowHeight)
             objReg.GetRegKeyInt32("HKEY_LOCAL_MACHINE\SOFTWARE\VELSANIA\ZCPG1.5", "WindowWidth", G_RegInfo.intWindowWidth)
 
+            ' Setting the window state to Normal first lets the saved Left, Top, Height and Width
+            ' below take effect.
             Me.WindowState = FormWindowState.Normal
             Me.Left = G_RegInfo.intWindowLeft
             Me.Top = G_RegInfo.intWindowTop
@@ -97,8 +99,6 @@ Partial Public Class frmMain
         objReg.GetRegKeyInt32("HKEY_LOCAL_MACHINE\SOFTWARE\VELSANIA\ZCPG1.5", "SystemGroundColor3", G_RegInfo.intSysGroundColor3)
         objReg.GetRegKeyInt32("HKEY_LOCAL_MACHINE\SOFTWARE\VELSANIA\ZCPG1.5", "SystemGroundColor4", G_RegInfo.intSysGroundColor4)
         objReg.GetRegKeyInt32("HKEY_LOCAL_MACHINE\SOFTWARE\VELSANIA\ZCPG1.5", "SystemGroundColor5", G_RegInfo.intSysGroundColor5)
-        ' Setting the window state to Normal first lets the saved Left, Top, Height and Width
-        ' below take effect.
         If (G_RegInfo.intSysGroundColor2 And &HFF000000) > &HFF000000 Then G_RegInfo.intSysGroundColor2 = &HFFFFFF00
         If (G_RegInfo.intSysGroundColor3 And &HFF000000) > &HFF000000 Then G_RegInfo.intSysGroundColor3 = &HFFFFC0CB
         If (G_RegInfo.intSysGroundColor5 And &HFF000000) > &HFF000000 Then G_RegInfo.intSysGroundColor5 = &HFFFFC0CB
