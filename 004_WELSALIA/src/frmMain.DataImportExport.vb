@@ -383,14 +383,14 @@ Partial Public Class frmMain
 
         '关闭已开窗体
         'form=cla, formstyle,        '现行成本调整表（3）
-        frmChild = SearchMDIChild(12, Nothing)
+        frmChild = SearchMDIChild(FORMSTYLE.AdjustTable, Nothing)
         If Not frmChild Is Nothing Then
             frmChild.Close()
             frmChild = Nothing
         End If
 
         'form=frmRptChild,formstyle=Asset_BalSht,           '资产负债表
-        frmChild = SearchMDIChild(5, Nothing)
+        frmChild = SearchMDIChild(FORMSTYLE.Asset_BalSht, Nothing)
         If Not frmChild Is Nothing Then
             ' The default button is No, so pressing Enter keeps the cost-method tables open.
             If MessageBox.Show("必须关闭所有的成本法表，是否继续？", "提示", _
@@ -547,7 +547,7 @@ Partial Public Class frmMain
 
         '关闭已开窗体
         'form=frmRptChild,formstyle=Asset_Dpt,           '资产负债表
-        frmTmp = SearchMDIChild(6, Nothing)
+        frmTmp = SearchMDIChild(FORMSTYLE.Asset_Dpt, Nothing)
         If Not frmTmp Is Nothing Then
             frmTmp.Close()
             frmTmp = Nothing
