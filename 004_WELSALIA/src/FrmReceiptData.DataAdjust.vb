@@ -27,7 +27,7 @@ Partial Public Class FrmReceiptData
         Dim strMDIText As String
         Dim frmChind As FrmMdiChild
 
-        Dim intColonGrep As New frmTableSelect
+        Dim frmSelect As New frmTableSelect
         Dim I, r, k, iSGrepID, iPgep, iPyd, iTPgep As Integer
         Dim iPidy, iCRID As Integer
         Dim iStartRow, iEndRow, iRowId As Integer
@@ -193,11 +193,11 @@ Partial Public Class FrmReceiptData
 
             End If
 
-            intColonGrep = New frmTableSelect(2, r, 0)
+            frmSelect = New frmTableSelect(2, r, 0)
 
-            If intColonGrep.ShowDialog() = Windows.Forms.DialogResult.OK Then
+            If frmSelect.ShowDialog() = Windows.Forms.DialogResult.OK Then
 
-                strMDIText = intColonGrep.SelectedTable
+                strMDIText = frmSelect.SelectedTable
 
                 lngTBLID = GetTBLID(strMDIText)
 

@@ -232,18 +232,18 @@ Partial Public Class FrmReceiptData
                 '仅当资产负债可编辑 期末残余价值和直接变现价值  2016-5-25
                 If cfgTableData.Row > 0 Then
                     If m_intTblType <> 1 Then ' 非收入
-                        Dim lngMType As Guid
-                        lngMType = cfgTableData(cfgTableData.Row, 1) '列号为1
+                        Dim guidRowID As Guid
+                        guidRowID = cfgTableData(cfgTableData.Row, 1) '列号为1
                         ' For the three fixed special rows, only the 期末残余价值 and 直接变现价值 columns may
                         ' be edited. All other rows get the opposite rule.
-                        If (m_RowQMCZBXJZID.Equals(lngMType)) OrElse (m_RowYYZCBXJZID.Equals(lngMType)) OrElse (m_RowFJYXZCBXID.Equals(lngMType)) Then
+                        If (m_RowQMCZBXJZID.Equals(guidRowID)) OrElse (m_RowYYZCBXJZID.Equals(guidRowID)) OrElse (m_RowFJYXZCBXID.Equals(guidRowID)) Then
                             If cfgTableData(0, cfgTableData.Col) <> "期末残余价值" AndAlso cfgTableData(0, cfgTableData.Col) <> "直接变现价值" Then
                                 cfgTableData.AllowEditing = False
                             Else
                                 cfgTableData.AllowEditing = True
                             End If
                         Else
-                            If (m_RowXZHJID.Equals(lngMType)) Then
+                            If (m_RowXZHJID.Equals(guidRowID)) Then
                                 '输入预算为汇总时，默认显示可更新列
                                 cfgTableData.Col = 3
                             End If

@@ -60,9 +60,9 @@ Partial Public Class FrmReceiptData
         Dim dfi As DataRow
         Dim drvFR As DataRowView
         Dim dvFR As DataView
-        Dim strNoRowIDGUID As Guid
-        Dim strMaxRowIDGUID As Guid
-        Dim strRealRow As Integer
+        Dim guidRWUID As Guid
+        Dim guidRTUID As Guid
+        Dim intFDNum As Integer
         dvFR = New DataView(G_DataSet.Tables("Receipts_RelationInf"))
         With dvFR
             ' Only this table's indicators with RTFormulaArea = 1 and RTFormulaUse = 1 are used,
@@ -70,19 +70,19 @@ Partial Public Class FrmReceiptData
             .RowFilter = String.Format("{0}='{1}' AND {2} = {3} And {4} = {5}", "RSUID", m_TBUID.ToString, "RTFormulaArea", 1, "RTFormulaUse", 1)
             For Each drvFR In dvFR
                 ' 循环处理当前表内的每一个指标
-                strMaxRowIDGUID = CType(drvFR.Row("RTUID"), Guid)        ' 指标UID
+                guidRTUID = CType(drvFR.Row("RTUID"), Guid)        ' 指标UID
                 ' Each formula row for the indicator adds one row to the index. An indicator with
                 ' no formula rows adds nothing.
-                drs = G_ReFormular.Select(String.Format("{0} = '{1}'", "RTUID", strMaxRowIDGUID))
+                drs = G_ReFormular.Select(String.Format("{0} = '{1}'", "RTUID", guidRTUID))
                 If drs.Length > 0 Then
                     For Each dr In drs
                         ' 生成影响信息
                         dfi = dtFormulaTableInf.NewRow()
-                        dfi("FIRTUID") = strMaxRowIDGUID ' 表主键
-                        strNoRowIDGUID = CType(dr.Item("RWUID"), Guid)  ' 受影响行主键
-                        strRealRow = CInt(dr.Item("RFFDNum"))
-                        dfi("FIRowID") = strNoRowIDGUID   ' 存放被引用行的ROWID
-                        dfi("FICol") = strRealRow     ' 存放被引用行的列码
+                        dfi("FIRTUID") = guidRTUID ' 表主键
+                        guidRWUID = CType(dr.Item("RWUID"), Guid)  ' 受影响行主键
+                        intFDNum = CInt(dr.Item("RFFDNum"))
+                        dfi("FIRowID") = guidRWUID   ' 存放被引用行的ROWID
+                        dfi("FICol") = intFDNum     ' 存放被引用行的列码
                         dfi("FIType") = 1           ' 1-引用同表其他单元,存行顺序号; 2-引用帐外表数据
                         dfi("FINo") = CInteger(dr.Item("F_RENo"), 0)
                         dtFormulaTableInf.Rows.Add(dfi)
