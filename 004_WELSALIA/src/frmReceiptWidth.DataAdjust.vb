@@ -20,10 +20,10 @@ Partial Public Class frmReceiptWidth
         '       intAdjust=8  调减
         '       strText=调整金额列名称
         Dim frmSelect As New frmTableSelect
-        Dim icol, irow As Integer
+        Dim iTargetAdjustType, irow As Integer
         Dim rowOutTable, rowInTable As DataRow
         Dim rowNew As DataRow
-        Dim columnCount As Integer
+        Dim iAdjustType As Integer
         Dim iRowNo As Integer
 
         Dim dr As DataRow
@@ -80,22 +80,22 @@ Partial Public Class frmReceiptWidth
         dvFieldINF.Sort = "FDDisplayNo"
 
         dr = G_DataSet.Tables("TableInf").Rows.Find(Me.m_TBUID)
-        ' The adjustment direction sets columnCount, the flag value (2 for an increase, 1 for a
-        ' decrease), and icol, which is passed to the table picker. An increase passes
-        ' TBAdjustType as it stands, a decrease swaps 1 and 2, and any other TBAdjustType leaves
-        ' icol at 0.
+        ' The adjustment direction sets iAdjustType, the flag value (2 for an increase, 1 for a
+        ' decrease), and iTargetAdjustType, which is passed to the table picker. An increase
+        ' passes TBAdjustType as it stands, a decrease swaps 1 and 2, and any other TBAdjustType
+        ' leaves iTargetAdjustType at 0.
         Select Case intAdjust
             Case 4 '调增
-                columnCount = 2
-                icol = CInteger(dr("TBAdjustType"), 0)
+                iAdjustType = 2
+                iTargetAdjustType = CInteger(dr("TBAdjustType"), 0)
             Case 8 '调减
                 Select Case CInteger(dr("TBAdjustType"), 0)
                     Case 1
-                        icol = 2
+                        iTargetAdjustType = 2
                     Case 2
-                        icol = 1
+                        iTargetAdjustType = 1
                 End Select
-                columnCount = 1
+                iAdjustType = 1
         End Select
 
         ' The asset layout uses paired original and net values (codes 513/514, 1025/1026,
@@ -207,7 +207,7 @@ Partial Public Class frmReceiptWidth
                 End If
             End If
 
-            frmSelect = New frmTableSelect(2, icol, 0)
+            frmSelect = New frmTableSelect(2, iTargetAdjustType, 0)
 
             If frmSelect.ShowDialog() = DialogResult.OK Then
 
@@ -383,13 +383,13 @@ Partial Public Class frmReceiptWidth
                                     Me.cfgTableData(irow, iTZHZYJZ1) = 0
                                     Me.cfgTableData(irow, iPGJZ1) = 0
                                     rowOutTable("COSDataDescribe") = CType(tblidNew, System.Guid).ToString()
-                                    ' The source row is flagged columnCount Or 1024 Or 32, and its
-                                    ' twin in the target gets columnCount Or 1024 Or 16. An
+                                    ' The source row is flagged iAdjustType Or 1024 Or 32, and its
+                                    ' twin in the target gets iAdjustType Or 1024 Or 16. An
                                     ' increase therefore gives 1058 here and 1042 there; a
                                     ' decrease gives 1057 and 1041. COSDataDescribe on each side
                                     ' holds the other table's GUID, and both rows share COSRowID,
                                     ' which is what pairs them.
-                                    rowOutTable("COSDataSource") = columnCount Or 1024 Or 32
+                                    rowOutTable("COSDataSource") = iAdjustType Or 1024 Or 32
 
                                     ' The 32 here and the 16 on the target row match the flag bit
                                     ' written to each side.
@@ -412,13 +412,13 @@ Partial Public Class frmReceiptWidth
                                         rowNew(strFDBH2) = GetAdjustStr(Me.m_TBUID.ToString(), 16)
                                     End If
                                     rowNew!COSDataDescribe = Me.m_TBUID.ToString()
-                                    rowNew!COSDataSource = columnCount Or 1024 Or 16
+                                    rowNew!COSDataSource = iAdjustType Or 1024 Or 16
                                     dt.Rows.Add(rowNew)
                                     ' The source row is styled "AdjustRow" for an increase and
                                     ' "AdjustRow1" for a decrease.
-                                    If columnCount = 2 Then
+                                    If iAdjustType = 2 Then
                                         SetRowStyle("AdjustRow", irow, 0)
-                                    ElseIf columnCount = 1 Then
+                                    ElseIf iAdjustType = 1 Then
                                         SetRowStyle("AdjustRow1", irow, 0)
                                     End If
                                 ElseIf isAssets And Not BlnIsMatchSpecialAssets Then
@@ -426,7 +426,7 @@ Partial Public Class frmReceiptWidth
                                     Me.cfgTableData(irow, iTZHZYJZ1) = 0
                                     Me.cfgTableData(irow, iPGJZ1) = 0
                                     rowOutTable("COSDataDescribe") = CType(tblidNew, System.Guid).ToString()
-                                    rowOutTable("COSDataSource") = columnCount Or 1024 Or 32
+                                    rowOutTable("COSDataSource") = iAdjustType Or 1024 Or 32
                                     If iBH1 > 0 Then Me.cfgTableData(irow, iBH1) = GetAdjustStr(CType(tblidNew, System.Guid).ToString(), 32)
                                     rowNew = dt.NewRow()
                                     rowNew!COSRowID = rowOutTable!COSRowID
@@ -449,19 +449,19 @@ Partial Public Class frmReceiptWidth
                                     End If
 
                                     rowNew!COSDataDescribe = Me.m_TBUID.ToString()
-                                    rowNew!COSDataSource = columnCount Or 1024 Or 16
+                                    rowNew!COSDataSource = iAdjustType Or 1024 Or 16
                                     dt.Rows.Add(rowNew)
 
-                                    If columnCount = 2 Then
+                                    If iAdjustType = 2 Then
                                         SetRowStyle("AdjustRow", irow, 0)
-                                    ElseIf columnCount = 1 Then
+                                    ElseIf iAdjustType = 1 Then
                                         SetRowStyle("AdjustRow1", irow, 0)
                                     End If
                                 ElseIf Not isAssets And BlnIsMatchSpecialAssets Then
                                     Me.cfgTableData(irow, iTZHZMJZ1) = 0
                                     Me.cfgTableData(irow, iPGZ1) = 0
                                     rowOutTable("COSDataDescribe") = CType(tblidNew, System.Guid).ToString()
-                                    rowOutTable("COSDataSource") = columnCount Or 1024 Or 32
+                                    rowOutTable("COSDataSource") = iAdjustType Or 1024 Or 32
                                     If iBH1 > 0 Then Me.cfgTableData(irow, iBH1) = GetAdjustStr(CType(tblidNew, System.Guid).ToString(), 32)
                                     rowNew = dt.NewRow()
                                     rowNew!COSRowID = rowOutTable!COSRowID
@@ -482,18 +482,18 @@ Partial Public Class frmReceiptWidth
                                         rowNew(strFDBH2) = GetAdjustStr(Me.m_TBUID.ToString(), 16)
                                     End If
                                     rowNew!COSDataDescribe = Me.m_TBUID.ToString()
-                                    rowNew!COSDataSource = columnCount Or 1024 Or 16
+                                    rowNew!COSDataSource = iAdjustType Or 1024 Or 16
                                     dt.Rows.Add(rowNew)
-                                    If columnCount = 2 Then
+                                    If iAdjustType = 2 Then
                                         SetRowStyle("AdjustRow", irow, 0)
-                                    ElseIf columnCount = 1 Then
+                                    ElseIf iAdjustType = 1 Then
                                         SetRowStyle("AdjustRow1", irow, 0)
                                     End If
                                 ElseIf Not isAssets And Not BlnIsMatchSpecialAssets Then
                                     Me.cfgTableData(irow, iTZHZMJZ1) = 0
                                     Me.cfgTableData(irow, iPGZ1) = 0
                                     rowOutTable("COSDataDescribe") = CType(tblidNew, System.Guid).ToString()
-                                    rowOutTable("COSDataSource") = columnCount Or 1024 Or 32
+                                    rowOutTable("COSDataSource") = iAdjustType Or 1024 Or 32
                                     If iBH1 > 0 Then Me.cfgTableData(irow, iBH1) = GetAdjustStr(CType(tblidNew, System.Guid).ToString(), 32)
                                     rowNew = dt.NewRow()
                                     rowNew!COSRowID = rowOutTable!COSRowID
@@ -513,11 +513,11 @@ Partial Public Class frmReceiptWidth
                                     End If
 
                                     rowNew!COSDataDescribe = Me.m_TBUID.ToString()
-                                    rowNew!COSDataSource = columnCount Or 1024 Or 16
+                                    rowNew!COSDataSource = iAdjustType Or 1024 Or 16
                                     dt.Rows.Add(rowNew)
-                                    If columnCount = 2 Then
+                                    If iAdjustType = 2 Then
                                         SetRowStyle("AdjustRow", irow, 0)
-                                    ElseIf columnCount = 1 Then
+                                    ElseIf iAdjustType = 1 Then
                                         SetRowStyle("AdjustRow1", irow, 0)
                                     End If
                                 End If

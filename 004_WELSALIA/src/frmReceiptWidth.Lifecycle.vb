@@ -66,7 +66,7 @@ Partial Public Class frmReceiptWidth
             .Columns.Add("FINo", GetType(Integer))
         End With
         Dim FDRows() As DataRow, FDRow As DataRow, FCRRow As DataRow, rV As DataRowView
-        Dim RTUID, FCRUID As Guid, RWUID As Integer
+        Dim RTUID, RWUID As Guid, RFFDNum As Integer
         Dim R As DataView = New DataView(G_DataSet.Tables("Receipts_RelationInf"))
         ' Only the GUID value is quoted in the filter, giving RSUID='<guid>' AND RTFormulaArea = 1
         ' And RTFormulaUse = 1.
@@ -78,13 +78,13 @@ Partial Public Class frmReceiptWidth
             If FDRows.Length > 0 Then
                 For Each FDRow In FDRows
                     FCRRow = dtFormulaTableInf.NewRow
-                    FCRUID = FDRow.Item("RWUID")
+                    RWUID = FDRow.Item("RWUID")
                     ' The RFFDNum value goes into FICol, and the RWUID value read above goes into
                     ' FIRowID.
-                    RWUID = FDRow.Item("RFFDNum")
+                    RFFDNum = FDRow.Item("RFFDNum")
                     FCRRow.Item("FIRTUID") = RTUID
-                    FCRRow.Item("FIRowID") = FCRUID
-                    FCRRow.Item("FICol") = RWUID
+                    FCRRow.Item("FIRowID") = RWUID
+                    FCRRow.Item("FICol") = RFFDNum
                     ' Every entry built here is marked as type 1.
                     FCRRow.Item("FIType") = 1
                     FCRRow.Item("FINo") = CInteger(FDRow.Item("F_RENo"), 0)
