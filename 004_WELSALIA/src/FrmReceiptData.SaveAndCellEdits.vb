@@ -201,19 +201,19 @@ Partial Public Class FrmReceiptData
         Dim strMyText As String
 
         ' Date columns are not filtered.
-        If CType(cfgTableData.Cols(e.Col), RowCol).DataType Is GetType(Date) Then
+        If cfgTableData.Cols(e.Col).DataType Is GetType(Date) Then
             Exit Sub
         End If
 
         Dim tmpTxtBox As TextBox = CType(cfgTableData.Editor, TextBox)
 
         '文本框内能输入的内容的最大长度
-        If CType(cfgTableData.Cols(cfgTableData.Col), RowCol).DataType Is GetType(String) Then
+        If cfgTableData.Cols(cfgTableData.Col).DataType Is GetType(String) Then
             strMyText = tmpTxtBox.Text
 
             ' Column UserData holds the maximum length; once reached with nothing selected, only
             ' backspace (8) gets through.
-            If strMyText.Length = CInteger(CType(cfgTableData.Cols(cfgTableData.Col), RowCol).UserData, 0) Then
+            If strMyText.Length = CInteger(cfgTableData.Cols(cfgTableData.Col).UserData, 0) Then
                 If tmpTxtBox.SelectionLength = 0 Then
                     If Asc(e.KeyChar) <> 8 Then
                         e.Handled = True
@@ -222,12 +222,12 @@ Partial Public Class FrmReceiptData
             End If
 
             '文本框内能输入的内容的形式
-        ElseIf CType(cfgTableData.Cols(e.Col), RowCol).DataType Is GetType(Double) _
-                OrElse CType(cfgTableData.Cols(e.Col), RowCol).DataType Is GetType(Integer) Then
+        ElseIf cfgTableData.Cols(e.Col).DataType Is GetType(Double) _
+                OrElse cfgTableData.Cols(e.Col).DataType Is GetType(Integer) Then
 
             If Not Char.IsDigit(e.KeyChar) Then
 
-                If CType(cfgTableData.Cols(e.Col), RowCol).DataType Is GetType(Double) Then
+                If cfgTableData.Cols(e.Col).DataType Is GetType(Double) Then
                     '不是数字的时候如果是小数点,只允许第一次出现小数点.
                     If e.KeyChar = "." Then
                         ' A dot is accepted only when the text is non-empty and has no dot yet, so
@@ -261,7 +261,7 @@ Partial Public Class FrmReceiptData
                 End If
 
                 ' Column UserData -1 allows 6 decimals, any other value 2.
-                If CInteger(CType(cfgTableData.Cols(e.Col), RowCol).UserData, 0) = -1 Then
+                If CInteger(cfgTableData.Cols(e.Col).UserData, 0) = -1 Then
                     dim_pintAfterLen = 6
                 Else
                     dim_pintAfterLen = 2
@@ -331,19 +331,19 @@ Partial Public Class FrmReceiptData
             End If
         End If
 
-        If CType(cfgTableData.Cols(e.Col), RowCol).DataType Is GetType(String) Then
-            If (CInteger(CType(cfgTableData.Cols(e.Col), RowCol).UserData, 0) > 0) Then
+        If cfgTableData.Cols(e.Col).DataType Is GetType(String) Then
+            If (CInteger(cfgTableData.Cols(e.Col).UserData, 0) > 0) Then
                 If Not cfgTableData(e.Row, e.Col) Is Nothing Then
                     strValue = CStr(cfgTableData(e.Row, e.Col))
                     ' Truncates to the column's UserData length, which also covers values not
                     ' typed through the editor.
-                    If strValue.Length > CInteger(CType(cfgTableData.Cols(e.Col), RowCol).UserData, 0) Then
-                        cfgTableData(e.Row, e.Col) = strValue.Substring(0, CInteger(CType(cfgTableData.Cols(e.Col), RowCol).UserData, 0))
+                    If strValue.Length > CInteger(cfgTableData.Cols(e.Col).UserData, 0) Then
+                        cfgTableData(e.Row, e.Col) = strValue.Substring(0, CInteger(cfgTableData.Cols(e.Col).UserData, 0))
                     End If
                 End If
             End If
 
-        ElseIf CType(cfgTableData.Cols(e.Col), RowCol).DataType Is GetType(Double) Then
+        ElseIf cfgTableData.Cols(e.Col).DataType Is GetType(Double) Then
             '对数值行写入文本校验的处理
             dblValue = getStrToDouble(cfgTableData(e.Row, e.Col))      '将单元格内的内容转换为Double类型
             Dim strDoubleFormatStr As String = "#.##"
@@ -351,13 +351,13 @@ Partial Public Class FrmReceiptData
             If m_intTblType = 1 Then
                 ' List tables force the row's UserData, the value passed to GetDoubleFormatStr, to
                 ' 2.
-                CType(cfgTableData.Rows(e.Row), RowCol).UserData = 2
+                cfgTableData.Rows(e.Row).UserData = 2
             End If
 
             If G_RegInfo.intSysDataGroup = 0 Then
-                strDoubleFormatStr = basCommon.GetDoubleFormatStr(CInteger(CType(cfgTableData.Rows(e.Row), RowCol).UserData, 0), 1)
+                strDoubleFormatStr = basCommon.GetDoubleFormatStr(CInteger(cfgTableData.Rows(e.Row).UserData, 0), 1)
             Else
-                strDoubleFormatStr = basCommon.GetDoubleFormatStr(CInteger(CType(cfgTableData.Rows(e.Row), RowCol).UserData, 0), 0)
+                strDoubleFormatStr = basCommon.GetDoubleFormatStr(CInteger(cfgTableData.Rows(e.Row).UserData, 0), 0)
             End If
             '格式化显示
             If m_intCellChangeCause <> 1 Then                      ' 仅当不是格式化显示时才设入
@@ -577,7 +577,7 @@ Partial Public Class FrmReceiptData
         End If
 
         intOldCause = m_intCellChangeCause
-        If CType(cfgTableData.Cols(e.Col), RowCol).DataType Is GetType(Double) Then
+        If cfgTableData.Cols(e.Col).DataType Is GetType(Double) Then
             If cfgTableData(e.Row, e.Col) = 0 Then
                 ' Cause 10 makes the CellChanged raised by blanking this cell exit at once; the
                 ' previous cause is restored right after.

@@ -192,7 +192,7 @@ Partial Public Class frmReceiptWidth
                 ' The formula's target row is RWUID. If that row is not a data row, nothing is
                 ' written.
                 rowData = G_DataSet.Tables("Receipts_RowInf").Rows.Find( _
-                                             CObj(rowRelation("RWUID")))
+                                             rowRelation("RWUID"))
                 If Not rowData Is Nothing Then
                     iColDst = GetiCol(CInt(rowRelation("RTCol")), iCol)
                     ' Special row 8 lives in the totals grid, so the result is written there.

@@ -380,7 +380,7 @@ Partial Public Class frmReceiptWidth
         ' The group number in column 1 is how DelRow and AddNewDataRow recognise a subtotal row.
         Me.cfgTableData(intEndRow + 1, 1) = intSubTotal
         Me.cfgTableData(intEndRow + 1, 0) = TEXT_SUBTOTAL
-        CType(cfgTableData.Rows(intEndRow + 1), C1.Win.C1FlexGrid.RowCol).AllowEditing = False
+        cfgTableData.Rows(intEndRow + 1).AllowEditing = False
         Me.m_intCellChangeCause = intOldCause
     End Sub
     Private Sub AddToSubTotalCollection(ByVal C1Row As C1.Win.C1FlexGrid.Row, ByVal intSubTotal As Integer, ByVal RowGuid As Object)

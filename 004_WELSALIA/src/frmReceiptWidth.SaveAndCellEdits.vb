@@ -153,24 +153,24 @@ Partial Public Class frmReceiptWidth
         Dim intDotPos, intStrLen As Integer
         Dim strEditText As String
 
-        If CType(Me.cfgTableData.Cols(e.Col), C1.Win.C1FlexGrid.RowCol).DataType Is GetType(DateTime) Then '当单元格为时间型时不允许修改
+        If Me.cfgTableData.Cols(e.Col).DataType Is GetType(DateTime) Then '当单元格为时间型时不允许修改
             Exit Sub
         End If
         With CType(Me.cfgTableData.Editor, System.Windows.Forms.TextBox)
-            If CType(Me.cfgTableData.Cols(Me.cfgTableData.Col), C1.Win.C1FlexGrid.RowCol).DataType Is GetType(String) Then '－－如果是文本输入方式
+            If Me.cfgTableData.Cols(Me.cfgTableData.Col).DataType Is GetType(String) Then '－－如果是文本输入方式
                 strEditText = .Text
                 ' UserData on a text column is the maximum length. At that length, with nothing
                 ' selected, only backspace (8) is accepted.
-                If strEditText.Length = CInteger(CType(Me.cfgTableData.Cols(Me.cfgTableData.Col), C1.Win.C1FlexGrid.RowCol).UserData, 0) Then
+                If strEditText.Length = CInteger(Me.cfgTableData.Cols(Me.cfgTableData.Col).UserData, 0) Then
                     If .SelectionLength = 0 Then '输入文本时，不允许超出x个长度
                         If Asc(e.KeyChar) <> 8 Then
                             e.Handled = True
                         End If
                     End If
                 End If
-            ElseIf CType(Me.cfgTableData.Cols(e.Col), C1.Win.C1FlexGrid.RowCol).DataType Is GetType(Double) OrElse CType(Me.cfgTableData.Cols(e.Col), C1.Win.C1FlexGrid.RowCol).DataType Is GetType(Integer) Then '－－如果是实数型，只接受数字输入
+            ElseIf Me.cfgTableData.Cols(e.Col).DataType Is GetType(Double) OrElse Me.cfgTableData.Cols(e.Col).DataType Is GetType(Integer) Then '－－如果是实数型，只接受数字输入
                 If Char.IsDigit(e.KeyChar) = False Then '－－如果不是数字
-                    If CType(Me.cfgTableData.Cols(e.Col), C1.Win.C1FlexGrid.RowCol).DataType Is GetType(Double) AndAlso e.KeyChar = "."c Then
+                    If Me.cfgTableData.Cols(e.Col).DataType Is GetType(Double) AndAlso e.KeyChar = "."c Then
                         ' A dot is accepted only in Double columns, only once, and not as the
                         ' first character.
                         If (Me.cfgTableData.Editor.Text.IndexOf(e.KeyChar) = -1) AndAlso Me.cfgTableData.Editor.Text <> "" Then
@@ -196,7 +196,7 @@ Partial Public Class frmReceiptWidth
                 ' A column UserData of -1 allows 6 decimals; any other value allows 2. For
                 ' example, with "12.34" and the caret after the dot, further digits are refused,
                 ' but digits before the dot are still allowed.
-                If CInteger(CType(Me.cfgTableData.Cols(e.Col), C1.Win.C1FlexGrid.RowCol).UserData, 0) = -1 Then '根据列的设置来设定小数位数
+                If CInteger(Me.cfgTableData.Cols(e.Col).UserData, 0) = -1 Then '根据列的设置来设定小数位数
                     intStrLen = 6
                 Else
                     intStrLen = 2
@@ -243,25 +243,25 @@ Partial Public Class frmReceiptWidth
 
             ' Pasted or programmatic text is cut to the column's UserData length, because the key
             ' filter only limits typing.
-            If CType(Me.cfgTableData.Cols(e.Col), C1.Win.C1FlexGrid.RowCol).DataType Is GetType(String) AndAlso CInteger(CType(Me.cfgTableData.Cols(e.Col), C1.Win.C1FlexGrid.RowCol).UserData, 0) > 0 Then
+            If Me.cfgTableData.Cols(e.Col).DataType Is GetType(String) AndAlso CInteger(Me.cfgTableData.Cols(e.Col).UserData, 0) > 0 Then
                 If Not cfgTableData(e.Row, e.Col) Is Nothing Then
                     strCellValue = cfgTableData(e.Row, e.Col)
-                    If strCellValue.Length > CInteger(CType(Me.cfgTableData.Cols(e.Col), C1.Win.C1FlexGrid.RowCol).UserData, 0) Then
-                        cfgTableData(e.Row, e.Col) = strCellValue.Substring(0, CInteger(CType(Me.cfgTableData.Cols(e.Col), C1.Win.C1FlexGrid.RowCol).UserData, 0))
+                    If strCellValue.Length > CInteger(Me.cfgTableData.Cols(e.Col).UserData, 0) Then
+                        cfgTableData(e.Row, e.Col) = strCellValue.Substring(0, CInteger(Me.cfgTableData.Cols(e.Col).UserData, 0))
                     End If
                 End If
-            ElseIf CType(Me.cfgTableData.Cols(e.Col), C1.Win.C1FlexGrid.RowCol).DataType Is GetType(Double) Then
+            ElseIf Me.cfgTableData.Cols(e.Col).DataType Is GetType(Double) Then
                 dblYearValue = CDbl(cfgTableData(e.Row, e.Col))
                 strDoubleFormat = "#.##"
                 ' Type 1 tables force 2 decimals on the row before its format string is built from
                 ' the row UserData.
                 If Me.m_intTblType = 1 Then
-                    CType(Me.cfgTableData.Rows(e.Row), C1.Win.C1FlexGrid.RowCol).UserData = 2
+                    Me.cfgTableData.Rows(e.Row).UserData = 2
                 End If
                 If G_RegInfo.intSysDataGroup = 0 Then
-                    strDoubleFormat = GetDoubleFormatStr(CInteger(CType(Me.cfgTableData.Rows(e.Row), C1.Win.C1FlexGrid.RowCol).UserData, 0), 1)
+                    strDoubleFormat = GetDoubleFormatStr(CInteger(Me.cfgTableData.Rows(e.Row).UserData, 0), 1)
                 Else
-                    strDoubleFormat = GetDoubleFormatStr(CInteger(CType(Me.cfgTableData.Rows(e.Row), C1.Win.C1FlexGrid.RowCol).UserData, 0), 0)
+                    strDoubleFormat = GetDoubleFormatStr(CInteger(Me.cfgTableData.Rows(e.Row).UserData, 0), 0)
                 End If
                 ' Cause 1 skips rewriting the formatted text, and the Select below also stops it
                 ' before any recalculation.
@@ -450,7 +450,7 @@ Partial Public Class frmReceiptWidth
             ' Cause 10 is set while a zero is blanked, so the re-fired CellChanged returns at
             ' once. The caller's cause is then restored.
             i = m_intCellChangeCause
-            If CType(Me.cfgTableData.Cols(e.Col), C1.Win.C1FlexGrid.RowCol).DataType Is GetType(Double) Then
+            If Me.cfgTableData.Cols(e.Col).DataType Is GetType(Double) Then
                 If cfgTableData(e.Row, e.Col) = 0.0# Then
                     m_intCellChangeCause = 10
                     ' With intSysZero = 0, zero values are shown as empty cells.

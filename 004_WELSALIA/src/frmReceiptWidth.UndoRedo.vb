@@ -100,7 +100,7 @@ Partial Public Class frmReceiptWidth
                         .Clip = objUndoCell.strTextBef
                         .Select(objUndoCell.intRow, objUndoCell.intCol, False)
                         ' A restored memo row is made read-only again.
-                        CType(.Rows(objUndoCell.intRow), RowCol).AllowEditing = False
+                        .Rows(objUndoCell.intRow).AllowEditing = False
                     Case 8  '数据表格多个相邻单元格手工数据变化
                         Dim pt As Point
                         ' The restore is made under the PASTE cause and switched back to UNDO
