@@ -106,7 +106,7 @@ Partial Public Class FrmReceiptData
 
             With XLSSheet.Range(ChangCell(K, J))
                 .Value = m_RecTBName
-                .Font.Size = SPECIAL_ROW_SYF_ROW18
+                .Font.Size = 18
                 .Font.Bold = True
                 .HorizontalAlignment = XlHAlign.xlHAlignCenter
                 .VerticalAlignment = XlVAlign.xlVAlignCenter
@@ -307,7 +307,7 @@ Partial Public Class FrmReceiptData
             End If
 
             For J = 2 To nCols
-                XLSSheet.Columns(J).ColumnWidth = SPECIAL_ROW_SYF_ROW20
+                XLSSheet.Columns(J).ColumnWidth = 20
             Next
             If m_intTblType = 1 Then
                 ' A short table is padded to the page range so a full page grid is still drawn.

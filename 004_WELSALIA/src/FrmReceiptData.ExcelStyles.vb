@@ -47,9 +47,7 @@ Partial Public Class FrmReceiptData
         ' タイトル用のスタイル。18ポイント、太字。
         Dim bsTitle As Excel.Style = xlsBook.Styles.Add("xlsEx_Title")
         bsTitle.Font.Name = "宋体"
-        ' The title font size comes from SPECIAL_ROW_SYF_ROW18 (18 points), so changing that
-        ' constant also resizes the title.
-        bsTitle.Font.Size = SPECIAL_ROW_SYF_ROW18
+        bsTitle.Font.Size = 18
 
         bsTitle.Font.Bold = True
         bsTitle.VerticalAlignment = Excel.XlVAlign.xlVAlignCenter '垂直位置は中央

@@ -352,7 +352,7 @@ Partial Public Class FrmReceiptData
         Me.cfgDataTotal.Rows.Count = 1
         Me.cfgDataTotal.Rows.Fixed = 0
         Me.cfgDataTotal.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
-        Me.cfgDataTotal.Size = New System.Drawing.Size(616, SPECIAL_ROW_SYF_ROW20)
+        Me.cfgDataTotal.Size = New System.Drawing.Size(616, 20)
         Me.cfgDataTotal.Styles = New C1.Win.C1FlexGrid.CellStyleCollection("Normal{Font:宋体, 9pt;}" & Global.Microsoft.VisualBasic.ChrW(9) & "Fixed{BackColor:Control;" & _
                 "ForeColor:ControlText;Border:Flat,1,ControlDark,Both;}" & Global.Microsoft.VisualBasic.ChrW(9) & "Highlight{BackColor:Highlight;ForeColor:HighlightText;}" & _
                 Global.Microsoft.VisualBasic.ChrW(9) & "Search{BackColor:Highlight;ForeColor:HighlightText;}" & Global.Microsoft.VisualBasic.ChrW(9) & "Frozen{BackColor" & _
@@ -372,7 +372,7 @@ Partial Public Class FrmReceiptData
         Me.PanelManulAdjust.Dock = System.Windows.Forms.DockStyle.Bottom
         Me.PanelManulAdjust.Location = New System.Drawing.Point(0, 265)
         Me.PanelManulAdjust.Name = "PanelManulAdjust"
-        Me.PanelManulAdjust.Size = New System.Drawing.Size(616, SPECIAL_ROW_SYF_ROW20)
+        Me.PanelManulAdjust.Size = New System.Drawing.Size(616, 20)
         Me.PanelManulAdjust.TabIndex = 24
         '
         'pnltblEI_Info
@@ -397,7 +397,7 @@ Partial Public Class FrmReceiptData
         Me.txtFillPerson.Location = New System.Drawing.Point(66, 10)
         Me.txtFillPerson.Name = "txtFillPerson"
         Me.txtFillPerson.ReadOnly = True
-        Me.txtFillPerson.Size = New System.Drawing.Size(60, SPECIAL_ROW_SYF_ROW18)
+        Me.txtFillPerson.Size = New System.Drawing.Size(60, 18)
         Me.txtFillPerson.TabIndex = 3
         Me.txtFillPerson.Text = ""
         '
@@ -408,7 +408,7 @@ Partial Public Class FrmReceiptData
         Me.lblFillPerson.Font = New System.Drawing.Font("宋体", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(134, Byte))
         Me.lblFillPerson.Location = New System.Drawing.Point(8, 14)
         Me.lblFillPerson.Name = "lblFillPerson"
-        Me.lblFillPerson.Size = New System.Drawing.Size(54, SPECIAL_ROW_SYF_ROW17)
+        Me.lblFillPerson.Size = New System.Drawing.Size(54, 17)
         Me.lblFillPerson.TabIndex = 0
         Me.lblFillPerson.Text = "填表人员"
         Me.lblFillPerson.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
@@ -432,7 +432,7 @@ Partial Public Class FrmReceiptData
         Me.txtEvaPerson.Location = New System.Drawing.Point(277, 10)
         Me.txtEvaPerson.Name = "txtEvaPerson"
         Me.txtEvaPerson.ReadOnly = True
-        Me.txtEvaPerson.Size = New System.Drawing.Size(60, SPECIAL_ROW_SYF_ROW18)
+        Me.txtEvaPerson.Size = New System.Drawing.Size(60, 18)
         Me.txtEvaPerson.TabIndex = 4
         Me.txtEvaPerson.Text = ""
         '
@@ -443,7 +443,7 @@ Partial Public Class FrmReceiptData
         Me.lblFillDate.Font = New System.Drawing.Font("宋体", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(134, Byte))
         Me.lblFillDate.Location = New System.Drawing.Point(427, 14)
         Me.lblFillDate.Name = "lblFillDate"
-        Me.lblFillDate.Size = New System.Drawing.Size(54, SPECIAL_ROW_SYF_ROW17)
+        Me.lblFillDate.Size = New System.Drawing.Size(54, 17)
         Me.lblFillDate.TabIndex = 2
         Me.lblFillDate.Text = "填表日期"
         Me.lblFillDate.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
@@ -455,7 +455,7 @@ Partial Public Class FrmReceiptData
         Me.lblEvaPerson.Font = New System.Drawing.Font("宋体", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(134, Byte))
         Me.lblEvaPerson.Location = New System.Drawing.Point(217, 14)
         Me.lblEvaPerson.Name = "lblEvaPerson"
-        Me.lblEvaPerson.Size = New System.Drawing.Size(54, SPECIAL_ROW_SYF_ROW17)
+        Me.lblEvaPerson.Size = New System.Drawing.Size(54, 17)
         Me.lblEvaPerson.TabIndex = 1
         Me.lblEvaPerson.Text = "评估人员"
         Me.lblEvaPerson.TextAlign = System.Drawing.ContentAlignment.MiddleCenter

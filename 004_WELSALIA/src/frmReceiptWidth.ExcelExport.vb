@@ -79,7 +79,7 @@ Partial Public Class frmReceiptWidth
 
             With XLSSheet.Range(ChangCell(RowCount, ColRange))
                 .Value = m_RecTBName
-                .Font.Size = SPECIAL_ROW_SYF_ROW18
+                .Font.Size = 18
                 .Font.Bold = True
                 .HorizontalAlignment = Excel.XlHAlign.xlHAlignCenter
                 .VerticalAlignment = Excel.XlVAlign.xlVAlignCenter
@@ -312,7 +312,7 @@ Partial Public Class frmReceiptWidth
 
             '-- 设置列宽 2009-6-19 --'
             For ColRange = 2 To ColulmnCount
-                XLSSheet.Columns(ColRange).ColumnWidth = SPECIAL_ROW_SYF_ROW20
+                XLSSheet.Columns(ColRange).ColumnWidth = 20
             Next
 
 

@@ -24,9 +24,7 @@ Partial Public Class frmReceiptWidth
         '标题格式'
         pStyle = xlsBook.Styles.Add("xlsEx_Title")
         pStyle.Font.Name = "宋体"
-        ' The title font size comes from this row constant, which is 18, so changing the constant
-        ' changes the title size.
-        pStyle.Font.Size = SPECIAL_ROW_SYF_ROW18
+        pStyle.Font.Size = 18
         pStyle.Font.Bold = True
         pStyle.VerticalAlignment = Excel.XlVAlign.xlVAlignCenter
         pStyle.HorizontalAlignment = Excel.XlHAlign.xlHAlignCenter
