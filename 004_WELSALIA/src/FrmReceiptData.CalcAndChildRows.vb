@@ -185,22 +185,22 @@ Partial Public Class FrmReceiptData
                            drRowInf.Item("RWSpecialRow") = 10 Then
                         If CDouble(cfgTableData.Item(SPECIAL_ROW_SYF_ROW18, iRelaCol), 0) <> 0 Then
                             cfgTableData.Item(SPECIAL_ROW_SYF_ROW19, iRelaCol) = (cfgTableData.Item(SPECIAL_ROW_SYF_ROW17, iRelaCol) * cfgTableData.Item(SPECIAL_ROW_SYF_ROW18, iRelaCol)) / 100
-                            cfgTableData.Item(21, iRelaCol) = (cfgTableData.Item(SPECIAL_ROW_SYF_ROW19, iRelaCol) * cfgTableData.Item(SPECIAL_ROW_SYF_ROW20, iRelaCol)) / 100
-                            cfgTableData.Item(SPECIAL_ROW_SYF_ROW22, iRelaCol) = cfgTableData.Item(SPECIAL_ROW_SYF_ROW19, iRelaCol) - cfgTableData.Item(21, iRelaCol)
+                            cfgTableData.Item(SPECIAL_ROW_SYF_ROW21, iRelaCol) = (cfgTableData.Item(SPECIAL_ROW_SYF_ROW19, iRelaCol) * cfgTableData.Item(SPECIAL_ROW_SYF_ROW20, iRelaCol)) / 100
+                            cfgTableData.Item(SPECIAL_ROW_SYF_ROW22, iRelaCol) = cfgTableData.Item(SPECIAL_ROW_SYF_ROW19, iRelaCol) - cfgTableData.Item(SPECIAL_ROW_SYF_ROW21, iRelaCol)
                         Else
                             ' When row 18 is zero or empty, row 19 becomes 0 and row 17 is used
                             ' directly. E.g. 17=200, 20=10 give 21=20, 22=180.
                             cfgTableData.Item(SPECIAL_ROW_SYF_ROW19, iRelaCol) = 0
-                            cfgTableData.Item(21, iRelaCol) = (cfgTableData.Item(SPECIAL_ROW_SYF_ROW17, iRelaCol) * cfgTableData.Item(SPECIAL_ROW_SYF_ROW20, iRelaCol)) / 100
-                            cfgTableData.Item(SPECIAL_ROW_SYF_ROW22, iRelaCol) = cfgTableData.Item(SPECIAL_ROW_SYF_ROW17, iRelaCol) - cfgTableData.Item(21, iRelaCol)
+                            cfgTableData.Item(SPECIAL_ROW_SYF_ROW21, iRelaCol) = (cfgTableData.Item(SPECIAL_ROW_SYF_ROW17, iRelaCol) * cfgTableData.Item(SPECIAL_ROW_SYF_ROW20, iRelaCol)) / 100
+                            cfgTableData.Item(SPECIAL_ROW_SYF_ROW22, iRelaCol) = cfgTableData.Item(SPECIAL_ROW_SYF_ROW17, iRelaCol) - cfgTableData.Item(SPECIAL_ROW_SYF_ROW21, iRelaCol)
                         End If
                     ElseIf drRowInf.Item("RWSpecialRow") = 10 Then
                         If CDouble(cfgTableData.Item(SPECIAL_ROW_SYF_ROW19, iRelaCol), 0) <> 0 Then
-                            cfgTableData.Item(21, iRelaCol) = (cfgTableData.Item(SPECIAL_ROW_SYF_ROW19, iRelaCol) * cfgTableData.Item(SPECIAL_ROW_SYF_ROW20, iRelaCol)) / 100
-                            cfgTableData.Item(SPECIAL_ROW_SYF_ROW22, iRelaCol) = cfgTableData.Item(SPECIAL_ROW_SYF_ROW19, iRelaCol) - cfgTableData.Item(21, iRelaCol)
+                            cfgTableData.Item(SPECIAL_ROW_SYF_ROW21, iRelaCol) = (cfgTableData.Item(SPECIAL_ROW_SYF_ROW19, iRelaCol) * cfgTableData.Item(SPECIAL_ROW_SYF_ROW20, iRelaCol)) / 100
+                            cfgTableData.Item(SPECIAL_ROW_SYF_ROW22, iRelaCol) = cfgTableData.Item(SPECIAL_ROW_SYF_ROW19, iRelaCol) - cfgTableData.Item(SPECIAL_ROW_SYF_ROW21, iRelaCol)
                         Else
-                            cfgTableData.Item(21, iRelaCol) = (cfgTableData.Item(SPECIAL_ROW_SYF_ROW17, iRelaCol) * cfgTableData.Item(SPECIAL_ROW_SYF_ROW20, iRelaCol)) / 100
-                            cfgTableData.Item(SPECIAL_ROW_SYF_ROW22, iRelaCol) = cfgTableData.Item(SPECIAL_ROW_SYF_ROW17, iRelaCol) - cfgTableData.Item(21, iRelaCol)
+                            cfgTableData.Item(SPECIAL_ROW_SYF_ROW21, iRelaCol) = (cfgTableData.Item(SPECIAL_ROW_SYF_ROW17, iRelaCol) * cfgTableData.Item(SPECIAL_ROW_SYF_ROW20, iRelaCol)) / 100
+                            cfgTableData.Item(SPECIAL_ROW_SYF_ROW22, iRelaCol) = cfgTableData.Item(SPECIAL_ROW_SYF_ROW17, iRelaCol) - cfgTableData.Item(SPECIAL_ROW_SYF_ROW21, iRelaCol)
                         End If
 
                     Else

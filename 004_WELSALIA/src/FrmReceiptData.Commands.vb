@@ -14,7 +14,7 @@ Partial Public Class FrmReceiptData
         IsMemRow1 = False
         rowTemp = m_dtTable.Rows.Find(GetGUIDByStr(strguidRowID))
         If Not rowTemp Is Nothing Then
-            If CInteger(rowTemp("COSDataSource"), 0) = 4097 Then
+            If CInteger(rowTemp("COSDataSource"), 0) = DB_DATASOURCE_MEMROW Then
                 IsMemRow1 = True
             Else
                 IsMemRow1 = False
@@ -509,7 +509,7 @@ Partial Public Class FrmReceiptData
         Next intRow
 
         ' The grid is kept at 21 rows or more so blank rows remain for entry.
-        If cfgTableData.Rows.Count < 21 Then cfgTableData.Rows.Count = 21
+        If cfgTableData.Rows.Count < DEFAULT_ROWS_COUNT Then cfgTableData.Rows.Count = DEFAULT_ROWS_COUNT
     End Sub
 
     Private Sub AddUndo()

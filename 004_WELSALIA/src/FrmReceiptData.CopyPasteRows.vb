@@ -218,7 +218,7 @@ Partial Public Class FrmReceiptData
         drNew("COSRowNo") = iRow
         cfgTableData.Item(iRow, 0) = iRow
         cfgTableData.Item(iRow, 1) = drNew("COSRowID")
-        drNew("COSDataSource") = 4097
+        drNew("COSDataSource") = DB_DATASOURCE_MEMROW
         Dim defaultStyle2 As CellStyle = cfgTableData.Styles.Item("MemRow")
         For j = 1 To cfgTableData.Cols.Count - 1
             cfgTableData.SetCellStyle(iRow, j, defaultStyle2)
@@ -282,7 +282,7 @@ Partial Public Class FrmReceiptData
         dvTemp = m_dtTable.DefaultView
 
         ' Pads the grid to 21 rows while the table view holds fewer than 21 rows.
-        If dvTemp.Count < 21 Then cfgTableData.Rows.Count = 21
+        If dvTemp.Count < DEFAULT_ROWS_COUNT Then cfgTableData.Rows.Count = DEFAULT_ROWS_COUNT
     End Sub
 
     Private Sub DelRow(ByVal intRow As Integer, ByRef intDataRow As Integer)

@@ -403,13 +403,13 @@ Partial Public Class FrmReceiptData
                                     ' 1058 and 1042. COSDataDescribe links the two rows: the
                                     ' source stores the target GUID and the target stores the
                                     ' source GUID.
-                                    drCur.Item("COSDataSource") = iADJUSTYPE Or 1024 Or 32
+                                    drCur.Item("COSDataSource") = iADJUSTYPE Or DB_DATASOURCE_ADJUST Or DB_ADJUST_OUT
                                     If iPgep > 0 Then
 
                                         ' This is written only when the source has a 4097 field.
                                         ' It takes the adjust text with code 32, and the target
                                         ' counterpart at the 4097 field gets code 16.
-                                        cfgTableData.Item(iStartRow, iPgep) = (GetAdjustStr(CType(lngTBLID, System.Guid).ToString, 32))
+                                        cfgTableData.Item(iStartRow, iPgep) = (GetAdjustStr(CType(lngTBLID, System.Guid).ToString, DB_ADJUST_OUT))
                                     End If
                                     '对方目标调整
                                     drRow = dtCount.NewRow
@@ -432,11 +432,11 @@ Partial Public Class FrmReceiptData
                                     drRow(STRPjsANpz) = drCur.Item(STRPjsBjYz)
 
                                     If STRPjsGrep <> "" Then
-                                        drRow(STRPjsGrep) = GetAdjustStr(m_TBUID.ToString, 16)
+                                        drRow(STRPjsGrep) = GetAdjustStr(m_TBUID.ToString, DB_ADJUST_IN)
                                     End If
 
                                     drRow("COSDataDescribe") = m_TBUID.ToString
-                                    drRow("COSDataSource") = iADJUSTYPE Or 1024 Or 16
+                                    drRow("COSDataSource") = iADJUSTYPE Or DB_DATASOURCE_ADJUST Or DB_ADJUST_IN
                                     dtCount.Rows.Add(drRow)
 
                                     ' Adjust type 2, from command 4, uses the AdjustRow style.
@@ -456,10 +456,10 @@ Partial Public Class FrmReceiptData
                                     cfgTableData.Item(iStartRow, k) = 0
 
                                     drCur.Item("COSDataDescribe") = CType(lngTBLID, System.Guid).ToString
-                                    drCur.Item("COSDataSource") = iADJUSTYPE Or 1024 Or 32
+                                    drCur.Item("COSDataSource") = iADJUSTYPE Or DB_DATASOURCE_ADJUST Or DB_ADJUST_OUT
                                     If iPgep > 0 Then
 
-                                        cfgTableData.Item(iStartRow, iPgep) = (GetAdjustStr(CType(lngTBLID, System.Guid).ToString, 32))
+                                        cfgTableData.Item(iStartRow, iPgep) = (GetAdjustStr(CType(lngTBLID, System.Guid).ToString, DB_ADJUST_OUT))
                                     End If
                                     '对方目标调整
                                     drRow = dtCount.NewRow
@@ -482,11 +482,11 @@ Partial Public Class FrmReceiptData
                                     End If
 
                                     If STRPjsGrep <> "" Then
-                                        drRow(STRPjsGrep) = GetAdjustStr(m_TBUID.ToString, 16)
+                                        drRow(STRPjsGrep) = GetAdjustStr(m_TBUID.ToString, DB_ADJUST_IN)
                                     End If
 
                                     drRow("COSDataDescribe") = m_TBUID.ToString
-                                    drRow("COSDataSource") = iADJUSTYPE Or 1024 Or 16
+                                    drRow("COSDataSource") = iADJUSTYPE Or DB_DATASOURCE_ADJUST Or DB_ADJUST_IN
                                     dtCount.Rows.Add(drRow)
 
                                     If iADJUSTYPE = 2 Then
@@ -501,10 +501,10 @@ Partial Public Class FrmReceiptData
                                     cfgTableData.Item(iStartRow, iTPgep) = 0
                                     cfgTableData.Item(iStartRow, iPyd) = 0
                                     drCur.Item("COSDataDescribe") = CType(lngTBLID, System.Guid).ToString
-                                    drCur.Item("COSDataSource") = iADJUSTYPE Or 1024 Or 32
+                                    drCur.Item("COSDataSource") = iADJUSTYPE Or DB_DATASOURCE_ADJUST Or DB_ADJUST_OUT
                                     If iPgep > 0 Then
 
-                                        cfgTableData.Item(iStartRow, iPgep) = (GetAdjustStr(CType(lngTBLID, System.Guid).ToString, 32))
+                                        cfgTableData.Item(iStartRow, iPgep) = (GetAdjustStr(CType(lngTBLID, System.Guid).ToString, DB_ADJUST_OUT))
                                     End If
                                     '对方目标调整
                                     drRow = dtCount.NewRow
@@ -528,11 +528,11 @@ Partial Public Class FrmReceiptData
                                     drRow(STRPjsANpz) = drCur.Item(STRPJsvalue)
 
                                     If STRPjsGrep <> "" Then
-                                        drRow(STRPjsGrep) = GetAdjustStr(m_TBUID.ToString, 16)
+                                        drRow(STRPjsGrep) = GetAdjustStr(m_TBUID.ToString, DB_ADJUST_IN)
                                     End If
 
                                     drRow("COSDataDescribe") = m_TBUID.ToString
-                                    drRow("COSDataSource") = iADJUSTYPE Or 1024 Or 16
+                                    drRow("COSDataSource") = iADJUSTYPE Or DB_DATASOURCE_ADJUST Or DB_ADJUST_IN
                                     dtCount.Rows.Add(drRow)
 
                                     If iADJUSTYPE = 2 Then
@@ -548,10 +548,10 @@ Partial Public Class FrmReceiptData
                                     cfgTableData.Item(iStartRow, iTPgep) = 0
                                     cfgTableData.Item(iStartRow, iPyd) = 0
                                     drCur.Item("COSDataDescribe") = CType(lngTBLID, System.Guid).ToString
-                                    drCur.Item("COSDataSource") = iADJUSTYPE Or 1024 Or 32
+                                    drCur.Item("COSDataSource") = iADJUSTYPE Or DB_DATASOURCE_ADJUST Or DB_ADJUST_OUT
                                     If iPgep > 0 Then
 
-                                        cfgTableData.Item(iStartRow, iPgep) = (GetAdjustStr(CType(lngTBLID, System.Guid).ToString, 32))
+                                        cfgTableData.Item(iStartRow, iPgep) = (GetAdjustStr(CType(lngTBLID, System.Guid).ToString, DB_ADJUST_OUT))
                                     End If
                                     '对方目标调整
                                     drRow = dtCount.NewRow
@@ -570,11 +570,11 @@ Partial Public Class FrmReceiptData
                                     End If
 
                                     If STRPjsGrep <> "" Then
-                                        drRow(STRPjsGrep) = GetAdjustStr(m_TBUID.ToString, 16)
+                                        drRow(STRPjsGrep) = GetAdjustStr(m_TBUID.ToString, DB_ADJUST_IN)
                                     End If
 
                                     drRow("COSDataDescribe") = m_TBUID.ToString
-                                    drRow("COSDataSource") = iADJUSTYPE Or 1024 Or 16
+                                    drRow("COSDataSource") = iADJUSTYPE Or DB_DATASOURCE_ADJUST Or DB_ADJUST_IN
                                     dtCount.Rows.Add(drRow)
 
                                     If iADJUSTYPE = 2 Then

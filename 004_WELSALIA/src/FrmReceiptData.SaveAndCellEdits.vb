@@ -153,9 +153,9 @@ Partial Public Class FrmReceiptData
 
 #Region "处理 FlexGrid 事件"
     Private Sub cfgTableData_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles cfgTableData.KeyDown
-        ' 46 is Keys.Delete. A selection from column 1 to the last column deletes whole rows; any
-        ' other selection only clears cell data.
-        If e.KeyCode = 46 Then
+        ' A selection from column 1 to the last column deletes whole rows; any other selection
+        ' only clears cell data.
+        If e.KeyCode = Keys.Delete Then
             If cfgTableData.Col = 1 AndAlso cfgTableData.ColSel = cfgTableData.Cols.Count - 1 Then
                 DelRows()
             Else

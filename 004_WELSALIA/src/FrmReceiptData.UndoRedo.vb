@@ -61,7 +61,7 @@ Partial Public Class FrmReceiptData
                         End If
                     Next tmpInt
                     ' The grid never drops below 21 rows after a row is removed here.
-                    If cfgTableData.Rows.Count < 21 Then cfgTableData.Rows.Count = 21
+                    If cfgTableData.Rows.Count < DEFAULT_ROWS_COUNT Then cfgTableData.Rows.Count = DEFAULT_ROWS_COUNT
                 Case 5 '删除小计行
                     AddNewSubTotal(tmpStructUndoCell.intRow, tmpStructUndoCell.intRowSel)
                 Case 6 '添加小计行
@@ -101,8 +101,8 @@ Partial Public Class FrmReceiptData
                         ' Removes objInfection2 - objInfection1 + 1 rows; pasted rows 30..32
                         ' remove 3 rows starting at 30.
                         cfgTableData.Rows.RemoveRange(tmpStructUndoCell.objInfection1, tmpStructUndoCell.objInfection2 - tmpStructUndoCell.objInfection1 + 1)
-                        If cfgTableData.Rows.Count < 21 Then
-                            cfgTableData.Rows.Count = 21
+                        If cfgTableData.Rows.Count < DEFAULT_ROWS_COUNT Then
+                            cfgTableData.Rows.Count = DEFAULT_ROWS_COUNT
                         End If
                     End If
                     ' Rows pasted above the appended block are synced back to the data table.
@@ -215,7 +215,7 @@ Partial Public Class FrmReceiptData
                             If cfgTableData.Item(tmpInt, 0) > 1 Then cfgTableData.Item(tmpInt, 0) = CInteger(cfgTableData.Item(tmpInt, 0), 0) - 1
                         End If
                     Next tmpInt
-                    If cfgTableData.Rows.Count < 21 Then cfgTableData.Rows.Count = 21
+                    If cfgTableData.Rows.Count < DEFAULT_ROWS_COUNT Then cfgTableData.Rows.Count = DEFAULT_ROWS_COUNT
                 Case 7
                     DelRow(tmpStructUndoCell.intRow, 0)
                     For tmpInt = tmpStructUndoCell.intRow To cfgTableData.Rows.Count - 1
