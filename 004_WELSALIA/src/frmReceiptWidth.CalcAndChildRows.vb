@@ -215,29 +215,29 @@ Partial Public Class frmReceiptWidth
                             If CDouble(cfgTableData.Item(SPECIAL_ROW_SYF_ROW18, iColDst), 0.0) <> 0 Then
                                 cfgTableData.Item(SPECIAL_ROW_SYF_ROW19, iColDst) = _
                                             (cfgTableData.Item(SPECIAL_ROW_SYF_ROW17, iColDst) * cfgTableData.Item(SPECIAL_ROW_SYF_ROW18, iColDst)) / 100
-                                cfgTableData.Item(21, iColDst) = _
+                                cfgTableData.Item(SPECIAL_ROW_SYF_ROW21, iColDst) = _
                                             (cfgTableData.Item(SPECIAL_ROW_SYF_ROW19, iColDst) * cfgTableData.Item(SPECIAL_ROW_SYF_ROW20, iColDst)) / 100
                                 cfgTableData.Item(SPECIAL_ROW_SYF_ROW22, iColDst) = _
-                                            cfgTableData.Item(SPECIAL_ROW_SYF_ROW19, iColDst) - cfgTableData.Item(21, iColDst)
+                                            cfgTableData.Item(SPECIAL_ROW_SYF_ROW19, iColDst) - cfgTableData.Item(SPECIAL_ROW_SYF_ROW21, iColDst)
                             Else
                                 cfgTableData.Item(SPECIAL_ROW_SYF_ROW19, iColDst) = 0
-                                cfgTableData.Item(21, iColDst) = _
+                                cfgTableData.Item(SPECIAL_ROW_SYF_ROW21, iColDst) = _
                                         (cfgTableData.Item(SPECIAL_ROW_SYF_ROW17, iColDst) * cfgTableData.Item(SPECIAL_ROW_SYF_ROW20, iColDst)) / 100
                                 cfgTableData.Item(SPECIAL_ROW_SYF_ROW22, iColDst) = _
-                                            cfgTableData.Item(SPECIAL_ROW_SYF_ROW17, iColDst) - cfgTableData.Item(21, iColDst)
+                                            cfgTableData.Item(SPECIAL_ROW_SYF_ROW17, iColDst) - cfgTableData.Item(SPECIAL_ROW_SYF_ROW21, iColDst)
                             End If
                         ElseIf rowData("RWSpecialRow") = 10 Then
                             If CDouble(cfgTableData.Item(SPECIAL_ROW_SYF_ROW19, iColDst), 0.0) <> 0.0 Then
-                                cfgTableData.Item(21, iColDst) = _
+                                cfgTableData.Item(SPECIAL_ROW_SYF_ROW21, iColDst) = _
                                         (cfgTableData.Item(SPECIAL_ROW_SYF_ROW19, iColDst) * cfgTableData.Item(SPECIAL_ROW_SYF_ROW20, iColDst)) / 100
                                 cfgTableData.Item(SPECIAL_ROW_SYF_ROW22, iColDst) = _
-                                            cfgTableData.Item(SPECIAL_ROW_SYF_ROW19, iColDst) - cfgTableData.Item(21, iColDst)
+                                            cfgTableData.Item(SPECIAL_ROW_SYF_ROW19, iColDst) - cfgTableData.Item(SPECIAL_ROW_SYF_ROW21, iColDst)
                             Else
                                 '此时理论上永远不会进入。
-                                cfgTableData.Item(21, iColDst) = _
+                                cfgTableData.Item(SPECIAL_ROW_SYF_ROW21, iColDst) = _
                                         (cfgTableData.Item(SPECIAL_ROW_SYF_ROW17, iColDst) * cfgTableData.Item(SPECIAL_ROW_SYF_ROW20, iColDst)) / 100
                                 cfgTableData.Item(SPECIAL_ROW_SYF_ROW22, iColDst) = _
-                                            cfgTableData.Item(SPECIAL_ROW_SYF_ROW17, iColDst) - cfgTableData.Item(21, iColDst)
+                                            cfgTableData.Item(SPECIAL_ROW_SYF_ROW17, iColDst) - cfgTableData.Item(SPECIAL_ROW_SYF_ROW21, iColDst)
                             End If
                         Else
                             ' Other target rows are located by the row ID in column 1 and take the

@@ -24,7 +24,7 @@ Partial Public Class frmReceiptWidth
 
         dr = m_dtTable.Rows.Find(GetGUIDByStr(strguidRowID))
         If Not dr Is Nothing Then
-            If CInteger(dr("COSDataSource"), 0) = 4097 Then
+            If CInteger(dr("COSDataSource"), 0) = DB_DATASOURCE_MEMROW Then
                 blnResult = True
             Else
                 blnResult = False
@@ -523,8 +523,8 @@ Partial Public Class frmReceiptWidth
         Next intRow
 
         '必须保证行数大于21 再次处理
-        If cfgTableData.Rows.Count < 21 Then
-            cfgTableData.Rows.Count = 21
+        If cfgTableData.Rows.Count < DEFAULT_ROWS_COUNT Then
+            cfgTableData.Rows.Count = DEFAULT_ROWS_COUNT
         End If
 
 

@@ -195,7 +195,7 @@ Partial Public Class frmReceiptWidth
         objRow("COSRowNo") = iRow
         Me.cfgTableData(iRow, 0) = iRow
         Me.cfgTableData(iRow, 1) = objRow("COSRowID")
-        objRow("COSDataSource") = 4097
+        objRow("COSDataSource") = DB_DATASOURCE_MEMROW
         cs = cfgTableData.Styles("MemRow")
         For j = 1 To cfgTableData.Cols.Count - 1
             cfgTableData.SetCellStyle(iRow, j, cs)
@@ -256,8 +256,8 @@ Partial Public Class frmReceiptWidth
         Me.m_dtTable.Rows.Add(objRow)
         objView = Me.m_dtTable.DefaultView
         ' The grid is kept at 21 rows while the table view has fewer than 21 rows.
-        If objView.Count < 21 Then
-            cfgTableData.Rows.Count = 21
+        If objView.Count < DEFAULT_ROWS_COUNT Then
+            cfgTableData.Rows.Count = DEFAULT_ROWS_COUNT
         End If
     End Sub
     Private Sub DelRow(ByVal intRow As Integer, ByRef intDataRow As Integer)

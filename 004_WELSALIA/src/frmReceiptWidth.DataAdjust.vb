@@ -389,11 +389,11 @@ Partial Public Class frmReceiptWidth
                                     ' decrease gives 1057 and 1041. COSDataDescribe on each side
                                     ' holds the other table's GUID, and both rows share COSRowID,
                                     ' which is what pairs them.
-                                    rowOutTable("COSDataSource") = iAdjustType Or 1024 Or 32
+                                    rowOutTable("COSDataSource") = iAdjustType Or DB_DATASOURCE_ADJUST Or DB_ADJUST_OUT
 
                                     ' The 32 here and the 16 on the target row match the flag bit
                                     ' written to each side.
-                                    If iBH1 > 0 Then Me.cfgTableData(irow, iBH1) = GetAdjustStr(CType(tblidNew, System.Guid).ToString(), 32)
+                                    If iBH1 > 0 Then Me.cfgTableData(irow, iBH1) = GetAdjustStr(CType(tblidNew, System.Guid).ToString(), DB_ADJUST_OUT)
                                     rowNew = dt.NewRow()
                                     rowNew!COSRowID = rowOutTable!COSRowID
                                     rowNew!COSRowNo = iRowNo
@@ -409,10 +409,10 @@ Partial Public Class frmReceiptWidth
                                     rowNew(strFDPGZE2) = 0
                                     rowNew(strFDPGJZ2) = rowOutTable(strFDZYJZ1)
                                     If strFDBH2 <> "" Then
-                                        rowNew(strFDBH2) = GetAdjustStr(Me.m_TBUID.ToString(), 16)
+                                        rowNew(strFDBH2) = GetAdjustStr(Me.m_TBUID.ToString(), DB_ADJUST_IN)
                                     End If
                                     rowNew!COSDataDescribe = Me.m_TBUID.ToString()
-                                    rowNew!COSDataSource = iAdjustType Or 1024 Or 16
+                                    rowNew!COSDataSource = iAdjustType Or DB_DATASOURCE_ADJUST Or DB_ADJUST_IN
                                     dt.Rows.Add(rowNew)
                                     ' The source row is styled "AdjustRow" for an increase and
                                     ' "AdjustRow1" for a decrease.
@@ -426,8 +426,8 @@ Partial Public Class frmReceiptWidth
                                     Me.cfgTableData(irow, iTZHZYJZ1) = 0
                                     Me.cfgTableData(irow, iPGJZ1) = 0
                                     rowOutTable("COSDataDescribe") = CType(tblidNew, System.Guid).ToString()
-                                    rowOutTable("COSDataSource") = iAdjustType Or 1024 Or 32
-                                    If iBH1 > 0 Then Me.cfgTableData(irow, iBH1) = GetAdjustStr(CType(tblidNew, System.Guid).ToString(), 32)
+                                    rowOutTable("COSDataSource") = iAdjustType Or DB_DATASOURCE_ADJUST Or DB_ADJUST_OUT
+                                    If iBH1 > 0 Then Me.cfgTableData(irow, iBH1) = GetAdjustStr(CType(tblidNew, System.Guid).ToString(), DB_ADJUST_OUT)
                                     rowNew = dt.NewRow()
                                     rowNew!COSRowID = rowOutTable!COSRowID
                                     rowNew!COSRowNo = iRowNo
@@ -445,11 +445,11 @@ Partial Public Class frmReceiptWidth
                                         rowNew(strFDPGZ2) = rowOutTable(strFDZYJZ1)
                                     End If
                                     If strFDBH2 <> "" Then
-                                        rowNew(strFDBH2) = GetAdjustStr(Me.m_TBUID.ToString(), 16)
+                                        rowNew(strFDBH2) = GetAdjustStr(Me.m_TBUID.ToString(), DB_ADJUST_IN)
                                     End If
 
                                     rowNew!COSDataDescribe = Me.m_TBUID.ToString()
-                                    rowNew!COSDataSource = iAdjustType Or 1024 Or 16
+                                    rowNew!COSDataSource = iAdjustType Or DB_DATASOURCE_ADJUST Or DB_ADJUST_IN
                                     dt.Rows.Add(rowNew)
 
                                     If iAdjustType = 2 Then
@@ -461,8 +461,8 @@ Partial Public Class frmReceiptWidth
                                     Me.cfgTableData(irow, iTZHZMJZ1) = 0
                                     Me.cfgTableData(irow, iPGZ1) = 0
                                     rowOutTable("COSDataDescribe") = CType(tblidNew, System.Guid).ToString()
-                                    rowOutTable("COSDataSource") = iAdjustType Or 1024 Or 32
-                                    If iBH1 > 0 Then Me.cfgTableData(irow, iBH1) = GetAdjustStr(CType(tblidNew, System.Guid).ToString(), 32)
+                                    rowOutTable("COSDataSource") = iAdjustType Or DB_DATASOURCE_ADJUST Or DB_ADJUST_OUT
+                                    If iBH1 > 0 Then Me.cfgTableData(irow, iBH1) = GetAdjustStr(CType(tblidNew, System.Guid).ToString(), DB_ADJUST_OUT)
                                     rowNew = dt.NewRow()
                                     rowNew!COSRowID = rowOutTable!COSRowID
                                     rowNew!COSRowNo = iRowNo
@@ -479,10 +479,10 @@ Partial Public Class frmReceiptWidth
                                     rowNew(strFDPGZE2) = 0
                                     rowNew(strFDPGJZ2) = rowOutTable(strFDZMJZ1)
                                     If strFDBH2 <> "" Then
-                                        rowNew(strFDBH2) = GetAdjustStr(Me.m_TBUID.ToString(), 16)
+                                        rowNew(strFDBH2) = GetAdjustStr(Me.m_TBUID.ToString(), DB_ADJUST_IN)
                                     End If
                                     rowNew!COSDataDescribe = Me.m_TBUID.ToString()
-                                    rowNew!COSDataSource = iAdjustType Or 1024 Or 16
+                                    rowNew!COSDataSource = iAdjustType Or DB_DATASOURCE_ADJUST Or DB_ADJUST_IN
                                     dt.Rows.Add(rowNew)
                                     If iAdjustType = 2 Then
                                         SetRowStyle("AdjustRow", irow, 0)
@@ -493,8 +493,8 @@ Partial Public Class frmReceiptWidth
                                     Me.cfgTableData(irow, iTZHZMJZ1) = 0
                                     Me.cfgTableData(irow, iPGZ1) = 0
                                     rowOutTable("COSDataDescribe") = CType(tblidNew, System.Guid).ToString()
-                                    rowOutTable("COSDataSource") = iAdjustType Or 1024 Or 32
-                                    If iBH1 > 0 Then Me.cfgTableData(irow, iBH1) = GetAdjustStr(CType(tblidNew, System.Guid).ToString(), 32)
+                                    rowOutTable("COSDataSource") = iAdjustType Or DB_DATASOURCE_ADJUST Or DB_ADJUST_OUT
+                                    If iBH1 > 0 Then Me.cfgTableData(irow, iBH1) = GetAdjustStr(CType(tblidNew, System.Guid).ToString(), DB_ADJUST_OUT)
                                     rowNew = dt.NewRow()
                                     rowNew!COSRowID = rowOutTable!COSRowID
                                     rowNew!COSRowNo = iRowNo
@@ -509,11 +509,11 @@ Partial Public Class frmReceiptWidth
                                         rowNew(strFDPGZ2) = rowOutTable(strFDZMJZ1)
                                     End If
                                     If strFDBH2 <> "" Then
-                                        rowNew(strFDBH2) = GetAdjustStr(Me.m_TBUID.ToString(), 16)
+                                        rowNew(strFDBH2) = GetAdjustStr(Me.m_TBUID.ToString(), DB_ADJUST_IN)
                                     End If
 
                                     rowNew!COSDataDescribe = Me.m_TBUID.ToString()
-                                    rowNew!COSDataSource = iAdjustType Or 1024 Or 16
+                                    rowNew!COSDataSource = iAdjustType Or DB_DATASOURCE_ADJUST Or DB_ADJUST_IN
                                     dt.Rows.Add(rowNew)
                                     If iAdjustType = 2 Then
                                         SetRowStyle("AdjustRow", irow, 0)

@@ -80,7 +80,7 @@ Partial Public Class frmReceiptWidth
                             End If
                         Next
                         ' The grid is kept at no fewer than 21 rows after rows are removed.
-                        If .Rows.Count < 21 Then .Rows.Count = 21
+                        If .Rows.Count < DEFAULT_ROWS_COUNT Then .Rows.Count = DEFAULT_ROWS_COUNT
                     Case 5  '删除小计行
                         AddNewSubTotal(objUndoCell.intRow, objUndoCell.intRowSel)
                     Case 6
@@ -122,7 +122,7 @@ Partial Public Class frmReceiptWidth
                                 PasteDataDel(CType(.Item(j, 1), Guid))
                             Next
                             .Rows.RemoveRange(objUndoCell.objInfection1, objUndoCell.objInfection2 - objUndoCell.objInfection1 + 1)
-                            If .Rows.Count < 21 Then .Rows.Count = 21
+                            If .Rows.Count < DEFAULT_ROWS_COUNT Then .Rows.Count = DEFAULT_ROWS_COUNT
                         End If
                         ' Rows above the appended range were overwritten in place and are written
                         ' back to the data store.
@@ -232,7 +232,7 @@ Partial Public Class frmReceiptWidth
                                 .Item(j, 0) = CInteger(.Item(j, 0), 0) - 1
                             End If
                         Next
-                        If .Rows.Count < 21 Then .Rows.Count = 21
+                        If .Rows.Count < DEFAULT_ROWS_COUNT Then .Rows.Count = DEFAULT_ROWS_COUNT
                     Case 7
                         DelRow(objUndoCell.intRow, 0)
                         '重新编号
