@@ -665,7 +665,7 @@ Partial Public Class frmRptChild
         Dim iCurTblBeginPage As Integer
 
         m_blnPPVISRendering = True
-        G_MainForm.m_ProgressBarRaiser = BAR2_BTN_ROWDEFAULT
+        G_MainForm.m_ProgressBarRaiser = 11
         ' During background printing, the status label update below is skipped.
         If m_blnPrintTask = True Then           '标志后台打印,避免报表渲染事件中的主控件访问   ***20080313
             Exit Sub

@@ -422,7 +422,7 @@ Partial Public Class frmRptChild
                     ' directory; otherwise an empty field sits at the seal position.
                     If Not Directory.Exists(G_RegInfo.strSysGraphPath) Then
                         fldTmp.Picture = G_RegInfo.strSysGraphPath
-                        fldTmp.PictureAlign = CType(BAR2_BTN_ROWDEFAULT, PictureAlignEnum)
+                        fldTmp.PictureAlign = CType(11, PictureAlignEnum)
                     End If
                 End If
             End If
