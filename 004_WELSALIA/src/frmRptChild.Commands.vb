@@ -69,7 +69,7 @@ Partial Public Class frmRptChild
                 Case 2  '放大按钮
                     ' The check runs before the step, so the zoom can pass 2 by less than one
                     ' step; 1.98 becomes 2.03.
-                    If ppv.Zoom < 2 Then
+                    If ppv.Zoom < PPV_ZOOM_MAX Then
                         ppv.Zoom = ppv.Zoom + PPV_ZOOM_SCOPE
                     End If
                 Case 3  '缩小按钮

@@ -460,7 +460,7 @@ Partial Public Class frmRptChild
             For iTemp = 0 To dwTableData.Count - 1
                 ' Rows whose data source is 4097 are indented. The result is Nothing when the
                 ' table is empty or no row qualifies.
-                If CInteger(dwTableData(iTemp)("COSDataSource"), 0) = 4097 Then
+                If CInteger(dwTableData(iTemp)("COSDataSource"), 0) = DB_DATASOURCE_MEMROW Then
                     ReDim Preserve intCommentRows(iTempIndex)
                     intCommentRows(iTempIndex) = CInteger(dwTableData(iTemp)("COSRowNo"), 0)
                     iTempIndex = iTempIndex + 1

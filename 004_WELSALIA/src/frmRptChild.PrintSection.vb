@@ -98,8 +98,8 @@ Partial Public Class frmRptChild
 							' pixels with the screen DPI, so 1440 twips at 96 DPI allows 96 px of
 							' text. The font shrinks in 0.5 pt steps and stops at 4 pt even if the
 							' text still does not fit.
-							Do While (lSF.Width >= (lFld.Width * lGrf.DpiX / 1440)) And (lSize > 4)
-								lSize = lSize - 0.5
+							Do While (lSF.Width >= (lFld.Width * lGrf.DpiX / CONST_INCH_TWIPS)) And (lSize > PPC_REPORT_SMALL_FONTSIZE)
+								lSize = lSize - PPC_REPORT_FONTSIZE_MINUS_STEP
 								lFont = New Font(PPC_REPORT_FONTNAME, lSize)
 								lSF = lGrf.MeasureString(lStr, lFont)
 							Loop
@@ -177,8 +177,8 @@ Partial Public Class frmRptChild
 
 							lSF = lGrf.MeasureString(lStr, lFont)
 							lSize = 8
-							Do While (lSF.Width >= (lFld.Width * lGrf.DpiX / 1440)) And (lSize > 4)
-								lSize = lSize - 0.5
+							Do While (lSF.Width >= (lFld.Width * lGrf.DpiX / CONST_INCH_TWIPS)) And (lSize > PPC_REPORT_SMALL_FONTSIZE)
+								lSize = lSize - PPC_REPORT_FONTSIZE_MINUS_STEP
 								lFont = New Font(PPC_REPORT_FONTNAME, lSize)
 								lSF = lGrf.MeasureString(lStr, lFont)
 							Loop
@@ -225,8 +225,8 @@ Partial Public Class frmRptChild
 
 								lSF = lGrf.MeasureString(lStr, lFont)
 								lSize = 8
-								Do While (lSF.Width >= (lFld.Width * lGrf.DpiX / 1440)) And (lSize > 4)
-									lSize = lSize - 0.5
+								Do While (lSF.Width >= (lFld.Width * lGrf.DpiX / CONST_INCH_TWIPS)) And (lSize > PPC_REPORT_SMALL_FONTSIZE)
+									lSize = lSize - PPC_REPORT_FONTSIZE_MINUS_STEP
 									lFont = New Font(PPC_REPORT_FONTNAME, lSize)
 									lSF = lGrf.MeasureString(lStr, lFont)
 								Loop
@@ -520,7 +520,7 @@ Partial Public Class frmRptChild
         Select Case e.Button
             ' The limit is checked before the 0.05 step, so zoom can end one step past 2, for
             ' example 1.98 becomes 2.03. Right clicks stop once zoom is at or below 0.25.
-            Case Windows.Forms.MouseButtons.Left : If ppv.Zoom < 2 Then ppv.Zoom = ppv.Zoom + PPV_ZOOM_SCOPE
+            Case Windows.Forms.MouseButtons.Left : If ppv.Zoom < PPV_ZOOM_MAX Then ppv.Zoom = ppv.Zoom + PPV_ZOOM_SCOPE
             Case Windows.Forms.MouseButtons.Right : If ppv.Zoom > PPV_ZOOM_MIN Then ppv.Zoom = ppv.Zoom - PPV_ZOOM_SCOPE
         End Select
     End Sub

@@ -352,7 +352,7 @@ Partial Public Class frmRptChild
             intStart = Me.c1rMainReport.Layout.Width / 2
 
             Me.c1rMainReport.Font.Name = PPC_TITLE_FONTNAME
-            Me.c1rMainReport.Font.Size = 16
+            Me.c1rMainReport.Font.Size = PPC_TITLE_FONTSIZE
             Me.c1rMainReport.Font.Bold = True
             If m_ReportType = 1 Then
                 strTmpFld = CStr(G_DataSet.Tables("TableInf").Rows.Find(m_TBUID)("TBDescribe"))
@@ -603,7 +603,7 @@ Partial Public Class frmRptChild
 
             If (m_ReportType = 1) Then
                 ' The serial column takes 30 parts of the same intCol total as the data columns.
-                intStart = CInteger(30 / intCol * Me.c1rMainReport.Layout.Width, 0)
+                intStart = CInteger(PPV_NO_COL_WIDTH / intCol * Me.c1rMainReport.Layout.Width, 0)
             ElseIf (m_ReportType = 2) Then
                 intStart = PPV_SJF_NO_COL_WIDTH
             ElseIf m_ReportType = 3 Then
@@ -868,7 +868,7 @@ Partial Public Class frmRptChild
                                 ' column width, because the leading "本页小计" field has width 0.
                                 ' Together they fill the serial column plus that first data
                                 ' column, labelled "小  计".
-                                intStart = CInteger(30 / intCol * Me.c1rMainReport.Layout.Width, 0) + CInteger(intRowWidth / intCol * Me.c1rMainReport.Layout.Width, 0)
+                                intStart = CInteger(PPV_NO_COL_WIDTH / intCol * Me.c1rMainReport.Layout.Width, 0) + CInteger(intRowWidth / intCol * Me.c1rMainReport.Layout.Width, 0)
 
                                 strRptIdent = "FldPageTotal" & intRowIdx
                                 strRptText = "小  计"
@@ -999,7 +999,7 @@ Partial Public Class frmRptChild
                                 Else
                                     intRowWidth = drv("FDDisplayWidthPrint")
                                 End If
-                                intStart = CInteger(intRowWidth / intCol * Me.c1rMainReport.Layout.Width, 0) + CInteger(30 / intCol * Me.c1rMainReport.Layout.Width, 0)
+                                intStart = CInteger(intRowWidth / intCol * Me.c1rMainReport.Layout.Width, 0) + CInteger(PPV_NO_COL_WIDTH / intCol * Me.c1rMainReport.Layout.Width, 0)
                                 strRptIdent = "FldTotal" & intRowIdx
                                 strTotalHide = strTotalHide & vbCrLf & strRptIdent & ".Visible = False"
                                 strTotalShow = strTotalShow & vbCrLf & strRptIdent & ".Visible = True"
@@ -1556,7 +1556,7 @@ Partial Public Class frmRptChild
             If m_ReportType = 1 Then
                 ' Same serial column width as in the header, so detail cells line up under the
                 ' captions.
-                intStart = CInteger(30 / intCol * Me.c1rMainReport.Layout.Width, 0)
+                intStart = CInteger(PPV_NO_COL_WIDTH / intCol * Me.c1rMainReport.Layout.Width, 0)
                 strRptText = "[Index]"
             ElseIf m_ReportType = 2 Then
                 intStart = PPV_SJF_NO_COL_WIDTH

@@ -236,7 +236,7 @@ Partial Public Class frmRptChild
         m_TableSortStr = "" '无排序
         m_TableFilterStr = "" '无筛选
         ' Margins are in hundredths of an inch, so 50 is half an inch on each side.
-        m_ReportMargins = New System.Drawing.Printing.Margins(50, 50, 50, 50)  '边距50
+        m_ReportMargins = New System.Drawing.Printing.Margins(PPC_DOCUMENT_MARGIN_LEFT, PPC_DOCUMENT_MARGIN_RIGHT, PPC_DOCUMENT_MARGIN_TOP, PPC_DOCUMENT_MARGIN_BOTTOM)  '边距50
         m_PageNo = 1
     End Sub
 
@@ -299,7 +299,7 @@ Partial Public Class frmRptChild
 
         m_TableSortStr = "" '无排序
         m_TableFilterStr = "" '无筛选
-        m_ReportMargins = New System.Drawing.Printing.Margins(50, 50, 50, 50)  '边距50
+        m_ReportMargins = New System.Drawing.Printing.Margins(PPC_DOCUMENT_MARGIN_LEFT, PPC_DOCUMENT_MARGIN_RIGHT, PPC_DOCUMENT_MARGIN_TOP, PPC_DOCUMENT_MARGIN_BOTTOM)  '边距50
         m_intPageNumPos = intNumPosition
         m_intPageStart = intNumStart
         ' The original start is kept separately so it is still available if m_intPageStart is
@@ -334,7 +334,7 @@ Partial Public Class frmRptChild
 
         m_TableSortStr = strSort
         m_TableFilterStr = strFilter
-        m_ReportMargins = New System.Drawing.Printing.Margins(50, 50, 50, 50)  '边距50
+        m_ReportMargins = New System.Drawing.Printing.Margins(PPC_DOCUMENT_MARGIN_LEFT, PPC_DOCUMENT_MARGIN_RIGHT, PPC_DOCUMENT_MARGIN_TOP, PPC_DOCUMENT_MARGIN_BOTTOM)  '边距50
 
         m_PageNo = 1
     End Sub
