@@ -486,9 +486,9 @@ Partial Public Class frmSystemSetting
             G_RegInfo.intSysIsDuebackup = CType(chbIsDuBk.CheckState, Integer)
             If Not txtTimeInterval.Text = "" Then
                 If IsNumeric(txtTimeInterval.Text) Then
-                    ' The lower bound of 10 minutes is fixed here. The upper bound comes from
+                    ' The bounds are TIME_INTERVAL_DEFAULT_MIN (10 minutes) and
                     ' TIME_INTERVAL_DEFAULT_MAX.
-                    If CInt(txtTimeInterval.Text) >= 10 And CInt(txtTimeInterval.Text) <= TIME_INTERVAL_DEFAULT_MAX Then
+                    If CInt(txtTimeInterval.Text) >= TIME_INTERVAL_DEFAULT_MIN And CInt(txtTimeInterval.Text) <= TIME_INTERVAL_DEFAULT_MAX Then
                         G_RegInfo.intSysBackupTimeinterval = CInt(txtTimeInterval.Text)
                         m_blnClose = False
                     Else
