@@ -87,8 +87,7 @@ Partial Public Class FrmReceiptData
     Private Function getStrToDouble(ByVal value As Object) As Double
         If value = Nothing Then Return 0
         ' Non-numeric text throws here.
-        Dim count As Double = Double.Parse(value)
-        Return count
+        Return Double.Parse(value)
     End Function
  
 
