@@ -98,24 +98,24 @@ namespace C1.ZenraFen
 
 			Byte[] bUnicode = Encoding.Unicode.GetBytes(value);
 			Byte[] bDefault = Encoding.Default.GetBytes(value);
-			bool unicode = false;
+			bool compressed = false;
 
 			// The 8-bit form is chosen only when every character becomes one Default byte equal to
 			// its UTF-16 low byte, with a zero high byte. It is then written with flag 0; full
 			// UTF-16 is written with flag 1.
 			if (bUnicode.Length == 2 * bDefault.Length)
 			{
-				unicode = true;
-				for (int i = 0; i < bDefault.Length && unicode != false; i++)
+				compressed = true;
+				for (int i = 0; i < bDefault.Length && compressed != false; i++)
 				{
 					if (bUnicode[2 * i] != bDefault[i] || bUnicode[2 * i + 1] != 0)
 					{
-						unicode = false;
+						compressed = false;
 					}
 				}
 			}
 
-			Byte[] bytes = unicode ? bDefault : bUnicode;
+			Byte[] bytes = compressed ? bDefault : bUnicode;
 
 			// break up into CONTINUE records:
 			int recordSize = (byteLength ? 1 : 2) + bytes.Length + 1;
@@ -153,7 +153,7 @@ namespace C1.ZenraFen
 				}
 
 				int chunkSize = Math.Min(maxSize, bytes.Length - offset);
-				_bw.Write(unicode ? (byte)0 : (byte)1);
+				_bw.Write(compressed ? (byte)0 : (byte)1);
 				_bw.Write(bytes, offset, chunkSize);
 			}
 		}
