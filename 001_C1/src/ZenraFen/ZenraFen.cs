@@ -465,9 +465,9 @@ namespace C1.ZenraFen
 			for (int i = 0; i < 10; i++)
 			{
 				// compare against previous result and return when it's unchanged.
-				long newTotalMemory = totalMemory;
+				long previousTotalMemory = totalMemory;
 				totalMemory = GC.GetTotalMemory(true);
-				if (totalMemory == newTotalMemory)
+				if (totalMemory == previousTotalMemory)
 					return;
 			}
 		}
