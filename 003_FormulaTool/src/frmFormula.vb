@@ -500,7 +500,7 @@ err1:
 
             '如果m_alsValues是空，则清除在Formula.mdb中相应的公式定义
             If m_alsValues Is Nothing Then
-                MsgBox("该公式无效！", DEF_FDSTR_MAXLEN64, "公式错误")
+                MsgBox("该公式无效！", MsgBoxStyle.Information, "公式错误")
                 FTRow = m_dsFormula.Tables("FML_FormulaTable(FT)").Rows.Find(c1fgFormulaView.Item(c1fgFormulaView.Row, 5))
                 If FTRow IsNot Nothing Then
                     FTRow("FTFormula") = ""
