@@ -1225,7 +1225,7 @@ err:
         Dim strFMLName As String            '粘贴公式名称
         Dim tmpPasteRow As DataRow          '粘贴的数据行
         Dim tmpGUID As Guid
-        Dim tmpFTID As Guid
+        Dim tmpGTID As Guid
 
         '对类型为分组的行进行粘贴处理
         If c1fgFormulaView.Rows(intEditRow)(6) = 1 Then
@@ -1250,14 +1250,14 @@ err:
             Dim tmpOrder As Integer = tmpDataView.Count
 
             tmpPasteRow = m_dsFormula.Tables("FML_GroupingTable(GT)").NewRow
-            tmpFTID = Guid.NewGuid()
-            tmpPasteRow("GTUID") = tmpFTID                                                  '分组ID 
+            tmpGTID = Guid.NewGuid()
+            tmpPasteRow("GTUID") = tmpGTID                                                  '分组ID 
             tmpPasteRow("GTGroupName") = strFMLName                                         '分组名称
             tmpPasteRow("GTGroupRemark") = Trim(DataOperate.CString(c1fgFormulaView.Item(intEditRow, 4), ""))     '分组说明
             tmpPasteRow("Order") = tmpOrder + 1
             m_dsFormula.Tables("FML_GroupingTable(GT)").Rows.Add(tmpPasteRow)
 
-            c1fgFormulaView.Item(intEditRow, 0) = tmpFTID
+            c1fgFormulaView.Item(intEditRow, 0) = tmpGTID
             c1fgFormulaView.Item(intEditRow, 2) = strFMLName
             c1fgFormulaView.Item(intEditRow, 7) = tmpPasteRow("Order")
             tmpPasteRow = Nothing
@@ -1270,13 +1270,13 @@ err:
             ' formula goes to the end of that group.
             For k = intEditRow - 1 To 2 Step -1
                 If Not c1fgFormulaView.Item(k, 0) Is Nothing Then
-                    tmpFTID = c1fgFormulaView.Item(k, 0)
+                    tmpGTID = c1fgFormulaView.Item(k, 0)
                     Exit For
                 End If
             Next
 
             Dim tmpData As DataRow()
-            tmpData = m_dsFormula.Tables("FML_FormulaTable(FT)").Select("GTUID='" & tmpFTID.ToString & "'")      '查找组下面的公式，保存在数组中    
+            tmpData = m_dsFormula.Tables("FML_FormulaTable(FT)").Select("GTUID='" & tmpGTID.ToString & "'")      '查找组下面的公式，保存在数组中    
             Dim tmpOrder As Integer = tmpData.Length
 
             tmpPasteRow = m_dsFormula.Tables("FML_FormulaTable(FT)").NewRow
@@ -1285,11 +1285,11 @@ err:
             tmpPasteRow("FTFormulaName") = Trim(DataOperate.CString(c1fgFormulaView.Item(intEditRow, 2), ""))       '公式名称
             tmpPasteRow("FTFormula") = Trim(DataOperate.CString(c1fgFormulaView.Item(intEditRow, 3), ""))           '公式定义
             tmpPasteRow("FTFormulaRemark") = Trim(DataOperate.CString(c1fgFormulaView.Item(intEditRow, 4), ""))     '公式说明
-            tmpPasteRow("GTUID") = tmpFTID                                                               '分组ID
+            tmpPasteRow("GTUID") = tmpGTID                                                               '分组ID
             tmpPasteRow("Order") = tmpOrder + 1                                                          '分组序号
             m_dsFormula.Tables("FML_FormulaTable(FT)").Rows.Add(tmpPasteRow)
 
-            c1fgFormulaView.Item(intEditRow, 0) = tmpFTID
+            c1fgFormulaView.Item(intEditRow, 0) = tmpGTID
             c1fgFormulaView.Item(intEditRow, 5) = tmpGUID
             c1fgFormulaView.Item(intEditRow, 7) = tmpPasteRow("Order")
             c1fgFormulaView.Rows(intEditRow).Node.Level = 1
@@ -1310,14 +1310,14 @@ err:
             Dim tmpOrder As Integer = tmpDataView.Count
 
             tmpPasteRow = m_dsFormula.Tables("FML_GroupingTable(GT)").NewRow
-            tmpFTID = Guid.NewGuid()
-            tmpPasteRow("GTUID") = tmpFTID                                                  '分组ID 
+            tmpGTID = Guid.NewGuid()
+            tmpPasteRow("GTUID") = tmpGTID                                                  '分组ID 
             tmpPasteRow("GTGroupName") = strFMLName                                         '分组名称
             tmpPasteRow("GTGroupRemark") = Trim(DataOperate.CString(c1fgFormulaView.Item(intEditRow, 4), ""))     '分组说明
             tmpPasteRow("Order") = tmpOrder + 1                  '分组序号
             m_dsFormula.Tables("FML_GroupingTable(GT)").Rows.Add(tmpPasteRow)
 
-            c1fgFormulaView.Item(intEditRow, 0) = tmpFTID
+            c1fgFormulaView.Item(intEditRow, 0) = tmpGTID
             c1fgFormulaView.Item(intEditRow, 2) = strFMLName
             c1fgFormulaView.Item(intEditRow, 7) = tmpPasteRow("Order")
             tmpPasteRow = Nothing
