@@ -188,7 +188,7 @@ Module DataOperate
     Public Function CheckFormula(ByVal strFormula As String) As Boolean
 
         Dim alVar As System.Collections.ArrayList
-        Dim alNull As System.Collections.ArrayList
+        Dim alVarNames As System.Collections.ArrayList
         Dim bResult As Boolean
         Dim lp As New ExpressionParser.Expression.ExpressionParser()
 
@@ -252,12 +252,12 @@ Module DataOperate
             End If
 
             ' Variables are read from the formula before any "=" prefix is added.
-            alNull = lp.GetVariables(strFormula)
+            alVarNames = lp.GetVariables(strFormula)
 
-            If Not alNull Is Nothing Then
+            If Not alVarNames Is Nothing Then
                 ' One value of 1 per variable, so evaluation can run without real data; a formula
                 ' with three variables gets [1, 1, 1].
-                For i = 0 To alNull.Count - 1
+                For i = 0 To alVarNames.Count - 1
                     alVar.Add(1)
                 Next
             End If
