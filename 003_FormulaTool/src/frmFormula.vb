@@ -19,7 +19,7 @@ Public Class frmFormula
     Private m_CopyRow As Integer                        '保存复制的行数
     Private m_sign As Integer
     Private m_AddFTNum As Integer                       '有增加新公式时自动加1
-    Private m_alsValues As ArrayList = New ArrayList    '保存计算所需参数
+    Private m_alsVariables As ArrayList = New ArrayList    '保存计算所需参数
     Dim intWindowWidth As Integer                      '窗口宽度
     Dim intPanelWidth As Integer                       '面板宽度
     Dim m_Row As Integer                                '公式所包含的参数个数
@@ -151,15 +151,15 @@ Public Class frmFormula
         expr = New ExpressionParser.Expression.ExpressionParser
         values = New ArrayList
 
-        ' Evaluate receives values as a plain list, so its order must follow m_alsValues. A name
+        ' Evaluate receives values as a plain list, so its order must follow m_alsVariables. A name
         ' that occurs twice takes its value from the first parameter row with that name.
-        While i <= m_alsValues.Count - 1
+        While i <= m_alsVariables.Count - 1
             Try
                 If (IsNumeric(c1fgCompute.Item(n, 2))) Then
                     Dim m As Integer = 1
                     If m < n Then
                         For m = 1 To n
-                            If m_alsValues(i) = c1fgCompute.Item(m, 1) Then
+                            If m_alsVariables(i) = c1fgCompute.Item(m, 1) Then
                                 values.Add(c1fgCompute.Item(m, 2))   '保存计算所需的值
                                 GoTo except
                             End If
@@ -234,25 +234,25 @@ except:
                 m_sign = 0
 
                 expr = New ExpressionParser.Expression.ExpressionParser
-                m_alsValues = expr.GetVariables(txtFormula.Text)            '加载公式所包含的参数，保存在m_alsValues中
+                m_alsVariables = expr.GetVariables(txtFormula.Text)            '加载公式所包含的参数，保存在m_alsVariables中
 
                 '控制对Compute表格的修改不触发事件
-                If m_alsValues.Count > 0 Then
+                If m_alsVariables.Count > 0 Then
                     ' Each distinct name gets one parameter row, with a default value of 0. The
                     ' formula a+b*a gives row 1 a, row 2 b, and m_Row = 2.
                     j = 1
-                    For i = 0 To m_alsValues.Count - 1
+                    For i = 0 To m_alsVariables.Count - 1
                         m_sign = 1
                         Dim n As Integer = 1
                         If n < j Then
                             For n = 1 To j - 1
-                                If c1fgCompute.Item(n, 1) = m_alsValues(i) Then
+                                If c1fgCompute.Item(n, 1) = m_alsVariables(i) Then
                                     GoTo err
                                 End If
                             Next
                         End If
                         c1fgCompute.Item(j, 0) = j
-                        c1fgCompute.Item(j, 1) = m_alsValues(i)
+                        c1fgCompute.Item(j, 1) = m_alsVariables(i)
                         c1fgCompute.Item(j, 2) = 0
                         j = j + 1
 err:
@@ -273,23 +273,23 @@ err:
                 m_sign = 0
 
                 expr = New ExpressionParser.Expression.ExpressionParser
-                m_alsValues = expr.GetVariables(txtFormula.Text)            '加载公式所包含的参数，保存在m_alsValues中
+                m_alsVariables = expr.GetVariables(txtFormula.Text)            '加载公式所包含的参数，保存在m_alsVariables中
 
                 '控制对Compute表格的修改不触发事件
-                If m_alsValues.Count > 0 Then
+                If m_alsVariables.Count > 0 Then
                     j = 1
-                    For i = 0 To m_alsValues.Count - 1
+                    For i = 0 To m_alsVariables.Count - 1
                         m_sign = 1
                         Dim n As Integer = 1
                         If n < j Then
                             For n = 1 To j - 1
-                                If c1fgCompute.Item(n, 1) = m_alsValues(i) Then
+                                If c1fgCompute.Item(n, 1) = m_alsVariables(i) Then
                                     GoTo err1
                                 End If
                             Next
                         End If
                         c1fgCompute.Item(j, 0) = j
-                        c1fgCompute.Item(j, 1) = m_alsValues(i)
+                        c1fgCompute.Item(j, 1) = m_alsVariables(i)
                         c1fgCompute.Item(j, 2) = 0
                         j = j + 1
 err1:
@@ -496,10 +496,10 @@ err1:
 
             Dim expr As ExpressionParser.Expression.ExpressionParser
             expr = New ExpressionParser.Expression.ExpressionParser
-            m_alsValues = expr.GetVariables(txtFormula.Text)            '加载公式所包含的参数，保存在m_alsValues中
+            m_alsVariables = expr.GetVariables(txtFormula.Text)            '加载公式所包含的参数，保存在m_alsVariables中
 
-            '如果m_alsValues是空，则清除在Formula.mdb中相应的公式定义
-            If m_alsValues Is Nothing Then
+            '如果m_alsVariables是空，则清除在Formula.mdb中相应的公式定义
+            If m_alsVariables Is Nothing Then
                 MsgBox("该公式无效！", MsgBoxStyle.Information, "公式错误")
                 FTRow = m_dsFormula.Tables("FML_FormulaTable(FT)").Rows.Find(c1fgFormulaView.Item(c1fgFormulaView.Row, 5))
                 If FTRow IsNot Nothing Then
@@ -512,20 +512,20 @@ err1:
             End If
 
             '控制对Compute表格的修改不触发事件
-            If m_alsValues.Count > 0 Then
+            If m_alsVariables.Count > 0 Then
                 j = 1
-                For i = 0 To m_alsValues.Count - 1
+                For i = 0 To m_alsVariables.Count - 1
                     m_sign = 1
                     Dim n As Integer = 1
                     If n < j Then
                         For n = 1 To j - 1
-                            If c1fgCompute.Item(n, 1) = m_alsValues(i) Then
+                            If c1fgCompute.Item(n, 1) = m_alsVariables(i) Then
                                 GoTo err
                             End If
                         Next
                     End If
                     c1fgCompute.Item(j, 0) = j
-                    c1fgCompute.Item(j, 1) = m_alsValues(i)
+                    c1fgCompute.Item(j, 1) = m_alsVariables(i)
                     c1fgCompute.Item(j, 2) = 0
                     j = j + 1
 err:
