@@ -30,8 +30,8 @@ Public Class frmDefineDialog
         SetstructFunc()
         Dim i As Integer
         DataOperate.Initialize(Me.c1fgVariable, 49, 2, 1, 1, 20, 0)
-        DataOperate.SetColData(Me.c1fgVariable, 0, "序号", 30, 2, "", "", False, True, True)
-        DataOperate.SetColData(Me.c1fgVariable, 1, "变量名称", 220, 8, "", "", False, False, False)
+        DataOperate.SetColData(Me.c1fgVariable, 0, "序号", 30, DataOperate.CELL_NUMBER, "", "", False, True, True)
+        DataOperate.SetColData(Me.c1fgVariable, 1, "变量名称", 220, DataOperate.CELL_TEXTSTRING, "", "", False, False, False)
         Me.Label3.ForeColor = Color.Black
         For i = 1 To Me.c1fgVariable.Rows.Count - 1
             Me.c1fgVariable(i, 0) = i

@@ -53,20 +53,20 @@ Public Class frmFormula
         ' Grid column layout used by number everywhere: 0 GTUID, 1 marker, 2 name, 3 definition, 4
         ' remark, 5 FTUID, 6 kind (1 group, 2 formula), 7 position within its level. Width-0
         ' columns stay hidden.
-        SetColData(c1fgFormulaView, 0, "GTUID", 0, 9, "", "", False, False, False)           'Order表格默认的行号
-        SetColData(c1fgFormulaView, 1, "", 20, 9, "", "", False, True, True)                           '标识列
-        SetColData(c1fgFormulaView, 2, "名称", 100, 8, "", "", True, False, False)            '名称列
-        SetColData(c1fgFormulaView, 3, "定义", 100, 8, "", "", False, False, False)           '定义列
-        SetColData(c1fgFormulaView, 4, "说明", 120, 8, "", "", False, False, False)          '说明列
-        SetColData(c1fgFormulaView, 5, "FTUID", 0, 9, "", "", False, False, False)           'Order表格默认的行号
-        SetColData(c1fgFormulaView, 6, "标识", 0, 2, "", "", False, False, False)           '标识列（1表示分组，2表示公式）
-        SetColData(c1fgFormulaView, 7, "序号", 0, 2, "", "", False, False, False)           '序号列（指示一个分组或公式在同组中的排列位置）
+        SetColData(c1fgFormulaView, 0, "GTUID", 0, CELL_OBJECT, "", "", False, False, False)           'Order表格默认的行号
+        SetColData(c1fgFormulaView, 1, "", 20, CELL_OBJECT, "", "", False, True, True)                           '标识列
+        SetColData(c1fgFormulaView, 2, "名称", 100, CELL_TEXTSTRING, "", "", True, False, False)            '名称列
+        SetColData(c1fgFormulaView, 3, "定义", 100, CELL_TEXTSTRING, "", "", False, False, False)           '定义列
+        SetColData(c1fgFormulaView, 4, "说明", 120, CELL_TEXTSTRING, "", "", False, False, False)          '说明列
+        SetColData(c1fgFormulaView, 5, "FTUID", 0, CELL_OBJECT, "", "", False, False, False)           'Order表格默认的行号
+        SetColData(c1fgFormulaView, 6, "标识", 0, CELL_NUMBER, "", "", False, False, False)           '标识列（1表示分组，2表示公式）
+        SetColData(c1fgFormulaView, 7, "序号", 0, CELL_NUMBER, "", "", False, False, False)           '序号列（指示一个分组或公式在同组中的排列位置）
 
         '对公式计算表格进行格式化
         Initialize(c1fgCompute, 30, 3, 1, 1, 30, 0)
-        SetColData(c1fgCompute, 0, "序号", 30, 8, "", "", False, True, True)              '编号列
-        SetColData(c1fgCompute, 1, "参数名称", 100, 8, "", "", False, True, True)                 '参数名称列
-        SetColData(c1fgCompute, 2, "参数设定值", 100, 8, "", "", False, False, False)             '参数设定值列
+        SetColData(c1fgCompute, 0, "序号", 30, CELL_TEXTSTRING, "", "", False, True, True)              '编号列
+        SetColData(c1fgCompute, 1, "参数名称", 100, CELL_TEXTSTRING, "", "", False, True, True)                 '参数名称列
+        SetColData(c1fgCompute, 2, "参数设定值", 100, CELL_TEXTSTRING, "", "", False, False, False)             '参数设定值列
 
         '加载财务数据库中所有的公式，保存在dsFormula数据集中
         If File.Exists(Directory.GetCurrentDirectory + "\Formula.mdb") = True Then
