@@ -46,24 +46,24 @@ Public Class frmFormula
         intPanelWidth = Panelleft.Width
 
         '对公式列表进行格式化
-        Initialize(c1fgFormulaView, 50, 8, 1, 2, 30, 0)
+        Initialize(c1fgFormulaView, 50, 8, 1, 2, HEAD_CELL_HEIGHT, 0)
         ' Set to 1 so the column setup does not reach CellChanged. ShowDBFML_Group_Formula resets
         ' it to 0 when it finishes.
         m_sign = 1
         ' Grid column layout used by number everywhere: 0 GTUID, 1 marker, 2 name, 3 definition, 4
         ' remark, 5 FTUID, 6 kind (1 group, 2 formula), 7 position within its level. Width-0
         ' columns stay hidden.
-        SetColData(c1fgFormulaView, 0, "GTUID", 0, CELL_OBJECT, "", "", False, False, False)           'Order表格默认的行号
+        SetColData(c1fgFormulaView, 0, "GTUID", HIDE_COLUMN_WIDTH, CELL_OBJECT, "", "", False, False, False)           'Order表格默认的行号
         SetColData(c1fgFormulaView, 1, "", 20, CELL_OBJECT, "", "", False, True, True)                           '标识列
         SetColData(c1fgFormulaView, 2, "名称", 100, CELL_TEXTSTRING, "", "", True, False, False)            '名称列
         SetColData(c1fgFormulaView, 3, "定义", 100, CELL_TEXTSTRING, "", "", False, False, False)           '定义列
         SetColData(c1fgFormulaView, 4, "说明", 120, CELL_TEXTSTRING, "", "", False, False, False)          '说明列
-        SetColData(c1fgFormulaView, 5, "FTUID", 0, CELL_OBJECT, "", "", False, False, False)           'Order表格默认的行号
-        SetColData(c1fgFormulaView, 6, "标识", 0, CELL_NUMBER, "", "", False, False, False)           '标识列（1表示分组，2表示公式）
-        SetColData(c1fgFormulaView, 7, "序号", 0, CELL_NUMBER, "", "", False, False, False)           '序号列（指示一个分组或公式在同组中的排列位置）
+        SetColData(c1fgFormulaView, 5, "FTUID", HIDE_COLUMN_WIDTH, CELL_OBJECT, "", "", False, False, False)           'Order表格默认的行号
+        SetColData(c1fgFormulaView, 6, "标识", HIDE_COLUMN_WIDTH, CELL_NUMBER, "", "", False, False, False)           '标识列（1表示分组，2表示公式）
+        SetColData(c1fgFormulaView, 7, "序号", HIDE_COLUMN_WIDTH, CELL_NUMBER, "", "", False, False, False)           '序号列（指示一个分组或公式在同组中的排列位置）
 
         '对公式计算表格进行格式化
-        Initialize(c1fgCompute, 30, 3, 1, 1, 30, 0)
+        Initialize(c1fgCompute, 30, 3, 1, 1, HEAD_CELL_HEIGHT, 0)
         SetColData(c1fgCompute, 0, "序号", 30, CELL_TEXTSTRING, "", "", False, True, True)              '编号列
         SetColData(c1fgCompute, 1, "参数名称", 100, CELL_TEXTSTRING, "", "", False, True, True)                 '参数名称列
         SetColData(c1fgCompute, 2, "参数设定值", 100, CELL_TEXTSTRING, "", "", False, False, False)             '参数设定值列
