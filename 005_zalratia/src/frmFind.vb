@@ -57,8 +57,8 @@ Public Class frmFind
         ' find-kind items are ordered the same way to match FIND_ROW/FIND_COL.
         cmbDirect.Items.Add((CMB_DIRECT_DOWN))
         cmbDirect.Items.Add((CMB_DIRECT_UP))
-        m_iFindKind = 0
-        m_iDirect = 0
+        m_iFindKind = FIND_ROW
+        m_iDirect = DIRECT_DOWN
         m_bCellCompare = False
         cmbFindKind.SelectedIndex = m_iFindKind
         cmbDirect.SelectedIndex = m_iDirect
@@ -155,7 +155,7 @@ Public Class frmFind
         Dim strText As String
         Dim iCol As Integer, iRow As Integer, iInc As Integer
 
-        If 0 = m_iDirect Then
+        If DIRECT_DOWN = m_iDirect Then
             iInc = 1
         Else
             iInc = -1
@@ -167,7 +167,7 @@ Public Class frmFind
         ' Each pass first steps one cell, so the current cell is checked last. A full lap with no
         ' match ends at the check below with 1 returned.
         Do While Not bFindSuss
-            If 0 = m_iFindKind Then
+            If FIND_ROW = m_iFindKind Then
                 ' Row 0 and column 0 are skipped and wrap to the far edge. With 4 columns,
                 ' scanning down from (2,3) goes to col 4, which is past Cols.Count-1 = 3, so the
                 ' scan moves to (3,1).
@@ -185,7 +185,7 @@ Public Class frmFind
                         iRow = 1
                     End If
                 End If
-            ElseIf 1 = m_iFindKind Then
+            ElseIf FIND_COL = m_iFindKind Then
                 iRow = iRow + iInc
                 If iRow = 0 Then
                     iRow = m_FlexGird.Rows.Count - 1
