@@ -71,10 +71,10 @@ Public Class frmMain
             ' The database and its tables are built only when the file is missing. If table
             ' creation fails, the form is left with no grid setup and no data.
             Dim cls As New clsAccessDB(strDeviceInfoDB)
-            If NewDB(strDeviceInfoDB, dsTmp, True) = 0 Then
+            If NewDB(strDeviceInfoDB, dsTmp, True) = RET_SUCCESS Then
                 Call AddBasicTables(dsTmp)
                 dsTmp.AcceptChanges()
-                If cls.CreateTable(dsTmp) <> 0 Then
+                If cls.CreateTable(dsTmp) <> RET_SUCCESS Then
                     MsgBox("创建数据表错误")
                     Exit Sub
                 End If
@@ -242,7 +242,7 @@ Public Class frmMain
 
             ' When nothing is pending, no save is attempted.
             If Not m_grdtbl.GetChanges() Is Nothing Then
-                If SavePrj(strDeviceInfo, m_grdtbl) <> 0 Then
+                If SavePrj(strDeviceInfo, m_grdtbl) <> RET_SUCCESS Then
                     MsgBox("保存记录失败！", MsgBoxStyle.OkOnly, "提示！")
                     Exit Sub
                 Else
@@ -276,7 +276,7 @@ Public Class frmMain
                 Dim result As DialogResult
                 result = MessageBox.Show("数据已更改，是否保存？！", "提示", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
                 If result = DialogResult.Yes Then
-                    If SavePrj(strDeviceInfo, m_grdtbl) <> 0 Then
+                    If SavePrj(strDeviceInfo, m_grdtbl) <> RET_SUCCESS Then
                         MessageBox.Show("保存记录失败！", "提示", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                         Exit Sub
                     Else
@@ -381,14 +381,14 @@ Public Class frmMain
         Dim sql As String = "SELECT * FROM [设备价格信息]"
 
         dtflxtbl = New DataTable(strDeviceInfo)
-        If (data.GetData(sql, dtflxtbl, True) <> 0) Then
+        If (data.GetData(sql, dtflxtbl, True) <> RET_SUCCESS) Then
             MessageBox.Show("读取" + strDeviceInfo + "出错！！", "警告", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1, MessageBoxOptions.ServiceNotification)
-            Return 1
+            Return RET_FAILED
         End If
 
         ' Renamed only after a successful load.
         dtflxtbl.TableName = "设备价格信息"
-        Return 0
+        Return RET_SUCCESS
 
     End Function
 
@@ -503,7 +503,7 @@ Public Class frmMain
             If result = DialogResult.Cancel Then
                 e.Cancel = True
             ElseIf result = DialogResult.Yes Then
-                If SavePrj(strDeviceInfo, m_grdtbl) <> 0 Then
+                If SavePrj(strDeviceInfo, m_grdtbl) <> RET_SUCCESS Then
                     MessageBox.Show("保存记录失败！", "提示", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                     Exit Sub
                 Else
@@ -536,7 +536,7 @@ Public Class frmMain
                 Dim result As DialogResult
                 result = MessageBox.Show("数据已更改，是否保存？！", "提示", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
                 If result = DialogResult.Yes Then
-                    If SavePrj(strDeviceInfo, m_grdtbl) <> 0 Then
+                    If SavePrj(strDeviceInfo, m_grdtbl) <> RET_SUCCESS Then
                         MessageBox.Show("保存记录失败！", "提示", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                         Exit Sub
                     Else
