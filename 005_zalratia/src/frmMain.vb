@@ -191,8 +191,8 @@ Public Class frmMain
 
         rowNew = m_grdtbl.NewRow()
         Try
-            ' A result of 1 is DialogResult.OK. Any other result adds nothing.
-            If frmInput.ShowDialog = 1 Then
+            ' Any result other than OK adds nothing.
+            If frmInput.ShowDialog = DialogResult.OK Then
                 arycP = CType(frmInput.AllData, String())
                 Dim iNewRow As Integer = Math.Max(C1FlexGrid1.Row, 1)
                 If C1FlexGrid1.Rows.Count > 1 Then
@@ -470,7 +470,7 @@ Public Class frmMain
 
         frmInput.AllData = arycP
 
-        If frmInput.ShowDialog() = 1 Then
+        If frmInput.ShowDialog() = DialogResult.OK Then
             arycP = CType(frmInput.AllData, String())
             If frmInput.IsTextChanged = False Then
                 Exit Sub
