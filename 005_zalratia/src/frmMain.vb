@@ -330,11 +330,11 @@ Public Class frmMain
 
         '如果grid中有条记录可供替换时
         If (C1FlexGrid1.Rows.Count > 1) Then
-            Dim myTable As frmFind = New frmFind
+            Dim dlgFind As frmFind = New frmFind
             m_bReplace = True
-            Call myTable.ShowDialog(C1FlexGrid1, True)
+            Call dlgFind.ShowDialog(C1FlexGrid1, True)
             m_bReplace = False
-            myTable.Dispose()
+            dlgFind.Dispose()
         Else
             MsgBox("无记录可以供替换！", MsgBoxStyle.OkOnly, "提示！")
         End If
