@@ -23,9 +23,9 @@ Module basGetIndustryID
     Public Function GetIndustryID(ByVal strIndustryNm As String, ByVal Industry As Boolean) As String
 
         Dim objDataSet As New DataSet
-        Dim mype As ArrayList
+        Dim alTableNames As ArrayList
         Dim strIndustryID As String
-        mype = New ArrayList()
+        alTableNames = New ArrayList()
         Dim objdataview As DataView = New DataView
 
 
@@ -34,12 +34,12 @@ Module basGetIndustryID
             If Industry = True Then
                 ' The table name requested here must match the one read back from objDataSet
                 ' below.
-                mype.Add("行业表")
+                alTableNames.Add("行业表")
             Else
-                mype.Add("分类表")
+                alTableNames.Add("分类表")
             End If
             ' Only a return of 0 binds the view to the loaded table.
-            If (basDBInOut.GetTableData(basGlobalConst.strGBInfo, objDataSet, mype) = 0) Then
+            If (basDBInOut.GetTableData(basGlobalConst.strGBInfo, objDataSet, alTableNames) = 0) Then
                 With objdataview
                     If Industry = True Then
                         .Table = objDataSet.Tables("行业表")
