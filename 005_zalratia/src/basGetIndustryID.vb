@@ -38,8 +38,8 @@ Module basGetIndustryID
             Else
                 alTableNames.Add("分类表")
             End If
-            ' Only a return of 0 binds the view to the loaded table.
-            If (basDBInOut.GetTableData(basGlobalConst.strGBInfo, objDataSet, alTableNames) = 0) Then
+            ' Only RET_SUCCESS binds the view to the loaded table.
+            If (basDBInOut.GetTableData(basGlobalConst.strGBInfo, objDataSet, alTableNames) = RET_SUCCESS) Then
                 With objdataview
                     If Industry = True Then
                         .Table = objDataSet.Tables("行业表")
