@@ -163,9 +163,9 @@ Public Class frmAttach
                         If blnExit = IO.File.Exists(strFileSavePath) Then
                             IO.File.Copy(strFileNamePath, strFileSavePath)
                             With cfgAttach.Rows.Add()
-                                .Item(0) = .Index
-                                .Item(1) = iFileName
-                                .Item(2) = dtNow
+                                .Item(GRID_NO) = .Index
+                                .Item(GRID_NAME) = iFileName
+                                .Item(GRID_DATE) = dtNow
                             End With
                         Else
                             Dim dlgRslt As DialogResult
@@ -178,9 +178,9 @@ Public Class frmAttach
                                 ' is added below.
                                 intIndex = cfgAttach.Rows.Count - 1
                                 While intIndex > 0
-                                    If cfgAttach.GetData(intIndex, 1) = iFileName Then
+                                    If cfgAttach.GetData(intIndex, GRID_NAME) = iFileName Then
                                         With cfgAttach.Rows(intIndex)
-                                            .Item(2) = dtNow
+                                            .Item(GRID_DATE) = dtNow
                                             blnCopy = True
                                         End With
                                         Exit While
@@ -189,9 +189,9 @@ Public Class frmAttach
                                 End While
                                 If blnCopy = False Then
                                     With cfgAttach.Rows.Add()
-                                        .Item(0) = .Index
-                                        .Item(1) = iFileName
-                                        .Item(2) = dtNow
+                                        .Item(GRID_NO) = .Index
+                                        .Item(GRID_NAME) = iFileName
+                                        .Item(GRID_DATE) = dtNow
                                     End With
                                 End If
                             End If
@@ -205,15 +205,15 @@ Public Class frmAttach
                     ' only a data row passes.
                     If cfgAttach.Row > intCount Then
                         intIndex = cfgAttach.Row
-                        sFileName = cfgAttach.GetData(intIndex, 1)
+                        sFileName = cfgAttach.GetData(intIndex, GRID_NAME)
                         objProjectInfo = New System.Diagnostics.ProcessStartInfo
                         intIndex = cfgAttach.Rows.Count - 1
                         If blnExit <> IO.File.Exists(IO.Path.Combine(strFileSavePath, sFileName)) Then
                             While intIndex > 0
-                                If cfgAttach.GetData(intIndex, 1) = sFileName Then
+                                If cfgAttach.GetData(intIndex, GRID_NAME) = sFileName Then
                                     With cfgAttach.Rows(intIndex)
-                                        .Item(2) = dtNow
-                                        .Item(3) = ""
+                                        .Item(GRID_DATE) = dtNow
+                                        .Item(GRID_DESCRIBE) = ""
                                     End With
                                     Exit While
                                 End If
@@ -238,7 +238,7 @@ Public Class frmAttach
                         Dim dlgRslt As DialogResult
                         Dim item As C1.Win.C1FlexGrid.Row
 
-                        sFileName = cfgAttach.GetData(intIndex, 1)
+                        sFileName = cfgAttach.GetData(intIndex, GRID_NAME)
                         sFileName = RTrim(sFileName)
                         dlgRslt = MessageBox.Show("确实要删除" & sFileName & "吗？请确定" & sFileName & "现在没有被其他程序使用！", MESSENGE_TITLE_CULE, MessageBoxButtons.YesNo, MessageBoxIcon.Information, MessageBoxDefaultButton.Button2)
                         If dlgRslt = DialogResult.Yes Then
@@ -258,7 +258,7 @@ Public Class frmAttach
                                 ' rows 2 and 3, numbered 2 and 3.
                                 While intIndex < intCount
                                     item = cfgAttach.Rows(intIndex)
-                                    item.Item((0)) -= 1
+                                    item.Item(GRID_NO) -= 1
                                     intIndex += 1
                                 End While
                             Catch ex As Exception
@@ -295,7 +295,7 @@ Public Class frmAttach
 
         intCol = e.Col
         If blnCell Then
-            If intCol <> 0 Then
+            If intCol <> GRID_NO Then
                 ' Find looks up the primary key of m_dtAttach, which is matched against the grid
                 ' row index.
                 m_drAttach = m_dtAttach.Rows.Find(e.Row)
@@ -334,7 +334,7 @@ Public Class frmAttach
 
         ' Only a double-click on the name column opens the file. Other columns stay editable or
         ' inert.
-        If intCol = 1 Then
+        If intCol = GRID_NAME Then
             Try
                 sFileName = cfgAttach.GetData(intIndex, intCol)
 
@@ -345,10 +345,10 @@ Public Class frmAttach
                 intIndex = cfgAttach.Rows.Count - 1
                 If IO.File.Exists(IO.Path.Combine(strFileSavePath, sFileName)) Then
                     While intIndex > 0
-                        If cfgAttach.GetData(intIndex, 1) = sFileName Then
+                        If cfgAttach.GetData(intIndex, GRID_NAME) = sFileName Then
                             With cfgAttach.Rows(intIndex)
-                                .Item(2) = dtNow
-                                .Item(3) = ""
+                                .Item(GRID_DATE) = dtNow
+                                .Item(GRID_DESCRIBE) = ""
                             End With
                             Exit While
                         End If
