@@ -768,7 +768,7 @@ Module basAdjustCurPrjData
 											
 											' If the formula text does not convert to Double, the
 											' exception is swallowed and the cell keeps its old
-											' value; dates at 718 behave the same.
+											' value; dates (Case 7) behave the same.
 											Try 
 												rowsDestination(0).Item(Trim(CString(rowFD.Item("FDName"), ""))) = CDbl(dvRE.Item(0).Row.Item("REFormula"))
 											Catch excInvalidCastException As System.InvalidCastException

@@ -127,7 +127,7 @@ Public Class frmAttach
 
     Private Sub frmAttach_Button_Click(ByVal intClick As Integer) Handles MyBase.Button_Click
         Dim sFileName As String
-        ' This local copy shadows the field. Combining the chosen file name into it at 232 changes
+        ' This local copy shadows the field. Combining the added file name into it changes
         ' only this call, not the project folder kept for later clicks.
         Dim strFileSavePath As String = Me.strFileSavePath
         Dim intIndex As Integer = 0
@@ -305,7 +305,7 @@ Public Class frmAttach
                 m_drAttach = m_dtAttach.Rows.Find(e.Row + 1)
             End If
             ' Writing column 0 of a fresh grid row first creates the data row keyed by that
-            ' number. That is why the adds at 236 and 259 set the number before the name and date.
+            ' number. That is why the adds of BTN_ADD set the number before the name and date.
             If m_drAttach Is Nothing Then
                 m_drAttach = m_dtAttach.NewRow
                 m_drAttach("ATTRowNo") = cfgAttach.GetData(e.Row, e.Col)
