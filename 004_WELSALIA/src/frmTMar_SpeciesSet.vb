@@ -51,7 +51,7 @@ Public Class frmTMar_SpeciesSet
         Dim guidSpeID As Guid
         ' When neither the cursor row nor the selection end has an ID, nothing is stored there, so
         ' grid deletion is switched off.
-        If cfgSJ_SpeciesList(cfgSJ_SpeciesList.Row, 1) Is Nothing And cfgSJ_SpeciesList(cfgSJ_SpeciesList.RowSel, 1) Is Nothing Then
+        If cfgSJ_SpeciesList(cfgSJ_SpeciesList.Row, FLEXGRID_COLUMN_MSUID) Is Nothing And cfgSJ_SpeciesList(cfgSJ_SpeciesList.RowSel, FLEXGRID_COLUMN_MSUID) Is Nothing Then
             cfgSJ_SpeciesList.AllowDelete = False
         Else
             If e.KeyCode = Keys.Delete Then

@@ -559,7 +559,7 @@ Public Class frmTrial_Market
         intRow = 1
         ' Column 0 of the "all species" row holds text rather than an id, so ShowObjectData sees
         ' it as filled and shows every object.
-        Me.cfgSJ_SpeciesList(intRow, 0) = SHOWALL_OBJECT
+        Me.cfgSJ_SpeciesList(intRow, FLEXGRID_COLUMN_MSUID) = SHOWALL_OBJECT
         Me.cfgSJ_SpeciesList(intRow, FLEXGRID_COLUMN_MSNAME) = SHOWALL_OBJECT
         Me.cfgSJ_SpeciesList.SetCellStyle(intRow, FLEXGRID_COLUMN_MSNAME, ctsShowCurrObj)
         Me.cfgSJ_SpeciesList.Rows(intRow).AllowEditing = False
@@ -603,7 +603,7 @@ Public Class frmTrial_Market
         ' ---------------------END OF DECLEAR----------------------
 
         ' Save row data in ds
-        If Me.cfgSJ_SpeciesList.Rows(iEditRow).Item(0) Is Nothing Then
+        If Me.cfgSJ_SpeciesList.Rows(iEditRow).Item(FLEXGRID_COLUMN_MSUID) Is Nothing Then
             strSpeName = RTrim(CType(Me.cfgSJ_SpeciesList.Rows(iEditRow).Item(FLEXGRID_COLUMN_MSNAME), String))
 
             If strSpeName = "" Then
@@ -627,14 +627,14 @@ Public Class frmTrial_Market
                     drCurr.Item("MSUID") = System.Guid.NewGuid()
                     ' The new id is written back to the grid, so the next edit of this row takes
                     ' the update path.
-                    Me.cfgSJ_SpeciesList.Rows(iEditRow).Item(0) = drCurr.Item("MSUID")
+                    Me.cfgSJ_SpeciesList.Rows(iEditRow).Item(FLEXGRID_COLUMN_MSUID) = drCurr.Item("MSUID")
                     drCurr.Item("MSName") = strSpeName
                     drCurr.Item("MSDescribe") = ""
                     m_dsSJ_SysInf.Tables("MAR_Species").Rows.Add(drCurr)
                 End If
             End If
         Else
-            guUID = CType(Me.cfgSJ_SpeciesList.Rows(iEditRow).Item(0), System.Guid)
+            guUID = CType(Me.cfgSJ_SpeciesList.Rows(iEditRow).Item(FLEXGRID_COLUMN_MSUID), System.Guid)
             ' Rows.Find requires MAR_Species to have a primary key. If no row is found, the edit
             ' is ignored.
             drUpdate = Me.m_dsSJ_SysInf.Tables("MAR_Species").Rows.Find(guUID)
@@ -750,12 +750,12 @@ Public Class frmTrial_Market
         End If
 
         If Me.cfgSJ_SpeciesList.Row > 0 Then
-            If Me.cfgSJ_SpeciesList(Me.cfgSJ_SpeciesList.Row, 0) IsNot Nothing Then
+            If Me.cfgSJ_SpeciesList(Me.cfgSJ_SpeciesList.Row, FLEXGRID_COLUMN_MSUID) IsNot Nothing Then
                 dvMO = New DataView(m_dsSJ_PrjInf.Tables("MAR_Objects"))
                 ' Row 1 is the "all species" entry and applies no filter.
                 If Me.cfgSJ_SpeciesList.Row = 1 Then
                 Else
-                    uidSpecies = CType(Me.cfgSJ_SpeciesList(Me.cfgSJ_SpeciesList.Row, 0), Guid)
+                    uidSpecies = CType(Me.cfgSJ_SpeciesList(Me.cfgSJ_SpeciesList.Row, FLEXGRID_COLUMN_MSUID), Guid)
                     dvMO.RowFilter = "MSUID='" & GetGuidString(uidSpecies) & "'"
                 End If
                 ' 数据装载
