@@ -927,9 +927,7 @@ Public Class frmReceiptsEdit
 
             intDataColNo = listTableValid.IndexOf(intColNo)
 
-            Dim strRet As String
-            strRet = ChangColNoToChar(intDataColNo)
-            Return strRet
+            Return ChangColNoToChar(intDataColNo)
         Else
             Return Nothing
         End If
