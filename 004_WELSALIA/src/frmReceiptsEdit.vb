@@ -1134,23 +1134,23 @@ Public Class frmReceiptsEdit
         ' again itself.
         m_CauseChange = CHANGED_CAUSE_LOADDATA
         If cfgTableName.Item(cfgTableName.Row, FLEXGRID_THREE_CELL) = TABLE_TYPE_MXB Then
-            cfgStruct.Cols(3).Width = 0
-            cfgStruct.Cols(5).Width = 0
-            cfgStruct.Cols(6).Width = 0
+            cfgStruct.Cols(FLEXGRID_THREE_CELL).Width = 0
+            cfgStruct.Cols(FLEXGRID_FIVE_CELL).Width = 0
+            cfgStruct.Cols(FLEXGRID_SIX_CELL).Width = 0
             cfgStruct.Item(0, FLEXGRID_FOUR_CELL) = "第N年(B)"
         ElseIf cfgTableName.Item(cfgTableName.Row, FLEXGRID_THREE_CELL) = TABLE_TYPE_ZJJS Then
-            cfgStruct.Cols(3).Width = 150
-            cfgStruct.Cols(5).Width = 100
-            cfgStruct.Cols(6).Width = 100
+            cfgStruct.Cols(FLEXGRID_THREE_CELL).Width = 150
+            cfgStruct.Cols(FLEXGRID_FIVE_CELL).Width = 100
+            cfgStruct.Cols(FLEXGRID_SIX_CELL).Width = 100
             cfgStruct.Item(0, FLEXGRID_THREE_CELL) = "各年相等参数设置(B)"
             cfgStruct.Item(0, FLEXGRID_FOUR_CELL) = "第N年(C)"
             cfgStruct.Item(0, FLEXGRID_FIVE_CELL) = "以后年度(D)"
             cfgStruct.Item(0, FLEXGRID_SIX_CELL) = "期末残余价值(E)"
 
         ElseIf cfgTableName.Item(cfgTableName.Row, FLEXGRID_THREE_CELL) = TABLE_TYPE_HZJS Then
-            cfgStruct.Cols(3).Width = 0
-            cfgStruct.Cols(5).Width = 100
-            cfgStruct.Cols(6).Width = 100
+            cfgStruct.Cols(FLEXGRID_THREE_CELL).Width = 0
+            cfgStruct.Cols(FLEXGRID_FIVE_CELL).Width = 100
+            cfgStruct.Cols(FLEXGRID_SIX_CELL).Width = 100
 
             cfgStruct.Item(0, FLEXGRID_FOUR_CELL) = "第N年(B)"
             cfgStruct.Item(0, FLEXGRID_FIVE_CELL) = "以后年度(C)"
