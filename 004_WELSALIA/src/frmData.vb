@@ -68,9 +68,9 @@ Partial Public Class frmData
 
         ' With no data set loaded the list stays empty, but the buttons below are still added.
         If Not G_DataSet Is Nothing Then
-            If m_intFormStyle = 1 Then
+            If m_intFormStyle = FORM_DATA Then
                 UserCtrlDatacbf.ShowTableView(G_DataSet.Tables("TableInf"), True)
-            ElseIf m_intFormStyle = 13 Then
+            ElseIf m_intFormStyle = FORM_RECEIPT Then
                 UserCtrlDatacbf.LblHeadName.Text = "收益法"
                 UserCtrlDatacbf.ShowReceiptTBView(G_DataSet.Tables("Receipts_Inf"))
             End If
@@ -206,14 +206,14 @@ Partial Public Class frmData
 
         ' Opening one table replaces this window. Style 1 opens child form kind 5, style 13 kind
         ' 14, and other styles open nothing and keep this window open.
-        If m_intFormStyle = 1 Then
+        If m_intFormStyle = FORM_DATA Then
             frmMainActiveForm = Me.MdiParent
-            frmMainActiveForm.CreateChildForm(5, Tag, 0, 0, 0, False, False, True)
+            frmMainActiveForm.CreateChildForm(FORM_TABLE_DATA, Tag, 0, 0, 0, False, False, True)
             Me.Cursor = Cursors.Default
             Me.Close()
-        ElseIf m_intFormStyle = 13 Then
+        ElseIf m_intFormStyle = FORM_RECEIPT Then
             frmMainActiveForm = Me.MdiParent
-            frmMainActiveForm.CreateChildForm(14, Tag, 0, 0, 0, False, False, True)
+            frmMainActiveForm.CreateChildForm(FORM_RECEIPT_DATA, Tag, 0, 0, 0, False, False, True)
             Me.Cursor = Cursors.Default
             Me.Close()
         End If
@@ -270,13 +270,13 @@ Partial Public Class frmData
             '正序打开选择表
             intProc = 1
             ' Set for the batch and reset to 0 below on both paths, including the empty one.
-            G_MainForm.m_ProgressBarRaiser = 10
+            G_MainForm.m_ProgressBarRaiser = PGBRAISER_OPENCOSTABLE
             For Each objTag In arrNodes
                 frmActive = Me.MdiParent
-                If m_intFormStyle = 1 Then
-                    frmActive.CreateChildForm(5, objTag, 0, 0, 0, False, False, True)
-                ElseIf m_intFormStyle = 13 Then
-                    frmActive.CreateChildForm(14, objTag, 0, 0, 0, False, False, True)
+                If m_intFormStyle = FORM_DATA Then
+                    frmActive.CreateChildForm(FORM_TABLE_DATA, objTag, 0, 0, 0, False, False, True)
+                ElseIf m_intFormStyle = FORM_RECEIPT Then
+                    frmActive.CreateChildForm(FORM_RECEIPT_DATA, objTag, 0, 0, 0, False, False, True)
                 End If
                 ' Reported after each window opens. For three tables the steps are 1/3, 2/3 and
                 ' 3/3.
@@ -288,7 +288,7 @@ Partial Public Class frmData
             OpenSelTables = False
         End If
 
-        G_MainForm.m_ProgressBarRaiser = 0
+        G_MainForm.m_ProgressBarRaiser = PGBRAISER_NONE
         arrNodes.Clear()
         arrNodes = Nothing
     End Function

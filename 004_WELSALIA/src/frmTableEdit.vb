@@ -55,9 +55,9 @@ Public Class frmTableEdit
         SizeChange()
 
         If Not G_DataSet Is Nothing Then
-            If Me.m_intFormStyle = 98 Then
+            If Me.m_intFormStyle = FORM_TABLE_EDIT Then
                 Me.UserCtrlDatacbf.ShowTableView(G_DataSet.Tables("TableInf"), False)
-            ElseIf Me.m_intFormStyle = 13 Then
+            ElseIf Me.m_intFormStyle = FORM_RECEIPT Then
                 Me.UserCtrlDatacbf.LblHeadName.Text = "收益法"
                 Me.UserCtrlDatacbf.ShowReceiptTBView(G_DataSet.Tables("Receipts_Inf"))
             End If
@@ -228,7 +228,7 @@ Public Class frmTableEdit
         End If
 
         ' The structure designer is started only in form style 98.
-        If Me.m_intFormStyle = 98 Then
+        If Me.m_intFormStyle = FORM_TABLE_EDIT Then
             ParentMdiChid.StartProcTblDesignEX(strTitle, strTableCode)
         End If
 
@@ -272,7 +272,7 @@ Public Class frmTableEdit
                     Exit Sub
                 End If
 
-                If Me.m_intFormStyle = 98 Then
+                If Me.m_intFormStyle = FORM_TABLE_EDIT Then
                     ParentMdiChid.StartProcTblDesignEX(strTitle, strTableCode)
                 End If
 
@@ -554,15 +554,15 @@ Public Class frmTableEdit
 
         If coSelTables.Count > 0 Then
             intI1 = 1
-            G_MainForm.m_ProgressBarRaiser = 10
+            G_MainForm.m_ProgressBarRaiser = PGBRAISER_OPENCOSTABLE
             ' Each selected table opens in a child form of kind 5 in style 98, or kind 14 in style
             ' 13. The progress bar advances once per table.
             For Each stTmp As Object In coSelTables
                 Dim ParentMdiChid As frmMain = Me.MdiParent
-                If Me.m_intFormStyle = 98 Then
-                    ParentMdiChid.CreateChildForm(5, stTmp, 0, 0, 0, False, False, True)
-                ElseIf Me.m_intFormStyle = 13 Then
-                    ParentMdiChid.CreateChildForm(14, stTmp, 0, 0, 0, False, False, True)
+                If Me.m_intFormStyle = FORM_TABLE_EDIT Then
+                    ParentMdiChid.CreateChildForm(FORM_TABLE_DATA, stTmp, 0, 0, 0, False, False, True)
+                ElseIf Me.m_intFormStyle = FORM_RECEIPT Then
+                    ParentMdiChid.CreateChildForm(FORM_RECEIPT_DATA, stTmp, 0, 0, 0, False, False, True)
                 End If
 
                 G_MainForm.AddWithProgress(coSelTables.Count, intI1, "")
@@ -577,7 +577,7 @@ Public Class frmTableEdit
         End If
 
         ' The progress bar setting is reset on both paths, whether or not any table was opened.
-        G_MainForm.m_ProgressBarRaiser = 0
+        G_MainForm.m_ProgressBarRaiser = PGBRAISER_NONE
         coSelTables.Clear()
         coSelTables = Nothing
 
