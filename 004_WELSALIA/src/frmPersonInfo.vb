@@ -115,7 +115,7 @@ Public Class frmPersonInfo
                 ' Child forms with FormStyle 5 or 14 are closed before the project is linked.
                 For Each childForm In basGlobalVar.G_MainForm.MdiChildren
 
-                    If childForm.FormStyle = 5 OrElse childForm.FormStyle = 14 Then
+                    If childForm.FormStyle = FORM_TABLE_DATA OrElse childForm.FormStyle = FORM_RECEIPT_DATA Then
                         childForm.Close()
                         childForm = Nothing
                     End If
