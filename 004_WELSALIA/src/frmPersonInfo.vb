@@ -126,11 +126,11 @@ Public Class frmPersonInfo
                 Dim r As DataRow
                 If cfgPerson.Row > 0 Then
                     If basGlobalVar.G_ProjectFileName = "" Then
-                        MsgBox(USRWAR_PRJ_NOT_OPEN, DEF_FDSTR_MAXLEN64, Me.Text)
+                        MsgBox(USRWAR_PRJ_NOT_OPEN, MsgBoxStyle.Information, Me.Text)
                         Exit Sub
                     Else
                         If cfgPerson.GetData(cfgPerson.Row, 1) Is Nothing Then
-                            MsgBox(USRWAR_SEL_A_RECORD, DEF_FDSTR_MAXLEN64, Me.Text)
+                            MsgBox(USRWAR_SEL_A_RECORD, MsgBoxStyle.Information, Me.Text)
                             Exit Sub
                         Else
                             '要计算你选择的岗位为那些人的填表、评估、复核岗位
