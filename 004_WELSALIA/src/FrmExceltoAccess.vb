@@ -60,12 +60,12 @@ Partial Public Class FrmExceltoAccess
             ' One grid row per field plus the fixed header row. For example, 12 fields give 13
             ' rows.
             Call basFlexGird.Initialize(C1FlexGrid1, (m_dtTemp.Columns.Count + 1), 2, 0, 0, 0, 0)
-            Call SetColData(C1FlexGrid1, 0, String.Format(FLEX_COL0_CPTN, m_strSelectedTbl), CType(Width / 2 + 50, Int32), 8, "", "", False, False, False)
-            Call SetColData(C1FlexGrid1, 1, FLEX_COL1_CPTN, CType(Width / 2 - 40, Int32), 3, "", "", False, False, False)
+            Call SetColData(C1FlexGrid1, FLEX_ACCESS_COL, String.Format(FLEX_COL0_CPTN, m_strSelectedTbl), CType(Width / 2 + 50, Int32), 8, "", "", False, False, False)
+            Call SetColData(C1FlexGrid1, FLEX_EXCEL_COL, FLEX_COL1_CPTN, CType(Width / 2 - 40, Int32), 3, "", "", False, False, False)
 			C1FlexGrid1.Rows.Fixed = 1 '设置
 			C1FlexGrid1.Cols.Fixed = 1
 			C1FlexGrid1.Rows(0).TextAlign = TextAlignEnum.CenterCenter
-			C1FlexGrid1.Cols(1).TextAlign = TextAlignEnum.LeftCenter
+			C1FlexGrid1.Cols(FLEX_EXCEL_COL).TextAlign = TextAlignEnum.LeftCenter
 			Call LoadAccess() ' 初始加载access表中的所有字段名到FlexGrid中. 
 			Call ExcelFldDisp() ' 加载Excel文件中第1个sheet中所有的数据列及其列头到Flexgrid中。并提供列头的下拉列表框。
             C1FlexGrid1.Rows.Count = m_iRowmax '设置
