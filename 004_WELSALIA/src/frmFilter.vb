@@ -149,7 +149,7 @@ Private Const OPERATE_NOT_NULL As Integer = 9       '非空
     Private Sub FlexFilter_ChangeEdit(ByVal sender As Object, ByVal e As System.EventArgs) Handles FlexFilter.ChangeEdit
         ' This clears anything entered in row 1's logic cell.
         If Me.FlexFilter.Row = 1 And Me.FlexFilter.Col = COL_LOGIC Then
-            Me.FlexFilter.Item(1, 0) = Nothing
+            Me.FlexFilter.Item(1, COL_LOGIC) = Nothing
         End If
     End Sub
 
