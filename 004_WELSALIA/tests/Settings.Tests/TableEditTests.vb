@@ -36,7 +36,7 @@ Public Class TableEditTests
         Dim changed As DataRow = ds.Tables("TableInf").Select("TBUID='" & g(row, 1).ToString() & "'")(0)
         changed("TBDescribe") = "设计器改过"
         Assert.Equal(0, SavePrj(m_Prj, ds.Tables("TableInf")))
-        ' The designer also leaves its list of changes (TableDesigner frmTableDsnMain.11); the
+        ' The designer also leaves its list of changes (TableDesigner frmTableDsnMain.ProjectMode); the
         ' description change is one the reload has nothing to rebuild for.
         Dim changes As New DataTable("TMP_FormZCPGModified")
         changes.Columns.Add("TMPID", GetType(Long)).AutoIncrement = True
