@@ -192,7 +192,7 @@ namespace C1.ZenraFen
 			{
 				int cch = br.ReadInt32();
 				string txtmrk = ReadText(br, cch, true);
-				_link = (_link == null ? "" : _link) + "#" + txtmrk;
+				_link = _link + "#" + txtmrk;
 			}
 		}
 		internal void Save(BiffWriter bw)
