@@ -217,6 +217,11 @@ Module DEBUG_Module
         objReg.GetRegKeyString(strKeyRoot, strSubKey, lngValue)
         strKeyRoot = objReg.ErrorMessage
 
+        If objReg.ErrorMessage <> "" Then
+            MsgBox(objReg.ErrorMessage)
+            Exit Function
+        End If
+
         MsgBox(lngValue)
 
     End Function
