@@ -61,8 +61,10 @@ Module basCryptoOperateOnDB
 
             '取数据库操作对象
             '创建内存到数据库的新的空表结构
-            clsDB.CreateDatabase()    '  创建可写数据库 文件
-            clsDB.CreateTable(tmpDataSet)
+            If clsDB.CreateDatabase() <> RET_SUCCESS OrElse clsDB.CreateTable(tmpDataSet) <> RET_SUCCESS Then    '  创建可写数据库 文件
+                If File.Exists(clsDB.DBName) Then File.Delete(clsDB.DBName)
+                Return RET_FAILED_SYSTEMERROR
+            End If
 
         Else
             '打开已有模板文件
@@ -73,13 +75,17 @@ Module basCryptoOperateOnDB
         End If
 
         '写数据
-        clsDB.SetData(tmpDataSet, False)
+        If clsDB.SetData(tmpDataSet, False) <> RET_SUCCESS Then
+            If File.Exists(clsDB.DBName) Then File.Delete(clsDB.DBName)
+            Return RET_FAILED_SYSTEMERROR
+        End If
 
         '加密文件
         If clsFileCrypto.EncryptFile(clsDB.DBName, strEnCryptFileName) <> RET_SUCCESS Then
+            If File.Exists(clsDB.DBName) Then File.Delete(clsDB.DBName)
             Return RET_FAILED_SYSTEMERROR
         Else
-            ' The working copy is deleted only after the encrypted file has been written.
+            ' The working copy is deleted whether or not the encrypted file was written.
             File.Delete(clsDB.DBName)
         End If
 
@@ -136,23 +142,30 @@ Module basCryptoOperateOnDB
 
             '多个表的模式
             '  模板信息
+            Dim blnReadFailed As Boolean = False
             dtTable = tmpDataSet.Tables.Add(TABLENM_TE)
-            clsDB.GetData("SELECT * FROM " & TABLENM_TE, dtTable, True)
+            If clsDB.GetData("SELECT * FROM " & TABLENM_TE, dtTable, True) <> RET_SUCCESS Then blnReadFailed = True
             '  表定义信息
             dtTable = tmpDataSet.Tables.Add(TABLENM_TB)
-            clsDB.GetData("SELECT * FROM " & TABLENM_TB, dtTable, True)
+            If clsDB.GetData("SELECT * FROM " & TABLENM_TB, dtTable, True) <> RET_SUCCESS Then blnReadFailed = True
             '  字段定义信息
             dtTable = tmpDataSet.Tables.Add(TABLENM_FD)
-            clsDB.GetData("SELECT * FROM " & TABLENM_FD, dtTable, True)
+            If clsDB.GetData("SELECT * FROM " & TABLENM_FD, dtTable, True) <> RET_SUCCESS Then blnReadFailed = True
             '  行定义信息
             dtTable = tmpDataSet.Tables.Add(TABLENM_RO)
-            clsDB.GetData("SELECT * FROM " & TABLENM_RO, dtTable, True)
+            If clsDB.GetData("SELECT * FROM " & TABLENM_RO, dtTable, True) <> RET_SUCCESS Then blnReadFailed = True
             '  关联公式信息
             dtTable = tmpDataSet.Tables.Add(TABLENM_RE)
-            clsDB.GetData("SELECT * FROM " & TABLENM_RE, dtTable, True)
+            If clsDB.GetData("SELECT * FROM " & TABLENM_RE, dtTable, True) <> RET_SUCCESS Then blnReadFailed = True
             '  打印列组信息
             dtTable = tmpDataSet.Tables.Add(TABLENM_PGI)
-            clsDB.GetData("SELECT * FROM " & TABLENM_PGI, dtTable, True)
+            If clsDB.GetData("SELECT * FROM " & TABLENM_PGI, dtTable, True) <> RET_SUCCESS Then blnReadFailed = True
+            If blnReadFailed Then
+                If File.Exists(clsDB.DBName) Then File.Delete(clsDB.DBName)
+                Debug.WriteLine("读取数据发生错误！ " & clsDB.ErrorMessage & "过程OpenDB,文件名" & strEnCryptedFileName)
+                Debug.Flush()
+                Return RET_FAILED_SYSTEMERROR
+            End If
         End If
 
         ' Deleting the decrypted copy leaves only the encrypted template on disk.
