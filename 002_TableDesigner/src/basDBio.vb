@@ -311,7 +311,7 @@ Module basDBio
 		Params = New ExpressionParser.Expression.ExpressionParser()
 		
 		Dim iCou As Integer
-		Dim intErr As Integer
+		Dim intErr As Integer = FORMULAR_ERR_DEFINE
 		Dim lenFormula As Integer
 		Dim iRet As Integer
 		Dim nowTBrow As System.Data.DataRow
@@ -615,8 +615,10 @@ Module basDBio
 							CheckFormular(GetGuidString(rowsor.Item("TBUID")), FORMULAR_ERR_NOROW, True)
 						Next rowsor
 					Else
-						strNext = GetGuidString(rowOne.Item("TBUIDUpLevel"))
-						CheckFormular(strNext, FORMULAR_ERR_NOROW, True)
+						If Not IsDBNull(rowOne.Item("TBUIDUpLevel")) Then
+							strNext = GetGuidString(rowOne.Item("TBUIDUpLevel"))
+							CheckFormular(strNext, FORMULAR_ERR_NOROW, True)
+						End If
 						CheckFormular(strTBUID, FORMULAR_ERR_NOROW, True)
 					End If
 					
@@ -625,12 +627,14 @@ Module basDBio
 					If CInteger(rowOne.Item("TBType"), 0) = INTTB_MXY Then
 						dvSearch.RowFilter = "TBType<>" & CStr(INTTB_MXW)
 						For Each rowsor In dvSearch
-							CheckFormular(GetGuidString(rowsor.Item("TBUID")), FORMULAR_ERR_NOROW, True)
+							CheckFormular(GetGuidString(rowsor.Item("TBUID")), FORMULAR_ERR_NOFD, True)
 						Next rowsor
 					Else
-						strNext = GetGuidString(rowOne.Item("TBUIDUpLevel"))
 						' Adding a column retries the formulas that failed for a missing field.
-						CheckFormular(strNext, FORMULAR_ERR_NOFD, True)
+						If Not IsDBNull(rowOne.Item("TBUIDUpLevel")) Then
+							strNext = GetGuidString(rowOne.Item("TBUIDUpLevel"))
+							CheckFormular(strNext, FORMULAR_ERR_NOFD, True)
+						End If
 						CheckFormular(strTBUID, FORMULAR_ERR_NOFD, True)
 					End If
 					
@@ -644,8 +648,10 @@ Module basDBio
 							CheckFormular(GetGuidString(rowsor.Item("TBUID")), FORMULAR_RIGHT, True)
 						Next rowsor
 					Else
-						strNext = GetGuidString(rowOne.Item("TBUIDUpLevel"))
-						CheckFormular(strNext, FORMULAR_RIGHT, True)
+						If Not IsDBNull(rowOne.Item("TBUIDUpLevel")) Then
+							strNext = GetGuidString(rowOne.Item("TBUIDUpLevel"))
+							CheckFormular(strNext, FORMULAR_RIGHT, True)
+						End If
 						CheckFormular(strTBUID, FORMULAR_RIGHT, True)
 					End If
 					
