@@ -63,7 +63,7 @@ Module basMain
                     ' "-tID=" and "-tNM=" take the text after index 5. For example, "-tID=abc"
                     ' gives "abc". Other "-t" arguments are ignored.
                     If arg.StartsWith("-t") Then
-                        Dim arg1 As String = arg.Substring(2, 3)
+                        Dim arg1 As String = Mid(arg, 3, 3)
                         If arg1 = "ID=" Then
                             G_FromZCPGTableId = arg.Substring(5)
                         ElseIf arg1 = "NM=" Then
