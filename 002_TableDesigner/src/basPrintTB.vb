@@ -80,6 +80,7 @@ Module basPrintTB
         ' Pages are Fix(rows / 25) + 1, so 24 rows give 1 page, 25 give 2, and 50 give 3.
         m_iPage = Fix(m_iDataCount / MAX_LINES) + 1
         m_iColCount = 0
+        m_iCurrentPage = 1
 
         ' The total display width is the divisor that scales each field to the printable width.
         For Each drOneTB In m_dataSet.Tables("FieldInf").Select("TBUID='" & strTBUID & "'")
@@ -143,6 +144,7 @@ Module basPrintTB
             e.Graphics.DrawLine(pen, m_stCol(iTempOne).X + m_stCol(iTempOne).Width, m_iTableTop, m_stCol(iTempOne).X + m_stCol(iTempOne).Width, m_iTableTop + COL_HEAD_HEIGHT + COL_HEIGHT * MAX_LINES)
         Next
         e.Graphics.DrawLine(pen, m_iMarginLeft + m_iPrintAreaWidth, m_iTableTop, m_iMarginLeft + m_iPrintAreaWidth, m_iTableTop + COL_HEAD_HEIGHT + COL_HEIGHT * MAX_LINES)
+        pen.Dispose()
     End Sub
 
     ''' <summary>
@@ -174,7 +176,8 @@ Module basPrintTB
         While (e.Graphics.MeasureString(strPrint, fntPrint, New SizeF(9999, rectf.Height), sf, iLine, iChar)).Width > rectf.Width
             If iFontWeight > 2 Then
                 iFontWeight = iFontWeight - 1
-                fntPrint = New System.Drawing.Font(PRINT_FONT, iFontWeight - 1)
+                fntPrint.Dispose()
+                fntPrint = New System.Drawing.Font(PRINT_FONT, iFontWeight)
             Else
                 Exit While
             End If
@@ -186,6 +189,8 @@ Module basPrintTB
             rectf = New RectangleF(rectf.X * 0.72F, rectf.Y * 0.72F, rectf.Width * 0.72F, rectf.Height * 0.72F)
         End If
         e.Graphics.DrawString(strPrint, fntPrint, System.Drawing.Brushes.Black, rectf, sf)
+        fntPrint.Dispose()
+        sf.Dispose()
     End Sub
 
     Private Sub PrintData(ByVal strTBUID As String, ByVal e As PrintPageEventArgs)
