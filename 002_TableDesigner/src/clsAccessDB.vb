@@ -445,7 +445,7 @@ Public Class clsAccessDB
 					strCommand = ""
 
 					'删除表
-					strCommand = "DROP TABLE " & strTableName
+					strCommand = "DROP TABLE [" & strTableName & "]"
 					cmdAccess = New OleDbCommand(strCommand, cnnDatabase)
 					cmdAccess.ExecuteNonQuery()
 					cmdAccess.Dispose()
@@ -509,7 +509,7 @@ Public Class clsAccessDB
 				' harmless.
 				If IsTableExist(cnnDatabase, strTblName) Then
 					'DROP表
-					strCommand = "DROP TABLE " & strTblName
+					strCommand = "DROP TABLE [" & strTblName & "]"
 					cmdAccess = New OleDbCommand(strCommand, cnnDatabase)
 					cmdAccess.ExecuteNonQuery()
 					cmdAccess.Dispose()
@@ -700,7 +700,7 @@ Public Class clsAccessDB
 				End If
 
 			Catch e
-				If dtChangedDataTable IsNot Nothing Then custDA.Dispose()
+				If dtChangedDataTable IsNot Nothing Then dtChangedDataTable.Dispose()
 				If custCB IsNot Nothing Then custCB.Dispose()
 				If custDA IsNot Nothing Then custDA.Dispose()
 
@@ -824,7 +824,7 @@ Public Class clsAccessDB
 				End If
 
 			Catch e
-				If dtChangedDataTable IsNot Nothing Then custDA.Dispose()
+				If dtChangedDataTable IsNot Nothing Then dtChangedDataTable.Dispose()
 				If custCB IsNot Nothing Then custCB.Dispose()
 				If custDA IsNot Nothing Then custDA.Dispose()
 
@@ -862,7 +862,7 @@ Public Class clsAccessDB
 
 		For Each drRow In dtTables.Rows
 			'drRow全部是数据表了
-			If strTableName = drRow("TABLE_NAME") Then
+			If String.Equals(strTableName, CStr(drRow("TABLE_NAME")), StringComparison.OrdinalIgnoreCase) Then
 				IsTableExist = True
 				Exit For
 			End If
