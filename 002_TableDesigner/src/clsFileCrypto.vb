@@ -80,7 +80,7 @@ Public Class clsFileCrypto
 
 
             If strOperatedFile = "" Then
-                strOperation = Directory.GetCurrentDirectory & TEMPFILE
+                strOperation = Path.Combine(Directory.GetCurrentDirectory, TEMPFILE)
             Else
                 strOperation = strOperatedFile
             End If
@@ -125,6 +125,7 @@ Public Class clsFileCrypto
                 Return RET_SUCCESS
             Catch e As Exception
                 strErrorMessages = String.Format(SYS_ERR_EXCEPTION, e.Source & ":" & e.Message)
+                fsOriginal.Close()
                 Writer.Clear()
                 fsOperated.Close()
                 Return RET_FAILED_SYSTEMERROR
@@ -156,7 +157,7 @@ Public Class clsFileCrypto
             Dim strOperation As String
 
             If strOperatedFile = "" Then
-                strOperation = Directory.GetCurrentDirectory & TEMPFILE
+                strOperation = Path.Combine(Directory.GetCurrentDirectory, TEMPFILE)
             Else
                 strOperation = strOperatedFile
             End If
@@ -200,6 +201,7 @@ Public Class clsFileCrypto
                 Return RET_SUCCESS
             Catch e As Exception
                 strErrorMessages = String.Format(SYS_ERR_EXCEPTION, e.Source & ":" & e.Message)
+                fsEncrypted.Close()
                 Reader.Clear()
                 fsOperated.Close()
                 If System.IO.File.Exists(strOperation) Then
@@ -219,6 +221,8 @@ Public Class clsFileCrypto
             Try
                 Dim ok As FileStream = New FileStream(strfullPath, IO.FileMode.Append, IO.FileAccess.Write, IO.FileShare.None)
                 ok.Close()
+            Catch ex As UnauthorizedAccessException
+                Exit Do
             Catch ex As Exception
                 Threading.Thread.Sleep(100)
                 Continue Do
