@@ -242,8 +242,8 @@ Partial Public Class frmFDInfo
             ' The type code is the last character of the combo text, so every item in cbxFD_type
             ' must end with a one-digit code. For example "双精度：5" stores 5 and "文  字：8" stores 8.
             drNew.Item("FDType") = Val(Strings.Right(cbxFD_type.Text, 1))
-            ' A new field takes its display order from SelRow, not from the disabled text box.
-            drNew.Item("FDDisplayNo") = m_intRowIdx
+            ' A new field takes its display order from the text box, which Load fills with SelRow.
+            drNew.Item("FDDisplayNo") = Val(txtFD_displayno.Text)
             drNew.Item("FDDisplayWidth") = 80
             drNew.Item("FDRowAdd") = 1
             ' These widths are filled in only when G_FromZCPGTableId is set, and then both copy
