@@ -167,7 +167,7 @@ Partial Public Class frmFind
         '
         'frmFind
         '
-        Me.AcceptButton = Me.cmdClose
+        Me.AcceptButton = Me.cmdFindNext
         Me.AutoScaleBaseSize = New System.Drawing.Size(6, 14)
         Me.CancelButton = Me.cmdClose
         Me.ClientSize = New System.Drawing.Size(422, 200)
