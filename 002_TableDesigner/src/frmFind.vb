@@ -122,6 +122,7 @@ Partial Public Class frmFind
         m_bReplace = bReplace
         ShowDialog()
         Application.DoEvents()
+        Me.Dispose()
     End Sub
 #End Region
 
@@ -149,7 +150,7 @@ Partial Public Class frmFind
     End Sub
 
     Private Sub cmdClose_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdClose.Click
-        Me.Dispose()
+        Me.Close()
     End Sub
 
     Private Sub cmdFindNext_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdFindNext.Click
@@ -286,8 +287,10 @@ Partial Public Class frmFind
                 iPos = InStr(iPos + Len(RTrim(txtReplace.Text)), str1, strFindStr)
                 ret = RET_SUCCESS
             Loop
-            ' The cell is written back even when nothing matched.
-            m_FlexGird.Item(m_FlexGird.Row, m_FlexGird.Col) = str1
+            ' The cell is written back only when something matched.
+            If ret = RET_SUCCESS Then
+                m_FlexGird.Item(m_FlexGird.Row, m_FlexGird.Col) = str1
+            End If
         End If
 
         ReplaceOneCell = ret
