@@ -133,7 +133,7 @@ Public Class frmFormula
 		Dim objectView1 As DataView
 		Dim intCount As Integer
 		objectView1 = New DataView(m_dataSet.Tables("TableInf"))
-		object1 = m_dataSet.Tables("TableInf").Rows.Find(m_strTBUID)
+		object1 = m_dataSet.Tables("TableInf").Rows.Find(GetGUIDByStr(m_strTBUID))
 		If Not object1 Is Nothing Then
 			' m_strTB runs parallel to the cmbTB items, and index 0 is always the current table.
 			' cmdAddFD_Click relies on this to decide whether to prefix the table name.
@@ -418,6 +418,9 @@ Public Class frmFormula
 	''' </summary>
 	Private Sub cmdAddFD_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdAddFD.Click
 		Dim strFormula As String
+		If cmbTB.SelectedIndex < 0 Or cmbFD.SelectedIndex < 0 Then
+			Exit Sub
+		End If
 		'先判断该字段所属的表的类型 分两种情况讨论
 		If m_strTB(cmbTB.SelectedIndex) <> m_strTBUID Then
 			'主从表之间的关系的公式的自动生成
@@ -432,7 +435,9 @@ Public Class frmFormula
 	Private Sub cmbTB_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbTB.SelectedIndexChanged
 		cmbFD.Items.Clear()
 		AddFDlist(cmbTB.SelectedIndex)
-		cmbFD.SelectedIndex = 0
+		If cmbFD.Items.Count > 0 Then
+			cmbFD.SelectedIndex = 0
+		End If
 	End Sub
 
 	Private Sub txtRow_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtRow.KeyPress
