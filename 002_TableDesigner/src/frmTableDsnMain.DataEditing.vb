@@ -342,7 +342,7 @@ Partial Public Class frmTableDsnMain
         System.Diagnostics.Debug.WriteLine("用户操作：钩稽关系删除行")
         System.Diagnostics.Debug.Flush()
 
-        iCurRow = c1fgDataView.Row
+        iCurRow = Math.Min(c1fgDataView.Row, c1fgDataView.RowSel)
         iCurCol = c1fgDataView.Col
         strTBUID = RTrim(basCommon.CString(c1fgTblView.GetData(c1fgTblView.Row, 1), ""))
 
@@ -355,7 +355,7 @@ Partial Public Class frmTableDsnMain
             ' Each pass deletes at iCurRow, not iRowNo. Every deletion shifts the later rows up by
             ' one, so the next selected row moves into iCurRow. For example, selecting rows 4 to 6
             ' deletes row 4 three times.
-            For iRowNo = iCurRow To c1fgDataView.RowSel
+            For iRowNo = iCurRow To Math.Max(c1fgDataView.Row, c1fgDataView.RowSel)
                 Call DelOneRow(strTBUID, iCurRow, bAddUndo)
             Next
 
@@ -693,6 +693,8 @@ Partial Public Class frmTableDsnMain
             m_pDoc.Print()
         End If
 
+        PD.Dispose()
+
     End Sub
 
     Private Sub m_pDoc_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles m_pDoc.PrintPage
@@ -725,6 +727,7 @@ Partial Public Class frmTableDsnMain
 
         ' An empty UID means printing starts from the first table in TableInf.
         If m_CurrentPrintTBUID = "" Then
+            If m_dataSet.Tables("TableInf").Rows.Count = 0 Then Exit Sub
             m_CurrentPrintTBUID = GetGuidString(m_dataSet.Tables("TableInf").Rows(0)("TBUID"))
 
         End If
