@@ -290,6 +290,7 @@ Partial Public Class frmTableDsnMain
                 StatusBarPanelTBName.Text = RTrim(CString(objDataRow("TBUName"), ""))
             Else
                 StatusBarPanelTBName.Text = ""
+                Exit Sub
             End If
             If objDataRow("TBLevel") = 0 Then
                 ' A level-0 table only allows its info to be shown; adding, deleting, showing,
