@@ -494,8 +494,8 @@ Partial Public Class frmTableDsnMain
         strTbuid = CString(c1fgTblView.GetData(c1fgTblView.Row, 1), "")
 
         If RTrim(strTbuid) <> "" Then
-            For RowCnt = c1fgDataView.Row To c1fgDataView.RowSel     ' 所有删除行
-                For i = c1fgDataView.Col To c1fgDataView.ColSel     ' 所有删除列
+            For RowCnt = System.Math.Min(c1fgDataView.Row, c1fgDataView.RowSel) To System.Math.Max(c1fgDataView.Row, c1fgDataView.RowSel)     ' 所有删除行
+                For i = System.Math.Min(c1fgDataView.Col, c1fgDataView.ColSel) To System.Math.Max(c1fgDataView.Col, c1fgDataView.ColSel)     ' 所有删除列
                     strFduid = m_arrFDUID(i - 1)
                     If RTrim(strFduid) <> "" Then
                         rowRe = FindRERow(strTbuid, strFduid, RowCnt)
