@@ -713,7 +713,7 @@ Public Class clsAccessDB
 
         Catch except As Exception
             If Not dtModifiedRows Is Nothing Then
-                adpModifiedRows.Dispose()
+                dtModifiedRows.Dispose()
             End If
             If Not cbdModifiedRows Is Nothing Then
                 cbdModifiedRows.Dispose()
@@ -835,7 +835,7 @@ Public Class clsAccessDB
 
         Catch except As Exception
             If Not dtModifiedRows Is Nothing Then
-                adpModifiedRows.Dispose()
+                dtModifiedRows.Dispose()
             End If
             If Not cbdModifiedRows Is Nothing Then
                 cbdModifiedRows.Dispose()
@@ -876,7 +876,7 @@ Public Class clsAccessDB
         ' out, so they never count as existing here.
         dttSchemaTables = cnnDatabase.GetOleDbSchemaTable(OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing, "TABLE"})
         For Each dtrTableRows In dttSchemaTables.Rows
-            If strTableName = dtrTableRows("TABLE_NAME") Then
+            If String.Compare(strTableName, CStr(dtrTableRows("TABLE_NAME")), True) = 0 Then
                 IsTableExist = True
                 Exit For
             End If
@@ -1137,10 +1137,11 @@ Public Class clsAccessDB
 
             Return intRowsAffected
 
-        Catch oledbE As OleDbException
+        Catch oledbE As Exception
             If Not cmdExecSQL Is Nothing Then
                 cmdExecSQL.Dispose()
             End If
+            p_strErrorMessage = String.Format(SYS_ERR_EXCEPTION, oledbE.Source & ":" & oledbE.Message)
             Debug.WriteLine("错误信息：数据库接口函数 ExecSQLCmd " & p_strErrorMessage)
             Debug.Flush()
             Return -1
