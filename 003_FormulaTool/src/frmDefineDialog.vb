@@ -46,7 +46,7 @@ Public Class frmDefineDialog
         Me.txtFormula.Text = Trim(DataOperate.CString(drTemp("FTFormula"), ""))
         Me.c1fgVariable.Focus()
         Me.txtDescription.Text = Trim(DataOperate.CString(drTemp("FTFormulaRemark"), ""))
-        Me.c1fgVariable.Clear(C1.Win.C1FlexGrid.ClearFlags.Content, 1, 0, Me.c1fgVariable.Rows.Count - 1, Me.c1fgVariable.Cols.Count - 1)
+        Me.c1fgVariable.Clear(C1.Win.C1FlexGrid.ClearFlags.Content, 1, 1, Me.c1fgVariable.Rows.Count - 1, Me.c1fgVariable.Cols.Count - 1)
 
         Dim al As New ArrayList
         Dim ep As New ExpressionParser.Expression.ExpressionParser
@@ -125,7 +125,7 @@ Cycle1:
             ' inserting "[x]" leaves it at 6.
             strText = "[" + strText + "]"
             If Me.txtFormula.SelectionLength > 0 Then
-                Me.txtFormula.Text = txtFormula.Text.Replace(Me.txtFormula.SelectedText, strText)
+                Me.txtFormula.Text = txtFormula.Text.Remove(cursorPosition, Me.txtFormula.SelectionLength).Insert(cursorPosition, strText)
             ElseIf Me.txtFormula.SelectionLength = 0 Then
                 Me.txtFormula.Text = txtFormula.Text.Insert(cursorPosition, strText)
             End If
@@ -138,6 +138,7 @@ Cycle1:
 
     Private Sub c1fgFormulaDefine_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles c1fgFormulaDefine.DoubleClick
         Dim cursorPosition As Integer = Me.txtFormula.SelectionStart
+        Dim bAddEqual As Boolean = cursorPosition = 0 OrElse Mid(RTrim(Me.txtFormula.Text), 1, 1) <> "="
         Dim strText As String = Me.c1fgFormulaDefine(Me.c1fgFormulaDefine.Row, 0).ToString()
         strText = strText + "()"
 
@@ -145,10 +146,10 @@ Cycle1:
 
 
         ' This places the caret between the parentheses. AddToFormula adds a leading "=" to a
-        ' formula that lacks one, which accounts for the extra position when the caret was at 0.
+        ' formula that lacks one, which accounts for the extra position whenever that prefix is added.
         ' For example, with "" and SUM the text becomes "=SUM()" and the caret sits at 5. With
         ' "=A+" and the caret at 3 it becomes "=A+SUM()" and the caret sits at 7.
-        If cursorPosition = 0 Then
+        If bAddEqual Then
             Me.txtFormula.Select(cursorPosition + Len(strText), 0)
         ElseIf cursorPosition > 0 Then
             Me.txtFormula.Select(cursorPosition + Len(strText) - 1, 0)
