@@ -8,6 +8,7 @@ Module DataImprt
         '1－选择导入的文件，2－选择表，3－关闭如果已打开的子窗体，4－打开导入窗体
         Dim MyExcel As Excel.Application = Nothing
         Dim MyWb As Workbook = Nothing
+        Dim MyWbs As Workbooks = Nothing
         Dim TBSelect As New frmTableSelect(2, 0, 0)
         Dim OFD2 As New OpenFileDialog()
         Dim strFn As String, TBName As String
@@ -29,8 +30,12 @@ Module DataImprt
                         MyExcel.DisplayAlerts = False
                         MyExcel.UserControl = False
                         MyExcel.Visible = False
-                        MyWb = MyExcel.Workbooks.Add
-                        MyWb = MyExcel.Workbooks.Open(strFn)
+                        MyWbs = MyExcel.Workbooks
+                        MyWb = MyWbs.Add
+                        MyWb.Close(False)
+                        NAR(MyWb)
+                        MyWb = Nothing
+                        MyWb = MyWbs.Open(strFn)
                     End If
                 Else
                     Return 1
@@ -69,6 +74,9 @@ Module DataImprt
             If Not MyWb Is Nothing Then
                 MyWb.Close(False)
                 NAR(MyWb)
+            End If
+            If Not MyWbs Is Nothing Then
+                NAR(MyWbs)
             End If
             If Not MyExcel Is Nothing Then
                 MyExcel.Quit()
