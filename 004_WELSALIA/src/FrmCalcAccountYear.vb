@@ -155,7 +155,13 @@ Public Class FrmCalcAccountYear
         C1CalcZL.Rows(6).Item(2) = Ret(5, 0)
         C1CalcZL.Rows(7).Item(2) = Ret(6, 0)
 
-        ' Zero shares and amounts are not written.
+        ' Earlier figures are cleared first; zero shares and amounts are not written.
+        For iTmp = 1 To 6
+            C1CalcZL.Rows(iTmp).Item(3) = Nothing
+            C1CalcZL.Rows(iTmp).Item(4) = Nothing
+            C1CalcZL.Rows(iTmp).Item(5) = Nothing
+        Next
+        C1CalcZL.Rows(7).Item(4) = Nothing
         If CDbl(Ret(0, 1)) <> 0 Then C1CalcZL.Rows(1).Item(3) = Ret(0, 1)
         If CDbl(Ret(1, 1)) <> 0 Then C1CalcZL.Rows(2).Item(3) = Ret(1, 1)
         If CDbl(Ret(2, 1)) <> 0 Then C1CalcZL.Rows(3).Item(3) = Ret(2, 1)
