@@ -198,6 +198,8 @@ Partial Public Class FrmExceltoAccess
                     ' An empty header still adds an entry, "". This keeps each list position in
                     ' step with its Excel column number.
                     fldName = CString(m_xlbook.Worksheets(1).Cells(1, i).value, "")
+                    ' A repeated non-empty header gets its column number appended, so each list entry names one column.
+                    If fldName <> "" AndAlso m_arrColName_XLS.Contains(fldName) Then fldName = fldName & "(" & i & ")"
                     m_arrColName_XLS.Add(fldName)
                     stritem = stritem & "|" & fldName
                 Next
@@ -282,7 +284,11 @@ Partial Public Class FrmExceltoAccess
                                 ' 日期列的空值以DBNull储存可能导致SELECT时出现
                                 ' System.Data.SqlTypes.SqlTypeException: SqlDateTime overflow. Must be between 1/1/1753 12:00:00 AM and 12/31/9999 11:59:59 PM.
                                 Try
-                                    drTemp(strACCFldName) = CDate((m_xlbook.Worksheets(1).Cells(rowNo, iXlsColIdx)).Value)
+                                    If (m_xlbook.Worksheets(1).Cells(rowNo, iXlsColIdx)).Value Is Nothing Then
+                                        drTemp(strACCFldName) = DBNull.Value
+                                    Else
+                                        drTemp(strACCFldName) = CDate((m_xlbook.Worksheets(1).Cells(rowNo, iXlsColIdx)).Value)
+                                    End If
                                 Catch ex2 As System.InvalidCastException
                                     drTemp(strACCFldName) = DBNull.Value
                                 End Try
