@@ -84,7 +84,7 @@ Public Class FrmMdiChild
     End Sub
     Public Sub AddTabBtn(ByVal strText As String, ByVal intTag As Integer)
         Dim lab As New Label
-        Dim pts(5) As PointF
+        Dim pts(4) As PointF
 
         lab.Top = TAB_TOPPAD
         lab.Height = panHead.Height - TAB_TOPPAD
@@ -112,6 +112,7 @@ Public Class FrmMdiChild
         Dim gpath As New System.Drawing.Drawing2D.GraphicsPath(Drawing2D.FillMode.Winding)
         gpath.AddPolygon(pts)
         Dim tabRegion As New Region(gpath)
+        gpath.Dispose()
         lab.Region = tabRegion
 
         lab.Text = " " & strText
