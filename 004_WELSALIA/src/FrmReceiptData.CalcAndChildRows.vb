@@ -54,6 +54,7 @@ Partial Public Class FrmReceiptData
                 End Select
             End With
         End If
+        frm.Dispose()
         drResult = Nothing
     End Sub
 
@@ -181,8 +182,7 @@ Partial Public Class FrmReceiptData
                                 Exit For
                             End If
                         Next
-                    ElseIf drRowInf.Item("RWSpecialRow") = 9 Or _
-                           drRowInf.Item("RWSpecialRow") = 10 Then
+                    ElseIf drRowInf.Item("RWSpecialRow") = 9 Then
                         If CDouble(cfgTableData.Item(SPECIAL_ROW_SYF_ROW18, iRelaCol), 0) <> 0 Then
                             cfgTableData.Item(SPECIAL_ROW_SYF_ROW19, iRelaCol) = (cfgTableData.Item(SPECIAL_ROW_SYF_ROW17, iRelaCol) * cfgTableData.Item(SPECIAL_ROW_SYF_ROW18, iRelaCol)) / 100
                             cfgTableData.Item(SPECIAL_ROW_SYF_ROW21, iRelaCol) = (cfgTableData.Item(SPECIAL_ROW_SYF_ROW19, iRelaCol) * cfgTableData.Item(SPECIAL_ROW_SYF_ROW20, iRelaCol)) / 100
@@ -507,16 +507,18 @@ Partial Public Class FrmReceiptData
             Next
         End If
 
-        ' The parent must exist. Otherwise drResult is Nothing and this line raises.
-        m_structUndo.intRow = CInt(drResult.Item("RowNo"))
-        m_structUndo.intRowSel = intRow
-        m_structUndo.intIndex = 11
-        m_structUndo.objInfection2 = GetGuidString(UpLevelRowID)
-        ' The deleted row's cells are copied into undo before the grid is rebuilt, while the grid
-        ' still shows that row. Index 11 marks a child-row delete.
-        cfgTableData.Select(intRow, 2, intRow, cfgTableData.Cols.Count - 1, False)
-        m_structUndo.strTextBef = cfgTableData.Clip
-        AddUndo()
+        ' Without the parent row no undo entry is recorded.
+        If drResult Is Nothing = False Then
+            m_structUndo.intRow = CInt(drResult.Item("RowNo"))
+            m_structUndo.intRowSel = intRow
+            m_structUndo.intIndex = 11
+            m_structUndo.objInfection2 = GetGuidString(UpLevelRowID)
+            ' The deleted row's cells are copied into undo before the grid is rebuilt, while the grid
+            ' still shows that row. Index 11 marks a child-row delete.
+            cfgTableData.Select(intRow, 2, intRow, cfgTableData.Cols.Count - 1, False)
+            m_structUndo.strTextBef = cfgTableData.Clip
+            AddUndo()
+        End If
 
         cfgTableData.DelMergedCell()
         InitTblHead()
