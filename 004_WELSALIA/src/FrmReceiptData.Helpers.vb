@@ -29,9 +29,9 @@ Partial Public Class FrmReceiptData
             For nCount1 = 2 To cfgTableData.Cols.Count - 1
                 If cfgTableData.Cols(nCount1).DataType Is GetType(Double) Or cfgTableData.Cols(nCount1).DataType Is GetType(String) Or cfgTableData.Cols(nCount1).DataType Is GetType(Integer) Then
                     iCount = R1.Next() / (intNumber * 1000)
-                    ' Row 0 of the grid holds the field name used as the DataTable column; "####"
+                    ' Row 0 of the grid holds the field name used as the DataTable column; "0"
                     ' rounds the value to a whole number.
-                    cdrNew(Trim(cfgTableData(0, nCount1))) = iCount.ToString("####")
+                    cdrNew(Trim(cfgTableData(0, nCount1))) = iCount.ToString("0")
                 End If
             Next
             m_dtTable.Rows.Add(cdrNew)
@@ -48,7 +48,7 @@ Partial Public Class FrmReceiptData
         If m_intTblType = 2 OrElse m_intTblType = 3 Then
             ' With 85 rows, Fix(2.125) = 2, plus 1 gives 3 pages.
             nPage = CInt(Fix(m_dtTable.Rows.Count / 40))
-            nPage = nPage + 1
+            If m_dtTable.Rows.Count Mod 40 <> 0 Then nPage = nPage + 1
         Else
             ' This rounds up: 45 rows at 20 per page gives 3 pages, and 40 rows gives 2.
             If m_dtTable.Rows.Count / G_RegInfo.intSysPageRange - Fix(m_dtTable.Rows.Count / G_RegInfo.intSysPageRange) > 0 Then
