@@ -159,9 +159,8 @@ Partial Public Class FrmReceiptData
                         End If
                     End If
                 Else
-                    ' Styles, merges and UserData in this branch index the grid by RowNo, while
-                    ' values are written to lngDispRow. They land on the same row only while RowNo
-                    ' runs 1, 2, 3… in display order.
+                    ' Styles, merges and UserData in this branch index the grid by lngDispRow, the
+                    ' row the values are written to, which differs from RowNo under a filter or sort.
                     vstyDataRows = cfgTableData.Styles.Add(GetGuidString(drv("RowID")))
                     With vstyDataRows.Border
                         .Color = Color.Black
@@ -177,7 +176,7 @@ Partial Public Class FrmReceiptData
                         '表尾部分及表头部分特殊行
                         If dr("RWSpecialRow") = 4 OrElse dr("RWSpecialRow") = 5 OrElse dr("RWSpecialRow") = 6 Then
                             '取特殊行
-                            arrSpecRows.Add(drv("RowNo"))
+                            arrSpecRows.Add(lngDispRow)
                             vstyDataRows.BackColor = Color.LightGray
                         End If
 
@@ -187,36 +186,36 @@ Partial Public Class FrmReceiptData
                                 ' For type 2 the last grid column is the hidden auto-increment
                                 ' column, so the merge stops one column earlier than for other
                                 ' types.
-                                Call cfgTableData.AddMergeCell(CInt(drv("RowNo")), 3, CInt(drv("RowNo")), cfgTableData.Cols.Count - 2, True)
+                                Call cfgTableData.AddMergeCell(lngDispRow, 3, lngDispRow, cfgTableData.Cols.Count - 2, True)
                                 vstyDataRows.TextAlign = TextAlignEnum.LeftCenter
-                                cfgTableData.SetCellStyle(CInt(drv("RowNo")), 3, vstyDataRows)
+                                cfgTableData.SetCellStyle(lngDispRow, 3, vstyDataRows)
                             Else
-                                Call cfgTableData.AddMergeCell(CInt(drv("RowNo")), 3, CInt(drv("RowNo")), cfgTableData.Cols.Count - 1, True)
+                                Call cfgTableData.AddMergeCell(lngDispRow, 3, lngDispRow, cfgTableData.Cols.Count - 1, True)
                                 vstyDataRows.TextAlign = TextAlignEnum.LeftCenter
-                                cfgTableData.SetCellStyle(CInt(drv("RowNo")), 3, vstyDataRows)
+                                cfgTableData.SetCellStyle(lngDispRow, 3, vstyDataRows)
                             End If
                         End If
 
                         ''数据部分设定格式
-                        cfgTableData.Rows(CInt(drv("RowNo"))).UserData = CInteger(dr("RWAfterPoint"), 0)
+                        cfgTableData.Rows(lngDispRow).UserData = CInteger(dr("RWAfterPoint"), 0)
                         If G_RegInfo.intSysDataGroup = 0 Then
                             vstyDataRows.Format = GetDoubleFormatStr(CInteger(dr("RWAfterPoint"), 0), 1)
                         Else
                             vstyDataRows.Format = GetDoubleFormatStr(CInteger(dr("RWAfterPoint"), 0), 0)
                         End If
-                        cfgTableData.Rows(CInt(drv("RowNo"))).Style = vstyDataRows
+                        cfgTableData.Rows(lngDispRow).Style = vstyDataRows
                         ' The base row m_RowZXXSID and rows whose RWIsAddChildRow is -1 cannot be
                         ' edited.
                         If m_RowZXXSID.Equals(dr("RWUID")) OrElse dr("RWIsAddChildRow") = -1 Then
-                            cfgTableData.Rows(CInt(drv("RowNo"))).AllowEditing = False
+                            cfgTableData.Rows(lngDispRow).AllowEditing = False
                         End If
 
                     Else
                         vstyDataRows.BackColor = Color.LightYellow
 
-                        cfgTableData.Rows(CInt(drv("RowNo"))).UserData = 2
+                        cfgTableData.Rows(lngDispRow).UserData = 2
                         vstyDataRows.Format = "0.00"
-                        cfgTableData.Rows(CInt(drv("RowNo"))).Style = vstyDataRows
+                        cfgTableData.Rows(lngDispRow).Style = vstyDataRows
                     End If
                 End If
                 ''固定部分填值
@@ -320,6 +319,7 @@ Partial Public Class FrmReceiptData
                 cfgTableData.Height = cfgDataTotal.Location.Y
             End If
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, m_RecTBName)
         End Try
 
     End Sub
