@@ -414,11 +414,13 @@ Partial Public Class FrmReceiptData
         If CInteger(cfgCol.UserData, 0) = 1 Then  ' 需要进行平衡关系验证
 
             ' Balance equals total assets minus total liabilities minus net worth. For example,
-            ' 100 - 60 - 40 = 0 balances, while 100 - 60 - 30 = 10 gets the 平衡关系 style. That style
-            ' is only ever applied here, never removed.
+            ' 100 - 60 - 40 = 0 balances, while 100 - 60 - 30 = 10 gets the 平衡关系 style, which a
+            ' balance of 0 removes again.
             cfgDataTotal(0, iCol) = CDouble(cfgTableData(m_intRowZCZJ, iCol), 0) - CDouble(cfgTableData(m_intRowFZZJ, iCol), 0) - CDouble(cfgTableData(m_intRowJZC, iCol), 0)
             If CDouble(cfgDataTotal(0, iCol), 0) <> 0 Then
                 cfgDataTotal.SetCellStyle(0, iCol, csStyle)
+            Else
+                cfgDataTotal.SetCellStyle(0, iCol, CType(Nothing, C1.Win.C1FlexGrid.CellStyle))
             End If
         End If
 
@@ -466,7 +468,7 @@ Partial Public Class FrmReceiptData
 
         If m_intTblType = 2 Then ' 支出
             ' 当清除范围内有不可修改内容时，不处理
-            If cfgTableData.Col = 2 Then
+            If Math.Min(cfgTableData.Col, cfgTableData.ColSel) <= 2 AndAlso Math.Max(cfgTableData.Col, cfgTableData.ColSel) >= 2 Then
                 If cfgTableData(cfgTableData.Row, cfgTableData.Cols.Count - 1) Is DBNull.Value Then
                     MessageBox.Show("删除范围内有不可删除内容！", "警告", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
                     Exit Sub
@@ -474,7 +476,7 @@ Partial Public Class FrmReceiptData
             End If
         ElseIf m_intTblType = 3 Then ' 资产负债
             ' 当清除范围包括本期时，不处理
-            If cfgTableData.Col = 2 Then
+            If Math.Min(cfgTableData.Col, cfgTableData.ColSel) <= 2 AndAlso Math.Max(cfgTableData.Col, cfgTableData.ColSel) >= 2 Then
                 MessageBox.Show("删除范围内有不可删除内容！", "警告", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
                 Exit Sub
             End If
@@ -491,11 +493,15 @@ Partial Public Class FrmReceiptData
         ' undo entry restores the whole range.
         m_intCellChangeCause = 3
 
-        For iRow = cfgTableData.Row To cfgTableData.RowSel
+        iStartRow = Math.Min(cfgTableData.Row, cfgTableData.RowSel)
+        iEndRow = Math.Max(cfgTableData.Row, cfgTableData.RowSel)
+        iStartCol = Math.Min(cfgTableData.Col, cfgTableData.ColSel)
+        iEndCol = Math.Max(cfgTableData.Col, cfgTableData.ColSel)
+        For iRow = iStartRow To iEndRow
             ' Rows locked by AllowEditing keep their values. Both Clip values still cover the full
             ' selection.
             If cfgTableData.Rows(iRow).AllowEditing = True Then
-                For iCol = cfgTableData.Col To cfgTableData.ColSel
+                For iCol = iStartCol To iEndCol
                     cfgTableData(iRow, iCol) = Nothing     ' Null值
                 Next
             End If
@@ -589,7 +595,7 @@ Partial Public Class FrmReceiptData
 
         ' For example, 2 subtotal rows plus 10 rows not marked deleted gives an end row of 12.
         Dim iEndRow As Integer = GetMaxSubTotal() + GetRowCount(m_dtTable)
-        cfgTableData.Rows.Count = iEndRow + 1
+        cfgTableData.Rows.Count = iEndRow + 2
 
 
         Dim iRow As Integer
