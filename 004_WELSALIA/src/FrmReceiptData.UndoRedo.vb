@@ -85,9 +85,9 @@ Partial Public Class FrmReceiptData
                     Dim intCellChangCause As Integer
                     ' Paste restore runs with cause 4 and goes back to 8 before the next
                     ' entry.
-                    m_intCellChangeCause = 4
                     If tmpStructUndoCell.intRow > cfgTableData.Rows.Count - 1 Then Continue For
                     If tmpStructUndoCell.intRowSel > cfgTableData.Rows.Count - 1 Then tmpStructUndoCell.intRowSel = cfgTableData.Rows.Count - 1
+                    m_intCellChangeCause = 4
                     ' Scroll position is kept so the Select calls below do not move the view.
                     ptDataPosition = cfgTableData.ScrollPosition
                     cfgTableData.Select(tmpStructUndoCell.intRow, tmpStructUndoCell.intCol, tmpStructUndoCell.intRowSel, tmpStructUndoCell.intColSel)
@@ -220,9 +220,9 @@ Partial Public Class FrmReceiptData
                     DelRow(tmpStructUndoCell.intRow, 0)
                     For tmpInt = tmpStructUndoCell.intRow To cfgTableData.Rows.Count - 1
                         If CString(cfgTableData.Item(tmpInt, 0), "") <> TEXT_SUBTOTAL Then
-                            ' Unlike the other renumbering loops, values of 1 or less are
-                            ' decremented too.
-                            cfgTableData.Item(tmpInt, 0) = CInteger(cfgTableData.Item(tmpInt, 0), 0) - 1
+                            ' As in the other renumbering loops, values of 1 or less stay as
+                            ' they are.
+                            If cfgTableData.Item(tmpInt, 0) > 1 Then cfgTableData.Item(tmpInt, 0) = CInteger(cfgTableData.Item(tmpInt, 0), 0) - 1
                         End If
                     Next tmpInt
                 Case 8
@@ -239,7 +239,7 @@ Partial Public Class FrmReceiptData
                     ' Uses the grid's RowSel after Select rather than the stored intRowSel.
                     PasteDataToDataTable(tmpStructUndoCell.intRow, cfgTableData.RowSel)
                     m_intCellChangeCause = 8
-                    For tmpInt = cfgTableData.Col To cfgTableData.ColSel
+                    For tmpInt = Math.Min(cfgTableData.Col, cfgTableData.ColSel) To Math.Max(cfgTableData.Col, cfgTableData.ColSel)
                         SubTotal(tmpInt)
                         For I = tmpStructUndoCell.intRow To tmpStructUndoCell.intRowSel
                             Autocaculate(IIf(m_intTblType = 1, m_TBUID, cfgTableData.Item(I, 1)), tmpInt, cfgTableData)
