@@ -184,7 +184,7 @@ Partial Public Class FrmReceiptData
 				If intCS_ip = intCS_jn Then
 					If iCol > 2 And iCol <= 2 + intCS_ip Then
 						GetColNo = 4
-					ElseIf iCol = 2 + intCS_ip Then 
+					ElseIf iCol = 3 + intCS_ip Then 
 						GetColNo = 7
 					End If
 				Else
@@ -201,7 +201,7 @@ Partial Public Class FrmReceiptData
 				If intCS_ip = intCS_jn Then
 					If iCol > 3 And iCol <= 3 + intCS_ip Then
 						GetColNo = 4
-					ElseIf iCol = 3 + intCS_ip Then 
+					ElseIf iCol = 4 + intCS_ip Then 
 						GetColNo = 6
 					End If
 				Else
@@ -238,7 +238,7 @@ Partial Public Class FrmReceiptData
 			Case TableType.Table汇总
 				If intCS_ip = intCS_jn Then
 					If intColNo = 7 Then
-						GetiCol = 2 + intCS_ip
+						GetiCol = 3 + intCS_ip
 					End If
 				Else
 					If intColNo = 5 Then
@@ -250,7 +250,7 @@ Partial Public Class FrmReceiptData
 			Case TableType.Table录入
 				If intCS_ip = intCS_jn Then
 					If intColNo = 6 Then
-						GetiCol = 3 + intCS_ip
+						GetiCol = 4 + intCS_ip
 					End If
 				Else
 					If intColNo = 5 Then
