@@ -134,10 +134,17 @@ Public Class FrmRenewAutoBackPrj
                 dsBackData = XmlUnziptoDataSet(rowsBackUpFormList(0).Item("BKXMLData"))
                 ' Unzipping runs before the delete, so a backup payload that fails to decompress
                 ' throws while the project file is still in place.
+                Dim strKeepFile As String = System.IO.Path.GetTempFileName()
+                System.IO.File.Copy(strPrjName, strKeepFile, True)
                 System.IO.File.Delete(strPrjName)
                 ' A return of 0 is taken as success before accepting the restored data.
                 If basDBInOut.NewDB(strPrjName, dsBackData, True) = 0 Then
                     dsBackData.AcceptChanges()
+                    System.IO.File.Delete(strKeepFile)
+                Else
+                    System.IO.File.Copy(strKeepFile, strPrjName, True)
+                    System.IO.File.Delete(strKeepFile)
+                    Throw New System.Exception("NewDB")
                 End If
                 rowsBackUpFormList = Nothing
             End If
