@@ -49,7 +49,7 @@ Partial Public Class UserButton
     Private Sub label_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles label.MouseEnter
         m_bMouseIn = True
         m_intBtnStyle = BTNMOUSEIN
-        Me.Invalidate()
+        Me.Invalidate(True)
         ' Update repaints at once, so the new edge shows before the handler returns.
         Me.Update()
     End Sub
@@ -57,7 +57,7 @@ Partial Public Class UserButton
     Private Sub label_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles label.MouseDown
         If m_bMouseIn AndAlso e.Button = MouseButtons.Left Then
             m_intBtnStyle = BTNMOUSEDOWN
-            Me.Invalidate()
+            Me.Invalidate(True)
             Me.Update()
         End If
 
@@ -66,7 +66,7 @@ Partial Public Class UserButton
     Private Sub label_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles label.MouseLeave
         m_bMouseIn = False
         m_intBtnStyle = BTNMOUSEOUT
-        Me.Invalidate()
+        Me.Invalidate(True)
         Me.Update()
     End Sub
 
@@ -74,7 +74,7 @@ Partial Public Class UserButton
     Private Sub label_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles label.MouseUp
         If m_bMouseIn AndAlso e.Button = MouseButtons.Left Then
             m_intBtnStyle = BTNMOUSEUP
-            Me.Invalidate()
+            Me.Invalidate(True)
             Me.Update()
             ' The sender is the UserButton, not the inner label.
             RaiseEvent BtnClick(Me, e)
@@ -117,5 +117,6 @@ Partial Public Class UserButton
         penA.Color = colorB
         e.Graphics.DrawLine(penA, LINE_PADDING, Me.Height - LINE_PADDING * 2, Me.Width - LINE_PADDING * 2, Me.Height - LINE_PADDING * 2)
         e.Graphics.DrawLine(penA, Me.Width - LINE_PADDING * 2, LINE_PADDING, Me.Width - LINE_PADDING * 2, Me.Height - LINE_PADDING * 2)
+        penA.Dispose()
     End Sub
 End Class
