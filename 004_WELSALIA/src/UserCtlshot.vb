@@ -7,8 +7,7 @@ Partial Public Class UserCtlshot
 
     Dim m_intActive As Integer '激活的按钮的TAG
     ''' <summary>
-    ''' Created only in Load, so AddButton called before the control has loaded has no collection to
-    ''' add to.
+    ''' Created in the constructor, so AddButton may be called before the control has loaded.
     ''' </summary>
     Dim m_collect As Collection '所有的按钮
 
@@ -34,11 +33,11 @@ Partial Public Class UserCtlshot
         'Add any initialization after the InitializeComponent() call
 
         m_intBtnCount = 0
+        m_collect = New Collection
     End Sub
 
     Private Sub UserCtlshot_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         m_intActive = 0
-        m_collect = New Collection
     End Sub
     Public Sub AddButton(ByVal strName As String, ByVal intClick As Integer)
         Dim newLab As New UserLabel(BUTTON_WIDTH, BUTTON_HEIGHT)
@@ -90,8 +89,7 @@ Partial Public Class UserCtlshot
     End Sub
     '如果没有激活的按钮了，设置所有的按钮都不激活，此次是为了提示用户，该区域可以缩小了
     Public Sub ReSetActiveLab()
-        ' m_intActive keeps its value, so a later SetActiveLab with that same value returns early
-        ' and all labels stay inactive.
+        ' m_intActive goes back to its initial value, so a later SetActiveLab can reactivate any label.
         Dim I As Integer
         Dim lab As UserLabel
         '设置激活的标签
@@ -99,6 +97,7 @@ Partial Public Class UserCtlshot
             lab = CType(m_collect.Item(I), UserLabel)
             lab.SetAcTive(False)
         Next
+        m_intActive = 0
     End Sub
 
 End Class
