@@ -39,16 +39,18 @@ Partial Public Class UserCtrlUnit
     Private DEFAULT_FRAME_COLOR As Color = Color.Black
     Private Sub UserCtrlUnit_Paint(ByVal sender As Object, _
         ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
-        Dim framePen As New Pen(m_FrameColor)
-        e.Graphics.Clear(Me.BackColor)
-        ' Width - 1 and Height - 1 keep the right and bottom edges inside the control; at 224 ×
-        ' 272 the frame ends at 223, 271.
-        e.Graphics.DrawRectangle(framePen, 0, 0, Me.Width - 1, Me.Height - 1)
+        Using framePen As New Pen(m_FrameColor)
+            e.Graphics.Clear(Me.BackColor)
+            ' Width - 1 and Height - 1 keep the right and bottom edges inside the control; at 224 ×
+            ' 272 the frame ends at 223, 271.
+            e.Graphics.DrawRectangle(framePen, 0, 0, Me.Width - 1, Me.Height - 1)
+        End Using
     End Sub
 
     Private Sub panHead_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles panHead.Paint
-        Dim framePen As New Pen(m_FrameColor)
-        e.Graphics.DrawLine(framePen, 0, panHead.Height - 1, panHead.Width - 1, panHead.Height - 1)
+        Using framePen As New Pen(m_FrameColor)
+            e.Graphics.DrawLine(framePen, 0, panHead.Height - 1, panHead.Width - 1, panHead.Height - 1)
+        End Using
     End Sub
 
     '弹菜单
