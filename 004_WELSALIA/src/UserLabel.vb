@@ -138,11 +138,12 @@ Public Class UserLabel
 
         Dim rgnDraw As New Region(graphPath)
         Me.Region = rgnDraw
+        graphPath.Dispose()
 
-        ' This runs on every Load and Resize, so colours set through ActiveColor or SelectColor
-        ' before then are replaced by the defaults.
-        m_SelectColor = COLOR_SELECTED_DEFAULT
-        m_ActiveColor = COLOR_ACTIVE_DEFAULT
+        ' This runs on every Load and Resize; colours not set through ActiveColor or SelectColor
+        ' get the defaults.
+        If m_SelectColor.IsEmpty Then m_SelectColor = COLOR_SELECTED_DEFAULT
+        If m_ActiveColor.IsEmpty Then m_ActiveColor = COLOR_ACTIVE_DEFAULT
 
     End Sub
 
