@@ -581,8 +581,10 @@ Module basAdjustCurPrjData
 			sFieldsAdd = sFieldsAdd & sFDTypeConvert & ","
 			
 		Next 
-		sFieldsAdd = VB.Left(sFieldsAdd, Len(sFieldsAdd) - 1)
-		strAdjustCmd = "ALTER TABLE [" & strTableName & "] ADD COLUMN " & sFieldsAdd
+		If sFieldsAdd <> "" Then
+			sFieldsAdd = VB.Left(sFieldsAdd, Len(sFieldsAdd) - 1)
+			strAdjustCmd = "ALTER TABLE [" & strTableName & "] ADD COLUMN " & sFieldsAdd
+		End If
 		AlterTableAddCol = strAdjustCmd
 		
 	End Function
@@ -630,8 +632,10 @@ Module basAdjustCurPrjData
 			
 		Next 
 		
-		sFieldsAlterType = VB.Left(sFieldsAlterType, Len(sFieldsAlterType) - 1)
-		strAdjustCmd = "ALTER TABLE [" & strTableName & "] ALTER COLUMN " & sFieldsAlterType
+		If sFieldsAlterType <> "" Then
+			sFieldsAlterType = VB.Left(sFieldsAlterType, Len(sFieldsAlterType) - 1)
+			strAdjustCmd = "ALTER TABLE [" & strTableName & "] ALTER COLUMN " & sFieldsAlterType
+		End If
 		AlterTableAlterCol = strAdjustCmd
 		
 	End Function
