@@ -380,8 +380,7 @@ Module basBackup
             If GetBkUpTblDat() Is Nothing Then
             Else
 
-                ' The filter has no BKPrjNo term, so rows of every project are counted and
-                ' changed.
+                ' Rows are grouped by BKPrjNo below, so each project's set is trimmed separately.
                 dvBKUPDAT = New DataView(m_BKUPDatTbl)
                 With dvBKUPDAT
                     .RowFilter = "BKIndex>0 and BKIndex<21"
@@ -393,20 +392,31 @@ Module basBackup
                 Else
                     Exit Sub
                 End If
-                ' Rows at or below the highest index minus intDiff are deleted. With a highest
-                ' index of 8 and intDiff 3, rows 1..5 go.
-                If intIndex - intDiff > 0 Then
-                    strFind = "BKIndex>0 and BKIndex<21"
-                    Dim drBKUSEDAT() = m_BKUPDatTbl.Select(strFind)
-                    Dim dr As DataRow
-                    For Each dr In drBKUSEDAT
-                        If dr("BKIndex") <= intIndex - intDiff Then
-                            dr.Delete()
-                        Else
-                            dr("BKIndex") = dr("BKIndex") - intDiff
+                ' Each project's rows are counted and changed on their own.
+                Dim dtPrjNos As DataTable = dvBKUPDAT.ToTable(True, "BKPrjNo")
+                For Each drPrjNo As DataRow In dtPrjNos.Rows
+                    Dim strPrjCond As String = " and BKPrjNo='" & Replace(CString(drPrjNo("BKPrjNo"), ""), "'", "''") & "'"
+                    dvBKUPDAT.RowFilter = "BKIndex>0 and BKIndex<21" & strPrjCond
+                    If dvBKUPDAT.Count > 0 Then
+                        intIndex = CInt(dvBKUPDAT(dvBKUPDAT.Count - 1)("BKIndex"))
+                        ' The newest rows up to the new count (the setting, still the old one here,
+                        ' less intDiff) stay, renumbered from 1. From 20 to 5 with a highest index of
+                        ' 8, rows 1..3 go and 4..8 become 1..5.
+                        Dim intCut As Integer = intIndex - (G_RegInfo.intSysBackupRecords - intDiff)
+                        If intCut > 0 Then
+                            strFind = "BKIndex>0 and BKIndex<21" & strPrjCond
+                            Dim drBKUSEDAT() = m_BKUPDatTbl.Select(strFind)
+                            Dim dr As DataRow
+                            For Each dr In drBKUSEDAT
+                                If dr("BKIndex") <= intCut Then
+                                    dr.Delete()
+                                Else
+                                    dr("BKIndex") = dr("BKIndex") - intCut
+                                End If
+                            Next
                         End If
-                    Next
-                End If
+                    End If
+                Next
                 ' GetChanges is Nothing when no row was deleted or changed, and then the file is
                 ' not rewritten.
                 If Not m_BKUPDatTbl.GetChanges Is Nothing Then SaveBKDB()
@@ -440,6 +450,7 @@ Module basBackup
 
             Dim iXmlLen As Integer    'XML 的长度
             iXmlLen = fsr.Length
+            fsr.Close()
             ' Layout inside the compressed stream: an Int32 byte count, then the bytes.
             ' XmlUnziptoFile and RenewProject read it back in that order. The Int32 prefix limits
             ' a file to under 2 GB.
@@ -553,13 +564,18 @@ Module basBackup
                     abytXmlData = bf.ReadBytes(iXmlLen)
                     mstm1 = New MemoryStream(abytXmlData)
                     dsImpData.ReadXml(mstm1)
-                    ' The existing project file is deleted before NewDB writes the restored one,
-                    ' so it is replaced rather than merged.
+                    ' The existing project file is moved aside before NewDB writes the restored one,
+                    ' so it is replaced rather than merged, and put back if the write fails.
+                    Dim strPrjKeep As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString & ".zpg")
                     If File.Exists(G_RegInfo.strSysDataPath & "\" & strPrjNo & ".zpg") Then
-                        File.Delete(G_RegInfo.strSysDataPath & "\" & strPrjNo & ".zpg")
+                        File.Move(G_RegInfo.strSysDataPath & "\" & strPrjNo & ".zpg", strPrjKeep)
                     End If
                     If NewDB(G_RegInfo.strSysDataPath & "\" & strPrjNo & ".zpg", dsImpData, True) <> 0 Then
+                        If File.Exists(G_RegInfo.strSysDataPath & "\" & strPrjNo & ".zpg") Then File.Delete(G_RegInfo.strSysDataPath & "\" & strPrjNo & ".zpg")
+                        If File.Exists(strPrjKeep) Then File.Move(strPrjKeep, G_RegInfo.strSysDataPath & "\" & strPrjNo & ".zpg")
+                        Throw New Exception
                     End If
+                    If File.Exists(strPrjKeep) Then File.Delete(strPrjKeep)
                 ElseIf iDataType <> PRJBK_XMLDATATYPE_PRJINFO Then
                     If strMarkDescribe <> "" Then
                         abytBackUpData = obj
@@ -663,6 +679,7 @@ Module basBackup
             Dim str As String = String.Format("SaveBKDB出错！" & exc.Message.ToString())
             Console.WriteLine("basback中的SaveBKDB出错！" & exc.Message.ToString())
         End Try
+        Return 1
     End Function
 
     ''' <summary>
@@ -996,6 +1013,7 @@ Module basBackup
 
         '从备份数据库文件中读项目信息的数据集
         '从项目所在的数据库中读项目实施信息中的数据
+        Try
         If GetOneTableData(strBackUpFilePthNm, dtPrjBackUpData, strPrj) <> 0 Then Throw New Exception
         dvBKUPDAT = New DataView(dtPrjBackUpData)
         With dvBKUPDAT
@@ -1051,7 +1069,6 @@ Module basBackup
             Exit Sub
         End If
 
-        Try
             '文档信息的数据表
             '将文档从数据集中还原
             dvBKUPDAT.RowFilter = "BKXMLDataType= " & PRJBK_XMLDATATYPE_PRJFILE
@@ -1085,7 +1102,7 @@ Module basBackup
                     strFilePthNm = dvBKUPDAT(iIdx)("BKMarkDescribe")
                     strFilePthNm = strPrjDataPth & TEXT_ATTACH_ADDTION_PATH & strPrj & "\" & strFilePthNm
                     If Not IsPathInFolder(strPrjDataPth & TEXT_ATTACH_ADDTION_PATH & strPrj, strFilePthNm) Then Throw New Exception
-                    strOriPrjData = strOriPrjData + "的附件"
+                    strOriPrjData = String.Format("项目""{0}""的附件", strPrj)
                     '将附件从数据集中还原
                     If XmlUnziptoFile(objAbty, strFilePthNm, strOriPrjData) <> 0 Then Throw New Exception
                 Next
