@@ -137,7 +137,7 @@ Module basCommon
         Try
             IO.Path.GetFullPath(CStr(strFullPath))
             CheckFullPath = True
-        Catch ex As ArgumentException
+        Catch ex As Exception
             CheckFullPath = False
         Finally
         End Try
@@ -155,9 +155,9 @@ Module basCommon
         intLen = Len(Trim(strFullFileName))
 
         '去掉后缀名称
-        intPos = strFullFileName.LastIndexOf(".")
+        intPos = Trim(strFullFileName).LastIndexOf(".")
         ' A dot at index 0 is not treated as an extension, so ".log" is kept whole.
-        If intPos > 0 Then
+        If intPos > 0 AndAlso intPos > Trim(strFullFileName).LastIndexOf("\") Then
             strLeftFileName = Mid(Trim(strFullFileName), 1, intPos)
         Else
             strLeftFileName = Trim(strFullFileName)
@@ -397,6 +397,7 @@ Module basCommon
                 If avAyy Is Nothing Then Exit Function
                 For i = 0 To avAyy.Count - 1
                     strVar = avAyy(i)
+                    strShow = ""
                     m = strVar.IndexOf("!")
                     If m > 0 Then
                         strKey = Left(strVar, m)
@@ -418,7 +419,11 @@ Module basCommon
                                 If arrRowID IsNot Nothing Then
                                     If arrRowID.Contains(rowRow("RowID")) Then
                                         i_row = arrRowID.IndexOf(rowRow("RowID")) + intEndRow + 1
+                                    Else
+                                        Throw New Exception()
                                     End If
+                                Else
+                                    Throw New Exception()
                                 End If
                             Else
                                 strTB = RTrim(CString(G_DataSet.Tables("Receipts_Inf").Rows.Find(strTBUID).Item("RSName"), ""))
@@ -533,6 +538,8 @@ Module basCommon
                             End If
                         End If
                     End If
+                    ' A column kind none of the cases above takes leaves no cell text: -1.
+                    If strShow = "" OrElse strShow.EndsWith("!") Then Throw New Exception()
 
                     strVar = "[" & strVar & "]"
                     ' Only the first case-insensitive match is replaced. If the bracketed variable
@@ -635,7 +642,7 @@ Module basCommon
     ''' <remarks></remarks>
     Public Function WriteDebugInformation(ByVal strMsg As String, ByVal intMenthod As enumDebugInfo) As Integer
         Dim strFileName As String
-        Dim strDate As String = (Format((Date.Today.ToShortDateString), "yyyy-mm-dd"))
+        Dim strDate As String = (Format(Date.Today, "yyyy-MM-dd"))
         Dim sw As IO.StreamWriter
         Dim dwrite As TextWriterTraceListener
         Dim intReturn As Integer
@@ -663,6 +670,7 @@ Module basCommon
             End If
 
             dwrite = New TextWriterTraceListener(sw)
+            dwrite.WriteLine(strMsg)
 
             dwrite.Close()
             sw.Close()
@@ -680,7 +688,7 @@ Module basCommon
     ''' </summary>
     Public Sub CreateDebugFile()
         Dim strFileName As String
-        Dim strDate As String = (Format((Date.Today.ToShortDateString), "yyyy-mm-dd"))
+        Dim strDate As String = (Format(Date.Today, "yyyy-MM-dd"))
         Dim sw As IO.StreamWriter
         Dim dwrite As TextWriterTraceListener
 
@@ -699,6 +707,8 @@ Module basCommon
         End If
 
         dwrite = New TextWriterTraceListener(sw)
+        dwrite.Close()
+        sw.Close()
 
     End Sub
 
