@@ -48,6 +48,9 @@ Module basDBInOut
             End If
             Return 0
         Catch ex As Exception
+            If File.Exists(strUnCryptFileName) Then
+                File.Delete(strUnCryptFileName)
+            End If
             Return -1
         Finally
             If objAccessDB IsNot Nothing Then
@@ -85,6 +88,9 @@ Module basDBInOut
             End If
 
             If (objAccessDB.SetData(dsDBInfo)) <> 0 Then
+                If File.Exists(strUnCryptFileName) Then
+                    File.Delete(strUnCryptFileName)
+                End If
                 Return 1
             End If
 
@@ -327,11 +333,17 @@ Module basDBInOut
             '把数据写入要保存数据库中
             If strTableNames Is Nothing Then
                 If (objAccessDB.SetData(tmpDataSet)) <> 0 Then
+                    If System.IO.File.Exists(strUnCryptFileName) Then
+                        System.IO.File.Delete(strUnCryptFileName)
+                    End If
                     Return 1
                 End If
             Else
                 For Each strTableName In strTableNames
                     If (objAccessDB.SetData(tmpDataSet.Tables(strTableName))) <> 0 Then
+                        If System.IO.File.Exists(strUnCryptFileName) Then
+                            System.IO.File.Delete(strUnCryptFileName)
+                        End If
                         Return 1
                     End If
                 Next
@@ -375,6 +387,9 @@ Module basDBInOut
             End If
             '把数据写入要保存数据库中
             If (objAccessDB.SetData(tmpDataTable)) <> 0 Then
+                If System.IO.File.Exists(strUnCryptFileName) Then
+                    System.IO.File.Delete(strUnCryptFileName)
+                End If
                 Return 1
             End If
 
