@@ -90,7 +90,7 @@ Module basDBio
         dv = New DataView(m_dataSet.Tables("TableInf"))
         ' DataView filters compare strings case-insensitively unless the table's CaseSensitive is
         ' set, so names differing only in letter case count as existing.
-        dv.RowFilter = "TBUName='" & strEditTBName & "'"
+        dv.RowFilter = "TBUName='" & Replace(strEditTBName, "'", "''") & "'"
         If dv.Count > 0 Then
             Return True
         Else
@@ -102,7 +102,7 @@ Module basDBio
         Dim dv As DataView
         dv = New DataView(m_dataSet.Tables("FieldInf"))
 
-        dv.RowFilter = "FDName='" & strEditFDName & "' And TBUID='" & strTBUID & "'"
+        dv.RowFilter = "FDName='" & Replace(strEditFDName, "'", "''") & "' And TBUID='" & strTBUID & "'"
         If dv.Count > 0 Then
             Return True
         Else
@@ -239,7 +239,7 @@ Module basDBio
             ChangeFormulaToDB = 0
 
             If Left(RTrim(strFormula), 1) <> "=" Then
-                iIndex = 0
+                iIndex = FORMULAR_ERR_DEFINE
                 Throw New Exception
             End If
 
@@ -345,6 +345,7 @@ Module basDBio
 
             ChangeFormulaToDB = 0
         Catch ex As Exception
+            If iIndex = 0 Then iIndex = FORMULAR_ERR_DEFINE
             ChangeFormulaToDB = iIndex
         End Try
 
@@ -404,7 +405,7 @@ Module basDBio
                     If CInteger(drThis("TBType"), 0) = INTTB_MXY Then
                         dv.RowFilter = "TBType<>" & INTTB_MXW
                         For Each drWant In dv
-                            CheckFormular(GetGuidString(drWant("TBUID")), FORMULAR_ERR_NOROW)
+                            CheckFormular(GetGuidString(drWant("TBUID")), FORMULAR_ERR_NOFD)
                         Next
                     Else
                         strTmpTBUID = GetGuidString(drThis("TBUIDUpLevel"))
@@ -442,6 +443,9 @@ Module basDBio
                     CheckFormular(strTBUID, FORMULAR_RIGHT, False)
 
                     dv.RowFilter = "TBUIDUpLevel='" & strTBUID & "'"
+                    For Each drWant In dv
+                        CheckFormular(GetGuidString(drWant("TBUID")), FORMULAR_RIGHT, False)
+                    Next
                 Case 8
                     strTmpTBUID = GetGuidString(drThis("TBUIDUpLevel"))
                     ' The parent is rechecked without deletion and retries summary-only failures.
@@ -642,7 +646,7 @@ Module basDBio
         Dim iIndex As Integer
         Dim drWant As DataRow
         Dim dcKey() As DataColumn
-        Dim objKeyValue() As String
+        Dim objKeyValue() As Object
         Dim drNew As DataRow
         Dim iColIndex As Integer
         Dim dvrRowState As DataRowState
