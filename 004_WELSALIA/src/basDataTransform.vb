@@ -338,8 +338,8 @@ Module basDataTransform
     ''' <summary>
     ''' Copies one old table into its new table. dvFields must hold this table's field rows sorted
     ''' by FDDisplayNo, because fields are looked up by position, and dvTable must hold its TableInf
-    ''' row. Columns are removed from dtSource itself. Errors go only to the Debug output, so the
-    ''' caller cannot tell a partly copied table from a complete one.
+    ''' row. Columns are removed from dtSource itself. Errors are written to the Debug output and
+    ''' then passed on to the caller.
     ''' </summary>
     Private Sub DoCopy(ByVal dtSource As DataTable, ByRef dtDest As DataTable, ByVal dvFields As DataView, ByVal dvTable As DataView, ByVal dtOldVerColInf As DataTable)
         Try
@@ -480,12 +480,10 @@ Module basDataTransform
 
                                                 strTmp = Trim(CString(rowVar.Row(k), ""))
                                                 If strTmp.Length > CInteger(dvFields(nIndex - 2)("FDTextLength"), 0) Then
-                                                    ' Overlong text keeps FDTextLength - 1 characters:
+                                                    ' Overlong text keeps FDTextLength characters:
                                                     ' with a limit of 10, a 12-character value is stored
-                                                    ' as 9. A limit of 0 makes Substring throw for any
-                                                    ' non-empty text; here the per-cell Catch leaves
-                                                    ' that cell unset.
-                                                    strTmp = strTmp.Substring(0, CInteger(dvFields(nIndex - 2)("FDTextLength"), 0) - 1)
+                                                    ' as 10. A limit of 0 stores an empty string.
+                                                    strTmp = strTmp.Substring(0, CInteger(dvFields(nIndex - 2)("FDTextLength"), 0))
                                                 End If
                                                 rowDest(nIndex) = strTmp
                                         End Select
@@ -531,9 +529,8 @@ Module basDataTransform
                             If Trim(dtDest.TableName).Equals("表11") Then
                                 ' Tables of type 1 are filled in place, so the destination must
                                 ' already hold at least as many rows as the source, ordered by
-                                ' COSRowNo. A short destination, or a text value when FDTextLength
-                                ' is 0, throws out to DoCopy's Catch, and the rest of the table is
-                                ' left as it was.
+                                ' COSRowNo. A short destination throws out to DoCopy's Catch, which
+                                ' passes the error on, and the conversion fails.
                                 For Each rowVar As System.Data.DataRowView In dvData
                                     i = 1
 
@@ -558,7 +555,7 @@ Module basDataTransform
                                                 '对于其它默认值相应的字段长度
                                                 strTmp = Trim(CString(rowVar.Row(nTmp2), ""))
                                                 If strTmp.Length > CInteger(dvFields(i)("FDTextLength"), 0) Then
-                                                    strTmp = strTmp.Substring(0, CInteger(dvFields(i)("FDTextLength"), 0) - 1)
+                                                    strTmp = strTmp.Substring(0, CInteger(dvFields(i)("FDTextLength"), 0))
                                                 End If
                                                 dvDDest(nI1).Row(nTmp2 + 1) = strTmp
 
@@ -597,7 +594,7 @@ Module basDataTransform
                                                 '对于其它默认值相应的字段长度
                                                 strTmp = Trim(CString(rowVar.Row(nTmp2), ""))
                                                 If strTmp.Length > CInteger(dvFields(i)("FDTextLength"), 0) Then
-                                                    strTmp = strTmp.Substring(0, CInteger(dvFields(i)("FDTextLength"), 0) - 1)
+                                                    strTmp = strTmp.Substring(0, CInteger(dvFields(i)("FDTextLength"), 0))
                                                 End If
                                                 dvDDest(nI1).Row(nTmp2 + 1) = strTmp
                                         End Select
@@ -637,7 +634,7 @@ Module basDataTransform
                                                 '对于其它默认值相应的字段长度
                                                 strTmp = Trim(CString(rowVar.Row(nTmp2), ""))
                                                 If strTmp.Length > CInteger(dvFields(i)("FDTextLength"), 0) Then
-                                                    strTmp = strTmp.Substring(0, CInteger(dvFields(i)("FDTextLength"), 0) - 1)
+                                                    strTmp = strTmp.Substring(0, CInteger(dvFields(i)("FDTextLength"), 0))
                                                 End If
                                                 dvDDest(nI1).Row(nTmp2 + 1) = strTmp
                                         End Select
@@ -728,7 +725,7 @@ Module basDataTransform
                                             '对于其它默认值相应的字段长度
                                             strTmp2 = Trim(CString(rowVar.Row(nTmp2), ""))
                                             If strTmp2.Length > CInteger(dvFields(i)("FDTextLength"), 0) Then
-                                                strTmp2 = strTmp2.Substring(0, CInteger(dvFields(i)("FDTextLength"), 0) - 1)
+                                                strTmp2 = strTmp2.Substring(0, CInteger(dvFields(i)("FDTextLength"), 0))
                                             End If
                                             dvDest(nI1).Row(nTmp2 + 2) = strTmp2
                                     End Select
@@ -762,7 +759,7 @@ Module basDataTransform
                                             '对于其它默认值相应的字段长度
                                             strTmp2 = Trim(CString(rowVar.Row(nTmp2), ""))
                                             If strTmp2.Length > CInteger(dvFields(i)("FDTextLength"), 0) Then
-                                                strTmp2 = strTmp2.Substring(0, CInteger(dvFields(i)("FDTextLength"), 0) - 1)
+                                                strTmp2 = strTmp2.Substring(0, CInteger(dvFields(i)("FDTextLength"), 0))
                                             End If
                                             dvDest(nI1).Row(nTmp2 + 2) = strTmp2
                                     End Select
@@ -782,6 +779,7 @@ Module basDataTransform
         Catch ex As Exception
             Debug.WriteLine("过程 DoCopy 错误。" & ex.Message)
             Debug.Flush()
+            Throw
         End Try
     End Sub
 
