@@ -441,7 +441,7 @@ Partial Module basExcelIO
                     If intTBType = 2 Then
                         ' Type 2 tables get a fixed blank grid of page-range rows below the header
                         ' row.
-                        intSheetRows = G_RegInfo.intSysPageRange + 7
+                        intSheetRows = intPageRows + 7
                     Else
                         ' UsedRange starts at A1 because rows 1 and 2 always hold metadata, so its
                         ' row count is the last used row.
