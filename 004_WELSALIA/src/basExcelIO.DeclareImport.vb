@@ -112,7 +112,7 @@ Partial Module basExcelIO
                                 ' earlier sheet does not trigger the derived column here.
                                 intZeroColumn = 0   '原始行次列
                                 '//清除所有数据行内容
-                                For Each drOldData In dsImport.Tables(strTableName).Rows
+                                For Each drOldData In dsImport.Tables(strTableName).Select()
                                     drOldData.Delete()
                                 Next
                                 If CommonModule.CInteger(aryXLSData.GetValue(1, 255), 0) = 0 Then
@@ -218,11 +218,9 @@ Partial Module basExcelIO
                                                                     strTemp = RTrim(CommonModule.CString(aryXLSData.GetValue(Ri, Ci), ""))
                                                                     If strTemp.Length > CommonModule.CInteger(drField("FDTextLength"), 0) Then
                                                                         ' Values longer than FDTextLength are cut to
-                                                                        ' FDTextLength - 1 characters, so with a length of
-                                                                        ' 10 a 12-character value keeps 9. A FDTextLength of
-                                                                        ' 0 with any non-empty text makes Substring throw,
-                                                                        ' ending the import with -1.
-                                                                        strTemp = strTemp.Substring(0, CommonModule.CInteger(drField("FDTextLength"), 0) - 1)
+                                                                        ' FDTextLength characters, so with a length of
+                                                                        ' 10 a 12-character value keeps 10.
+                                                                        strTemp = strTemp.Substring(0, CommonModule.CInteger(drField("FDTextLength"), 0))
                                                                     End If
                                                                     drNewData(strDestColumnName) = strTemp
                                                                 End If
@@ -335,7 +333,7 @@ Partial Module basExcelIO
                                                         ElseIf dcDestC.DataType.Name = "String" Then
                                                             strTemp = RTrim(CommonModule.CString(aryXLSData.GetValue(Ri, Ci), ""))
                                                             If strTemp.Length > CommonModule.CInteger(drField("FDTextLength"), 0) Then
-                                                                strTemp = strTemp.Substring(0, CommonModule.CInteger(drField("FDTextLength"), 0) - 1)
+                                                                strTemp = strTemp.Substring(0, CommonModule.CInteger(drField("FDTextLength"), 0))
                                                             End If
                                                             drView.Row(strDestColumnName) = strTemp
                                                         End If
@@ -430,7 +428,7 @@ Partial Module basExcelIO
                                                         ElseIf dcDestC.DataType.Name = "String" Then
                                                             strTemp = RTrim(CommonModule.CString(aryXLSData.GetValue(Ri, Ci), ""))
                                                             If strTemp.Length > CommonModule.CInteger(drField("FDTextLength"), 0) Then
-                                                                strTemp = strTemp.Substring(0, CommonModule.CInteger(drField("FDTextLength"), 0) - 1)
+                                                                strTemp = strTemp.Substring(0, CommonModule.CInteger(drField("FDTextLength"), 0))
                                                             End If
                                                             drView.Row(strDestColumnName) = strTemp
                                                         End If
