@@ -153,6 +153,9 @@ Partial Module basExcelIO
                         strTableDescribe = Trim(CString(dtrTemp(0)("TBDescribe"), "")) ' 获取表描述..
                         guiETBUID = dtrTemp(0)("TBUID")
                         iTBType = CInteger(dtrTemp(0)("TBType"), 0)
+                    Else
+                        dtrTemp = Nothing
+                        Continue For
                     End If  ' If dtrTemp.Length = 1 Then
                     dtrTemp = Nothing
                     ' -----------------------------------------------------------
@@ -213,6 +216,7 @@ Partial Module basExcelIO
 
                         Dim drT As DataRow
                         drT = G_DataSet.Tables("INF_EvaluateInf").Rows.Find(guiETBUID)
+                        strTableFiller = "" : strEvaluater = "" : strFillDate = ""
 
                         If Not (drT Is Nothing) Then
 
