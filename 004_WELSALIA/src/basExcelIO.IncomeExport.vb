@@ -1,5 +1,6 @@
 Imports System.IO
 Imports System.Runtime.InteropServices
+Imports System.Text.RegularExpressions
 
 Partial Module basExcelIO
 
@@ -583,6 +584,7 @@ Partial Module basExcelIO
                         End If
 
                         If RSStruct = 3 Then
+                            intIncomeBeginPos = 0
                             drReceipts_RowInf = G_DataSet.Tables("Receipts_RowInf").Select(String.Format("{0}='{1}'", "RSUID", RSUid), "RWNo")
                             '以行为主  公式
 
@@ -723,7 +725,7 @@ Partial Module basExcelIO
                                             ' letter to the 以后年度 column's letter.
                                             strRoWFormula = .Range(ChangCell(intPos, intXLSMonth - 1)).Formula
 
-                                            strRoWFormula = strRoWFormula.Replace(strLetter(intXLSMonth - 2), strLetter(intXLSMonth - 1))
+                                            strRoWFormula = Regex.Replace(strRoWFormula, "(?<![A-Za-z0-9_.$])(\$?)" & strLetter(intXLSMonth - 2) & "(?=\$?\d)", "$1" & strLetter(intXLSMonth - 1))
                                             .Range(ChangCell(intPos, intXLSMonth)).Formula = strRoWFormula
                                             .Range(ChangCell(intPos, intXLSMonth)).Locked = True
 
@@ -737,8 +739,7 @@ Partial Module basExcelIO
 
                             ' Data rows above the discount-rate row take their 以后年度 value from the
                             ' column to their left. intIncomeBeginPos comes from a type 2 row. If
-                            ' this table has none, it keeps an earlier table's value or 0, and
-                            ' then the loop writes nothing.
+                            ' this table has none, it stays 0, and then the loop writes nothing.
                             If intXLSMonth > 0 Then
                                 '合并
                                 For intPos = 8 To intIncomeBeginPos - 1
