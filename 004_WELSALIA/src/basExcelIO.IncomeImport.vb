@@ -81,8 +81,15 @@ Partial Friend Module basExcelIO
             ' returns 1 before any data is touched.
             If objWorkBook.Worksheets.Count >= 2 Then
                 ' 工作表名="报表封面"
-                objWorkSheet = CType(objWorkBook.Worksheets.Item(XLS_COVER_NAME), Excel.Worksheet)
-                If objWorkSheet Is Nothing Then Throw New Exception
+                Try
+                    objWorkSheet = CType(objWorkBook.Worksheets.Item(XLS_COVER_NAME), Excel.Worksheet)
+                Catch exCover As System.Runtime.InteropServices.COMException
+                    objWorkSheet = Nothing
+                End Try
+                If objWorkSheet Is Nothing Then
+                    MsgBox("并非收益法明细表格式的Excel文件，不允许导入！", MsgBoxStyle.Exclamation, "收益法明细表导入")
+                    Return 1
+                End If
                 ' After trimming, the cover marker must equal the income-approach marker exactly.
                 ' Any other workbook is refused here, with nothing changed.
                 If Trim(CString(objWorkSheet.Range(ChangCell(XLS_COVER_HIDEROW0, XLS_COVER_RPTTYPECOL)).Value, "")) <> XLS_COVER_INFO_DENOTE_MXB_INCOME Then
@@ -192,7 +199,7 @@ Partial Friend Module basExcelIO
                                         If intMatchRowCls = 1 Then
                                             intCurRow = 0
                                             '按续接处理
-                                            For Each tmpRowRelative In G_DataSet.Tables(strRecName).Rows
+                                            For Each tmpRowRelative In G_DataSet.Tables(strRecName).Select()
                                                 tmpRowRelative.Delete()
                                             Next
 
