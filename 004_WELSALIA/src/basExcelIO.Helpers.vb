@@ -60,8 +60,8 @@ Partial Module basExcelIO
 
             tmpStr = strFormulaInShowFormat   ' Get the showformat
             npos = 1
-            ' Each pass replaces the first bracketed field. The loop ends only when no "[" is
-            ' left, because npos is then 0.
+            ' Each pass replaces the first bracketed field. The loop ends when no "[" is
+            ' left, because npos is then 0, or when no "]" follows the first "[".
             Do While npos <> 0   ' Get every numeric field before sum
                 npos = InStr(1, tmpStr, "[", vbTextCompare)
                 npos2 = InStr(1, tmpStr, "]", vbTextCompare)
@@ -83,6 +83,8 @@ Partial Module basExcelIO
                     Else
                         tmpStr = strTmp & strField & strAfter
                     End If
+                Else
+                    Exit Do
                 End If
             Loop
             strReturn = tmpStr
@@ -132,6 +134,8 @@ Partial Module basExcelIO
                     strField = strField.Replace("[", "")
                     strField = strField.Replace("]", "")
                     tmpStr = strTmp & strField & strAfter
+                Else
+                    Exit Do
                 End If
 
             Loop
