@@ -55,11 +55,11 @@ Module basFlexGird
             .Rows.Count = iMaxRows
             .Cols.Fixed = iFixCol
             .Rows.Fixed = iFixRow
-            If dHeadColHeight <> 0 AndAlso iFixCol <> 0 Then
+            If dHeadColHeight <> 0 AndAlso iFixRow <> 0 Then
                 ' CInt rounds halves to even, so 20.5 becomes 20.
                 .Rows(0).Height = CInt(dHeadColHeight)
             End If
-            If lHeadRowWidth <> 0 AndAlso iFixRow <> 0 Then
+            If lHeadRowWidth <> 0 AndAlso iFixCol <> 0 Then
                 .Cols(0).Width = CInt(lHeadRowWidth)
             End If
             .Styles.Fixed.TextAlign = TextAlignEnum.CenterCenter
