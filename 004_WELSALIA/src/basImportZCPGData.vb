@@ -70,12 +70,12 @@ Module basImportZCPGData
             If G_MainForm.MdiChildren.Length > 0 Then
                 If MessageBox.Show("系统需要关闭所有打开的底稿窗体后进行数据导入！" & vbCrLf & "是否继续？", "提示：", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = Windows.Forms.DialogResult.Yes Then
                     '关闭所有打开的底稿
-                    For i As Integer = 0 To G_MainForm.MdiChildren.Length - 1
-                        ' Index 0 is read on every pass because each successful Close removes that
-                        ' child from MdiChildren. The loop count is taken once, from the length
-                        ' before any form was closed.
-                        If G_MainForm.MdiChildren(0).GetType Is GetType(frmData) Then
-                            Dim objFrmData As frmData = CType(G_MainForm.MdiChildren(0), frmData)
+                    Dim arrChildren As Windows.Forms.Form() = G_MainForm.MdiChildren
+                    For i As Integer = 0 To arrChildren.Length - 1
+                        ' Each child is read from a copy of MdiChildren taken before any form was
+                        ' closed, so a successful Close does not shift the remaining children.
+                        If arrChildren(i).GetType Is GetType(frmData) Then
+                            Dim objFrmData As frmData = CType(arrChildren(i), frmData)
                             objFrmData.Close()
                             ' A form can refuse to close, for example when its closing handler
                             ' cancels. It then stays undisposed, and the whole import is treated
@@ -84,8 +84,8 @@ Module basImportZCPGData
                                 bolContinue = False
                                 Exit For
                             End If
-                        ElseIf G_MainForm.MdiChildren(0).GetType Is GetType(FrmDataChild) Then
-                            Dim objFrmDataChild As FrmDataChild = CType(G_MainForm.MdiChildren(0), FrmDataChild)
+                        ElseIf arrChildren(i).GetType Is GetType(FrmDataChild) Then
+                            Dim objFrmDataChild As FrmDataChild = CType(arrChildren(i), FrmDataChild)
                             objFrmDataChild.Close()
                             If Not objFrmDataChild.IsDisposed Then '如果窗体未能关闭
                                 bolContinue = False
@@ -223,9 +223,9 @@ Module basImportZCPGData
 
 
             ' The mapped source data tables are loaded into tmpDataSet alongside the mapping
-            ' tables, so their names must not clash with them. At least one cost table is
-            ' required.
-            If GZTBUID_Select.Count > 0 Then
+            ' tables, so their names must not clash with them. At least one cost table and one
+            ' income table are required, checked here before G_DataSet is touched.
+            If GZTBUID_Select.Count > 0 AndAlso GZTBUIDS_SYF.Count > 0 Then
                 If basDBInOut.GetTablesData(SourceGZDGFileName, tmpDataSet, GZDG_TBNames, Nothing) <> 0 Then
                     Throw New Exception
                 End If
