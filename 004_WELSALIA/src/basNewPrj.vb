@@ -86,9 +86,9 @@ Module basNewPrj
             cColumn.MaxLength = DEF_FDSTR_MAXLEN64
             cColumn = .Columns.Add("AFFunctionary", GetType(String))
             cColumn.MaxLength = DEF_FDSTR_MAXLEN64
-            .Columns.Add("AFFirmKind", GetType(String))
+            cColumn = .Columns.Add("AFFirmKind", GetType(String))
             cColumn.MaxLength = DEF_FDSTR_MAXLEN32
-            .Columns.Add("AFGuildKind", GetType(String))
+            cColumn = .Columns.Add("AFGuildKind", GetType(String))
             cColumn.MaxLength = DEF_FDSTR_MAXLEN32
             cColumn = .Columns.Add("AFUpLevel", GetType(String))
             cColumn.MaxLength = DEF_FDSTR_MAXLEN255
@@ -125,9 +125,9 @@ Module basNewPrj
             cColumn.MaxLength = DEF_FDSTR_MAXLEN64
             cColumn = .Columns.Add("WTFunctionary", GetType(String))
             cColumn.MaxLength = DEF_FDSTR_MAXLEN64
-            .Columns.Add("WTFirmKind", GetType(String))
+            cColumn = .Columns.Add("WTFirmKind", GetType(String))
             cColumn.MaxLength = DEF_FDSTR_MAXLEN32
-            .Columns.Add("WTGuildKind", GetType(String))
+            cColumn = .Columns.Add("WTGuildKind", GetType(String))
             cColumn.MaxLength = DEF_FDSTR_MAXLEN32
             cColumn = .Columns.Add("WTUpLevel", GetType(String))
             cColumn.MaxLength = DEF_FDSTR_MAXLEN255
@@ -480,12 +480,11 @@ Module basNewPrj
                     Case Else
                         strInputValue = RTrim(CString(drvRelationInf.Row.Item("REFormula"), ""))
                         If strInputValue.Length > CInteger(drFieldInf.Item("FDTextLength"), 0) Then
-                            ' Text longer than FDTextLength is cut to FDTextLength - 1 characters.
-                            ' With FDTextLength 64, a 100-character constant keeps 63.
+                            ' Text longer than FDTextLength is cut to FDTextLength characters.
+                            ' With FDTextLength 64, a 100-character constant keeps 64.
                             ' AddMorePrjTables has already replaced a zero FDTextLength with 64
-                            ' for string fields. A zero here would make the Substring length
-                            ' negative.
-                            strInputValue = strInputValue.Substring(0, CInteger(drFieldInf.Item("FDTextLength"), 0) - 1)
+                            ' for string fields. A zero here would leave an empty string.
+                            strInputValue = strInputValue.Substring(0, CInteger(drFieldInf.Item("FDTextLength"), 0))
                         End If
                         drRERowNew.Item(Trim(CString(drFieldInf.Item("FDName"), ""))) = strInputValue
                 End Select
@@ -512,9 +511,13 @@ Module basNewPrj
                         End Try
 
                     Case Else
-                        ' Unlike the new-row branch, the value is not shortened here, but the
-                        ' MaxLength set from FDTextLength still applies to the column.
-                        drRERowSearch(0).Item(Trim(CString(drFieldInf.Item("FDName"), ""))) = RTrim(CString(drvRelationInf.Row.Item("REFormula"), ""))
+                        ' As in the new-row branch, text longer than FDTextLength is shortened
+                        ' so that it fits the MaxLength set from FDTextLength.
+                        strInputValue = RTrim(CString(drvRelationInf.Row.Item("REFormula"), ""))
+                        If strInputValue.Length > CInteger(drFieldInf.Item("FDTextLength"), 0) Then
+                            strInputValue = strInputValue.Substring(0, CInteger(drFieldInf.Item("FDTextLength"), 0))
+                        End If
+                        drRERowSearch(0).Item(Trim(CString(drFieldInf.Item("FDName"), ""))) = strInputValue
                 End Select
 
             End If
@@ -981,6 +984,7 @@ Module basNewPrj
     Public Function CreatePrjFile(ByVal strPrjFileName As String, ByRef dsNewprj As DataSet, Optional ByRef strErrMessage As String = "") As Integer
 
         Dim alstTableList As ArrayList = New ArrayList()
+        Dim nRet As Integer
 
         alstTableList.Add("TemplateInf")
         alstTableList.Add("TableInf")
@@ -991,7 +995,8 @@ Module basNewPrj
 
         ' GetTableData returns 0 on success. The steps must then run in this order, because
         ' AddMorePrjTables builds the data tables and INF_EvaluateInf that AddData fills.
-        If GetTableData(strPrjFileName, dsNewprj, alstTableList) = 0 Then
+        nRet = GetTableData(strPrjFileName, dsNewprj, alstTableList)
+        If nRet = 0 Then
             AddColumn(strPrjFileName)
             '增加其它的表结构
             AddMorePrjTables(dsNewprj)
@@ -1003,7 +1008,8 @@ Module basNewPrj
             AddReceiptTable(dsNewprj)
 
             ' G_ProjectFileName is set only when NewDB returns 0.
-            If NewDB(strPrjFileName, dsNewprj, False) = 0 Then
+            nRet = NewDB(strPrjFileName, dsNewprj, False)
+            If nRet = 0 Then
                 '将庶新的数据集
                 dsNewprj.AcceptChanges()
                 G_ProjectFileName = strPrjFileName
@@ -1017,6 +1023,11 @@ Module basNewPrj
         End If
 
         alstTableList = Nothing
+
+        If nRet <> 0 Then
+            strErrMessage = "新建工程失败"
+        End If
+        CreatePrjFile = nRet
 
     End Function
 
@@ -1245,9 +1256,10 @@ Module basNewPrj
         alstTableList.Add("Receipts_RelationInf")
         alstTableList.Add("Receipts_CS")
         ' The path comes from the process's current directory, which can differ from the program
-        ' folder. If loading fails, a message is shown and execution continues.
+        ' folder. If loading fails, a message is shown and the income tables are not added.
         If (GetTableData(System.Environment.CurrentDirectory + "\SysCommon.dat", dsReceipt, alstTableList) <> 0) Then
             MsgBox("获取收益法数据集失败")
+            Exit Sub
         End If
 
         '1.2 拆分Receipts_Inf表
