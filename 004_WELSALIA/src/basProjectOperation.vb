@@ -140,9 +140,9 @@ Module basProjectOperation
                 If rtn <> 0 Then
                     Return rtn
                 End If
-            Else
-                ' This returns 1 whenever no standard (type 2) table matched, even if row or
-                ' column tables did.
+            ElseIf colTsUIDOfTb2Column.Count = 0 Then
+                ' This returns 1 only when neither a standard (type 2) table nor a row or column
+                ' table matched.
                 MsgBox(MSG_SRC_TBL_NODATA, MsgBoxStyle.OKOnly, MSG_TITLE)
                 Return 1
             End If
@@ -169,9 +169,9 @@ Module basProjectOperation
                 If rtn <> 0 Then
                     Return rtn
                 End If
-            Else
-                ' This returns 1 with no message when no row or column table matched. The rows
-                ' already appended to G_DataSet are left unsaved.
+            ElseIf colTBUIDOfTbCover.Count = 0 Then
+                ' This returns 1 with no message when no table matched at all, a case the check
+                ' above already refuses.
                 Return 1
             End If
             For IntIndex = 0 To colTsUIDOfTb2Column.Count - 1
@@ -359,11 +359,11 @@ Module basProjectOperation
             Return 0
         Catch ex As Exception
             ' A failure whose message mentions COSRowID is treated as success. Rows added before
-            ' it stay in the target. Every path through this function returns 0.
+            ' it stay in the target. Every other failure is passed on to the caller.
             If ex.Message.IndexOf("COSRowID") > 0 Then
                 Return 0
             Else
-                GoTo OnErrorEnd
+                Throw
             End If
         End Try
 
@@ -462,6 +462,7 @@ OnErrorEnd:
         colSourceFDName.Clear()
 
         Dim strPeriod As String
+        Dim strTrgPeriod As String
         For intRow = 0 To rowsInfoSrcTable.Length - 1
             For intCol = 0 To rowsInfoTrgTable.Length - 1
                 If rowsInfoSrcTable(intRow).Item("FDUID").Equals(rowsInfoTrgTable(intCol).Item("FDUID")) Then
@@ -471,12 +472,14 @@ OnErrorEnd:
                     Exit For    ' exit inner loop
                 End If
             Next
-            ' strPeriod is taken from the source field name, but it is also used as a column name
-            ' in the target table. If several fields are flagged 256, the last one wins.
+            ' strPeriod is the source field name and strTrgPeriod the matching target field name,
+            ' empty when the target lacks it. If several fields are flagged 256, the last one wins.
             If _
                         CInteger(rowsInfoSrcTable(intRow).Item("FDAnalysisUsed"), 0) = _
                         256 Then
                 strPeriod = RTrim(CString(rowsInfoSrcTable(intRow).Item("FDName"), ""))
+                Dim intPeriodPos As Integer = colFDUID.IndexOf(rowsInfoSrcTable(intRow).Item("FDUID"))
+                If intPeriodPos >= 0 Then strTrgPeriod = colTargetFDName(intPeriodPos) Else strTrgPeriod = ""
             End If
         Next
 
@@ -537,7 +540,7 @@ OnErrorEnd:
                     ' With no field flagged 256, rows of a type 1 table are never merged.
                     If strPeriod <> "" Then
 
-                        intFirstRowNo = FindMergePositionRowNo(Trim(CString(rowTrg.Item(strPeriod), "")), strPeriod, dtYXHTargetTable)
+                        intFirstRowNo = FindMergePositionRowNo(Trim(CString(rowTrg.Item(strPeriod), "")), strTrgPeriod, dtYXHTargetTable)
 
                         ' 有符合的
                         If intFirstRowNo > 0 Then
