@@ -710,9 +710,8 @@ Public Class clsAccessDB
                     If strSQL <> "" Then        '如果tmpTbl的类型和已有表的类型一样，可以更新，否则不更新
                         oadpDatabase = New OleDbDataAdapter(strSQL, cnnDatabase)
                         ' A row that fails to save gets a RowError on the copy instead of
-                        ' throwing, and the loop below clears those errors. A failed row therefore
-                        ' leaves no trace in ErrorMessage, and the method still returns
-                        ' RET_SUCCESS.
+                        ' throwing, and the loop below adds each RowError to ErrorMessage, so a
+                        ' failed row makes the method return RET_FAILED_USERWARNING.
                         oadpDatabase.ContinueUpdateOnError = True
                         cmdBldr = New OleDbCommandBuilder
                         ' Brackets let the generated INSERT, UPDATE and DELETE commands use column
@@ -732,7 +731,7 @@ Public Class clsAccessDB
                             If (dtTblChanges.HasErrors) Then
                                 For Each row As DataRow In dtTblChanges.Rows()
                                     If (row.HasErrors) Then
-                                        row.ClearErrors()
+                                        p_strErrorMessage = row.RowError & vbCrLf & p_strErrorMessage
                                     End If
                                 Next
                             End If
@@ -753,7 +752,7 @@ Public Class clsAccessDB
                     Return (RET_FAILED_USERWARNING)
                 End If
             Catch exception As Exception
-                If dtTblChanges IsNot Nothing Then oadpDatabase.Dispose()
+                If dtTblChanges IsNot Nothing Then dtTblChanges.Dispose()
                 If cmdBldr IsNot Nothing Then cmdBldr.Dispose()
                 If oadpDatabase IsNot Nothing Then oadpDatabase.Dispose()
                 p_strErrorMessage = String.Format(SYS_ERR_EXCEPTION, exception.Source + ":" + exception.Message)
@@ -841,7 +840,7 @@ Public Class clsAccessDB
                     Return (RET_FAILED_USERWARNING)
                 End If
             Catch exception As Exception
-                If dtTblChanges IsNot Nothing Then oadpDatabase.Dispose()
+                If dtTblChanges IsNot Nothing Then dtTblChanges.Dispose()
                 If cmdBldr IsNot Nothing Then cmdBldr.Dispose()
                 If oadpDatabase IsNot Nothing Then oadpDatabase.Dispose()
                 p_strErrorMessage = String.Format(SYS_ERR_EXCEPTION, exception.Source + ":" + exception.Message)
@@ -921,7 +920,7 @@ Public Class clsAccessDB
                     Return (RET_FAILED_USERWARNING)
                 End If
             Catch exception As Exception
-                If dtTblChanges IsNot Nothing Then oadpDatabase.Dispose()
+                If dtTblChanges IsNot Nothing Then dtTblChanges.Dispose()
                 If cmdBldr IsNot Nothing Then cmdBldr.Dispose()
                 If oadpDatabase IsNot Nothing Then oadpDatabase.Dispose()
                 p_strErrorMessage = String.Format(SYS_ERR_EXCEPTION, exception.Source + ":" + exception.Message)
@@ -955,7 +954,7 @@ Public Class clsAccessDB
         ' so system tables and views never match.
         tbs = cnnDatabase.GetOleDbSchemaTable(OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing, "TABLE"})
         For Each tmppr In tbs.Rows
-            If (strTableName = tmppr.Item("TABLE_NAME")) Then
+            If String.Compare(strTableName, CStr(tmppr.Item("TABLE_NAME")), True) = 0 Then
                 IsTableExist = True
                 Exit For
             End If
@@ -1043,7 +1042,7 @@ Public Class clsAccessDB
                 ' Any other column type, such as Decimal or a byte array, records the column name
                 ' in ErrorMessage and stops generating SQL at that column.
                 p_strErrorMessage = String.Format(USR_INF_FDTPNOTVALID, strColname)
-                Return (CStr(RET_FAILED_USERWARNING))
+                Return ("")
             End If
             ' NOT NULL is appended after the type, so the string case gives e.g. "VARCHAR(50) NOT
             ' NULL".
