@@ -186,6 +186,7 @@ Public Class clsFileCrypto
         arrayRinIv(15) = CByte(16)
 
         '根据加密算法的类型选择密钥
+        If m_CryptoKey Is Nothing Then Exit Sub
         Select Case m_CryptoKey.Length
             Case DES_CRYPTOKEY_LENGTH
                 m_CryptoKey = arrayDESKey
@@ -284,6 +285,12 @@ Public Class clsFileCrypto
             Return RET_SUCCESS
         Catch ex As System.Exception
             strErrorMessages = String.Format(SYS_ERR_EXCEPTION, ex.Source + ":" + ex.Message)
+            If Not fout Is Nothing Then
+                Try
+                    fout.Close()
+                Catch ex1 As System.Exception
+                End Try
+            End If
             If File.Exists(strOrigBackupFile) Then '备份源文件
                 File.Copy(strOrigBackupFile, strTempFile, True)
                 File.Delete(strOrigBackupFile)
@@ -292,9 +299,11 @@ Public Class clsFileCrypto
             Return RET_FAILED_SYSTEMERROR
         Finally
             If Not fin Is Nothing Then
+                fin.Close()
                 fin = Nothing
             End If
             If Not fout Is Nothing Then
+                fout.Close()
                 fout = Nothing
             End If
             If Not EncryStr Is Nothing Then
