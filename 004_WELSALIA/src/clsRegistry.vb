@@ -70,11 +70,13 @@ Public Class clsRegistry
 			End If
 
 			intItemVal = regKey.GetValue(strItemName)
-			regKey.Close()
 		Catch ex As System.Exception
 			ErrorMsg = String.Format(SYS_ERR_EXCEPTION, ex.Source + ":" + ex.Message)
 			Return RET_FAILED_SYSTEMERROR
 		Finally
+			If Not regKey Is Nothing Then
+				regKey.Close()
+			End If
 		End Try
 
 
@@ -122,11 +124,13 @@ Public Class clsRegistry
 				ErrorMsg = USER_INFO_VALISNULL
 				Return RET_FAILED_USERWARNING
 			End If
-			regKey.Close()
 		Catch ex As System.Exception
 			ErrorMsg = String.Format(SYS_ERR_EXCEPTION, ex.Source + ":" + ex.Message)
 			Return RET_FAILED_SYSTEMERROR
 		Finally
+			If Not regKey Is Nothing Then
+				regKey.Close()
+			End If
 		End Try
 
 
@@ -184,7 +188,6 @@ Public Class clsRegistry
 
 			If Not regkey Is Nothing Then
 				regkey.SetValue(strItemName, intItemVal)
-				regkey.Close()
 				Return RET_SUCCESS
 			Else
 				ErrorMsg = USER_INFO_ITEMNOTEXIST
@@ -194,6 +197,9 @@ Public Class clsRegistry
 			ErrorMsg = String.Format(SYS_ERR_EXCEPTION, ex.Source + ":" + ex.Message)
 			Return RET_FAILED_SYSTEMERROR
 		Finally
+			If Not regkey Is Nothing Then
+				regkey.Close()
+			End If
 		End Try
 	End Function
 
@@ -248,7 +254,6 @@ Public Class clsRegistry
 
 			If Not regkey Is Nothing Then
 				regkey.SetValue(strItemName, strItemVal)
-				regkey.Close()
 				Return RET_SUCCESS
 			Else
 				ErrorMsg = USER_INFO_ITEMNOTEXIST
@@ -258,6 +263,9 @@ Public Class clsRegistry
 			ErrorMsg = String.Format(SYS_ERR_EXCEPTION, ex.Source + ":" + ex.Message)
 			Return RET_FAILED_SYSTEMERROR
 		Finally
+			If Not regkey Is Nothing Then
+				regkey.Close()
+			End If
 		End Try
 	End Function
 
@@ -268,6 +276,11 @@ Public Class clsRegistry
 			rkKey = Registry.CurrentUser.CreateSubKey("SOFTWARE\\Microsoft\\TestApp\\1.0")
 
 		End If
+		If Not rkKey Is Nothing Then
+			rkKey.Close()
+			Return RET_SUCCESS
+		End If
+		Return RET_FAILED_USERWARNING
 
 	End Function
 End Class
