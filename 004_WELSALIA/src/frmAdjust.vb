@@ -141,7 +141,9 @@ Public Class frmAdjust
             ' swallowed, so the form still opens with an empty grid.
             Call frmAdjust_Button_Click(3)
         Catch ex As Exception
-
+            If m_Dataset.Tables.IndexOf(DB_TBL_CFLHZ) <> -1 Then
+                m_Dataset.Tables.Remove(DB_TBL_CFLHZ)
+            End If
         End Try
     End Sub
 
@@ -232,6 +234,7 @@ Public Class frmAdjust
         ' Only tables with TBType > 0 are summarised, in the order Select returns them.
         dtrTBInf = G_DataSet.Tables("TableInf").Select("TBType>0")
         For Each dtrTBL In dtrTBInf
+            strFieldZMJZ = "" : strFieldSJ = "" : strFieldTZ = ""
             '检索字段
             If Not CHKIsSpecialAsserts(dtrTBL.Item("TBUID")) Then
                 dtrCols = G_DataSet.Tables("FieldInf").Select("TBUID='" & dtrTBL.Item("TBUID").ToString & "'")
@@ -360,6 +363,7 @@ continuefor1:
         dtrTBInf = G_DataSet.Tables("TableInf").Select("TBType>0")
 
         For Each dtrTBL In dtrTBInf
+            strFieldKM = "" : strFieldJS = ""
             '检索字段
             If Not CHKIsSpecialAsserts(dtrTBL.Item("TBUID")) Then
                 dtrCols = G_DataSet.Tables("FieldInf").Select("TBUID='" & dtrTBL.Item("TBUID").ToString & "'")
@@ -518,6 +522,7 @@ continuefor1:
         dtrTBInf = G_DataSet.Tables("TableInf").Select("TBType>0")
 
         For Each dtrTBL In dtrTBInf
+            strFieldSJ = "" : strFieldTZ = ""
             '检索字段
             If Not CHKIsSpecialAsserts(dtrTBL.Item("TBUID")) Then
                 dtrCols = G_DataSet.Tables("FieldInf").Select("TBUID='" & dtrTBL.Item("TBUID").ToString & "'")
@@ -854,7 +859,7 @@ continuefor1:
             .Font.Bold = True
             newField = detail.Fields.Add("Fld0", m_strCurrentTblNm, _
                                          0, 0, .Layout.Width, m_EachRowHeight * 3)
-            newField.Calculated = True
+            newField.Calculated = False
             newField.Align = C1.Win.C1Report.FieldAlignEnum.CenterTop
             newField.Width = .Layout.Width
 
@@ -870,7 +875,7 @@ continuefor1:
             strRptResponsible = "资产占有单位名称： " & RTrim(strCopRptTitle)
             newField = detail.Fields.Add("Fld1", strRptResponsible, _
                                          0, m_EachRowHeight * 3, fldXPosition, m_EachRowHeight)
-            newField.Calculated = True
+            newField.Calculated = False
             newField.Align = C1.Win.C1Report.FieldAlignEnum.LeftTop
             newField.Width = fldXPosition
 
@@ -915,10 +920,10 @@ continuefor1:
                 rptFileName = "FldDeatailCol" & CStr(icol)
 
                 '//原CPG字段标题不打印'，而要打印[序号]、[科目]、[上年决算数]、[本年决算数]等字段名
-                rptTitleText = "[" & C1Flex.Cols(0).Caption & "]"
+                rptTitleText = "[" & C1Flex.Cols(icol).Caption & "]"
                 repField = detail.Fields.Add(rptFileName, rptTitleText, _
                                             curDetailYPosition, _
-                                            fldXPosition * 4, _
+                                            m_EachRowHeight * 4, _
                                             fldXPosition, _
                                             m_EachRowHeight)
                 repField.Calculated = False
