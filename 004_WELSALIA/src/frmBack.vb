@@ -74,6 +74,8 @@ Partial Public Class frmBack
             If MDataView.Count > 0 Then
                 ' Row 0 is the fixed header, so data row Ir goes to grid row Ir + 1.
                 C1FlexBack.Rows.Count = MDataView.Count + 1 '默认是有一行为Fixed
+            Else
+                C1FlexBack.Rows.Count = 1
             End If
             Dim l_strBKTYPE As String
             For Ir As Integer = 0 To MDataView.Count - 1
@@ -158,6 +160,8 @@ Partial Public Class frmBack
             Select Case intClick
                 Case MENU_BTN_BACK
                 Case MENU_BTN_RENEW
+                    Cursor = Cursors.Default
+                    MessageBox.Show(ex.Message, "提示", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Case MENU_BTN_DEL
             End Select
             C1FlexBack.Refresh()
@@ -204,7 +208,7 @@ Partial Public Class frmBack
     Private Sub frmBack_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         Dim BKChanges As DataTable
         ' A value of 1 means the grid is still being filled, so the save prompt is skipped.
-        If m_intCellChange = 1 Then
+        If m_intCellChange = 1 Or m_BKUPDatTbl Is Nothing Then
         Else
             BKChanges = m_BKUPDatTbl.GetChanges
             If Not BKChanges Is Nothing Then
