@@ -51,8 +51,8 @@ Public Class frmCNHSetting
                 Dim strCnhModelFile, strCnhUserFile As String
                 Dim strTableArray() As String
 
-                ' TabCNHInf must already contain a row. Without one, the empty Catch below skips
-                ' everything.
+                ' TabCNHInf must already contain a row. Without one, the Catch below shows the
+                ' error and nothing is generated.
                 RowFixedPart = G_DataSet.Tables("TabCNHInf").Rows(0)
                 RowFixedPart.Item("CNHPGBM") = Trim(txtCNH_BM.Text) & "" '评估确认部门
                 RowFixedPart.Item("CNHWTF") = Trim(txtCNH_WTF.Text) & "" '委托方
@@ -87,7 +87,10 @@ Public Class frmCNHSetting
                 ' The letter is filled from the form controls, not from the saved row, so it is
                 ' generated even when RejectChanges has run.
                 System.IO.File.Copy(strCnhModelFile, ofileDialog.FileName, True)
-                AddValue(ofileDialog.FileName)
+                If AddValue(ofileDialog.FileName) <> 0 Then
+                    MsgBox("承诺函生成失败", MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation, "注意")
+                    Exit Sub
+                End If
                 '*******************
                 Dim myProcess As System.Diagnostics.Process
                 Dim myProcessStartInfo As System.Diagnostics.ProcessStartInfo
@@ -97,7 +100,10 @@ Public Class frmCNHSetting
                 myProcess = System.Diagnostics.Process.Start(myProcessStartInfo)
 
             Catch ex As Exception
-
+                MsgBox(ex.Message, MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation, "注意")
+            Finally
+                Me.Cursor = Cursors.Default
+                G_MainForm.Cursor = Cursors.Default
             End Try
         End If
     End Sub
@@ -164,6 +170,7 @@ Public Class frmCNHSetting
                         m_ObjWordDocument = Nothing
                     End If
                 Catch ex As Exception
+                    QuitWordApp()
                     m_ObjWordApp = Nothing
                     m_ObjWordApp = New Word.Application
                     m_ObjWordDocument = m_ObjWordApp.Documents.Open(strFileName)
@@ -177,6 +184,7 @@ Public Class frmCNHSetting
 
                     m_ObjWordDocument = m_ObjWordApp.Documents.Open(strFileName)
                 Catch e As System.Runtime.InteropServices.COMException '正在被另一个程序使用
+                    QuitWordApp()
                     m_ObjWordApp = Nothing
                     m_ObjWordApp = New Word.Application
                     m_ObjWordDocument = m_ObjWordApp.Documents.Open(strFileName)
@@ -202,8 +210,8 @@ Public Class frmCNHSetting
         Dim DeleteFlag As Boolean
         ActiveReportNo = 0
         DeleteFlag = False
-        ' Any failure stops filling the remaining fields without an error. AddValue still saves
-        ' the document as far as it was filled.
+        ' Any failure stops filling the remaining fields and is passed on to AddValue, which
+        ' then does not save the document and reports failure.
         Try
 
             '***************************************************************
@@ -216,8 +224,10 @@ Public Class frmCNHSetting
             Dim sFieldValue As String
             Dim sFieldName As String
             Dim oSelect As Word.Selection
+            Dim i As Integer
 
-            For Each ofield In m_ObjWordDocument.Fields
+            For i = m_ObjWordDocument.Fields.Count To 1 Step -1
+                ofield = m_ObjWordDocument.Fields.Item(i)
 
                 If (ofield.Type = Word.WdFieldType.wdFieldMergeField) Then
                     DeleteFlag = False
@@ -249,7 +259,7 @@ Public Class frmCNHSetting
 
             Next
         Catch ex As System.Exception
-
+            Throw
         End Try
 
 
@@ -262,4 +272,16 @@ Public Class frmCNHSetting
         sTmpField = strFileName.Substring(12)
         GetFiledName = sTmpField.Substring(0, sTmpField.Length - 16)
     End Function
+    Private Sub QuitWordApp()
+        If m_ObjWordApp Is Nothing Then Return
+        Try
+            m_ObjWordApp.Quit(False)
+        Catch ex As Exception
+        End Try
+        m_ObjWordApp = Nothing
+        m_ObjWordDocument = Nothing
+    End Sub
+    Private Sub frmCNHSetting_FormClosed(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
+        QuitWordApp()
+    End Sub
 End Class

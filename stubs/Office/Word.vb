@@ -341,24 +341,40 @@ Namespace Global.Microsoft.Office.Interop.Word
         End Sub
     End Class
 
+    ''' <summary>The document's fields as they are now, as in Word: a field replaced by text is gone.</summary>
     Public Class Fields
         Implements IEnumerable
-        Private ReadOnly m_list As New List(Of Field)
+        Private ReadOnly m_doc As Document
 
         Friend Sub New(ByVal doc As Document)
-            For Each s As Segment In doc.Content
-                If s.FieldName IsNot Nothing Then m_list.Add(New Field(doc, s))
-            Next
+            m_doc = doc
         End Sub
+
+        Private Function List() As List(Of Field)
+            Dim l As New List(Of Field)
+            For Each s As Segment In m_doc.Content
+                If s.FieldName IsNot Nothing Then l.Add(New Field(m_doc, s))
+            Next
+            Return l
+        End Function
 
         Public ReadOnly Property Count() As Integer
             Get
-                Return m_list.Count
+                Return List().Count
             End Get
         End Property
 
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return m_list.GetEnumerator()
+        Public Function Item(ByVal index As Integer) As Field
+            Return List()(index - 1)
+        End Function
+
+        ''' <summary>Walks by position, as Word does, so replacing the current field skips the next one.</summary>
+        Public Iterator Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Dim i As Integer = 1
+            Do While i <= Count
+                Yield Item(i)
+                i += 1
+            Loop
         End Function
     End Class
 
