@@ -207,7 +207,7 @@ Public Class frmDelPrj
             Else
                 strFileName = CString(lsbPrjList.SelectedItem, "") & ".zpg"
             End If
-            ' This throws if the project's details were never cached. The empty Catch swallows the
+            ' This throws if the project's details were never cached. The Catch reports the
             ' error, the Finally resets the cursor and the status text, and CheckAgain reselects
             ' the first item.
             strPrjFullName = CType(m_cllPrjInf.Item(strFileName), StructProjectInfo).strPrjFileName
@@ -229,8 +229,8 @@ Public Class frmDelPrj
                 G_MainForm.lblStatus2.Text = "正在删除项目..."
                 G_MainForm.lblStatus2.Refresh()
 
-                m_cllPrjInf.Remove(strFileName)
                 File.Delete(strPrjFullName)
+                m_cllPrjInf.Remove(strFileName)
                 lsbPrjList.Items.Remove(lsbPrjList.SelectedItem)
                 'Bug ID:9-1-068
                 strDataPath = System.Environment.CurrentDirectory + "\Document\Attach\" + Path.GetFileNameWithoutExtension(strPrjFullName)
@@ -252,6 +252,7 @@ Public Class frmDelPrj
                 Me.Cursor = Cursors.Default
             End If
         Catch e1 As Exception
+            MsgBox(e1.Message, MsgBoxStyle.OKOnly + MsgBoxStyle.Exclamation, Me.Text)
         Finally
             Me.Cursor = Cursors.Default
             G_MainForm.lblStatus2.ResetText()
@@ -375,6 +376,11 @@ CheckAgain:
         End If
 
         lsbPrjList.Items.Clear()
+        m_cllPrjInf = New Collection
+        If m_OpenMode = 2 Then
+            Call FormLoad_Sub()
+            Exit Sub
+        End If
 
         Dim FileArray() As String
         FileArray = System.IO.Directory.GetFiles(G_RegInfo.strSysDataPath, "*.zpg")
@@ -456,9 +462,8 @@ CheckAgain:
 
                             If Not dsPrjInf Is Nothing Then
                                 ' Rows.Count is used as a Boolean, so only files with at least one
-                                ' project row are listed. TemplateInf is assumed to have a row as
-                                ' well.
-                                If dsPrjInf.Tables("INF_ProjectInf").Rows.Count Then
+                                ' project row and one template row are listed.
+                                If dsPrjInf.Tables("INF_ProjectInf").Rows.Count AndAlso dsPrjInf.Tables("TemplateInf").Rows.Count Then
                                     If Not G_ProjectFileName.Equals(strFileName) Then  '非当前打开的工程
                                         lsbPrjList.Items.Add(Path.GetFileNameWithoutExtension(strFileName))
                                         objPrjInf.strPrjFileName = strFileName
@@ -662,6 +667,11 @@ CheckValid_Exit:
         Dim objPrjInf As Object
         Dim strFileName As String
 
+        If lsbPrjList.SelectedIndex < 0 Then
+            FetchSelPrjName_ForOpen = ""
+            Exit Function
+        End If
+
         If CString(lsbPrjList.SelectedItem, "").EndsWith(LIST_INDICATEFLAG_INVALID) Then
             MsgBox("该项目文件无法正常打开！", MsgBoxStyle.OKOnly + MsgBoxStyle.Critical, Me.Text)
             FetchSelPrjName_ForOpen = ""
@@ -766,6 +776,7 @@ CheckValid_Exit:
                 Catch e2 As Exception
                     FetchSelPrjName_ForOpen = ""
                     MsgBox(USER_INFO_TRANERROR & e2.Message & strFileNamePath, MsgBoxStyle.OKOnly, MSG_TEXTTITLE_TRAN)
+                    strFileNamePath = ""
                 Finally
                     G_MainForm.m_ProgressBarRaiser = 0
                     Me.Cursor = System.Windows.Forms.Cursors.Default
@@ -802,6 +813,7 @@ CheckValid_Exit:
         Dim intPrjCount As Integer
         Dim blnAddCommentRow As Boolean
         Dim intReturnValue As DialogResult
+        Dim blnGlobalsSet As Boolean = False
 
         Try
             strErrorMsg = ""
@@ -811,6 +823,7 @@ CheckValid_Exit:
             Call AddBasicPrjTables(dsNewPrj, RTrim(txtPrjNo.Text))
             frmPrjInfoDlg = New frmPrjInfo(dsNewPrj)
             intReturnValue = frmPrjInfoDlg.ShowDialog()
+            frmPrjInfoDlg.Dispose()
             If intReturnValue = DialogResult.OK Then
                 'LoadData
                 Me.Cursor = Cursors.WaitCursor
@@ -869,6 +882,7 @@ CheckValid_Exit:
                 ' From here on the merged project is the global current project. The Catch undoes
                 ' this by disposing G_DataSet and clearing G_ProjectFileName.
                 G_ProjectFileName = strNewPrjFileName
+                blnGlobalsSet = True
                 G_DataSet = New DataSet
                 ' A copy is needed because the Finally disposes dsNewPrj.
                 G_DataSet = dsNewPrj.Copy()
@@ -911,12 +925,14 @@ CheckValid_Exit:
             Return 0
 
         Catch ex As Exception
-            If Not G_DataSet Is Nothing Then
-                G_DataSet.Dispose()
-                G_DataSet = Nothing
-            End If
+            If blnGlobalsSet Then
+                If Not G_DataSet Is Nothing Then
+                    G_DataSet.Dispose()
+                    G_DataSet = Nothing
+                End If
 
-            G_ProjectFileName = ""
+                G_ProjectFileName = ""
+            End If
             If strErrorMsg = "" Then strErrorMsg = strErrorMsg + ex.Message
             MergeSelProjectFiles = -1 '发生错误
 
