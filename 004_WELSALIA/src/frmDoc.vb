@@ -1351,9 +1351,12 @@ Public Class frmDoc
                                         drDoc.Delete()
                                         objRow = cfgDoc_Temp_Var.Rows(intRowNo)
                                         ' The grid row stays, because every template always has
-                                        ' one row in this list. Only the date and the gray style
-                                        ' mark it as not generated.
+                                        ' one row in this list. The empty ID, the date and the
+                                        ' gray style mark it as not generated.
+                                        m_blnCell = False
+                                        objRow(FD_UIDNO) = Nothing
                                         objRow(FD_DOC_DATE) = "******"
+                                        m_blnCell = True
                                         SetRowStyle(intRowNo, CELL_STYLE_NOTDATA)
                                     End If
                                 Else
@@ -1372,7 +1375,7 @@ Public Class frmDoc
                                 intRowNo = cfgDoc_Temp_Var.Rows.Count - 1
                                 If File.Exists(Path.Combine(strTemName, strDocPath)) Then
                                     Do While intRowNo > 0
-                                        If cfgDoc_Temp_Var.GetData(intRowNo, FD_DOC_TEMNAME) = strDocPath Then
+                                        If cfgDoc_Temp_Var.GetData(intRowNo, FD_DOC_NAME) = strDocPath Then
                                             objRow = cfgDoc_Temp_Var.Rows(intRowNo)
                                             objRow(FD_DOC_DATE) = dates
                                             objRow(FD_DOC_DESCRIBE) = ""
@@ -1675,6 +1678,7 @@ Public Class frmDoc
                 Case "VAR_VarManager"
                     strMsg = "变量双击事件出错"
             End Select
+            MsgBox(strMsg, MsgBoxStyle.Critical Or MsgBoxStyle.OkOnly, Me.Text)
         Finally
             If Not objStream Is Nothing Then
                 objStream.Close()
@@ -2147,9 +2151,8 @@ Public Class frmDoc
                     m_ObjWordDocument.VBProject.VBComponents.Remove(vbcmp)
                 End If
             Next vbcmp
-            ' WriteDataToDocument catches its own errors. A failing field therefore stops the
-            ' filling without a message, and the partly filled document is still saved with result
-            ' 0.
+            ' An error in WriteDataToDocument reaches the Catch below, so the partly filled
+            ' document is not saved and the result is 1.
             WriteDataToDocument()
             m_ObjWordDocument.SaveAs(strTemName)
             m_ObjWordDocument.Close()
@@ -2336,7 +2339,13 @@ Public Class frmDoc
 
         Try
 
+            ' The fields are listed first: a field replaced by text leaves Word's collection, which
+            ' would make a walk over the collection itself skip the field after it.
+            Dim lstFields As New List(Of Word.Field)
             For Each fTemp In m_ObjWordDocument.Fields
+                lstFields.Add(fTemp)
+            Next
+            For Each fTemp In lstFields
                 If fTemp.Type = Word.WdFieldType.wdFieldMergeField Then
                     bNewField = False
                     strTemp = GetFiledName(fTemp.Code.Text)
@@ -2381,7 +2390,7 @@ Public Class frmDoc
 
                     ElseIf intTableFlag = 8 Then
                         If strTemp.Substring(0, 9) = "TableEnd:" And blnInsertTabRow = True Then
-                            blnEndTab = True
+                            blnInsertTabRow = False
                             bNewField = True
 
                             fTemp.Select()
@@ -2393,9 +2402,8 @@ Public Class frmDoc
                     If bNewField = False Then
                         If blnInsertTabRow = True AndAlso Not dtTemp Is Nothing Then
                             dvTable = New DataView(dtTemp)
-                            ' The TableEnd flags are cleared only at the next ordinary field. That
-                            ' field is therefore still written as a table column before the region
-                            ' closes.
+                            ' The TableEnd field itself closes the region, so fields after it are
+                            ' looked up as variables.
                             If blnEndTab = True Then
                                 blnEndTab = False
                                 blnInsertTabRow = False
@@ -2513,7 +2521,7 @@ Public Class frmDoc
                 End If
             Next
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub
@@ -2712,6 +2720,8 @@ Public Class frmDoc
             Catch ex As IOException
                 MsgBox(String.Format("请检查文件'{0}'是否已经打开或正在使用中！", Path.GetFileName(wordPath)), MsgBoxStyle.Critical, Me.Text)
                 Throw New Exception
+            Catch ex As Exception
+                MsgBox("导出评估报告失败！" & ex.Message, MsgBoxStyle.Critical, Me.Text)
             End Try
 
         Catch ex As Exception
