@@ -111,10 +111,12 @@ Private Const OPERATE_NOT_NULL As Integer = 9       '非空
         End If
 
         ' This drops the trailing "|". In mode 0, a table with no FieldInf rows leaves strValue
-        ' empty, and Substring(0, -1) then throws.
-        strValue = strValue.Substring(0, strValue.Length - 1)
+        ' empty, and nothing is dropped.
+        If strValue.Length > 0 Then
+            strValue = strValue.Substring(0, strValue.Length - 1)
+        End If
 
-        Me.cmbCol.SelectedIndex = 0
+        If Me.cmbCol.Items.Count > 0 Then Me.cmbCol.SelectedIndex = 0
 
         With Me.FlexFilter
             ' Only the header row is kept, so condition rows start at index 1.
@@ -171,11 +173,12 @@ Private Const OPERATE_NOT_NULL As Integer = 9       '非空
         '删除筛选记录
         Dim intLoop As Integer
         '删除筛选记录 
-        For intLoop = Me.FlexFilter.Row To Me.FlexFilter.RowSel
-            ' Each pass removes the row at the cursor. The guard keeps header row 0 and stops once
-            ' the cursor is past the last row.
-            If Me.FlexFilter.Row > 0 AndAlso Me.FlexFilter.Row < Me.FlexFilter.Rows.Count Then
-                Me.FlexFilter.Rows.Remove(Me.FlexFilter.Row)
+        Dim intTop As Integer = Math.Min(Me.FlexFilter.Row, Me.FlexFilter.RowSel)
+        For intLoop = intTop To Math.Max(Me.FlexFilter.Row, Me.FlexFilter.RowSel)
+            ' Each pass removes the top selected row. The guard keeps header row 0 and stops once
+            ' that index is past the last row.
+            If intTop > 0 AndAlso intTop < Me.FlexFilter.Rows.Count Then
+                Me.FlexFilter.Rows.Remove(intTop)
             End If
         Next
     End Sub
@@ -211,9 +214,14 @@ Private Const OPERATE_NOT_NULL As Integer = 9       '非空
                 Else
                 End If
             End If
-            m_strFilter &= Me.FlexFilter.Item(intLoop, COL_FILTER_COLNAME)
-            ' Example: 项目, 包含, ab gives "项目 Like '%ab%' ".
-            m_strFilter &= GetSQLString(Me.FlexFilter.Item(intLoop, COL_FILTER_SIGN), Me.FlexFilter.Item(intLoop, COL_FILTER_DATA))
+            If Array.IndexOf(operate, CString(Me.FlexFilter.Item(intLoop, COL_FILTER_SIGN), "")) = OPERATE_NULL Then
+                ' The year columns hold numbers, so the value is compared as text.
+                m_strFilter &= "(" & CString(Me.FlexFilter.Item(intLoop, COL_FILTER_COLNAME), "") & " is Null Or Convert(" & CString(Me.FlexFilter.Item(intLoop, COL_FILTER_COLNAME), "") & ", 'System.String') = '') "
+            Else
+                m_strFilter &= Me.FlexFilter.Item(intLoop, COL_FILTER_COLNAME)
+                ' Example: 项目, 包含, ab gives "项目 Like '%ab%' ".
+                m_strFilter &= GetSQLString(Me.FlexFilter.Item(intLoop, COL_FILTER_SIGN), Me.FlexFilter.Item(intLoop, COL_FILTER_DATA))
+            End If
         Next
         If Me.FlexFilter.Rows.Count > 1 Then
             drFilter = G_DataSet.Tables("INF_EvaluateInf").Rows.Find(m_TblId)
