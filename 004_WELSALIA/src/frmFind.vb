@@ -248,7 +248,12 @@ Public Class frmFind
         bNotFind = False
         iRow = m_FlexGird.Row
         iCol = m_FlexGird.Col
-        If iCol < FIND_START_COL Then Exit Function
+        If iCol < FIND_START_COL Then
+            m_iStartCol = 0
+            m_iStartRow = 0
+            FindText = iReturn
+            Exit Function
+        End If
 
         Do While bNotFind = False
             If m_bOnlyCol Then
@@ -376,9 +381,11 @@ Public Class frmFind
                 iPos = InStr(iPos + Len(RTrim(txtReplace.Text)), strText, strFindStr)
                 iReturn = 0
             Loop
-            ' In substring mode the cell is written back even when nothing matched. Undo is
+            ' In substring mode the cell is written back only when something matched. Undo is
             ' recorded only when iReturn is 0.
-            m_FlexGird(m_FlexGird.Row, m_FlexGird.Col) = strText
+            If iReturn = 0 Then
+                m_FlexGird(m_FlexGird.Row, m_FlexGird.Col) = strText
+            End If
             udCell.strTextAft = strText
         End If
         If iReturn = 0 Then
