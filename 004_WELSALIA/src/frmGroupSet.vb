@@ -95,7 +95,7 @@ Public Class frmGroupSet
 
         m_MaxIndex = 0
 
-        If G_DataSetGroup.Tables("INF_GroupInf").Rows.Count > 0 Then
+        If Not G_DataSetGroup.Tables("INF_GroupInf") Is Nothing AndAlso G_DataSetGroup.Tables("INF_GroupInf").Rows.Count > 0 Then
             ' AddRow numbers new rows from m_MaxIndex + 1. GIIndex therefore stays unique only if
             ' the last loaded row carries the largest GIIndex.
             m_MaxIndex = CInt(G_DataSetGroup.Tables("INF_GroupInf").Rows(G_DataSetGroup.Tables("INF_GroupInf").Rows.Count - 1).Item("GIIndex"))
@@ -139,12 +139,14 @@ Public Class frmGroupSet
                 Case BTN_ANALYSIS
                     Select Case G_DataSetGroup.HasChanges()
                         Case True
-                            ' Only Yes saves. No and Cancel both go on to the analysis with the
-                            ' changes still pending.
+                            ' Only Yes saves. No goes on to the analysis with the changes still
+                            ' pending, and Cancel stops the analysis.
                             Select Case MsgBox("数据已经更改！是否保存？", MsgBoxStyle.YesNoCancel Or MsgBoxStyle.Question, Me.Text)
                                 Case MsgBoxResult.Yes
                                     Call SaveData()
                                 Case MsgBoxResult.Cancel
+                                    m_intCellChangeCause = 0
+                                    Exit Sub
                             End Select
                     End Select
 
@@ -202,6 +204,9 @@ Public Class frmGroupSet
             Select Case MsgBox("数据已经更改！是否保存？", MsgBoxStyle.YesNoCancel Or MsgBoxStyle.Question, Me.Text)
                 Case MsgBoxResult.Yes
                     Call SaveData()
+                    If G_ProjectFileName <> "" AndAlso Not G_DataSetGroup.Tables("INF_GroupInf").GetChanges Is Nothing Then
+                        e.Cancel = True
+                    End If
                 Case MsgBoxResult.No
                     ' Rejecting leaves the datasets without pending edits before Closed disposes
                     ' them.
@@ -785,11 +790,13 @@ Public Class frmGroupSet
             ' project file is open.
             If G_DataSetGroup.Tables("INF_GroupInf").GetChanges Is Nothing = False Then
                 If G_ProjectFileName <> "" Then
-                    SavePrj(G_ProjectFileName, G_DataSetGroup.Tables("INF_GroupInf"))
+                    If SavePrj(G_ProjectFileName, G_DataSetGroup.Tables("INF_GroupInf")) <> 0 Then
+                        Throw New Exception("保存数据失败！")
+                    End If
 
-                    ' Runs only after SavePrj returns; if SavePrj throws, the changes stay
-                    ' pending. AcceptChanges covers every table in G_DataSetGroup, including the
-                    ' group table.
+                    ' Runs only after SavePrj succeeds; otherwise the changes stay pending.
+                    ' AcceptChanges covers every table in G_DataSetGroup, including the group
+                    ' table.
                     G_DataSetGroup.AcceptChanges()
                     viewGroupFlag = New DataView(G_DataSetGroup.Tables("INF_GroupInf"))
 
@@ -812,6 +819,7 @@ Public Class frmGroupSet
                 End If
             End If
         Catch ex As System.Exception
+            MsgBox(ex.Message, MsgBoxStyle.OKOnly Or MsgBoxStyle.Exclamation, Me.Text)
         End Try
     End Sub
 
@@ -905,7 +913,7 @@ Public Class frmGroupSet
                 viewGroupInf.Table = G_DataSetGroup.Tables("INF_GroupInf")
                 For Each rowGroupInf In viewGroupInf
                     ' Only rows with the linkage flag set are written into the group table.
-                    If CType(rowGroupInf.Item("GILinkageFlag"), Boolean) Then
+                    If Not rowGroupInf.Item("GILinkageFlag") Is DBNull.Value AndAlso CType(rowGroupInf.Item("GILinkageFlag"), Boolean) Then
                         dblPGData = 0
                         strFilialeName = ""
                         strPGDataFieldName = ""
@@ -1024,7 +1032,7 @@ Public Class frmGroupSet
                         strItem = Trim(cfgFilialeList.Rows(iCounter).Item(1))
                         If strItem <> "" Then
                             If strTextTemp.IndexOf(strItem) <> -1 Then
-                                strTextTemp = strTextTemp.Remove(strTextTemp.IndexOf(strItem), strItem.Length)
+                                strTextTemp = RemoveListItem(strTextTemp, strItem)
                             End If
                         End If
                     Next iCounter
@@ -1033,7 +1041,7 @@ Public Class frmGroupSet
                         strItem = Trim(cfgFilialeList.Rows(iCounter).Item(1))
                         If strItem <> "" Then
                             If strTextTemp.IndexOf(strItem) <> -1 Then
-                                strTextTemp = strTextTemp.Remove(strTextTemp.IndexOf(strItem), strItem.Length)
+                                strTextTemp = RemoveListItem(strTextTemp, strItem)
                             End If
                         End If
                     Next iCounter
@@ -1044,6 +1052,12 @@ Public Class frmGroupSet
                 FGCombolist = strTextTemp
             End If
         End If
+    End Function
+
+    Private Function RemoveListItem(ByVal strList As String, ByVal strItem As String) As String
+        Dim aryItems As New System.Collections.ArrayList(strList.Split("|"c))
+        aryItems.Remove(strItem)
+        Return String.Join("|", CType(aryItems.ToArray(GetType(String)), String()))
     End Function
 
     Private Sub SetFGCombolist()
