@@ -183,12 +183,14 @@ Public Class frmImpZCPG
                     ' A file is listed only if TE_GZDG_ZCPG holds a row with its AccountUID
                     ' together with the current template's TEUID. Only the first row of each table
                     ' is used.
-                    drTemplate = DS.Tables("TE_GZDG_ZCPG").Select(String.Format("{0}='{1}' and {2}='{3}'", _
-                                            "AccountUID", DS.Tables("AccountInf").Rows(0).Item("AccountUID"), _
-                                            "TEUID", _
-                                            G_DataSet.Tables("TemplateInf").Rows(0).Item("TEUID")))
-                    If drTemplate.Length > 0 Then
-                        lstPrjList.Items.Add(IO.Path.GetFileName(strDbFullName))
+                    If DS.Tables("AccountInf").Rows.Count > 0 Then
+                        drTemplate = DS.Tables("TE_GZDG_ZCPG").Select(String.Format("{0}='{1}' and {2}='{3}'", _
+                                                "AccountUID", DS.Tables("AccountInf").Rows(0).Item("AccountUID"), _
+                                                "TEUID", _
+                                                G_DataSet.Tables("TemplateInf").Rows(0).Item("TEUID")))
+                        If drTemplate.Length > 0 Then
+                            lstPrjList.Items.Add(IO.Path.GetFileName(strDbFullName))
+                        End If
                     End If
                     ' Removed after each file so the next file's AccountInf is not read next to
                     ' one left over from an earlier file.
@@ -196,13 +198,12 @@ Public Class frmImpZCPG
                 End If
             Next
         Catch ex As Exception
-
+            MessageBox.Show(Me, ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Warning)
         Finally
             ' Selecting item 0 fires SelectedIndexChanged, which fills the detail fields. An
             ' exception stops the scan but keeps the files already listed.
             If lstPrjList.Items.Count > 0 Then
                 lstPrjList.SelectedIndex = 0
-                btnOk.Enabled = True
             Else
                 btnOk.Enabled = False
             End If
