@@ -101,21 +101,29 @@ Partial Public Class frmMain
 
                             '- 仅重新缓存明细表的数据
                             arrTableName.Clear()
+                            Dim arrRemovedTbl As New ArrayList
                             For Each tmpTbl In tmpDs.Tables
                                 If tmpTbl.TableName <> "TableInf" And _
                                 tmpTbl.TableName <> "FieldInf" Then
-                                    ' DataTableCollection.Remove throws if G_DataSet has no table
-                                    ' of this name. The empty Catch then ends the import after the
-                                    ' file has already been saved.
-                                    G_DataSet.Tables.Remove(tmpTbl.TableName)
+                                    ' Only tables that G_DataSet already holds are removed; they
+                                    ' are kept so they can be put back if the reload fails.
+                                    If G_DataSet.Tables.Contains(tmpTbl.TableName) Then
+                                        arrRemovedTbl.Add(G_DataSet.Tables(tmpTbl.TableName))
+                                        G_DataSet.Tables.Remove(tmpTbl.TableName)
+                                    End If
 
                                     arrTableName.Add(tmpTbl.TableName)
                                 End If
                             Next
                             If GetTableData(G_ProjectFileName, G_DataSet, arrTableName) <> 0 Then
-                                ' Every failure path throws a bare exception. The empty Catch
-                                ' swallows it, so the user sees no message; Finally only restores
-                                ' the cursor and progress state.
+                                ' Save and reload failures throw a bare exception. The Catch shows a
+                                ' message; Finally restores the cursor and progress state.
+                                For Each tblOld As DataTable In arrRemovedTbl
+                                    If G_DataSet.Tables.Contains(tblOld.TableName) Then
+                                        G_DataSet.Tables.Remove(tblOld.TableName)
+                                    End If
+                                    G_DataSet.Tables.Add(tblOld)
+                                Next
                                 Throw New Exception
                             End If
                             G_DataSet.AcceptChanges()
@@ -151,9 +159,11 @@ Partial Public Class frmMain
                             Throw New Exception
                         End If
                     Else
-                        ' Only G_DataSet is rolled back. tmpDs is simply discarded.
+                        ' Only G_DataSet is rolled back. tmpDs is simply discarded. ImportExcelFile
+                        ' has already told the user why, and 1 is also a cancel, so no second
+                        ' message follows.
                         G_DataSet.RejectChanges()
-                        Throw New Exception
+                        Exit Try
                     End If
                 End If
             ElseIf intEvaMode = 1 Then
@@ -170,7 +180,7 @@ Partial Public Class frmMain
                     End If
                 Else
                     G_DataSet.RejectChanges()
-                    Throw New Exception
+                    Exit Try
                 End If
             End If
 
@@ -187,6 +197,7 @@ Partial Public Class frmMain
             arrTableName = Nothing
 
         Catch ex As Exception
+            MsgBox("明细表数据导入失败！" & vbCrLf & ex.Message, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, MSGTITLE_ZCPG)
         Finally
             If Not tmpDs Is Nothing Then tmpDs = Nothing
             If Not sDlg Is Nothing Then sDlg = Nothing
@@ -263,6 +274,7 @@ Partial Public Class frmMain
                 End If
             End If
         Catch ex As Exception
+            MsgBox("财务数据导入处理失败，项目数据未保存！" & vbCrLf & ex.Message, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, MSGTITLE_ZCPG)
         Finally
             lblStatus2.ResetText()
             m_ProgressBarRaiser = 0
@@ -365,6 +377,7 @@ Partial Public Class frmMain
             End If
 
         Catch ex As Exception
+            MsgBox("评估项目合并失败！" & vbCrLf & ex.Message, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, MSGTITLE_ZCPG)
         Finally
             m_ProgressBarRaiser = 0
             lblStatus2.ResetText()
