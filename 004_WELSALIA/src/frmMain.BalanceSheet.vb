@@ -469,6 +469,7 @@ Partial Public Class frmMain
         Dim dlg As New frmSysLock
 
         dlg.ShowDialog()
+        dlg.Dispose()
     End Sub
 
     Private Sub mnuPersonInf_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuPersonInf.Click
@@ -537,6 +538,7 @@ Partial Public Class frmMain
             Me.Cursor = Cursors.WaitCursor
             dlg = New frmSysInExport
             dlg.ShowDialog()
+            dlg.Dispose()
         End If
         Me.Cursor = Cursors.Default
     End Sub
@@ -586,6 +588,7 @@ Partial Public Class frmMain
                 m_ProcessCalc = Nothing
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, MSGTITLE_ZCPG, MessageBoxButtons.OK, MessageBoxIcon.Error)
             If Not m_ProcessCalc Is Nothing Then
                 m_ProcessCalc.Dispose()
                 m_ProcessCalc = Nothing
