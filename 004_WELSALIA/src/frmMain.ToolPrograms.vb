@@ -237,6 +237,10 @@ Partial Public Class frmMain
     ''' window minimized and act on this exit code.
     ''' </summary>
     Private Sub m_ProcessTBDSN_Exited(ByVal sender As Object, ByVal e As System.EventArgs) Handles m_ProcessTBDSN.Exited
+        If Me.InvokeRequired Then
+            Me.BeginInvoke(New EventHandler(AddressOf m_ProcessTBDSN_Exited), sender, e)
+            Exit Sub
+        End If
         m_ProcTBDSNRet = m_ProcessTBDSN.ExitCode
         m_ProcessTBDSN.Close()
         m_ProcessTBDSN.Dispose()
@@ -286,6 +290,7 @@ Partial Public Class frmMain
 
                 ' The main window stays disabled and minimized while the designer runs.
                 ' frmMain_Activated enables it again after the designer exits.
+                m_bActiveNow = False
                 Me.Enabled = False
                 Me.WindowState = FormWindowState.Minimized
                 Me.Cursor = Cursors.AppStarting
@@ -299,12 +304,18 @@ Partial Public Class frmMain
             End If
 
         Catch eFNFE2
+            m_bActiveNow = True
+            Me.Enabled = True
+            Me.WindowState = FormWindowState.Normal
             MessageBox.Show(eFNFE2.Message, MSGTITLE_ZCPG, MessageBoxButtons.OK, MessageBoxIcon.Error)
             If Not m_ProcessTBDSN Is Nothing Then
                 m_ProcessTBDSN.Dispose()
                 m_ProcessTBDSN = Nothing
             End If
         Catch eWin32Exp
+            m_bActiveNow = True
+            Me.Enabled = True
+            Me.WindowState = FormWindowState.Normal
             MessageBox.Show(eWin32Exp.Message, MSGTITLE_ZCPG, MessageBoxButtons.OK, MessageBoxIcon.Error)
             If Not m_ProcessTBDSN Is Nothing Then
                 m_ProcessTBDSN.Dispose()
@@ -312,6 +323,9 @@ Partial Public Class frmMain
             End If
 
         Catch exp
+            m_bActiveNow = True
+            Me.Enabled = True
+            Me.WindowState = FormWindowState.Normal
             MessageBox.Show(exp.Message, MSGTITLE_ZCPG, MessageBoxButtons.OK, MessageBoxIcon.Error)
             If Not m_ProcessTBDSN Is Nothing Then
                 m_ProcessTBDSN.Dispose()
@@ -350,6 +364,7 @@ Partial Public Class frmMain
                 m_ProcessTBDSN.StartInfo.UseShellExecute = False
                 m_ProcessTBDSN.StartInfo.ErrorDialog = False
 
+                m_bActiveNow = False
                 Me.Enabled = False
                 Me.WindowState = FormWindowState.Minimized
                 Me.Cursor = Cursors.AppStarting
@@ -363,18 +378,27 @@ Partial Public Class frmMain
             End If
 
         Catch eFNFE2 As IO.FileNotFoundException
+            m_bActiveNow = True
+            Me.Enabled = True
+            Me.WindowState = FormWindowState.Normal
             MessageBox.Show(eFNFE2.Message, MSGTITLE_ZCPG, MessageBoxButtons.OK, MessageBoxIcon.Error)
             If Not m_ProcessTBDSN Is Nothing Then
                 m_ProcessTBDSN.Dispose()
                 m_ProcessTBDSN = Nothing
             End If
         Catch eWin32Exp As ComponentModel.Win32Exception
+            m_bActiveNow = True
+            Me.Enabled = True
+            Me.WindowState = FormWindowState.Normal
             MessageBox.Show(eWin32Exp.Message, MSGTITLE_ZCPG, MessageBoxButtons.OK, MessageBoxIcon.Error)
             If Not m_ProcessTBDSN Is Nothing Then
                 m_ProcessTBDSN.Dispose()
                 m_ProcessTBDSN = Nothing
             End If
         Catch eEx As Exception
+            m_bActiveNow = True
+            Me.Enabled = True
+            Me.WindowState = FormWindowState.Normal
             MessageBox.Show(eEx.Message, MSGTITLE_ZCPG, MessageBoxButtons.OK, MessageBoxIcon.Error)
             If Not m_ProcessTBDSN Is Nothing Then
                 m_ProcessTBDSN.Dispose()
@@ -422,7 +446,7 @@ Partial Public Class frmMain
     End Function
 
     ''' <summary>
-    ''' Until the designer has exited once, m_bActiveNow is False, so every activation re-minimizes
+    ''' While the designer runs, m_bActiveNow is False, so every activation re-minimizes
     ''' the main window. Exit code 1 reloads the project. AdjustCurrentPrj resets m_ProcTBDSNRet to
     ''' 0, so the reload runs only once per designer exit.
     ''' </summary>
