@@ -49,7 +49,8 @@ Partial Public Class frmMain
 
             ' An Id of 0 is remembered through m_blnZero, so the next click goes to AppActivate
             ' instead of the first-start branch.
-            m_iProc_HelpID = System.Diagnostics.Process.Start(psi).Id
+            Dim procHelp As System.Diagnostics.Process = System.Diagnostics.Process.Start(psi)
+            If procHelp Is Nothing Then m_iProc_HelpID = 0 Else m_iProc_HelpID = procHelp.Id
             If m_iProc_HelpID = 0 Then
                 m_blnZero = True
             Else
@@ -77,9 +78,8 @@ Partial Public Class frmMain
         Dim frmAboutDlg As frmAbout
 
         frmAboutDlg = New frmAbout
-        If frmAboutDlg.ShowDialog() = DialogResult.OK Then
-            frmAboutDlg.Dispose()
-        End If
+        frmAboutDlg.ShowDialog()
+        frmAboutDlg.Dispose()
 
     End Sub
 
@@ -193,6 +193,7 @@ Partial Public Class frmMain
             End If
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message, MSGTITLE_ZCPG, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
             If Not m_ProcessCalc Is Nothing Then
                 m_ProcessCalc.Dispose()
@@ -291,6 +292,7 @@ Partial Public Class frmMain
         Catch ex As Exception
             MessageBox.Show("显示恢复调整界面出错！")
         End Try
+        frmReArrangeDlg.Dispose()
     End Sub
 
 
