@@ -546,6 +546,7 @@ Partial Public Class frmMain
 
         Catch ex As System.Exception
             Me.Cursor = System.Windows.Forms.Cursors.Default
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, MSGTITLE_ZCPG)
         End Try
     End Sub
 
