@@ -295,7 +295,8 @@ Partial Public Class frmMain
 #Region "帮助"
     Private Sub cmdAbout_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdAbout.Click
         Dim about As New WELSALIA.frmAbout()
-        If about.ShowDialog() = DialogResult.OK Then about.Dispose()
+        about.ShowDialog()
+        about.Dispose()
     End Sub
 #End Region
 
@@ -448,6 +449,9 @@ Partial Public Class frmMain
             tfrmProcess.Close()
             Return iTmp
         Catch ex As Exception
+            tfrmProcess.Hide()
+            tfrmProcess.Close()
+            Cursor = Cursors.Default
             Return iTmp
         Finally
         End Try
