@@ -429,6 +429,8 @@ Partial Public Class frmMain
                             ' folder. The overwrite flag replaces an existing file of the same
                             ' name, and the export then writes into this copy.
                             File.Copy(Path.Combine(Environment.CurrentDirectory, "申报表---宏模版.xls"), strFileName, True)
+                        Catch ex As FileNotFoundException
+                            Throw
                         Catch ex As IOException
                             MsgBox(String.Format("请检查文件'{0}'是否已经打开或正在使用中！", Path.GetFileName(strFileName)), MsgBoxStyle.Critical, Me.Text)
                             ' A locked target gets its own message and then a bare Exception. The
@@ -456,8 +458,8 @@ Partial Public Class frmMain
         Catch exp As Exception
             MsgBox("有错误发生。导出申报表文件失败！", MsgBoxStyle.Exclamation, MSGTITLE_ZCPG)
         Finally
-            If Not objFrmSel Is Nothing Then objFrmSel = Nothing
-            If Not objSaveDlg Is Nothing Then objSaveDlg = Nothing
+            If Not objFrmSel Is Nothing Then objFrmSel.Dispose()
+            If Not objSaveDlg Is Nothing Then objSaveDlg.Dispose()
             Me.Cursor = Cursors.Default
             ' Runs after success, after the early return when no project is open, and after any
             ' error.
@@ -549,6 +551,7 @@ Partial Public Class frmMain
                                 End If
                                 MsgBox("导入申报表数据成功！", MsgBoxStyle.Information, MSGTITLE_ZCPG)
                             Else
+                                G_DataSet.RejectChanges()
                                 Throw New Exception
                             End If
                         Else
@@ -564,10 +567,11 @@ Partial Public Class frmMain
                 End If
             End If
         Catch exp As Exception
+            MsgBox("有错误发生。导入申报表数据失败！", MsgBoxStyle.Exclamation, MSGTITLE_ZCPG)
         Finally
-            ' Failures reach this point without a message box. The cursor and the progress value
+            ' Failures show a message box before reaching this point. The cursor and the progress value
             ' are reset on every path.
-            If Not objOpenDlg Is Nothing Then objOpenDlg = Nothing
+            If Not objOpenDlg Is Nothing Then objOpenDlg.Dispose()
             Me.Cursor = Cursors.Default
             m_ProgressBarRaiser = 0
         End Try
