@@ -113,7 +113,7 @@ Public Class frmManualBackUp
 
         Dim cmdBtn As Button
         Try
-            Dim objFolders As New FolderBrowserDialog
+            Using objFolders As New FolderBrowserDialog
             cmdBtn = CType(sender, Button)
             Select Case cmdBtn.Name
 
@@ -153,6 +153,7 @@ Public Class frmManualBackUp
                     End If
 
             End Select
+            End Using
 
             '现在处理末尾带"\"的路径
             '如果不带"\",则补上。
@@ -219,6 +220,7 @@ Public Class frmManualBackUp
     ''' lowest-indexed one.
     ''' </summary>
     Private Sub lstPrjName_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstPrjName.SelectedIndexChanged
+        If lstPrjName.SelectedItem Is Nothing Then Exit Sub
         Me.Cursor = Cursors.WaitCursor
         PrjInfoDisplay()
         Me.Cursor = Cursors.Default
@@ -347,6 +349,7 @@ Public Class frmManualBackUp
 
         Catch exp As System.Exception
             MessageBox.Show("取得备份文件信息出错", "提示", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            strInfoText = Nothing
         End Try
 
         Return strInfoText
