@@ -833,6 +833,7 @@ Public Class frmModel
                             ' frmNewDocTemplate creates the file inside m_strTemSavePath and
                             ' returns its name; an empty name means creation failed.
                             Dim newModel As New frmNewDocTemplate(m_strTemSavePath)
+                            Result = DialogResult.None
                             If newModel.ShowDialog = DialogResult.OK Then
                                 If Result = DialogResult.No Then
                                     Exit Sub
@@ -1545,6 +1546,7 @@ Public Class frmModel
                 Case "VAR_VarManager"
                     strDoMissing = "变量双击事件出错"
             End Select
+            MsgBox(strDoMissing & "_" & ex.Message, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, Me.Text)
             Exit Sub
         Finally
             If fsReport IsNot Nothing Then
@@ -1636,6 +1638,7 @@ Public Class frmModel
                 nResult = 0
                 Throw New Exception
             End If
+            nResult = FORMULAR_ERR_TREE
 
             listVariable = parser.GetVariables(strFormula)
             If Not (listVariable Is Nothing) Then
@@ -2127,7 +2130,13 @@ Public Class frmModel
         Try
             '字段开头，结尾
             '如果找到有Table的情况下
+            ' The fields are listed first: a field replaced by text leaves Word's collection, which
+            ' would make a walk over the collection itself skip the field after it.
+            Dim lstFields As New List(Of Word.Field)
             For Each fieldShow In m_ObjWordDocument.Fields
+                lstFields.Add(fieldShow)
+            Next
+            For Each fieldShow In lstFields
 
                 ' Only merge fields are processed; other field types stay as they are.
                 If fieldShow.Type = Word.WdFieldType.wdFieldMergeField Then
@@ -2178,9 +2187,10 @@ Public Class frmModel
                         If strFieldName.Substring(0, BTN_INPUT) = "TableEnd:" And blnFirst = True Then
                             ' A colon at index BTN_BACKUP (8) with the 9-character prefix
                             ' "TableEnd:" (BTN_INPUT) closes the region, but only if a
-                            ' TableStart opened it. In any other case the field is handled as
-                            ' plain text replacement below.
-                            blnLast = True
+                            ' TableStart opened it, and fields after it are looked up as
+                            ' variables. In any other case the field is handled as plain text
+                            ' replacement below.
+                            blnFirst = False
                             blnWrite = True
                             fieldShow.Select()
                             shtStyle = m_ObjWordApp.Selection
@@ -2290,7 +2300,7 @@ Public Class frmModel
                 End If
             Next
         Catch ex As Exception
-            Exit Sub
+            Throw
         End Try
     End Sub
 
@@ -2467,6 +2477,9 @@ Public Class frmModel
 
                             If File.Exists(IO.Path.Combine(strTemp, strSrcFileName)) Then
                                 System.IO.File.Copy(strTemp & "\" & strSrcFileName, strDocSaveAs, True)
+                            Else
+                                MsgBox(String.Format("评估报告'{0}'尚未生成，无法导出！", strSrcFileName), MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation, MSGTITLE_ZCPG)
+                                Continue For
                             End If
                         Catch ioe As System.IO.IOException
                             MsgBox(String.Format("请检查文件'{0}'是否已经打开或正在使用中！", System.IO.Path.GetFileName(strDocSaveAs)), _
