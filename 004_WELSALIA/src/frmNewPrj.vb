@@ -266,11 +266,11 @@ Public Class frmNewPrj
                     G_MainForm.lblStatus2.Text = "正在删除项目..."
                     G_MainForm.lblStatus2.Refresh()
 
-                    ' Deletion runs in this order: the cached entry, the project file, the list
+                    ' Deletion runs in this order: the project file, the cached entry, the list
                     ' item, then the attachment and document folders named after the project under
                     ' the working directory, then its backup records.
-                    m_cllPrjInf.Remove(strPrjFileName)
                     System.IO.File.Delete(strFileName)
+                    m_cllPrjInf.Remove(strPrjFileName)
                     lsbPrjList.Items.Remove(lsbPrjList.SelectedItem)
                     strPrjAttachPath = System.Environment.CurrentDirectory & "\Document\Attach\" & System.IO.Path.GetFileNameWithoutExtension(strFileName)
                     If System.IO.Directory.Exists(strPrjAttachPath) Then
@@ -290,6 +290,7 @@ Public Class frmNewPrj
                     Me.Cursor = Cursors.Default
                 End If 'If System.IO.File.Exists(strFileName) _
             Catch ex As System.Exception
+                MsgBox(ex.Message, MsgBoxStyle.Exclamation, Me.Text)
             End Try
         Finally
             ' This also runs on the early Exit Sub paths, so the cursor and the status text are
@@ -388,6 +389,7 @@ Public Class frmNewPrj
     Private Sub btnBrowse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBrowse.Click
         ' A folder chosen with OK becomes the global data path. The list is rebuilt from the
         ' current path whatever the dialog result, with names only; details are read on selection.
+        ' Merge mode rebuilds it through FormLoad_Sub, which reads the details with the names.
         Dim fbdChooseDir As New FolderBrowserDialog
         Dim btnSender As Button
         Dim strFile As String
@@ -401,6 +403,11 @@ Public Class frmNewPrj
         End If
 
         lsbPrjList.Items.Clear()
+        m_cllPrjInf = New Collection
+        If m_OpenMode = 2 Then
+            Call FormLoad_Sub()
+            Exit Sub
+        End If
         Dim astrDirs() As String = System.IO.Directory.GetFiles(G_RegInfo.strSysDataPath, "*.zpg")
         For Each strFile In astrDirs
             ' The open project is left out, so it cannot be picked or deleted here.
@@ -469,7 +476,7 @@ Public Class frmNewPrj
                         If GetTableData(strTempFN, dsTempSet, astrTableName) = 0 Then
 
                             If Not (dsTempSet Is Nothing) Then
-                                If (dsTempSet.Tables("INF_ProjectInf").Rows.Count <> 0) Then
+                                If (dsTempSet.Tables("INF_ProjectInf").Rows.Count <> 0) AndAlso (dsTempSet.Tables("TemplateInf").Rows.Count <> 0) Then
                                     If Not (G_ProjectFileName.Equals(strTempFN)) Then
                                         lsbPrjList.Items.Add(System.IO.Path.GetFileNameWithoutExtension(strTempFN))
                                         With objTempPrjInfo
@@ -692,7 +699,11 @@ Public Class frmNewPrj
         End If
 
         Dim objPrjInf As StructProjectInfo
-        objPrjInf = m_cllPrjInf.Item(objPrjShortFileName)
+        Try
+            objPrjInf = m_cllPrjInf.Item(objPrjShortFileName)
+        Catch ex As System.ArgumentException
+            Return ""
+        End Try
 
         ' intPrjVersion is 1 for .mdb files and 2 for .zpg files, as set by the loaders.
         Select Case objPrjInf.intPrjVersion
@@ -821,6 +832,7 @@ Public Class frmNewPrj
         Dim objMergePrjInf As Object
         Dim strMergePrjFileName As String
         Dim i As Integer
+        Dim bNewPrjAssigned As Boolean = False
 
         Try
             strErrorMsg = ""
@@ -834,6 +846,7 @@ Public Class frmNewPrj
             ofrmPrjInfo = New frmPrjInfo(dsNewPrj)
 
             result = ofrmPrjInfo.ShowDialog()
+            ofrmPrjInfo.Dispose()
 
             If result = Windows.Forms.DialogResult.OK Then
                 Me.Cursor = Cursors.WaitCursor
@@ -898,6 +911,7 @@ Public Class frmNewPrj
                 dsNewPrj.AcceptChanges()
                 ' From here the global project points at the new file. On any later error the
                 ' catch clears both globals and deletes the file.
+                bNewPrjAssigned = True
                 G_ProjectFileName = strNewPrjZPFileName
                 G_DataSet = New Data.DataSet
                 G_DataSet = dsNewPrj.Copy
@@ -944,11 +958,13 @@ Public Class frmNewPrj
             Return 0
 
         Catch exErr As System.Exception
-            If Not (G_DataSet Is Nothing) Then
-                G_DataSet.Dispose()
-                G_DataSet = Nothing
+            If bNewPrjAssigned Then
+                If Not (G_DataSet Is Nothing) Then
+                    G_DataSet.Dispose()
+                    G_DataSet = Nothing
+                End If
+                G_ProjectFileName = ""
             End If
-            G_ProjectFileName = ""
             If strErrorMsg = "" Then
                 strErrorMsg = strErrorMsg & exErr.Message
             End If
