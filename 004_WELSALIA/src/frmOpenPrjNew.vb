@@ -208,8 +208,8 @@ Public Class frmOpenPrjNew
                 Else
                     strPrjKey = CString(lsbPrjList.SelectedItem, "") & ".zpg"
                 End If
-                ' If this entry was never cached, the lookup raises, and the empty Catch ends the
-                ' click with nothing deleted.
+                ' If this entry was never cached, the lookup raises, and the Catch reports it with
+                ' nothing deleted.
                 strFileName = CType(m_cllPrjInf(strPrjKey), StructProjectInfo).strPrjFileName
                 G_MainForm.lblStatus2.Text = "准备删除项目..."
                 G_MainForm.lblStatus2.Refresh()
@@ -223,10 +223,10 @@ Public Class frmOpenPrjNew
                     Me.Cursor = Cursors.WaitCursor
                     G_MainForm.lblStatus2.Text = "正在删除项目..."
                     G_MainForm.lblStatus2.Refresh()
-                    ' The cache entry and list item go before the file, so the list no longer
-                    ' shows a project whose file is being removed.
-                    m_cllPrjInf.Remove(strPrjKey)
+                    ' The file goes first: if it cannot be deleted, the cache entry and the list
+                    ' item stay and the Catch reports the error.
                     File.Delete(strFileName)
+                    m_cllPrjInf.Remove(strPrjKey)
                     lsbPrjList.Items.Remove(lsbPrjList.SelectedItem)
                     ' '删除文档附件里的文件夹
                     Dim strAppDir As String
@@ -247,6 +247,7 @@ Public Class frmOpenPrjNew
                 End If
             End If
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, Me.Text)
         Finally
             Me.Cursor = Cursors.Default
             G_MainForm.lblStatus2.ResetText()
@@ -360,8 +361,14 @@ Public Class frmOpenPrjNew
             G_RegInfo.strSysDataPath = FolderBrowserDialog.SelectedPath
         End If
 
-        ' The list is rebuilt even when the folder dialog is cancelled. The collection is not
-        ' cleared, so entries cached under the old folder keep their keys.
+        ' The list is rebuilt even when the folder dialog is cancelled. The collection is
+        ' cleared too, so no entry cached under the old folder is reused.
+        m_cllPrjInf = New Collection()
+        If m_OpenMode = 2 Then
+            FormLoad_Sub()
+            btnOk.Enabled = (lsbPrjList.Items.Count > 0)
+            Exit Sub
+        End If
         lsbPrjList.Items.Clear()
         Dim dirFiles() As String
         Dim filePath As String
@@ -435,10 +442,10 @@ Public Class frmOpenPrjNew
                         strPrjFilePath = filePath
                         If GetTableData(strPrjFilePath, ds, arrTableName) = 0 Then
                             If ds Is Nothing = False Then
-                                ' Files that fail to read or have no project row are skipped
-                                ' silently, so they appear neither in the list nor in the
-                                ' collection.
-                                If ds.Tables("INF_ProjectInf").Rows.Count <> 0 Then
+                                ' Files that fail to read, have no project row or no template
+                                ' id are skipped silently, so they appear neither in the list
+                                ' nor in the collection.
+                                If ds.Tables("INF_ProjectInf").Rows.Count <> 0 AndAlso ds.Tables("TemplateInf").Rows.Count <> 0 AndAlso Not IsDBNull(ds.Tables("TemplateInf").Rows(0).Item("TEUID")) Then
                                     If G_ProjectFileName.Equals(strPrjFilePath) = False Then
                                         lsbPrjList.Items.Add(System.IO.Path.GetFileNameWithoutExtension(strPrjFilePath))
 
@@ -775,6 +782,7 @@ Public Class frmOpenPrjNew
             Call AddBasicPrjTables(ds, RTrim(txtPrjNo.Text))
             frmPrjInf = New frmPrjInfo(ds)
             dlgReslt = frmPrjInf.ShowDialog()
+            frmPrjInf.Dispose()
             If dlgReslt = DialogResult.OK Then
                 Me.Cursor = Cursors.WaitCursor
                 G_MainForm.Cursor = Cursors.WaitCursor
