@@ -102,7 +102,7 @@ Public Class frmParaSetting
     ''' One handler serves both year boxes and drops keystrokes that IsNumeric rejects.
     ''' </summary>
     Private Sub txtlimited_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtlimited.KeyPress, txtyuce.KeyPress
-        If IsNumeric(e.KeyChar) = False Then e.Handled = True
+        If IsNumeric(e.KeyChar) = False AndAlso e.KeyChar <> ControlChars.Back Then e.Handled = True
     End Sub
 
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
