@@ -43,11 +43,15 @@ Public Class frmPassword
                     m_bClose = False
                     Exit Sub
                 End If
+                Dim objOldPassword As Object = m_dtPrj.Rows(0).Item("PIPassword")
                 m_dtPrj.Rows(0).Item("PIPassword") = Trim(txtNew1.Text)
                 If basDBInOut.SavePrj(basGlobalVar.G_ProjectFileName, m_dtPrj) = 0 Then
                     m_dtPrj.AcceptChanges()
                 Else
+                    m_dtPrj.Rows(0).Item("PIPassword") = objOldPassword
                     MsgBox(PASSWORD_FAILED, MsgBoxStyle.OKOnly, Me.Text)
+                    m_bClose = False
+                    Exit Sub
                 End If
             Case 2 '输入密码
                 If Trim(txtNew1.Text) <> m_strOldPassword Then
@@ -72,6 +76,8 @@ Public Class frmPassword
             Else
                 m_dtPrj = New DataTable
                 If basDBInOut.GetOneTableData(basGlobalVar.G_ProjectFileName, m_dtPrj, "INF_ProjectInf") <> 0 Then
+                    btnOk.Enabled = False
+                    Exit Sub
                 End If
             End If
             m_strOldPassword = Trim(basCommon.CString(m_dtPrj.Rows(0).Item("PIPassword"), ""))
