@@ -74,7 +74,11 @@ Public Class frmPersonInfo
             If basDBInOut.GetTableData(System.Environment.CurrentDirectory & "\SysCommon.dat", m_dsPersonInfo, arrTmp) = 0 Then
                 '显示人员信息
                 Call ShowDBPersonInf()
+            ElseIf m_dsPersonInfo.Tables("PER_ALLPersonalInf") Is Nothing Then
+                Call basNewPrj.AddSysTables_PersonInf(m_dsPersonInfo)
             End If
+        Else
+            Call CreateDBPersonal()
         End If
 
         Me.Cursor = System.Windows.Forms.Cursors.Default
@@ -106,7 +110,7 @@ Public Class frmPersonInfo
                         Me.Cursor = System.Windows.Forms.Cursors.Default
                         m_datachangeflag = False
                     ElseIf ansmsg = MsgBoxResult.Cancel Then
-
+                        Exit Sub
                     End If
                 End If
                 '关闭所有子窗体
@@ -217,6 +221,10 @@ Public Class frmPersonInfo
                             Next
                             ' r still holds the last data row matched in the loop above, so the
                             ' kind passed here is that person's kind.
+                            If r Is Nothing Then
+                                MsgBox(USRWAR_SEL_PERSON_HAS_NOPOST, MsgBoxStyle.Information, Me.Text)
+                                Exit Sub
+                            End If
                             Dim frm As New frmPerson_RelWithPrj(strgivepostnm, strfillpostnm, CInteger(r.Item("APIKind"), 0))
                             If frm.ShowDialog = Windows.Forms.DialogResult.OK Then
                                 ' AcceptChanges runs only when SavePrj returns 0, so a failed save
@@ -439,6 +447,7 @@ Public Class frmPersonInfo
                 ' In CheckEnum, 2 is Unchecked. The row is blanked so a partial paste does not
                 ' create a nameless person.
                 cfgPerson.SetCellCheck(e.Row, 5, 2)
+                cfgPerson.SetCellCheck(e.Row, 7, 2)
                 cfgPerson.SetCellCheck(e.Row, 6, 2)
                 cfgPerson.SetData(e.Row, 3, Nothing)
                 cfgPerson.SetData(e.Row, 4, Nothing)
@@ -450,6 +459,7 @@ Public Class frmPersonInfo
                     MsgBox(USWAR_PERNM_HAS_EXISTED, MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation, Me.Text)
                     cfgPerson.SetCellCheck(e.Row, 5, 2)
                     cfgPerson.SetCellCheck(e.Row, 6, 2)
+                    cfgPerson.SetCellCheck(e.Row, 7, 2)
                     cfgPerson.SetData(e.Row, 3, Nothing)
                     cfgPerson.SetData(e.Row, 4, Nothing)
                     cfgPerson.Item(e.Row, 2) = ""
@@ -497,7 +507,7 @@ Public Class frmPersonInfo
             Else
                 '加唯一性的判断
                 If cfgPerson.Col = 2 Then
-                    If IsPersonNameExist(Trim$(cfgPerson.Item(e.Row, 2))) = True Then
+                    If Trim$(cfgPerson.Item(e.Row, 2)) <> Trim$(CString(r.Item("APIName"), "")) AndAlso IsPersonNameExist(Trim$(cfgPerson.Item(e.Row, 2))) = True Then
                         MsgBox(USWAR_PERNM_HAS_EXISTED, MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation, Me.Text)
                         ' A duplicate name is reverted to the stored name, and the data row stays
                         ' unchanged.
@@ -545,6 +555,9 @@ Public Class frmPersonInfo
         Dim defaultRowID As Integer = cfgPerson.Row
         Dim defaultColID As Integer = cfgPerson.Col
         cfgPerson.Item(defaultRowID, defaultColID) = Nothing
+        If defaultColID > 1 Then
+            Call cfgPerson_AfterEdit(cfgPerson, New C1.Win.C1FlexGrid.RowColEventArgs(defaultRowID, defaultColID))
+        End If
     End Sub
 
 

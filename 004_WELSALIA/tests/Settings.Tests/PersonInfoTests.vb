@@ -93,6 +93,8 @@ Public Class PersonInfoTests
     Public Sub LinkingToProjectsNeedsAnOpenProject()
         Dim f As frmPersonInfo = OpenPersonInfo()
         Grid(f).Select(1, 2)
+        ' The save prompt (the grid refill on activation counts as a change) is answered No.
+        BoxAnswer = DialogResult.No
         CallPrivate(f, "FrmPersonInfo_Button_Click", 1)
         Assert.Equal("项目尚未打开，无法关联。", Boxes.Last())
     End Sub
