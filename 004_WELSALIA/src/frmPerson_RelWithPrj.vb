@@ -349,8 +349,8 @@ Public Class frmPerson_RelWithPrj
 
     End Sub
     ''' <summary>
-    ''' For each ticked cost table, this sets filler and evaluator to this dialog's names and, when
-    ''' the date link is on, the cost date. It creates the row when missing.
+    ''' For each ticked cost table, this adds this dialog's names to filler and evaluator and, when
+    ''' the cost tab's date link is on, sets the cost date. It creates the row when missing.
     ''' </summary>
     Private Sub Cost()
         Try
@@ -375,20 +375,20 @@ Public Class frmPerson_RelWithPrj
                         drEvaInf = G_DataSet.Tables("INF_EvaluateInf").Rows.Find(gidTBID)
                         If Not (drEvaInf Is Nothing) Then
                             If Trim(CString(drEvaInf.Item("EITableFiller"), "")) <> "" Then
-                                ' Both branches overwrite the whole list with this dialog's names,
-                                ' replacing any other filler or evaluator already there.
-                                drEvaInf.Item("EITableFiller") = m_strPerNm1
+                                ' A non-empty list keeps its names and gets each of this dialog's
+                                ' names appended once, so other fillers or evaluators stay.
+                                drEvaInf.Item("EITableFiller") = AddName(Trim(CString(drEvaInf.Item("EITableFiller"), "")), m_strPerNm1)
                             Else
                                 drEvaInf.Item("EITableFiller") = m_strPerNm1
                             End If
                             If Trim(CString(drEvaInf.Item("EIEvaluater"), "")) <> "" Then
-                                drEvaInf.Item("EIEvaluater") = m_strPerNm
+                                drEvaInf.Item("EIEvaluater") = AddName(Trim(CString(drEvaInf.Item("EIEvaluater"), "")), m_strPerNm)
                             Else
                                 drEvaInf.Item("EIEvaluater") = m_strPerNm
                             End If
-                            ' The box's state at the moment OK is pressed decides, for both Cost
-                            ' and Income, whether a date is written. m_intDate is not consulted.
-                            If ckbFillDateRel.CheckState = CheckState.Checked Then
+                            ' Each tab's bit in m_intDate decides whether a date is written: 1 for
+                            ' Cost and 2 for Income.
+                            If (m_intDate And 1) = 1 Then
                                 drEvaInf.Item("EITableFillDate") = m_arrDate(0)
                             End If
                         Else
@@ -398,7 +398,7 @@ Public Class frmPerson_RelWithPrj
                             drNew.Item("TBUID") = gidTBID
                             drNew.Item("EITableFiller") = m_strPerNm1
                             drNew.Item("EIEvaluater") = m_strPerNm
-                            If ckbFillDateRel.CheckState = CheckState.Checked Then
+                            If (m_intDate And 1) = 1 Then
                                 drNew.Item("EITableFillDate") = m_arrDate(0)
                             End If
                             G_DataSet.Tables("INF_EvaluateInf").Rows.Add(drNew)
@@ -434,9 +434,9 @@ Public Class frmPerson_RelWithPrj
                         gidTBID = arIncomeData(0).Item("RSUID")
                         drEvaInf = G_DataSet.Tables("INF_EvaluateInf").Rows.Find(gidTBID)
                         If Not (drEvaInf Is Nothing) Then
-                            drEvaInf.Item("EITableFiller") = m_strPerNm1
-                            drEvaInf.Item("EIEvaluater") = m_strPerNm
-                            If ckbFillDateRel.CheckState = CheckState.Checked Then
+                            drEvaInf.Item("EITableFiller") = AddName(Trim(CString(drEvaInf.Item("EITableFiller"), "")), m_strPerNm1)
+                            drEvaInf.Item("EIEvaluater") = AddName(Trim(CString(drEvaInf.Item("EIEvaluater"), "")), m_strPerNm)
+                            If (m_intDate And 2) = 2 Then
                                 drEvaInf.Item("EITableFillDate") = m_arrDate(1)
                             End If
                         Else
@@ -446,7 +446,7 @@ Public Class frmPerson_RelWithPrj
                             drNew.Item("TBUID") = gidTBID
                             drNew.Item("EITableFiller") = m_strPerNm1
                             drNew.Item("EIEvaluater") = m_strPerNm
-                            If ckbFillDateRel.CheckState = CheckState.Checked Then
+                            If (m_intDate And 2) = 2 Then
                                 drNew.Item("EITableFillDate") = m_arrDate(1)
                             End If
                             G_DataSet.Tables("INF_EvaluateInf").Rows.Add(drNew)
@@ -461,6 +461,15 @@ Public Class frmPerson_RelWithPrj
             WriteDebugInformation("函数Income出错！" & ex.Message.ToString, enumDebugInfo.DebugError)
         End Try
     End Sub
+
+    Private Function AddName(ByVal strList As String, ByVal strName As String) As String
+        If strList = "" Then Return strName
+        ' strName may itself be a list: each of its names not in strList yet is appended.
+        For Each strOne As String In CString(strName, "").Split("、"c)
+            If strOne <> "" AndAlso Array.IndexOf(strList.Split("、"c), strOne) < 0 Then strList = strList & "、" & strOne
+        Next
+        Return strList
+    End Function
 #End Region
 
 #Region "取消按键点击事件"
