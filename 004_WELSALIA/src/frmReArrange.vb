@@ -84,6 +84,8 @@ Public Class frmReArrange
         Me.Cursor = Cursors.Default
         Exit Sub
 ErrHandler:
+        Me.Cursor = Cursors.Default
+        MessageBox.Show("读取调整备份表出错！", "警告", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Exit Sub
 
     End Sub
@@ -530,8 +532,11 @@ ErrHandler:
                 G_MainForm.lblStatus2.Text = "汇总数据中..."
                 G_MainForm.lblStatus2.Refresh()
                 CaculateAllTable(CACULATE_MENTHOD_HB, "")
-                SavePrj(G_ProjectFileName, G_DataSet, Nothing)
-                G_DataSet.AcceptChanges()
+                If SavePrj(G_ProjectFileName, G_DataSet, Nothing) = 0 Then
+                    G_DataSet.AcceptChanges()
+                Else
+                    MessageBox.Show("保存汇总数据出错！", "警告", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                End If
             End If
         End If
         G_MainForm.lblStatus2.Text = ""
@@ -608,6 +613,8 @@ ErrHandler:
                     objRowFm(GetFDNm(strFmNm, 4097)) = ""
                 Else
                     objRowFm = G_DataSet.Tables(strFmNm).NewRow
+                    objRowFm(G_DataSet.Tables(strFmNm).PrimaryKey(0)) = guidArrange
+                    objRowFm(GetFDNm(strFmNm, 256)) = C1FlexTable(intRowCnt, 2)
 
                     objRowFm(GetFDNm(strFmNm, 513)) = objRowArrange("账面原值")
                     objRowFm(GetFDNm(strFmNm, 514)) = objRowArrange("账面净值")
@@ -629,6 +636,8 @@ ErrHandler:
                     objRowFm(GetFDNm(strFmNm, 4097)) = ""
                 Else
                     objRowFm = G_DataSet.Tables(strFmNm).NewRow
+                    objRowFm(G_DataSet.Tables(strFmNm).PrimaryKey(0)) = guidArrange
+                    objRowFm(GetFDNm(strFmNm, 256)) = C1FlexTable(intRowCnt, 2)
                     objRowFm(GetFDNm(strFmNm, 512)) = objRowArrange(FLEX_COLCAP_ACCOUNTVALUE)   ' 0.24	2001-7-18 Modi For 修正科目恢复时数据库恢复不同步的问题 
                     objRowFm(GetFDNm(strFmNm, 1024)) = objRowArrange("调整后账面值")
                     objRowFm(GetFDNm(strFmNm, 2048)) = objRowArrange(FLEX_COLCAP_ASSESSVALUE)
@@ -645,7 +654,7 @@ ErrHandler:
             objRowArrange.Delete()
 
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
