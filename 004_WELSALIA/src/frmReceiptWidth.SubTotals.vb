@@ -219,7 +219,7 @@ Partial Public Class frmReceiptWidth
                 If lngForecastYearCount = lngIncomeYearCount Then
                     If iCol > 2 And iCol <= 2 + lngForecastYearCount Then
                         GetColNo = 4
-                    ElseIf iCol = 2 + lngForecastYearCount Then
+                    ElseIf iCol = 3 + lngForecastYearCount Then
                         GetColNo = 7
                     End If
                 Else
@@ -235,7 +235,7 @@ Partial Public Class frmReceiptWidth
                 If lngForecastYearCount = lngIncomeYearCount Then
                     If iCol > 3 And iCol <= 3 + lngForecastYearCount Then
                         GetColNo = 4
-                    ElseIf iCol = 3 + lngForecastYearCount Then
+                    ElseIf iCol = 4 + lngForecastYearCount Then
                         GetColNo = 6
                     End If
                 Else
@@ -274,7 +274,7 @@ Partial Public Class frmReceiptWidth
                 Case 3  '用款计划控制表
                     If lngForecastYearCount = lngIncomeYearCount Then
                         If intColNo = 7 Then  '月度用款
-                            GetiCol = 2 + lngForecastYearCount
+                            GetiCol = 3 + lngForecastYearCount
                         End If
                     Else
                         If intColNo = 5 Then  '累计收入控制数
@@ -286,7 +286,7 @@ Partial Public Class frmReceiptWidth
                 Case 2  '项目下拨额度控制表
                     If lngForecastYearCount = lngIncomeYearCount Then
                         If intColNo = 6 Then  '累计实际用款数
-                            GetiCol = 3 + lngForecastYearCount
+                            GetiCol = 4 + lngForecastYearCount
                         End If
                     Else
                         If intColNo = 5 Then  '累计实际用款数
