@@ -118,12 +118,15 @@ Partial Public Class frmReceiptWidth
                         iZYJZ1 = CInteger(objDRV("FDDisplayNo"), 0) + 1
                     Case 1025
                         strFDTZHZYZ1 = Trim(CString(objDRV("FDName"), ""))
+                        iTZHZYZ1 = CInteger(objDRV("FDDisplayNo"), 0) + 1
                     Case 1026
                         strFDTZHZYJZ1 = Trim(CString(objDRV("FDName"), ""))
+                        iTZHZYJZ1 = CInteger(objDRV("FDDisplayNo"), 0) + 1
                     Case 2049
                         strFDPGZE1 = Trim(CString(objDRV("FDName"), ""))
                     Case 2050
                         strFDPGJZ1 = Trim(CString(objDRV("FDName"), ""))
+                        iPGJZ1 = CInteger(objDRV("FDDisplayNo"), 0) + 1
                     Case 4097
                         iBH1 = CInteger(objDRV("FDDisplayNo"), 0) + 1
                 End Select
@@ -243,10 +246,9 @@ Partial Public Class frmReceiptWidth
                 '添加数据
                 For irow = Me.cfgTableData.Row To Me.cfgTableData.RowSel
                     rowOutTable = Me.m_dtTable.Rows.Find(Me.cfgTableData(irow, 1))
-                    If rowOutTable IsNot Nothing Then
-                        drBak = dtBak.Rows.Find(Me.cfgTableData(irow, 1))
-                        rowInTable = Me.m_dtTable.Rows.Find(Me.cfgTableData(irow, 1))
-                    End If
+                    If rowOutTable Is Nothing Then Continue For
+                    drBak = dtBak.Rows.Find(Me.cfgTableData(irow, 1))
+                    rowInTable = Me.m_dtTable.Rows.Find(Me.cfgTableData(irow, 1))
                     If drBak Is Nothing Then
                         drBak = dtBak.NewRow()
 
@@ -338,7 +340,7 @@ Partial Public Class frmReceiptWidth
                     Next
                     ' A missing required target field aborts here, after the backup has already
                     ' been saved.
-                    If strFDName2 = "" OrElse strFDZYZE2 = "" OrElse strFDZYZE2 = "" OrElse strFDPGZE2 = "" Then
+                    If strFDName2 = "" OrElse strFDZYZE2 = "" OrElse strFDZYJZ2 = "" OrElse strFDTZHZYZ2 = "" OrElse strFDTZHZYJZ2 = "" OrElse strFDPGZE2 = "" OrElse strFDPGJZ2 = "" Then
                         Throw New Exception
                     End If
                 Else
@@ -405,9 +407,17 @@ Partial Public Class frmReceiptWidth
                                     rowNew(strFDZYZE2) = 0
                                     rowNew(strFDZYJZ2) = 0
                                     rowNew(strFDTZHZYZ2) = 0
-                                    rowNew(strFDTZHZYJZ2) = rowOutTable(strFDZYJZ1)
+                                    If intAdjust = 8 Then
+                                        rowNew(strFDTZHZYJZ2) = -rowOutTable(strFDZYJZ1)
+                                    Else
+                                        rowNew(strFDTZHZYJZ2) = rowOutTable(strFDZYJZ1)
+                                    End If
                                     rowNew(strFDPGZE2) = 0
-                                    rowNew(strFDPGJZ2) = rowOutTable(strFDZYJZ1)
+                                    If intAdjust = 8 Then
+                                        rowNew(strFDPGJZ2) = -rowOutTable(strFDZYJZ1)
+                                    Else
+                                        rowNew(strFDPGJZ2) = rowOutTable(strFDZYJZ1)
+                                    End If
                                     If strFDBH2 <> "" Then
                                         rowNew(strFDBH2) = GetAdjustStr(Me.m_TBUID.ToString(), DB_ADJUST_IN)
                                     End If
@@ -477,7 +487,11 @@ Partial Public Class frmReceiptWidth
                                         rowNew(strFDTZHZYJZ2) = rowOutTable(strFDZMJZ1)
                                     End If
                                     rowNew(strFDPGZE2) = 0
-                                    rowNew(strFDPGJZ2) = rowOutTable(strFDZMJZ1)
+                                    If intAdjust = 8 Then
+                                        rowNew(strFDPGJZ2) = -rowOutTable(strFDZMJZ1)
+                                    Else
+                                        rowNew(strFDPGJZ2) = rowOutTable(strFDZMJZ1)
+                                    End If
                                     If strFDBH2 <> "" Then
                                         rowNew(strFDBH2) = GetAdjustStr(Me.m_TBUID.ToString(), DB_ADJUST_IN)
                                     End If
