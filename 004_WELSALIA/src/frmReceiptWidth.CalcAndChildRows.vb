@@ -197,7 +197,8 @@ Partial Public Class frmReceiptWidth
                     iColDst = GetiCol(CInt(rowRelation("RTCol")), iCol)
                     ' Special row 8 lives in the totals grid, so the result is written there.
                     ' Special rows 9 and 10 do not take the result at all. Instead they trigger a
-                    ' recalculation of fixed rows 17 to 22 in the same column.
+                    ' recalculation of fixed rows 17 to 22 (row 9) or 21 and 22 (row 10) in the
+                    ' same column.
                     If rowData("RWSpecialRow") = 8 Then
                         For i = 0 To cfgDataTotal.Rows.Count - 1
                             If rowData("RWUID").Equals(cfgDataTotal.Item(i, 1)) Then
@@ -206,7 +207,7 @@ Partial Public Class frmReceiptWidth
                             End If
                         Next
                     Else
-                        If (rowData("RWSpecialRow") = 9) Or (rowData("RWSpecialRow") = 10) Then
+                        If rowData("RWSpecialRow") = 9 Then
 
                             ' Row 19 = row 17 × row 18 / 100, row 21 = row 19 × row 20 / 100, and
                             ' row 22 = row 19 − row 21. For example, 1000 and 80 give 800, then 10
@@ -254,6 +255,7 @@ Partial Public Class frmReceiptWidth
             Next
 
         Catch ex
+            MessageBox.Show(ex.Message)
         End Try
 
     End Sub
@@ -325,8 +327,8 @@ Partial Public Class frmReceiptWidth
 
             ' Grid columns are one past the field number.
             iCol = GetFldNo(CType(dtrRelation("FDUID"), Guid)) + 1
-            strFormular = CStr(dtrRelation("REFormula"))
-            If CStr(strFormular.Chars(0)) = "=" Then
+            strFormular = CString(dtrRelation("REFormula"), "")
+            If strFormular.StartsWith("=") Then
                 cfgTableData.Item(iRow, iCol) = _
                     CaculateFormula(strFormular, Me.m_TBUID, intAffect, G_DataSet)
                 dtrRelation("REFormula") = strFormular
@@ -398,6 +400,7 @@ Partial Public Class frmReceiptWidth
 
             exprParser = Nothing
         Catch ex
+            MessageBox.Show(ex.Message)
         Finally
             If Not listData Is Nothing Then
                 listData.Clear()
@@ -551,16 +554,18 @@ Partial Public Class frmReceiptWidth
 
         ' The undo record holds the parent's RowNo, the removed grid row and the parent ID, with
         ' 11 as the delete-child action.
-        Me.m_structUndo.intRow = rowUpLevel("RowNo")
-        Me.m_structUndo.intRowSel = intRow
-        Me.m_structUndo.intIndex = 11
-        Me.m_structUndo.objInfection2 = GetGuidString(UpLevelRowID)
+        If Not rowUpLevel Is Nothing Then
+            Me.m_structUndo.intRow = rowUpLevel("RowNo")
+            Me.m_structUndo.intRowSel = intRow
+            Me.m_structUndo.intIndex = 11
+            Me.m_structUndo.objInfection2 = GetGuidString(UpLevelRowID)
 
-        ' The removed row's cells from column 2 onward are captured for undo. This must happen
-        ' before the grid is refilled, because after the refill the row is no longer shown.
-        Me.cfgTableData.Select(intRow, 2, intRow, Me.cfgTableData.Cols.Count - 1, False)
-        Me.m_structUndo.strTextBef = Me.cfgTableData.Clip
-        AddUndo()
+            ' The removed row's cells from column 2 onward are captured for undo. This must happen
+            ' before the grid is refilled, because after the refill the row is no longer shown.
+            Me.cfgTableData.Select(intRow, 2, intRow, Me.cfgTableData.Cols.Count - 1, False)
+            Me.m_structUndo.strTextBef = Me.cfgTableData.Clip
+            AddUndo()
+        End If
 
         cfgTableData.DelMergedCell()
         Me.InitTblHead()
