@@ -347,6 +347,8 @@ Partial Public Class frmReceiptWidth
         cfgDataTotal.Item(0, iCol) = CDouble(cfgTableData.Item(m_intRowZCZJ, iCol), 0) - CDouble(cfgTableData.Item(m_intRowFZZJ, iCol), 0) - CDouble(cfgTableData.Item(m_intRowJZC, iCol), 0)
         If CDouble(cfgDataTotal(0, iCol), 0) <> 0 Then
             cfgDataTotal.SetCellStyle(0, iCol, myCellStyle)
+        Else
+            cfgDataTotal.SetCellStyle(0, iCol, CType(Nothing, CellStyle))
         End If
     End Sub
 
@@ -378,16 +380,16 @@ Partial Public Class frmReceiptWidth
 
     Private Sub FGrid_DelData()
 
-        ' These are the same column-2 locks applied in EnterCell, checked against the active cell
-        ' only.
+        ' These are the same column-2 locks applied in EnterCell, checked against every column of
+        ' the selection.
         If m_intTblType = 2 Then
-            If cfgTableData.Col = 2 AndAlso cfgTableData(cfgTableData.Row, cfgTableData.Cols.Count - 1) Is DBNull.Value Then
+            If Math.Min(cfgTableData.Col, cfgTableData.ColSel) <= 2 AndAlso Math.Max(cfgTableData.Col, cfgTableData.ColSel) >= 2 AndAlso cfgTableData(cfgTableData.Row, cfgTableData.Cols.Count - 1) Is DBNull.Value Then
                 MessageBox.Show("删除范围内有不可删除内容！", "警告", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
                 Exit Sub
             End If
         End If
         If m_intTblType = 3 Then
-            If cfgTableData.Col = 2 Then
+            If Math.Min(cfgTableData.Col, cfgTableData.ColSel) <= 2 AndAlso Math.Max(cfgTableData.Col, cfgTableData.ColSel) >= 2 Then
                 MessageBox.Show("删除范围内有不可删除内容！", "警告", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
                 Exit Sub
             End If
@@ -408,9 +410,9 @@ Partial Public Class frmReceiptWidth
 
         ' Locked rows inside the selection are left untouched. The before and after clip text
         ' frames the whole selection for undo.
-        For iRow = cfgTableData.Row To cfgTableData.RowSel
+        For iRow = Math.Min(cfgTableData.Row, cfgTableData.RowSel) To Math.Max(cfgTableData.Row, cfgTableData.RowSel)
             If cfgTableData.Rows(iRow).AllowEditing Then
-                For iCol = cfgTableData.Col To cfgTableData.ColSel
+                For iCol = Math.Min(cfgTableData.Col, cfgTableData.ColSel) To Math.Max(cfgTableData.Col, cfgTableData.ColSel)
                     cfgTableData(iRow, iCol) = Nothing
                 Next
             End If
@@ -488,7 +490,7 @@ Partial Public Class frmReceiptWidth
         ' The row count is the number of subtotal rows plus the number of records that are not
         ' deleted.
         iMaxRow = GetMaxSubTotal() + GetRowCount(m_dtTable)
-        cfgTableData.Rows.Count = iMaxRow + 1
+        cfgTableData.Rows.Count = iMaxRow + 2
         For iRow As Integer = 1 To iMaxRow + 1
             If Trim(CString(cfgTableData(iRow, 0), "")) <> TEXT_SUBTOTAL AndAlso Not bIsSubTotal Then
                 cfgTableData.Rows(iRow).AllowEditing = True
