@@ -106,9 +106,9 @@ Partial Public Class frmReceiptWidth
                         ' The restore is made under the PASTE cause and switched back to UNDO
                         ' after this entry. The scroll position is saved so the view does not
                         ' jump.
-                        m_intCellChangeCause = ChangeCauses.PASTE
                         If objUndoCell.intRow > .Rows.Count - 1 Then Continue For
                         If objUndoCell.intRowSel > .Rows.Count - 1 Then objUndoCell.intRowSel = .Rows.Count - 1
+                        m_intCellChangeCause = ChangeCauses.PASTE
                         pt = .ScrollPosition
                         .Select(objUndoCell.intRow, objUndoCell.intCol, objUndoCell.intRowSel, objUndoCell.intColSel)
                         .Clip = objUndoCell.strTextBef
@@ -238,7 +238,7 @@ Partial Public Class frmReceiptWidth
                         '重新编号
                         For j = objUndoCell.intRow To .Rows.Count - 1
                             If CString(.Item(j, 0), "") <> TEXT_SUBTOTAL Then
-                                .Item(j, 0) = CInteger(.Item(j, 0), 0) - 1
+                                If .Item(j, 0) > 1 Then .Item(j, 0) = CInteger(.Item(j, 0), 0) - 1
                             End If
                         Next
                     Case 8  '数据表格多个相邻单元格手工数据变化
@@ -254,8 +254,13 @@ Partial Public Class frmReceiptWidth
                         .Clip = objUndoCell.strTextAft
                         PasteDataToDataTable(objUndoCell.intRow, .RowSel)
                         Dim k, a, b As Integer
-                        b = .Col
-                        a = .ColSel
+                        If .ColSel > .Col Then
+                            b = .Col
+                            a = .ColSel
+                        Else
+                            b = .ColSel
+                            a = .Col
+                        End If
                         For k = b To a
                             SubTotal(k)
                         Next
