@@ -52,11 +52,11 @@ Partial Public Class frmReceiptWidth
                     ' The formula rows recalculated below reach the table as typed values do.
                     m_intCellChangeCause = 0
                     Dim j As Integer
-                    For j = cfgTableData.Col To cfgTableData.ColSel
+                    For j = Math.Min(cfgTableData.Col, cfgTableData.ColSel) To Math.Max(cfgTableData.Col, cfgTableData.ColSel)
                         If m_intTblType = 1 Then
                             Call Me.Autocaculate(Me.m_TBUID, j, cfgTableData)
                         Else
-                            For i = cfgTableData.Row To cfgTableData.RowSel
+                            For i = intRow1 To intRow2
                                 Call Me.Autocaculate(cfgTableData(i, 1), j, cfgTableData)
                             Next
                         End If
@@ -75,7 +75,7 @@ Partial Public Class frmReceiptWidth
                         str = cpData1.GetData(DataFormats.UnicodeText)
                         ' Rows are split on carriage return, and the column count comes from the
                         ' first row only. For example, "1\t2\r3\t4" gives 2 rows and 2 columns.
-                        rc = str.Split(Chr(13))
+                        rc = str.TrimEnd(Chr(13), Chr(10)).Split(Chr(13))
                         r1 = rc.Length
                         If r1 > 0 Then
                             rcdata = rc(0).Split(Chr(9))
@@ -139,6 +139,9 @@ Partial Public Class frmReceiptWidth
             End Select
             Me.Cursor = Cursors.Default
         Catch ex As Exception
+            m_intCellChangeCause = 0
+            Me.Cursor = Cursors.Default
+            MessageBox.Show(ex.Message, "提示", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
         End Try
     End Sub
     Private Function CanPaste() As Boolean
@@ -193,7 +196,6 @@ Partial Public Class frmReceiptWidth
         objRow = Me.m_dtTable.NewRow
         objRow("COSRowID") = System.Guid.NewGuid
         objRow("COSRowNo") = iRow
-        Me.cfgTableData(iRow, 0) = iRow
         Me.cfgTableData(iRow, 1) = objRow("COSRowID")
         objRow("COSDataSource") = DB_DATASOURCE_MEMROW
         cs = cfgTableData.Styles("MemRow")
@@ -314,7 +316,7 @@ Partial Public Class frmReceiptWidth
                 ' The cause is cleared while totals are recalculated and restored afterwards, so
                 ' this recalculation is not tagged with the caller's cause.
                 Me.m_intCellChangeCause = 0
-                For i = 2 To Me.cfgTableData.Cols.Count - 2
+                For i = 2 To Me.cfgTableData.Cols.Count - 1
                     Me.Autocaculate(Me.m_TBUID, i, Me.cfgTableData)
                 Next
                 Me.m_intCellChangeCause = intOldCause
