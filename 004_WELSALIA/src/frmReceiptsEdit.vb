@@ -241,8 +241,8 @@ Public Class frmReceiptsEdit
         Dim strFormula As String
         Dim strSelect As String
 
-        ' Any exception ends the handler without a message; ShowDataView is then not called and
-        ' the cell keeps the typed text.
+        ' Any exception ends the handler with a warning, and the grid is then redrawn from the
+        ' data set.
         Try
             '如果自动生成命令
             If m_CauseChange = CHANGED_CAUSE_LOADDATA Then
@@ -382,7 +382,8 @@ Public Class frmReceiptsEdit
 
             ShowDataView()
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "警告", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
+            ShowDataView()
         End Try
     End Sub
 
@@ -425,6 +426,8 @@ Public Class frmReceiptsEdit
             '删除表Receipts_Inf
             intNo = delRow("RSNo")
             delRow.Delete()
+        Else
+            Exit Sub
         End If
 
         '更新大于删除行的行号
@@ -471,9 +474,12 @@ Public Class frmReceiptsEdit
 
             Select Case MessageBox.Show("是否保存对表的修改？", "提示", MessageBoxButtons.YesNoCancel, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
                 Case DialogResult.Yes
-                    ' After Yes the data set is released whether or not the save succeeded.
+                    ' After Yes the data set is released only when the save succeeded; otherwise
+                    ' closing is cancelled.
                     If SavePrj(Environment.CurrentDirectory + "\SysCommon.dat", m_ReceiptsDataSet, Nothing) <> 0 Then
                         MsgBox("保存数据失败！", , "警告")
+                        e.Cancel = True
+                        Exit Sub
                     End If
                     m_ReceiptsDataSet.Dispose()
                     m_ReceiptsDataSet = Nothing
@@ -1173,6 +1179,9 @@ Public Class frmReceiptsEdit
         ' row. The default name takes the highest shifted number: with tables 1 to 5 and an insert
         ' at row 3, the last shifted table becomes 6 and the new one is named 新建表6.
         rowNo = cfgTableName.Row
+        If cfgTableName.Item(rowNo, FLEXGRID_ONE_CELL) Is Nothing Then
+            Exit Sub
+        End If
         strSearch = String.Format("{0} >= {1}", "RSNo", rowNo)
         arrUpdateRows = m_ReceiptsDataSet.Tables("Receipts_Inf").Select(strSearch, "RSNo")
         For Each updateRow In arrUpdateRows
