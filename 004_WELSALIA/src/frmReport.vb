@@ -421,6 +421,16 @@ Public Class frmReport
                 Me.UserCtrlDatacbf.c1FlexData.Clear(ClearFlags.Content)
                 Me.UserCtrlDatacbf.c1FlexData.Rows.RemoveRange(0, Me.UserCtrlDatacbf.c1FlexData.Rows.Count)
                 Me.UserCtrlDatacbf.HeadName = REPORT_SYF_BUTTON
+                If G_DataSet IsNot Nothing Then
+                    Me.UserCtrlDatacbf.ShowReceiptTBView(G_DataSet.Tables("Receipts_Inf"))
+                End If
+                Me.UserCtrlDatacbf.TableDataRefresh()
+                If m_objSelectTable IsNot Nothing Then
+                    Dim i As Integer
+                    For i = m_objSelectTable.Count To 1 Step -1
+                        m_objSelectTable.Remove(i)
+                    Next
+                End If
                 Me.SetBtnVisible(SELECT_ALL_TABLE, True)
                 Me.SetBtnVisible(SELECT_CANCEL, False)
         End Select
@@ -453,8 +463,8 @@ Public Class frmReport
             SelectTbl = G_DataSet.Tables("TableInf").Rows.Find(guidTbl)
             strTableName = RTrim(CString(SelectTbl.Item("TBUName"), ""))
             If CInteger(SelectTbl.Item("TBType"), 0) = 0 Or CInteger(SelectTbl.Item("TBType"), 0) = 1 Then
-                ' Fixed 40 rows per page. For example, 85 rows gives Fix(2.125) + 1 = 3 pages.
-                intTemp = Fix((G_DataSet.Tables(strTableName).Rows.Count) / 40)
+                ' Fixed 40 rows per page. For example, 85 rows gives Fix(84 / 40) + 1 = 3 pages.
+                intTemp = Fix((G_DataSet.Tables(strTableName).Rows.Count - 1) / 40)
                 intTemp = intTemp + 1
                 Return intTemp
             Else
@@ -501,7 +511,7 @@ Public Class frmReport
             SelectTbl = G_DataSet.Tables("Receipts_Inf").Rows.Find(guidTbl)
             strTableName = RTrim(CString(SelectTbl.Item("RSName"), ""))
             If CInteger(SelectTbl.Item("RSType"), 0) = 3 OrElse CInteger(SelectTbl.Item("RSType"), 0) = 2 Then
-                intTemp = Fix((G_DataSet.Tables(strTableName).Rows.Count) / 40)
+                intTemp = Fix((G_DataSet.Tables(strTableName).Rows.Count - 1) / 40)
                 intTemp = intTemp + 1
                 Return intTemp
             Else
