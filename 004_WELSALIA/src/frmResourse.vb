@@ -47,6 +47,7 @@ Public Class frmResourse
                     End If
                 End If
             Next
+            ReDim Preserve id(arrPath.Length - 1)
             If dtPrjTem.Rows.Count <> 0 Then
                 ' Rows whose PRJTEMID matches no template read from disk are deleted, so the list
                 ' drops templates whose files are gone.
