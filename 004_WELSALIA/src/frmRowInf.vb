@@ -72,9 +72,18 @@ Public Class frmRowInf
     End Sub
 
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
+        ' CInt throws on empty or non-numeric text; keep the dialog open and copy nothing back.
+        Dim intDotAfter As Integer
+        Try
+            intDotAfter = CInt(txtDotAfter.Text)
+        Catch ex As Exception When TypeOf ex Is InvalidCastException OrElse TypeOf ex Is OverflowException
+            System.Windows.Forms.MessageBox.Show("小数位数必须是整数。")
+            Me.DialogResult = System.Windows.Forms.DialogResult.None
+            txtDotAfter.Focus()
+            Exit Sub
+        End Try
         m_strItemName = txtItemName.Text
-        ' CInt throws on empty or non-numeric text.
-        m_intDotAfter = CInt(txtDotAfter.Text)
+        m_intDotAfter = intDotAfter
         m_intSpecialRow = cmbSpecialRow.SelectedIndex
         If m_strTableType = TABLE_TYPE_MXB Then
             If m_intSpecialRow = 1 Then m_intSpecialRow = 8
