@@ -448,6 +448,7 @@ Partial Public Class frmRptChild
             FormatReportData()
             CreateReportDefinitions()
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "错误", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
