@@ -101,6 +101,11 @@ Partial Public Class frmRptChild
                         If m_PageNo = 1 Then
 
                             If intTableCurrent > 0 Then
+                                If m_blnPPVISRendering = True Then
+                                    Me.Cursor = Cursors.Default
+                                    MessageBox.Show(BUZY_MSG, "提示", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                                    Exit Sub
+                                End If
                                 intTableCurrent = intTableCurrent - 1
 
                                 strTotalPage = m_CllPrintTblsInfo.Item(m_ALLTBUID(intTableCurrent).ToString).ToString
@@ -166,6 +171,11 @@ Partial Public Class frmRptChild
                         ' last page.
                         If ppv.StartPage = 0 Then
                             If intTableCurrent <> 0 Then
+                                If m_blnPPVISRendering = True Then
+                                    Me.Cursor = Cursors.Default
+                                    MessageBox.Show(BUZY_MSG, "提示", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                                    Exit Sub
+                                End If
 
                                 intTableCurrent = intTableCurrent - 1
 
@@ -183,7 +193,7 @@ Partial Public Class frmRptChild
                                 ppv.InvalidatePreview()
                                 ' This is set after the new document is assigned, so the jump
                                 ' lands on the zero-based last page of the table just loaded.
-                                ppv.StartPage = m_intPageAll - 1
+                                ppv.StartPage = m_intCurTblPageAll - 1
                             End If
                         Else
                             If ppv.StartPage > 0 Then
@@ -214,6 +224,11 @@ Partial Public Class frmRptChild
                             ' There is no wrap-around: on the last page of the last table the
                             ' click does nothing.
                             If intTableCurrent < m_ALLTBUID.Length - 1 Then
+                                If m_blnPPVISRendering = True Then
+                                    Me.Cursor = Cursors.Default
+                                    MessageBox.Show(BUZY_MSG, "提示", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                                    Exit Sub
+                                End If
                                 ' The count is taken before the index moves, so m_intPageStart
                                 ' grows by the pages of the table being left. It stays equal to
                                 ' the number of pages in front of the current table.
@@ -267,6 +282,11 @@ Partial Public Class frmRptChild
                         ' page 0.
                         If ppv.StartPage = m_intCurTblPageAll - 1 Then
                             If intTableCurrent < m_ALLTBUID.Length - 1 Then
+                                If m_blnPPVISRendering = True Then
+                                    Me.Cursor = Cursors.Default
+                                    MessageBox.Show(BUZY_MSG, "提示", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                                    Exit Sub
+                                End If
                                 Dim pageNum As Integer = GetTblDisplayPageCount(intTableCurrent)
                                 intTableCurrent = intTableCurrent + 1
                                 If m_intPageStart <> 0 Then
@@ -303,7 +323,10 @@ Partial Public Class frmRptChild
                     For Each avRow As DataRow In drRows
                         avRow("FDDisplayWidthPrint") = avRow("FDDisplayWidthDefault")
                     Next
-                    If SavePrj(G_ProjectFileName, G_DataSet, Nothing) <> 0 Then Throw New Exception
+                    If SavePrj(G_ProjectFileName, G_DataSet, Nothing) <> 0 Then
+                        MessageBox.Show("保存工程文件失败。", "提示", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                        Throw New Exception
+                    End If
                     ' The saved rows are marked unchanged so they no longer count as pending
                     ' edits.
                     G_DataSet.AcceptChanges()
@@ -461,10 +484,11 @@ Partial Public Class frmRptChild
                         Report_Load(m_ALLTBUID(intTableCurrent), m_strPrintPage(intTableCurrent))
 
                         ' These tables print in one pass without a page list. intTotalPage here
-                        ' still holds the count of an earlier table, or 0 for the first one.
+                        ' is taken from the display page count of the table just loaded.
                         If m_TBType = 0 OrElse m_TBType = 1 OrElse m_blnIsPrintEmptyTbl = True OrElse m_CllPrintTblsInfo Is Nothing Then
 
                             '主要作用：当被打印的表格没有数据时，也要刷新一下进度，以免用户误以为程序异常。
+                            intTotalPage = GetTblDisplayPageCount(intTableCurrent)
                             RaiseEvent ThreadDone(c1rMainReport.Document.DocumentName, intTotalPage, m_PageNo)
 
                             ToPrint()
@@ -544,6 +568,7 @@ Partial Public Class frmRptChild
                         m_PageNo = 1
                         Report_Load(m_ALLTBUID(intTableCurrent), m_strPrintPage(intTableCurrent))
                         If m_TBType = 3 OrElse m_TBType = 2 OrElse m_blnIsPrintEmptyTbl = True OrElse m_CllPrintTblsInfo Is Nothing Then
+                            intTotalPage = GetTblDisplayPageCount(intTableCurrent)
                             RaiseEvent ThreadDone(c1rMainReport.Document.DocumentName, intTotalPage, m_PageNo)
 
                             ToPrint()
@@ -637,6 +662,9 @@ Partial Public Class frmRptChild
                 End If
 
             Catch ex As Exception
+                m_intPageStart = intM_intPageStartCopy
+                intTableCurrent = intTableCurrentCopy
+                m_PageNo = intPageNoCopy
             End Try
 
         Finally
