@@ -116,7 +116,7 @@ Partial Public Class frmRptChild
                 For intI = 1 To m_DetailRows - 2  '倒数第二行为“合计行”，倒数第一行为“说明行”
                     tmpNewRow = m_DataSetUsedReplace.NewRow
                     tmpNewRow("SJCal_RowUID") = Guid.NewGuid
-                    If intI < m_DetailRows - 1 Then
+                    If intI <= m_DataSetUsed.Tables(m_TBName).Rows.Count Then
                         tmpNewRow("SJCal_RowNo") = m_DataSetUsed.Tables(m_TBName).Rows(intI - 1)("SJCal_RowNo")
                         tmpNewRow(strJFDEName) = m_DataSetUsed.Tables(m_TBName).Rows(intI - 1)(strJFDEName)
                     Else
