@@ -1520,9 +1520,9 @@ Partial Public Class frmRptChild
                             intPageLeft = intStart * 2
                     End Select
                     If (m_ReportType = 3) Then
-                        ' Type 3 places the page number below its fixed rows and the two signature
-                        ' lines.
-                        fldTmp = rptTotalSection.Fields.Add(strRptIdent, strRptText, intPageLeft, m_DetailHeight * (intFixRowCount + 4), intStart, m_DetailHeight)
+                        ' Type 3 places the page number on the free band between its fixed rows
+                        ' and the two signature lines.
+                        fldTmp = rptTotalSection.Fields.Add(strRptIdent, strRptText, intPageLeft, m_DetailHeight * (intFixRowCount + 1), intStart, m_DetailHeight)
                     Else
                         fldTmp = rptTotalSection.Fields.Add(strRptIdent, strRptText, intPageLeft, m_DetailHeight * 5, intStart, m_DetailHeight)
                     End If
@@ -1726,9 +1726,11 @@ Partial Public Class frmRptChild
                         ' Detail columns start at data column 2 while the page subtotal fields
                         ' start at column 3, so detail column N feeds FldPageTotal(N-1);
                         ' FldDetailCol2 (column 3) adds into FldPageTotal1.
-                        strOnPrintTemp = "FldPageTotal" & (intRowIdx - 1)
-                        strSumRowsVisible = strSumRowsVisible & vbCrLf & _
-                           strOnPrintTemp & " = " & strOnPrintTemp & " + " & strRptText
+                        If (m_TBType = 1) Then
+                            strOnPrintTemp = "FldPageTotal" & (intRowIdx - 1)
+                            strSumRowsVisible = strSumRowsVisible & vbCrLf & _
+                               strOnPrintTemp & " = " & strOnPrintTemp & " + " & strRptText
+                        End If
                         fldTmp.Tag = 1
                     ElseIf strColType = GetType(String).ToString Then
                         fldTmp.Align = FieldAlignEnum.LeftMiddle
