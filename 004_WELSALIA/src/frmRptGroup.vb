@@ -385,6 +385,7 @@ Public Class frmRptGroup
                         Do While oSizeF.Width >= oField.Width * oGraphics.DpiX / 1440 AndAlso _
                             dblFontSize > PPC_REPORT_SMALL_FONTSIZE
                             dblFontSize = dblFontSize - PPC_REPORT_FONTSIZE_MINUS_STEP
+                            oFont.Dispose()
                             oFont = New System.Drawing.Font(PPC_REPORT_FONTNAME, dblFontSize)
                             oSizeF = oGraphics.MeasureString(strText, oFont)
                         Loop
@@ -845,7 +846,9 @@ Public Class frmRptGroup
                                     oDataRow.Item(TITLE_FIELD_PIEVALUATEMODE) = ""
                                 End If
                                 oDataRow.Item(TITLE_FIELD_COEF) = dblT2Proportion / 100
-                                oDataRow.Item(TITLE_FIELD_KMNAME) = Trim(oDataRowView.Item(G_FilialeProject(iIndex).ProjectT5KMFldName))
+                                If oDataRowView.Item(G_FilialeProject(iIndex).ProjectT5KMFldName) Is System.DBNull.Value = False Then
+                                    oDataRow.Item(TITLE_FIELD_KMNAME) = Trim(oDataRowView.Item(G_FilialeProject(iIndex).ProjectT5KMFldName))
+                                End If
                                 If oDataRowView.Item(G_FilialeProject(iIndex).ProjectT5ZM1FldName) Is System.DBNull.Value = False Then
                                     oDataRow.Item(TITLE_FIELD_ZM01) = Val(oDataRowView.Item(G_FilialeProject(iIndex).ProjectT5ZM1FldName))
                                 End If
@@ -892,6 +895,7 @@ Public Class frmRptGroup
                 Next
             End If
         Catch oException
+            MsgBox(oException.Message)
         Finally
             oDataView = Nothing
         End Try
@@ -1223,7 +1227,7 @@ Public Class frmRptGroup
                         m_ReportElement.FieldArray(7).FieldText = "[增值额折至集团]"
                         m_ReportElement.FieldArray(7).FieldAlign = C1.Win.C1Report.FieldAlignEnum.RightMiddle
                         m_ReportElement.FieldArray(7).FieldFormat = strNumberFormat
-                        m_ReportElement.FieldArray(8).FieldName = TITLE_FIELD_ZZL01
+                        m_ReportElement.FieldArray(8).FieldName = TITLE_FIELD_ZZL
                         m_ReportElement.FieldArray(8).FieldWidth = 2304
                         m_ReportElement.FieldArray(8).FieldText = "[增值率]"
                         m_ReportElement.FieldArray(8).FieldAlign = C1.Win.C1Report.FieldAlignEnum.RightMiddle
@@ -1456,7 +1460,7 @@ Public Class frmRptGroup
             ' The title is 3 rows tall. The captions start at row 4 and are ReportFieldTitleHeight
             ' rows tall, which fills the 4 + 2 row header.
             oTextBoxField = oSectionHeader.Fields.Add(strFldName, strFieldText, 0, 0, c1rMainReport.Layout.Width, m_DetailHeight * 3)
-            oTextBoxField.Calculated = True
+            oTextBoxField.Calculated = False
             oTextBoxField.Align = C1.Win.C1Report.FieldAlignEnum.CenterMiddle
             oTextBoxField.Width = c1rMainReport.Layout.Width
 
@@ -1500,7 +1504,7 @@ Public Class frmRptGroup
             End If
             strFldName = "FldFtr1"
             strFieldText = """共 "" & Pages & "" 页第 "" & Page & "" 页"""
-            oTextBoxField = oSectionFooter.Fields.Add(strFldName, strFieldText, 0, m_DetailHeight, iFieldNumber, m_DetailHeight)
+            oTextBoxField = oSectionFooter.Fields.Add(strFldName, strFieldText, 0, 0, iFieldNumber, m_DetailHeight)
             oTextBoxField.Calculated = True
             oTextBoxField.Align = C1.Win.C1Report.FieldAlignEnum.CenterMiddle
             oTextBoxField.Width = iFieldNumber
@@ -1612,7 +1616,7 @@ Public Class frmRptGroup
                     For Each oDataRowView In oDataView
                         ' Value and display text are both the trimmed account name, which report
                         ' types 01 and 02 filter on. Duplicate names are all listed.
-                        If oDataRowView.Item(strT2KM) <> "" Then arrList.Add(New clsListItem(Trim(oDataRowView.Item(strT2KM)), Trim(oDataRowView.Item(strT2KM))))
+                        If Not IsDBNull(oDataRowView.Item(strT2KM)) AndAlso oDataRowView.Item(strT2KM) <> "" Then arrList.Add(New clsListItem(Trim(oDataRowView.Item(strT2KM)), Trim(oDataRowView.Item(strT2KM))))
                     Next
                 End If
             End If
