@@ -88,8 +88,8 @@ Public Class frmSelGzdgTbs
     ''' </summary>
     Private Sub btnOk_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnOk.Click
         ' Column 0 is hidden and holds the id, so a null id marks an empty row. Leaving here keeps
-        ' the earlier values, but btnOk's DialogResult of OK still closes the dialog with OK.
-        If C1FGridDeclareTbls(C1FGridDeclareTbls.RowSel, 0) Is Nothing Then Exit Sub
+        ' the earlier values, and clearing the dialog result keeps OK from reaching the caller.
+        If C1FGridDeclareTbls(C1FGridDeclareTbls.RowSel, 0) Is Nothing Then Me.DialogResult = System.Windows.Forms.DialogResult.None : Exit Sub
         m_strDGId = Trim(CString(C1FGridDeclareTbls(C1FGridDeclareTbls.RowSel, 0), ""))
         m_strDGName = Trim(CString(C1FGridDeclareTbls(C1FGridDeclareTbls.RowSel, 1), ""))
         ' Column 3 is hidden and holds the type.
