@@ -190,7 +190,7 @@ Public Class frmSysInExport
                 Case 3  '会计制度模板导出
                     ' The lstTemplateSel position indexes m_strFileNames directly. If that file is
                     ' missing, nothing is written and no message appears.
-                    If System.IO.File.Exists(Me.m_strFileNames(Me.lstTemplateSel.SelectedIndex)) Then
+                    If Me.lstTemplateSel.SelectedIndex >= 0 AndAlso System.IO.File.Exists(Me.m_strFileNames(Me.lstTemplateSel.SelectedIndex)) Then
                         System.IO.File.Copy(Me.m_strFileNames(Me.lstTemplateSel.SelectedIndex), Me.txtFilePath.Text, True)
                         MsgBox("导出会计制度模版--'" & Trim(Me.lstTemplateSel.SelectedItem) & "' 完成！", MsgBoxStyle.Information + MsgBoxStyle.OkOnly, Me.Text)
                     End If
@@ -577,7 +577,7 @@ Public Class frmSysInExport
                     If strFileName.ToLower.EndsWith(".dc") Then
                         ' "report.dc" becomes "report.doc", overwriting any existing file of that
                         ' name.
-                        strExportName = System.IO.Path.ChangeExtension(System.IO.Path.GetFileNameWithoutExtension(strFileName), ".doc")
+                        strExportName = System.IO.Path.ChangeExtension(System.IO.Path.GetFileName(strFileName), ".doc")
                         strExportName = System.IO.Path.Combine(strDestDir, strExportName)
                         System.IO.File.Copy(strFileName, strExportName, True)
                     End If
@@ -692,7 +692,7 @@ Public Class frmSysInExport
                     Dim id As Integer
                     ' D:\in\abc.tpx is stored as TemplatePath\abc.tpl. An existing file of that
                     ' name is overwritten even if it holds another template.
-                    strNewFileName = System.IO.Path.ChangeExtension(System.IO.Path.GetFileNameWithoutExtension(txtFilePath.Text), ".tpl")
+                    strNewFileName = System.IO.Path.ChangeExtension(System.IO.Path.GetFileName(txtFilePath.Text), ".tpl")
                     strNewFileName = System.IO.Path.Combine(G_RegInfo.strTemplatePath, strNewFileName)
                     System.IO.File.Copy(txtFilePath.Text, strNewFileName, True)
                     lstTemplateSel.Items.Add(CString(dsImportData.Tables("TemplateInf").Rows(0).Item("TEUName"), ""))
