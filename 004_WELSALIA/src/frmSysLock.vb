@@ -65,6 +65,7 @@ Public Class frmSysLock
                     rball.Enabled = True
                 End If
             End If
+            frm.Dispose()
             ' Closes after every outcome, including a cancelled password dialog.
             Me.Close()
         End If
