@@ -252,7 +252,7 @@ Partial Public Class frmSystemSetting
         ElseIf G_RegInfo.intSysValuePrecision = 1 Then
             rbtYuan.Checked = True
         Else
-            rbtYuan.Checked = True
+            rbthundredYuan.Checked = True
         End If
 
         If (G_RegInfo.intSysCapitalColor And &HFF000000) = &HFF000000 Then
@@ -501,6 +501,10 @@ Partial Public Class frmSystemSetting
                     txtTimeInterval.Text = 10
                     m_blnClose = True
                 End If
+            Else
+                MessageBox.Show("请在自动定时时间间隔中输入数字!", "警告", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
+                txtTimeInterval.Text = 10
+                m_blnClose = True
             End If
             ' After a rejected entry the box was reset to 10, so 10 minutes is stored and the
             ' timer is started with it.
@@ -615,7 +619,9 @@ Partial Public Class frmSystemSetting
             m_strGraphPath = Trim(OpenFileDlg.FileName)
             ' The picture is only previewed here. It is stored in G_RegInfo when the settings are
             ' saved.
+            Dim imgOld As Image = pcbGraph.Image
             pcbGraph.Image = Image.FromFile(m_strGraphPath)
+            If imgOld IsNot Nothing Then imgOld.Dispose()
         End If
 
     End Sub
