@@ -351,8 +351,8 @@ Public Class frmTMar_AddObjGuide
                 End If
             End If
 
-            ' Edit modes get no prompt, and a False flag simply keeps the form open.
-            e.Cancel = Not m_blnIsClose
+            ' Edit modes get no prompt and close.
+            e.Cancel = Not m_blnIsClose AndAlso m_strSJCalDataTblName = ""
             m_blnIsClose = False
         End If
     End Sub
@@ -575,6 +575,8 @@ Public Class frmTMar_AddObjGuide
             trvUseElements.Nodes.Clear()      '在因素设定窗体中所作的更改在使用因素树中没有体现
             LoadElementsToTrv()
         End If
+        frmElementsSet.Dispose()
+        frmElementsSet = Nothing
     End Sub
 
     ''' <summary>
@@ -890,7 +892,8 @@ Public Class frmTMar_AddObjGuide
     End Sub
 
     ''' <summary>
-    ''' Order matters. Renames use the original indexes, so they run before any removal. Removals go
+    ''' Order matters. Removals run first, so a rename may take a removed reference's name, and each
+    ''' rename shifts its original index down past the removed columns before it. Removals go
     ''' from the highest index down, so earlier removals do not shift the ones still to go: deleting
     ''' tags 5 and 7 removes 7 first, while removing 5 first would move old 7 to 6. New columns are
     ''' appended last.
@@ -902,14 +905,6 @@ Public Class frmTMar_AddObjGuide
         Dim intRefTag As Integer
         Dim RMTreeNode As TreeNode
 
-        For Each RMTreeNode In trvUseRefers.Nodes
-            If Not RMTreeNode.Tag Is Nothing Then 'trvUseRefers中那些tag非空的节点（原本存在的结点，tag保存了序号）
-                ObjectData_colOriginName = m_dsSJ_ObjTables.Tables("SJ_" & m_strSJCalDataTblName).Columns.Item(RMTreeNode.Tag)
-                ObjectData_colOriginName.ColumnName = Trim(RMTreeNode.Text)
-                ObjectData_colOriginName = Nothing
-            End If
-        Next
-
         If m_arrDelRefs.Count > 0 Then
             m_arrDelRefs.Sort()
             For i = m_arrDelRefs.Count - 1 To 0 Step -1
@@ -919,8 +914,20 @@ Public Class frmTMar_AddObjGuide
         End If
 
         For Each RMTreeNode In trvUseRefers.Nodes
+            If Not RMTreeNode.Tag Is Nothing Then 'trvUseRefers中那些tag非空的节点（原本存在的结点，tag保存了序号）
+                intRefTag = CInteger(RMTreeNode.Tag, 0)
+                For i = 0 To m_arrDelRefs.Count - 1
+                    If CInteger(m_arrDelRefs(i), 0) < CInteger(RMTreeNode.Tag, 0) Then intRefTag = intRefTag - 1
+                Next
+                ObjectData_colOriginName = m_dsSJ_ObjTables.Tables("SJ_" & m_strSJCalDataTblName).Columns.Item(intRefTag)
+                ObjectData_colOriginName.ColumnName = Trim(RMTreeNode.Text)
+                ObjectData_colOriginName = Nothing
+            End If
+        Next
+
+        For Each RMTreeNode In trvUseRefers.Nodes
             If RMTreeNode.Tag Is Nothing Then    'tag为空，表示新添加的参照物
-                m_dsSJ_ObjTables.Tables("SJ_" & m_strSJCalDataTblName).Columns.Add(Trim(RMTreeNode.Text))
+                m_dsSJ_ObjTables.Tables("SJ_" & m_strSJCalDataTblName).Columns.Add(Trim(RMTreeNode.Text), GetType(Double))
             End If
         Next
 
