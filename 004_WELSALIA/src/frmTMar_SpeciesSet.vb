@@ -55,13 +55,14 @@ Public Class frmTMar_SpeciesSet
             cfgSJ_SpeciesList.AllowDelete = False
         Else
             If e.KeyCode = Keys.Delete Then
-                ' Answering No disables the grid's own row removal, so the Delete key leaves the
-                ' grid and the dataset untouched.
+                ' The grid's own row removal is switched off on either answer: No leaves the grid
+                ' and the dataset untouched, and Yes deletes the rows from the dataset below and
+                ' rebuilds the grid from it.
                 If MsgBox(USW_MSNM_CONFIRMTODEL, MsgBoxStyle.YesNo Or MsgBoxStyle.Question, Me.Text) = MsgBoxResult.No Then
                     cfgSJ_SpeciesList.AllowDelete = False
                     Exit Sub
                 Else
-                    cfgSJ_SpeciesList.AllowDelete = True
+                    cfgSJ_SpeciesList.AllowDelete = False
                 End If
                 Dim ilinei, irowstart, irowend As Integer
                 ' Row and RowSel are ordered so the loop runs upward whichever way the selection
@@ -104,6 +105,7 @@ Public Class frmTMar_SpeciesSet
                 ShowSpeciesData(False)                  '刷新
             Else
             End If
+            frmTemp.Dispose()
         Else
             MsgBox("请先选择一个特性！", MsgBoxStyle.OkOnly Or MsgBoxStyle.Exclamation, Me.Text)
             Exit Sub
