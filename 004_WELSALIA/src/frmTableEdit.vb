@@ -451,7 +451,8 @@ Public Class frmTableEdit
                 End If
 
                 Dim strNewName As String
-                With New frmTitleEdit(strDropDownTxt, Nothing, strTblName)
+                Using dlgTitle As New frmTitleEdit(strDropDownTxt, Nothing, strTblName)
+                With dlgTitle
                     If .ShowDialog = Windows.Forms.DialogResult.OK Then
                         strNewName = .TitleName
                         ' An empty name from the dialog leaves the table unchanged.
@@ -471,14 +472,15 @@ Public Class frmTableEdit
                         End If
                     End If
                 End With
+                End Using
         End Select
     End Sub
 
     ''' <summary>
     ''' Appends every row of srcDt to the dataset table strName, matching columns by name. A target
-    ''' column with no same-named source column keeps its default value. A source column missing
-    ''' from the target is dropped. An empty source returns True at once, and any exception returns
-    ''' False.
+    ''' column with no same-named source column keeps its default value, as does a target column
+    ''' whose type cannot hold the source value. A source column missing from the target is
+    ''' dropped. An empty source returns True at once, and any other exception returns False.
     ''' </summary>
     Private Function DataCopy(ByVal srcDt As DataTable, ByRef dataDs As DataSet, ByVal strName As String) As Boolean
         Dim drTmp As DataRow
@@ -496,7 +498,11 @@ Public Class frmTableEdit
                 For intI2 = 0 To dataDs.Tables(strName).Columns.Count - 1
                     For intI3 = 0 To srcDt.Columns.Count - 1
                         If dataDs.Tables(strName).Columns(intI2).ColumnName = srcDt.Columns(intI3).ColumnName Then
-                            drTmp(intI2) = srcDt.Rows(intI1)(intI3)
+                            Try
+                                drTmp(intI2) = srcDt.Rows(intI1)(intI3)
+                            Catch exType As ArgumentException
+                                ' The value does not fit the column type, so the column keeps its default value.
+                            End Try
                         End If
                     Next
                 Next
