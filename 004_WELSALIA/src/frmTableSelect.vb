@@ -144,6 +144,9 @@ Partial Public Class frmTableSelect
                                 MsgBox("上报表导出发生错误！", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, Text)
                             End If
 
+                        Else
+                            m_bClose = False
+                            Exit Sub
                         End If
                         Cursor = Cursors.Default
                     End With
@@ -216,6 +219,7 @@ Partial Public Class frmTableSelect
         Catch ex As Exception
             Cursor = Cursors.Default
         End Try
+        G_MainForm.Cursor = Cursors.Default
         ' Every other path ends here, so the dialog closes with OK. This includes an export error
         ' and the empty-selection message.
         m_bClose = True
@@ -295,9 +299,9 @@ Partial Public Class frmTableSelect
             For Each itr In dvTemp
                 If m_intAdjust > 0 Then
                     If CInteger(itr("TBAdjustType"), 0) <> m_intAdjust Then
-                        ' The first row whose adjust type differs ends the whole listing. Rows
-                        ' sorted after it are not shown.
-                        Exit Sub
+                        ' Rows whose adjust type differs are skipped. Rows sorted after them
+                        ' are still shown.
+                        Continue For
                     End If
                 End If
                 With C1FlexTable
