@@ -43,6 +43,8 @@ Partial Public Class frmTemChoice
     Private Sub lbTem_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lbTem.SelectedIndexChanged
         If Not lbTem.SelectedItem Is Nothing Then
             cmbOK.Enabled = True
+        Else
+            cmbOK.Enabled = False
         End If
     End Sub
 
