@@ -37,6 +37,34 @@ Public Class ToolTests
         Assert.Equal(2, preview.GetPreviewPageInfo().Length)
     End Sub
 
+    <Fact>
+    Public Sub PrintOfAFieldlessFirstTableEndsAfterAnEarlierTwoPagePrint()
+        d.NewTemplate("T1")
+        d.SelectTable(2)
+        d.Main.TabControl1.SelectedIndex = 1
+        d.Main.c1fgDataView.Select(30, 2)
+        d.Main.c1fgDataView(30, 2) = "1"
+        d.Run("c1fgDataView_AfterEdit", d.Main.c1fgDataView, New C1.Win.C1FlexGrid.RowColEventArgs(30, 2))
+        Dim pages As Integer
+        ' Stops a print that would not end by itself.
+        AddHandler Doc().PrintPage, Sub(s, e)
+                                        pages += 1
+                                        If pages = 20 Then e.HasMorePages = False
+                                    End Sub
+        Doc().PrintController = New Drawing.Printing.PreviewPrintController
+        Doc().Print()
+        Assert.Equal(3, pages)
+
+        ' The first table loses all its fields; its page stays blank.
+        d.SelectTable(1)
+        d.Main.TabControl1.SelectedIndex = 0
+        d.Main.c1fgFldView.Select(1, 2, 6, 2)
+        d.Run("cmdDelFld_Click")
+        pages = 0
+        Doc().Print()
+        Assert.Equal(3, pages)
+    End Sub
+
     ''' <summary>文件 → 打印预览; returns whether the preview laid its pages out (not printed them).</summary>
     Private Function Preview() As Boolean
         Dim laidOut As Boolean
