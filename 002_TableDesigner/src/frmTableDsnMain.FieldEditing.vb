@@ -240,7 +240,7 @@ Partial Public Class frmTableDsnMain
             Exit Sub
         End If
 
-        For Rows = c1fgFldView.Row To c1fgFldView.RowSel
+        For Rows = Math.Min(c1fgFldView.Row, c1fgFldView.RowSel) To Math.Max(c1fgFldView.Row, c1fgFldView.RowSel)
 
             '字段代码
             sFdUID = CString(c1fgFldView.GetData(Rows, 1), "")
@@ -263,7 +263,7 @@ Partial Public Class frmTableDsnMain
 
             ' Fields below the deleted block are renumbered from the first deleted row, so
             ' deleting rows 3 to 4 gives the fields in rows 5 and 6 the numbers 3 and 4.
-            Call ChangeFldNo(c1fgFldView.RowSel + 1, c1fgFldView.Row)
+            Call ChangeFldNo(Math.Max(c1fgFldView.Row, c1fgFldView.RowSel) + 1, Math.Min(c1fgFldView.Row, c1fgFldView.RowSel))
 
             '将数据表重新显示到界面上
             ShowFDView()                    '只要删除前有删除动作,则回滚队列必须有相应的动作压栈
