@@ -151,7 +151,7 @@ Partial Class frmFind
         '
         'frmFind
         '
-        Me.AcceptButton = Me.cmdClose
+        Me.AcceptButton = Me.cmdFindNext
         Me.AutoScaleBaseSize = New System.Drawing.Size(6, 14)
         Me.CancelButton = Me.cmdClose
         Me.ClientSize = New System.Drawing.Size(440, 183)
