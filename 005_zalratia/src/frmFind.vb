@@ -137,7 +137,7 @@ Public Class frmFind
     End Sub
 
     Private Sub cmdClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdClose.Click
-        Dispose()
+        Me.Close()
     End Sub
 
     Private Sub cmdFindNext_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdFindNext.Click
@@ -267,8 +267,10 @@ Public Class frmFind
                 ipos = InStr(ipos + Len(RTrim(txtReplace.Text)), StrCellVaule, strFindStr)
                 iRtn = 0
             Loop
-            ' In partial mode the cell is written back even when nothing changed.
-            m_FlexGird.Item(m_FlexGird.Row, m_FlexGird.Col) = StrCellVaule
+            ' In partial mode the cell is written back only when something matched.
+            If iRtn = 0 Then
+                m_FlexGird.Item(m_FlexGird.Row, m_FlexGird.Col) = StrCellVaule
+            End If
         End If
         Return iRtn
     End Function
