@@ -36,7 +36,6 @@ Partial Public Class FrmReceiptData
 
         Dim rng As CellRange
         Dim iData As System.Windows.Forms.IDataObject
-        Dim errMessage As Exception
         Try
             ' For table type 1, a cut or paste below row 1 only proceeds if the row above has an
             ' ID in column 1.
@@ -86,11 +85,11 @@ Partial Public Class FrmReceiptData
 
                     ' Table type 1 recalculates by table UID once per column. Other tables
                     ' recalculate each row ID in each column.
-                    For i = cfgTableData.Col To cfgTableData.ColSel  '一列计算
+                    For i = Math.Min(cfgTableData.Col, cfgTableData.ColSel) To Math.Max(cfgTableData.Col, cfgTableData.ColSel)  '一列计算
                         If m_intTblType = 1 Then
                             Autocaculate(m_TBUID, i, cfgTableData)    '添加预算相关的自动计算
                         Else
-                            For j = cfgTableData.Row To cfgTableData.RowSel
+                            For j = intEndRow To intStartRowIndex
                                 Autocaculate(cfgTableData.Item(j, 1), i, cfgTableData)
                             Next j
                         End If
@@ -103,7 +102,7 @@ Partial Public Class FrmReceiptData
                         strPastedData = iData.GetData(DataFormats.UnicodeText)
                         ' Rows are split on CR. Columns are counted from tabs in the first line
                         ' only, so "1\t2\r3\t4" gives 2 rows and 2 columns.
-                        str = strPastedData.Split(Chr(13))      '按行分解粘贴内存中的数据，每一个数组成员对应一个行
+                        str = strPastedData.TrimEnd(Chr(13), Chr(10)).Split(Chr(13))      '按行分解粘贴内存中的数据，每一个数组成员对应一个行
                         iPastedRowCount = str.Length
                         If iPastedRowCount > 0 Then
                             iPastedColumnCount = str(0).Split(Chr(9)).Length    '按列分解粘贴内存中第一行的数据，从而得到内存中列的个数
@@ -164,7 +163,9 @@ Partial Public Class FrmReceiptData
             Me.Cursor = Cursors.Default
 
         Catch ex As Exception
-            errMessage = ex
+            m_intCellChangeCause = 0
+            Me.Cursor = Cursors.Default
+            MessageBox.Show(ex.Message, "提示", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
         End Try
     End Sub
     
@@ -216,7 +217,6 @@ Partial Public Class FrmReceiptData
         drNew = m_dtTable.NewRow()
         drNew("COSRowID") = System.Guid.NewGuid
         drNew("COSRowNo") = iRow
-        cfgTableData.Item(iRow, 0) = iRow
         cfgTableData.Item(iRow, 1) = drNew("COSRowID")
         drNew("COSDataSource") = DB_DATASOURCE_MEMROW
         Dim defaultStyle2 As CellStyle = cfgTableData.Styles.Item("MemRow")
@@ -331,10 +331,9 @@ Partial Public Class FrmReceiptData
             If m_intTblType = 1 Then
                 Dim intceTemp As Integer
                 ' The change cause is cleared to 0 during recalculation and restored afterwards.
-                ' The loop stops one column early and skips the last column.
                 intceTemp = m_intCellChangeCause
                 m_intCellChangeCause = 0
-                For i = 2 To cfgTableData.Cols.Count - 2 '-2是减去最后一列
+                For i = 2 To cfgTableData.Cols.Count - 1
                     Autocaculate(m_TBUID, i, cfgTableData)
                 Next i
                 m_intCellChangeCause = intceTemp
