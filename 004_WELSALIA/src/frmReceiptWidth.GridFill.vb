@@ -112,46 +112,46 @@ Partial Public Class frmReceiptWidth
                     csDefault.Border.Width = 1
                     drRow = G_DataSet.Tables("Receipts_RowInf").Rows.Find(dr("RowID"))
                     If Not drRow Is Nothing Then
-                        ' Style, merge and UserData address the grid row by RowNo, while the
-                        ' values below are written at row j.
+                        ' Style, merge and UserData address grid row j, where the values below
+                        ' are written, as RowNo differs from it under a filter or sort.
                         If drRow("RWSpecialRow") = EnumSpecialRow.RowRead _
                             OrElse drRow("RWSpecialRow") = EnumSpecialRow.RowCollectionResult _
                             OrElse drRow("RWSpecialRow") = EnumSpecialRow.RowCollectionBookBalance Then
-                            objSubTotalRowInf.Add(dr("RowNo"))
+                            objSubTotalRowInf.Add(j)
                             csDefault.BackColor = Color.LightGray
                         End If
                         If drRow("RWSpecialRow") = EnumSpecialRow.RowFixData Then
                             If m_intTblType = TBLTYPE_CWZB Then
                                 ' In this sheet type the last grid column is the hidden row-id
                                 ' column, so the merge stops one column earlier.
-                                cfgTableData.AddMergeCell(dr("RowNo"), 3, dr("RowNo"), cfgTableData.Cols.Count - 2, True)
+                                cfgTableData.AddMergeCell(j, 3, j, cfgTableData.Cols.Count - 2, True)
                                 csDefault.TextAlign = TextAlignEnum.LeftCenter
-                                cfgTableData.SetCellStyle(dr("RowNo"), 3, csDefault)
+                                cfgTableData.SetCellStyle(j, 3, csDefault)
                             Else
-                                cfgTableData.AddMergeCell(dr("RowNo"), 3, dr("RowNo"), cfgTableData.Cols.Count - 1, True)
+                                cfgTableData.AddMergeCell(j, 3, j, cfgTableData.Cols.Count - 1, True)
                                 csDefault.TextAlign = TextAlignEnum.LeftCenter
-                                cfgTableData.SetCellStyle(dr("RowNo"), 3, csDefault)
+                                cfgTableData.SetCellStyle(j, 3, csDefault)
                             End If
                         End If
                         ' UserData holds the row's number of decimal places. Rows missing from
                         ' Receipts_RowInf get 2, with the matching "0.00" format.
-                        cfgTableData.Rows(dr("RowNo")).UserData = CInteger(drRow("RWAfterPoint"), 0)
+                        cfgTableData.Rows(j).UserData = CInteger(drRow("RWAfterPoint"), 0)
                         If G_RegInfo.intSysDataGroup = EnumSysDataGroup.YSB Then
                             csDefault.Format = GetDoubleFormatStr(CInteger(drRow("RWAfterPoint"), 0), 1)
                         Else
                             csDefault.Format = GetDoubleFormatStr(CInteger(drRow("RWAfterPoint"), 0), 0)
                         End If
-                        cfgTableData.Rows(dr("RowNo")).Style = csDefault
+                        cfgTableData.Rows(j).Style = csDefault
                         ' The row whose RWUID equals m_RowZXXSID, and rows flagged
                         ' RWIsAddChildRow, are read-only.
                         If m_RowZXXSID.Equals(drRow("RWUID")) OrElse drRow("RWIsAddChildRow") = True Then
-                            cfgTableData.Rows(dr("RowNo")).AllowEditing = False
+                            cfgTableData.Rows(j).AllowEditing = False
                         End If
                     Else
                         csDefault.BackColor = Color.LightYellow
-                        cfgTableData.Rows(dr("RowNo")).UserData = 2
+                        cfgTableData.Rows(j).UserData = 2
                         csDefault.Format = "0.00"
-                        cfgTableData.Rows(dr("RowNo")).Style = csDefault
+                        cfgTableData.Rows(j).Style = csDefault
                     End If
                 End If
 
@@ -265,7 +265,7 @@ Partial Public Class frmReceiptWidth
             End If
 
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, m_RecTBName)
 
         End Try
     End Sub
