@@ -40,7 +40,7 @@ Partial Public Class frmReceiptWidth
 
                     ' Values are whole numbers written as text. For 10 rows the divisor is 10000,
                     ' so results run from 0 up to about 214748.
-                    dr(Trim(cfgTableData(0, j))) = (rRandom.Next / (intNumber * 1000)).ToString("####")
+                    dr(Trim(cfgTableData(0, j))) = (rRandom.Next / (intNumber * 1000)).ToString("0")
 
                 End If
 
@@ -65,10 +65,10 @@ Partial Public Class frmReceiptWidth
         Dim strPage As String
 
         If m_intTblType = 2 OrElse m_intTblType = 3 Then
-            ' Types 2 and 3 fit 40 rows on a page, and an extra page is always added. With 80 rows
-            ' this gives 3 pages.
+            ' Types 2 and 3 fit 40 rows on a page; a part page counts as one. With 80 rows this
+            ' gives 2 pages.
             i = Fix(m_dtTable.Rows.Count / 40)
-            i = i + 1
+            If m_dtTable.Rows.Count Mod 40 <> 0 Then i = i + 1
         Else
 
             ' This rounds up: 45 rows with a range of 20 gives 3 pages.
