@@ -204,4 +204,19 @@ Public Class IncomeTableTests
         Assert.Equal(0, SavePrj(G_ProjectFileName, frm.DataTable))
         Assert.Equal(1200.0, CDbl(ReadTable("收益预测表").Select("项目='营业收入'")(0)("第1年")))
     End Sub
+
+    <Fact>
+    Public Sub DeleteClearsASelectionMadeUpwardAndLeftward()
+        Dim frm As FrmReceiptData = OpenIncomeTable()
+        Dim g As C1FlexGrid = frm.cfgTableData
+        Type(g, 1, 3, "100")
+        Type(g, 1, 4, "200")
+        Type(g, 2, 3, "300")
+        Type(g, 2, 4, "400")
+        g.Select(2, 4, 1, 3)
+        CallPrivate(g, "OnKeyDown", New KeyEventArgs(Keys.Delete))
+
+        Assert.Equal({Nothing, Nothing, Nothing, Nothing}, {g(1, 3), g(1, 4), g(2, 3), g(2, 4)})
+        Assert.Equal({DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value}, {Cell(frm, 1, "第1年"), Cell(frm, 1, "第2年"), Cell(frm, 2, "第1年"), Cell(frm, 2, "第2年")})
+    End Sub
 End Class
