@@ -83,6 +83,44 @@ Public Class SystemSettingTests
         dlg.Dispose()
     End Sub
 
+    ''' <summary>
+    ''' Fewer backup records (10 to 5): each project's automatic backups in DataBack.zbk are trimmed
+    ''' to its own newest five (ten and seven rows), renumbered from 1; a project with fewer keeps all.
+    ''' </summary>
+    <Fact>
+    Public Sub FewerBackupRecordsTrimEachProjectOnItsOwn()
+        Dim strFull As String = "F" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim strMid As String = "M" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim strFew As String = "G" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim dt As DataTable = GetBkUpTblDat()
+        For i As Integer = 1 To 19
+            Dim dr As DataRow = dt.NewRow()
+            dr("BKGUID") = Guid.NewGuid()
+            dr("BKIndex") = If(i <= 10, i, If(i <= 17, i - 10, i - 17))
+            dr("BKPrjNo") = If(i <= 10, strFull, If(i <= 17, strMid, strFew))
+            dr("BKXMLDataType") = 0
+            dr("BKMarkDescribe") = "#" & i
+            dt.Rows.Add(dr)
+        Next
+        Assert.Equal(0, SaveBKDB())
+        G_RegInfo.intSysBackupRecords = 10
+        BoxAnswer = DialogResult.Yes
+
+        Dim dlg As New frmSystemSetting
+        dlg.Show()
+        Application.DoEvents()
+        dlg.rdbBakRec_5.Checked = True
+        dlg.btnOk.PerformClick()
+        dlg.Dispose()
+
+        Dim saved As DataTable = ReadTable(M_STRBKUPTBLNM, Path.Combine(G_RegInfo.strSysBackupPath, "DataBack.zbk"))
+        Dim rows = Function(no As String) saved.Select("BKPrjNo='" & no & "'", "BKIndex").Select(Function(r) r("BKIndex") & CStr(r("BKMarkDescribe"))).ToArray()
+        Assert.Equal({"1#6", "2#7", "3#8", "4#9", "5#10"}, rows(strFull))
+        Assert.Equal({"1#13", "2#14", "3#15", "4#16", "5#17"}, rows(strMid))
+        Assert.Equal({"1#18", "2#19"}, rows(strFew))
+        Assert.Equal(5, G_RegInfo.intSysBackupRecords)
+    End Sub
+
     Public Overrides Sub Dispose()
         MyBase.Dispose()
         For Each k As String In Keys
