@@ -75,8 +75,8 @@ Module basCommon
         strFileName = System.IO.Path.GetFileName(strFullFileName)
 
         nLen = Len(Trim(strFullFileName))
-        nPos = strFullFileName.LastIndexOf(".")
-        If nPos > 0 Then
+        nPos = Trim(strFullFileName).LastIndexOf(".")
+        If nPos > 0 AndAlso nPos > Trim(strFullFileName).LastIndexOf("\") Then
             strTrim = Mid(Trim(strFullFileName), 1, nPos)
         Else
             strTrim = Trim(strFullFileName)
