@@ -365,4 +365,30 @@ Public Class ExcelIOTests
 
         Assert.Equal(1500.0, CDbl(G_DataSet.Tables("收益预测表").Select("", "RowNo")(0)("第1年")))
     End Sub
+
+    <Fact>
+    Public Sub HiddenFinanceImportTakesTheChosenOneOfTwoEqualHeaders()
+        NewProject("P01", "P01公司评估")
+        Dim strFile As String = Path.Combine(DataDir, "财务.xls")
+        Dim src As New C1XLBook()
+        Dim s As XLSheet = src.Sheets(0)
+        s(0, 0).Value = "银行" : s(0, 1).Value = "余额" : s(0, 2).Value = "余额"
+        s(1, 0).Value = "工商银行" : s(1, 1).Value = 100.0 : s(1, 2).Value = 120.0
+        src.Save(strFile)
+
+        ' The second 余额 column is listed under its column number.
+        Dim xl As New Excel.Application()
+        WhenShown(Of FrmExceltoAccess)(Sub(f)
+                                           f.C1FlexGrid1(1, 1) = "银行"
+                                           f.C1FlexGrid1(2, 1) = "余额"
+                                           f.C1FlexGrid1(3, 1) = "余额(3)"
+                                           ClickThenClose(f, f.btnImportAccess)
+                                       End Sub)
+        Assert.Equal(DialogResult.OK, New FrmExceltoAccess("表3", strFile, xl.Workbooks.Open(strFile)).ShowDialog())
+
+        Dim ds As New DataSet
+        Assert.Equal(0, GetTableData(G_ProjectFileName, ds, New ArrayList({"表3"})))
+        Dim r As DataRow = ds.Tables("表3").Rows(0)
+        Assert.Equal({100.0, 120.0}, {CDbl(r("账面价值")), CDbl(r("调整后账面值"))})
+    End Sub
 End Class
