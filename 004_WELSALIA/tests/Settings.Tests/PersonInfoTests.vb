@@ -99,3 +99,25 @@ Public Class PersonInfoTests
         Assert.Equal("项目尚未打开，无法关联。", Boxes.Last())
     End Sub
 End Class
+
+''' <summary>项目关联 (frmPerson_RelWithPrj) on a project made from the shipped template.</summary>
+Public Class PersonLinkTests
+    Inherits ProjectFixture
+
+    <Fact>
+    Public Sub LinkingAddsThePeopleAndKeepsThoseAlreadyListed()
+        Dim tb As DataRow = G_DataSet.Tables("TableInf").Select("TBLevel = 1")(0)
+        Dim ev As DataRow = G_DataSet.Tables("INF_EvaluateInf").Rows.Find(tb("TBUID"))
+        ev("EITableFiller") = "张三"
+        ev("EIEvaluater") = "张三、李四"
+        WhenShown(Of frmPerson_RelWithPrj)(Sub(f)
+                                               Dim i As Integer = f.clbSelRelTB.Items.IndexOf(" " & Trim(CStr(tb("TBUName"))) & "(" & Trim(CStr(tb("TBDescribe"))) & ")")
+                                               f.clbSelRelTB.SetItemChecked(i, True)
+                                               ClickThenClose(f, f.btnOk)
+                                           End Sub)
+        Assert.Equal(DialogResult.OK, New frmPerson_RelWithPrj("李四、王五", "赵六", 3).ShowDialog())
+        Assert.Equal("张三、赵六", CStr(ev("EITableFiller")))
+        Assert.Equal("张三、李四、王五", CStr(ev("EIEvaluater")))
+        Assert.Empty(Boxes)
+    End Sub
+End Class
