@@ -312,4 +312,18 @@ Public Class PreviewTests
         Assert.Contains("8|权重|0.33|0.33|0.33", text)
         Assert.Empty(Boxes)
     End Sub
+
+    <Fact>
+    Public Sub IncomeTabListsTheIncomeTablesAndDropsTheCostPicks()
+        Dim rpt As frmReport = OpenReportCentre(1)
+        Dim grid As C1FlexGrid = rpt.UserCtrlDatacbf.c1FlexData
+        grid.Row = Enumerable.Range(0, grid.Rows.Count).First(Function(r) CStr(grid(r, 2)) = "表3")
+        grid(grid.Row, G_RegInfo.intChkDagouflg) = True
+        CallPrivate(rpt, "UserCtrlDatacbf_TreeNodeCheckChanged", grid(grid.Row, 1))
+        CallPrivate(rpt, "UserCtlshotData_Button_Click", 3)   ' 收益法报表
+        Assert.Contains(Enumerable.Range(0, grid.Rows.Count), Function(r) CStr(grid(r, 2)) = "收益预测表")
+        PressButton(rpt, 1)   ' 查看报表
+        Assert.Empty(Main.MdiChildren.OfType(Of frmRptChild)())
+        Assert.Equal({"请选择要查看的报表！"}, Boxes)
+    End Sub
 End Class
