@@ -32,4 +32,21 @@ Public Class LetterTests
         Assert.Equal({"市国资委", "华东控股公司", "股权转让"}, {row("CNHPGBM"), row("CNHWTF"), row("CNHPGMD")})
         Assert.Equal(New Date(2026, 6, 30), CDate(row("CNHDate")).Date)
     End Sub
+
+    ''' <summary>Without the template no letter can be made: the user is told, and the busy cursors end.</summary>
+    <Fact>
+    Public Sub MissingTemplateIsReportedAndTheCursorsComeBack()
+        G_RegInfo.strTemplatePath = DataDir
+        Dim f As New frmCNHSetting With {.Text = "资产评估委托方承诺函"}
+        f.Show()
+        Application.DoEvents()
+        Using AnswerFileDialog(Path.Combine(DataDir, "承诺函.doc"))
+            CallPrivate(f, "btnOk_Click", f.btnOk, EventArgs.Empty)
+        End Using
+
+        Assert.Contains(Boxes, Function(s) s.Contains("资产评估委托方承诺函.doc"))
+        Assert.Equal(Cursors.Default, f.Cursor)
+        Assert.Equal(Cursors.Default, Main.Cursor)
+        f.Dispose()
+    End Sub
 End Class
