@@ -219,4 +219,22 @@ Public Class IncomeTableTests
         Assert.Equal({Nothing, Nothing, Nothing, Nothing}, {g(1, 3), g(1, 4), g(2, 3), g(2, 4)})
         Assert.Equal({DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value}, {Cell(frm, 1, "第1年"), Cell(frm, 1, "第2年"), Cell(frm, 2, "第1年"), Cell(frm, 2, "第2年")})
     End Sub
+
+    ''' <summary>为空 keeps the rows whose cell holds no value, on a year column of numbers too.</summary>
+    <Fact>
+    Public Sub EmptyFilterShowsTheRowsWithoutAValue()
+        Dim frm As FrmReceiptData = OpenIncomeTable()
+        Type(frm.cfgTableData, 1, 3, "100")
+        Type(frm.cfgTableData, 2, 3, "300")
+        WhenShown(Of frmFilter)(Sub(dlg)
+                                    dlg.cmbCol.Text = "第1年"
+                                    dlg.cmbCondition.SelectedIndex = 8  ' 为空
+                                    dlg.AddFilter.PerformClick()
+                                    dlg.btnOK.PerformClick()
+                                End Sub)
+        PressButton(frm, 4)  ' 筛选
+
+        Assert.Equal({"营业利润"}, Items(frm))
+        Assert.Empty(Boxes)
+    End Sub
 End Class
