@@ -127,4 +127,28 @@ Public Class MarketMethodTests
         Assert.Equal({"商业地产"}, ReadTable("MAR_Species", "SysCommon.dat").Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("MSName")).Trim()).ToArray())
         Assert.Equal("商业地产", CStr(frm.cfgSJ_SpeciesList(2, 1)).Trim())
     End Sub
+
+    ''' <summary>编辑参照物: a reference removed, another given its name, one added; the table follows.</summary>
+    <Fact>
+    Public Sub EditedReferencesTakeARemovedNameAndANewNumberColumn()
+        Dim frm As frmTrial_Market = OpenMarket()
+        AddObject(frm, "商铺A")
+        frm.cfgSJ_ObjectsList.Row = 1
+        WhenShown(Of frmTMar_AddObjGuide)(Sub(dlg)
+                                              dlg.trvUseRefers.SelectedNode = dlg.trvUseRefers.Nodes(0)
+                                              dlg.btnDelRef.PerformClick()
+                                              dlg.trvUseRefers.Nodes(0).Text = "参照物1"
+                                              ' The numbering starts again at 1, so the first two names are taken.
+                                              For i As Integer = 1 To 3
+                                                  dlg.btnAddRef.PerformClick()
+                                              Next
+                                              dlg.btnNext.PerformClick()
+                                          End Sub)
+        BoxAnswer = DialogResult.Yes
+        PressButton(frm, 12)  ' 编辑参照物
+
+        Dim sj As DataTable = ProjectData(frm).Tables("SJ_商铺A")
+        Assert.Equal({"参照物1", "参照物3", "自定义参照物1", "自定义参照物2", "自定义参照物3"}, sj.Columns.Cast(Of DataColumn)().Skip(5).Select(Function(c) c.ColumnName).ToArray())
+        Assert.Equal(GetType(Double), sj.Columns("自定义参照物3").DataType)
+    End Sub
 End Class
