@@ -296,13 +296,10 @@ Partial Module basExcelIO
                                                                         ElseIf objColumn.DataType.Name = "String" Then
                                                                             strTemp1 = RTrim(CString(arrXlSTable.GetValue(lngRow, lngCol), ""))
                                                                             ' Text longer than FDTextLength is cut to
-                                                                            ' FDTextLength - 1 characters. For example, a limit
-                                                                            ' of 10 and a 12-character value keep 9 characters.
-                                                                            ' A limit of 0 with non-empty text gives Substring a
-                                                                            ' length of -1, which throws and ends in the generic
-                                                                            ' error message of the outer Catch.
+                                                                            ' FDTextLength characters. For example, a limit
+                                                                            ' of 10 and a 12-character value keep 10 characters.
                                                                             If strTemp1.Length > CInteger(objRow.Item("FDTextLength"), 0) Then
-                                                                                strTemp1 = strTemp1.Substring(0, CInteger(objRow.Item("FDTextLength"), 0) - 1)
+                                                                                strTemp1 = strTemp1.Substring(0, CInteger(objRow.Item("FDTextLength"), 0))
                                                                             End If
                                                                             insertRow(strFieldName) = strTemp1
                                                                         End If
@@ -430,7 +427,7 @@ Partial Module basExcelIO
                                                                 ElseIf objColumn.DataType.Name = "String" Then
                                                                     strTemp1 = RTrim(CString(arrXlSTable.GetValue(lngRow, lngCol), ""))
                                                                     If strTemp1.Length > CInteger(objRow.Item("FDTextLength"), 0) Then
-                                                                        strTemp1 = strTemp1.Substring(0, CInteger(objRow.Item("FDTextLength"), 0) - 1)
+                                                                        strTemp1 = strTemp1.Substring(0, CInteger(objRow.Item("FDTextLength"), 0))
                                                                     End If
                                                                     objRowView.Row.Item(strFieldName) = strTemp1
                                                                 End If
