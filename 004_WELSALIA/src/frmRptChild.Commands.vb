@@ -125,14 +125,9 @@ Partial Public Class frmRptChild
                                     m_intPageStart = m_intPageStart - GetTblDisplayPageCount(intTableCurrent)
                                 End If
 
-                                If m_blnPPVISRendering = True Then
-                                    MessageBox.Show(BUZY_MSG, "提示", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                                    Exit Sub
-                                Else
-                                    Report_Load(m_ALLTBUID(intTableCurrent), m_strPrintPage(intTableCurrent))
-                                    ppv.Document = c1rMainReport.Document
-                                    ppv.InvalidatePreview()
-                                End If
+                                Report_Load(m_ALLTBUID(intTableCurrent), m_strPrintPage(intTableCurrent))
+                                ppv.Document = c1rMainReport.Document
+                                ppv.InvalidatePreview()
                             End If
                         ElseIf m_PageNo > 1 Then
                             m_PageNo = m_PageNo - 1
@@ -183,12 +178,7 @@ Partial Public Class frmRptChild
                                     m_intPageStart = m_intPageStart - GetTblDisplayPageCount(intTableCurrent)
                                 End If
 
-                                If m_blnPPVISRendering = True Then
-                                    MessageBox.Show(BUZY_MSG, "提示", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                                    Exit Sub
-                                Else
-                                    Report_Load(m_ALLTBUID(intTableCurrent), m_strPrintPage(intTableCurrent))
-                                End If
+                                Report_Load(m_ALLTBUID(intTableCurrent), m_strPrintPage(intTableCurrent))
                                 ppv.Document = c1rMainReport.Document
                                 ppv.InvalidatePreview()
                                 ' This is set after the new document is assigned, so the jump
@@ -237,18 +227,13 @@ Partial Public Class frmRptChild
                                 If m_intPageStart <> 0 Then
                                     m_intPageStart = m_intPageStart + pageNum
                                 End If
-                                If m_blnPPVISRendering = True Then
-                                    MessageBox.Show(BUZY_MSG, "提示", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                                    Exit Sub
-                                Else
-                                    ' The page count of the table being left is kept before the
-                                    ' next one loads.
-                                    m_intPreTblPageAll = intTotalPage
-                                    Report_Load(m_ALLTBUID(intTableCurrent), m_strPrintPage(intTableCurrent))
-                                    ppv.Document = c1rMainReport.Document
-                                    ppv.InvalidatePreview()
-                                    m_PageNo = 1
-                                End If
+                                ' The page count of the table being left is kept before the
+                                ' next one loads.
+                                m_intPreTblPageAll = intTotalPage
+                                Report_Load(m_ALLTBUID(intTableCurrent), m_strPrintPage(intTableCurrent))
+                                ppv.Document = c1rMainReport.Document
+                                ppv.InvalidatePreview()
+                                m_PageNo = 1
                             End If
                         Else
                             If m_PageNo > 0 AndAlso m_PageNo <> intTotalPage Then
@@ -292,16 +277,11 @@ Partial Public Class frmRptChild
                                 If m_intPageStart <> 0 Then
                                     m_intPageStart = m_intPageStart + pageNum
                                 End If
-                                If m_blnPPVISRendering = True Then
-                                    MessageBox.Show(BUZY_MSG, "提示", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                                    Exit Sub
-                                Else
-                                    m_intPreTblPageAll = m_intCurTblPageAll
-                                    Report_Load(m_ALLTBUID(intTableCurrent), m_strPrintPage(intTableCurrent))
-                                    ppv.Document = c1rMainReport.Document
-                                    ppv.InvalidatePreview()
-                                    ppv.StartPage = 0
-                                End If
+                                m_intPreTblPageAll = m_intCurTblPageAll
+                                Report_Load(m_ALLTBUID(intTableCurrent), m_strPrintPage(intTableCurrent))
+                                ppv.Document = c1rMainReport.Document
+                                ppv.InvalidatePreview()
+                                ppv.StartPage = 0
                             End If
                         Else
                             ' This caps the page index while still inside the current table.
