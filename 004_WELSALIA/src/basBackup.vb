@@ -387,34 +387,26 @@ Module basBackup
                     .Sort = "BKIndex"
                 End With
                 '数据表中的所有记录
-                If dvBKUPDAT.Count > 0 Then
-                    intIndex = CInt(dvBKUPDAT(dvBKUPDAT.Count - 1)("BKIndex"))
-                Else
-                    Exit Sub
-                End If
+                If dvBKUPDAT.Count = 0 Then Exit Sub
                 ' Each project's rows are counted and changed on their own.
                 Dim dtPrjNos As DataTable = dvBKUPDAT.ToTable(True, "BKPrjNo")
                 For Each drPrjNo As DataRow In dtPrjNos.Rows
-                    Dim strPrjCond As String = " and BKPrjNo='" & Replace(CString(drPrjNo("BKPrjNo"), ""), "'", "''") & "'"
-                    dvBKUPDAT.RowFilter = "BKIndex>0 and BKIndex<21" & strPrjCond
-                    If dvBKUPDAT.Count > 0 Then
-                        intIndex = CInt(dvBKUPDAT(dvBKUPDAT.Count - 1)("BKIndex"))
-                        ' The newest rows up to the new count (the setting, still the old one here,
-                        ' less intDiff) stay, renumbered from 1. From 20 to 5 with a highest index of
-                        ' 8, rows 1..3 go and 4..8 become 1..5.
-                        Dim intCut As Integer = intIndex - (G_RegInfo.intSysBackupRecords - intDiff)
-                        If intCut > 0 Then
-                            strFind = "BKIndex>0 and BKIndex<21" & strPrjCond
-                            Dim drBKUSEDAT() = m_BKUPDatTbl.Select(strFind)
-                            Dim dr As DataRow
-                            For Each dr In drBKUSEDAT
-                                If dr("BKIndex") <= intCut Then
-                                    dr.Delete()
-                                Else
-                                    dr("BKIndex") = dr("BKIndex") - intCut
-                                End If
-                            Next
-                        End If
+                    strFind = "BKIndex>0 and BKIndex<21 and BKPrjNo='" & Replace(CString(drPrjNo("BKPrjNo"), ""), "'", "''") & "'"
+                    dvBKUPDAT.RowFilter = strFind
+                    intIndex = CInt(dvBKUPDAT(dvBKUPDAT.Count - 1)("BKIndex"))
+                    ' The newest rows up to the new count (the setting, still the old one here,
+                    ' less intDiff) stay, renumbered from 1. From 20 to 5 with a highest index of
+                    ' 8, rows 1..3 go and 4..8 become 1..5.
+                    Dim intCut As Integer = intIndex - (G_RegInfo.intSysBackupRecords - intDiff)
+                    If intCut > 0 Then
+                        Dim dr As DataRow
+                        For Each dr In m_BKUPDatTbl.Select(strFind)
+                            If dr("BKIndex") <= intCut Then
+                                dr.Delete()
+                            Else
+                                dr("BKIndex") = dr("BKIndex") - intCut
+                            End If
+                        Next
                     End If
                 Next
                 ' GetChanges is Nothing when no row was deleted or changed, and then the file is
