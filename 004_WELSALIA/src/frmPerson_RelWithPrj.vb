@@ -374,18 +374,10 @@ Public Class frmPerson_RelWithPrj
                         gidTBID = arTableData(0).Item("TBUID")
                         drEvaInf = G_DataSet.Tables("INF_EvaluateInf").Rows.Find(gidTBID)
                         If Not (drEvaInf Is Nothing) Then
-                            If Trim(CString(drEvaInf.Item("EITableFiller"), "")) <> "" Then
-                                ' A non-empty list keeps its names and gets each of this dialog's
-                                ' names appended once, so other fillers or evaluators stay.
-                                drEvaInf.Item("EITableFiller") = AddName(Trim(CString(drEvaInf.Item("EITableFiller"), "")), m_strPerNm1)
-                            Else
-                                drEvaInf.Item("EITableFiller") = m_strPerNm1
-                            End If
-                            If Trim(CString(drEvaInf.Item("EIEvaluater"), "")) <> "" Then
-                                drEvaInf.Item("EIEvaluater") = AddName(Trim(CString(drEvaInf.Item("EIEvaluater"), "")), m_strPerNm)
-                            Else
-                                drEvaInf.Item("EIEvaluater") = m_strPerNm
-                            End If
+                            ' Each list keeps its names and gets each of this dialog's names appended once,
+                            ' so other fillers or evaluators stay.
+                            drEvaInf.Item("EITableFiller") = AddName(Trim(CString(drEvaInf.Item("EITableFiller"), "")), m_strPerNm1)
+                            drEvaInf.Item("EIEvaluater") = AddName(Trim(CString(drEvaInf.Item("EIEvaluater"), "")), m_strPerNm)
                             ' Each tab's bit in m_intDate decides whether a date is written: 1 for
                             ' Cost and 2 for Income.
                             If (m_intDate And 1) = 1 Then
