@@ -1448,9 +1448,9 @@ Public Class frmTrial_Market
                             dblAdjustVal = dblAdjustVal + CDouble(Me.cfgSJ_CalcData.Item(e.Row, columnCount), 0)
                         Next
                         If dblAdjustVal > 1 Then
+                            m_intCellChangeCause = 1
                             Me.cfgSJ_CalcData.Item(e.Row, e.Col) = 0.0#
-                            Call StoreFlexGridEdit(e.Row, e.Col, dblAdjustVal)
-                            varCurrVal = dblAdjustVal
+                            varCurrVal = 0.0#
                             MsgBox(USW_CALC_TOTBALANCE_IS_OUTOFRANGE, MsgBoxStyle.Exclamation, Me.Text)
                             Me.cfgSJ_CalcData.StartEditing(e.Row, e.Col)
                         End If
