@@ -398,9 +398,9 @@ Public Class frmUnionPrj
 
                 If GetTableData(strPrjFileName, dsTmp, lstFile) = 0 Then '成功取数据
                     If Not dsTmp Is Nothing Then '数据项目信息数据集不为空
-                        ' Under Option Strict Off a nonzero row count reads as True. Files with no
-                        ' project row are left out of both the list and the collection.
-                        If dsTmp.Tables("INF_ProjectInf").Rows.Count Then '数据项目信息表中有行数
+                        ' Files with no project row, no template row or no template id are left out
+                        ' of both the list and the collection.
+                        If dsTmp.Tables("INF_ProjectInf").Rows.Count > 0 AndAlso dsTmp.Tables("TemplateInf").Rows.Count > 0 AndAlso Not IsDBNull(dsTmp.Tables("TemplateInf").Rows(0)("TEUID")) Then '数据项目信息表中有行数
                             ' The currently open project is never offered for merging. The
                             ' comparison is an exact, case-sensitive match on the full path.
                             If Not G_ProjectFileName.Equals(strPrjFileName) Then
@@ -486,7 +486,7 @@ Public Class frmUnionPrj
 
                         If GetTableData(strPrjFileName, dsTmp, lstFile) = 0 Then '成功取数据
                             If Not dsTmp Is Nothing Then '数据项目信息数据集不为空
-                                If dsTmp.Tables("INF_ProjectInf").Rows.Count Then '数据项目信息表中有行数
+                                If dsTmp.Tables("INF_ProjectInf").Rows.Count > 0 AndAlso dsTmp.Tables("TemplateInf").Rows.Count > 0 AndAlso Not IsDBNull(dsTmp.Tables("TemplateInf").Rows(0)("TEUID")) Then '数据项目信息表中有行数
                                     If Not G_ProjectFileName.Equals(strPrjFileName) Then
                                         lsbPrjList.Items.Add(System.IO.Path.GetFileNameWithoutExtension(strPrjFileName))
                                         '结构体赋值
@@ -779,6 +779,7 @@ Public Class frmUnionPrj
             AddBasicPrjTables(dsTmp, RTrim(txtPrjNo.Text))
             frmTmpPrjInfo = New frmPrjInfo(dsTmp)
             r = frmTmpPrjInfo.ShowDialog
+            frmTmpPrjInfo.Dispose()
 
             If r = System.Windows.Forms.DialogResult.OK Then
                 Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
