@@ -36,11 +36,11 @@ Module basCpyandCutandpst
                 Flex.Select(Flex.Row, Flex.Col, Flex.RowSel, Flex.ColSel, True)
                 System.Windows.Forms.Clipboard.SetDataObject(Flex.Clip, True)
                 '将被复制（即选中）的单元格的行差和列差赋予全局变量
-                m_CopyRow = Flex.RowSel - Flex.Row + 1
-                m_CopyCol = Flex.ColSel - Flex.Col + 1
+                m_CopyRow = Math.Abs(Flex.RowSel - Flex.Row) + 1
+                m_CopyCol = Math.Abs(Flex.ColSel - Flex.Col) + 1
                 '清空Flex的选中区域
-                For intLoopRow = Flex.Row To Flex.RowSel
-                    For intLoopCol = Flex.Col To Flex.ColSel
+                For intLoopRow = Math.Min(Flex.Row, Flex.RowSel) To Math.Max(Flex.Row, Flex.RowSel)
+                    For intLoopCol = Math.Min(Flex.Col, Flex.ColSel) To Math.Max(Flex.Col, Flex.ColSel)
                         Flex.Rows(intLoopRow).Item(intLoopCol) = System.DBNull.Value
                     Next
                     If Flex.Rows.Item(intLoopRow) Is Nothing Then
