@@ -135,6 +135,7 @@ Module basDBInOut
                 ' the original name. Tables.Add throws if tmpDataSet already holds that name,
                 ' which ends in RET_ERROR.
                 If objDB.GetData("SELECT * FROM [" & Replace(strTableName, "]", "") & "]", tmpDataSet.Tables.Add(strTableName), True) <> RET_SUCCESS Then
+                    tmpDataSet.Tables.Remove(strTableName)
                     Return RET_FAILED
                 End If
             Next
