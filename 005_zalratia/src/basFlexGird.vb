@@ -35,10 +35,10 @@ Module basFlexGird
             .Rows.Count = iMaxRows
             .Cols.Fixed = iFixCol
             .Rows.Fixed = iFixRow
-            If dHeadColHeight <> 0 And iFixCol <> 0 Then
+            If dHeadColHeight <> 0 And iFixRow <> 0 Then
                 .Rows(0).Height = CInt(dHeadColHeight)
             End If
-            If lHeadRowWidth <> 0 And iFixRow <> 0 Then
+            If lHeadRowWidth <> 0 And iFixCol <> 0 Then
                 .Cols(0).Width = CInt(lHeadRowWidth)
             End If
             .Styles.Fixed.TextAlign = TextAlignEnum.CenterCenter
@@ -56,7 +56,7 @@ Module basFlexGird
         Try
             objNode = objflexGird.Rows(objflexGird.Row).Node
             If objNode Is Nothing Then
-                objflexGird.Rows.InsertNode(objflexGird.Row, 0)
+                objNode = objflexGird.Rows.InsertNode(objflexGird.Row, 0)
             End If
             Select Case iIndex
                 Case FLEXGIRD_MOVEOUT
