@@ -76,6 +76,7 @@ Public Class frmFind
         If txtFind.Text = "" Then
             cmdFindNext.Enabled = False
             cmdReplace.Enabled = False
+            cmdReplaceAll.Enabled = False
         End If
 
     End Sub
@@ -259,7 +260,7 @@ Public Class frmFind
             End If
         Else
             ipos = InStr(StrCellVaule, strFindStr)
-            Do While ipos > 0
+            Do While ipos > 0 AndAlso strFindStr <> ""
                 ' The next search starts after the inserted text, so a replacement that contains
                 ' the find text is not replaced again. For example, "aXbX" with X replaced by YY
                 ' gives "aYYbX", the search resumes at 4, and the result is "aYYbYY".
@@ -291,9 +292,11 @@ Public Class frmFind
         m_iStartRow = m_FlexGird.Row
         m_iStartCol = m_FlexGird.Col
         ' The current cell is replaced before searching, because FindText looks at it only last.
-        ReplaceOneCell(RTrim(txtFind.Text))
+        Dim iFirst As Integer = ReplaceOneCell(RTrim(txtFind.Text))
         iRtn = FindText(RTrim(txtFind.Text))
-        If iRtn = 1 Then
+        If iRtn = 1 And iFirst = 0 Then
+            MsgBox(REPALCEALL_END, , Me.Text)
+        ElseIf iRtn = 1 Then
             MsgBox(NOT_FIND, , Me.Text)
         End If
         Do While iRtn <> 1
