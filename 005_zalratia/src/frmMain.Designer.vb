@@ -313,7 +313,7 @@ Partial Public Class frmMain
         'C1cmnFind
         '
         Me.C1cmnFind.Command = Me.C1cmdFind
-        Me.C1cmnFind.Text = "查找（&C）"
+        Me.C1cmnFind.Text = "查找（&F）"
         Me.C1cmnFind.ToolTipText = "查找"
         '
         'C1cmnReplace
