@@ -158,7 +158,7 @@ Module basCommon
         '功能:创建调试文件
 
         Dim strDebugFile As String
-        strDebugFile = DEBUG_PATH & Date.Today.ToShortDateString & DEBUG_NAME
+        strDebugFile = DEBUG_PATH & Date.Today.ToShortDateString.Replace("/", "-") & DEBUG_NAME
         Dim swFile As System.IO.StreamWriter
         If System.IO.File.Exists(strDebugFile) Then
             swFile = System.IO.File.AppendText(strDebugFile)
