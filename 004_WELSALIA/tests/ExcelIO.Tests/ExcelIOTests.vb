@@ -245,6 +245,40 @@ Public Class ExcelIOTests
     End Sub
 
     <Fact>
+    Public Sub MergeDialogListsTheGoodProjectBesideOneWithoutTemplateRow()
+        NewProject("P01", "P01公司评估")
+        NewProject("P02", "P02公司评估")
+        Main.mnuClosePrj.PerformClick()
+        Application.DoEvents()
+        ' P02 loses its TemplateInf row.
+        Dim ds As New DataSet
+        Assert.Equal(0, GetTableData(DataFile("P02"), ds, New ArrayList({"TemplateInf"})))
+        For Each r As DataRow In ds.Tables("TemplateInf").Select()
+            r.Delete()
+        Next
+        Assert.Equal(0, SavePrj(DataFile("P02"), ds, {"TemplateInf"}))
+        Boxes.Clear()
+
+        Dim listed As String() = Nothing
+        Dim result As DialogResult
+        WhenShown(Of frmUnionPrj)(Sub(f)
+                                      listed = f.lsbPrjList.Items.Cast(Of String)().ToArray()
+                                      f.btnCancel.PerformClick()
+                                  End Sub)
+        ' An error the dialog lets out is noted, in place of the window that would wait for the user.
+        Dim noteError As Threading.ThreadExceptionEventHandler = Sub(s, e) Boxes.Add(e.Exception.Message)
+        AddHandler Application.ThreadException, noteError
+        Try
+            result = New frmUnionPrj(2).ShowDialog()
+        Finally
+            RemoveHandler Application.ThreadException, noteError
+        End Try
+        Assert.Equal(DialogResult.Cancel, result)
+        Assert.Equal({"P01"}, listed)
+        Assert.Empty(Boxes)
+    End Sub
+
+    <Fact>
     Public Sub SubmissionWorkbookCarriesTheSummaryAndDetailTables()
         NewProject("P01", "P01公司评估")
         AddDetailRows("表3", New Object() {"工商银行", 100.0, 100.0, 120.0})
