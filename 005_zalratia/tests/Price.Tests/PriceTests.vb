@@ -185,6 +185,27 @@ Public Class PriceTests
     End Sub
 
     <Fact>
+    Public Sub Replace_All_WhenOnlyTheCurrentCellMatches_ReplacesItAndSaysDone()
+        Dim f = Start()
+        AddRecord(f, "离心泵", "1")
+        AddRecord(f, "闸阀", "2")
+        f.C1FlexGrid1.Row = Array.IndexOf(Column(f, 3), "闸阀") + 1
+        f.C1FlexGrid1.Col = 3
+        WhenShown(Function(x) TypeOf x Is frmFind,
+                  Sub(x)
+                      Dim dlg = CType(x, frmFind)
+                      dlg.txtFind.Text = "闸阀"
+                      dlg.txtReplace.Text = "球阀"
+                      Answer(DialogResult.OK)
+                      dlg.cmdReplaceAll.PerformClick()
+                      dlg.cmdClose.PerformClick()
+                  End Sub)
+        Press(f, "替换")
+        Assert.Equal({"全部替换完毕。"}, m_messages)
+        Assert.Equal({"球阀", "离心泵"}.OrderBy(Function(s) s), Column(f, 3).OrderBy(Function(s) s))
+    End Sub
+
+    <Fact>
     Public Sub Reload_AfterAnsweringNo_DropsUnsavedRecords()
         Dim f = Start()
         AddRecord(f, "水泵", "1")
