@@ -25,12 +25,12 @@ Partial Public Class frmTableDsnMain
 					Flex.Select(Flex.Row, 2, Flex.RowSel, Flex.Cols.Count - 1, True)
 					System.Windows.Forms.Clipboard.SetDataObject(Flex.Clip, True)
 					' Number of rows selected. For example, Row 3 to RowSel 5 gives 3.
-					m_CopyRow = Flex.RowSel - Flex.Row + 1
+					m_CopyRow = Math.Abs(Flex.RowSel - Flex.Row) + 1
 				ElseIf StrComp(FlexName, "c1fgDataView") = 0 Then
 					Flex.Select(Flex.Row, Flex.Col, Flex.RowSel, Flex.ColSel, False)
 					System.Windows.Forms.Clipboard.SetDataObject(Flex.Clip, False)
-					m_CopyRow = Flex.RowSel - Flex.Row + 1
-					m_CopyCol = Flex.ColSel - Flex.Col + 1
+					m_CopyRow = Math.Abs(Flex.RowSel - Flex.Row) + 1
+					m_CopyCol = Math.Abs(Flex.ColSel - Flex.Col) + 1
 				End If
 				m_PasteFlexName = Flex.Name
 
@@ -42,15 +42,15 @@ Partial Public Class frmTableDsnMain
 				strFlexName = Flex.Name
 				If StrComp(strFlexName, "c1fgFldView") = 0 Then
 					Flex.Select(Flex.Row, 2, Flex.RowSel, Flex.Cols.Count - 1, True)
-					m_CopyRow = Flex.RowSel - Flex.Row + 1
+					m_CopyRow = Math.Abs(Flex.RowSel - Flex.Row) + 1
 					System.Windows.Forms.Clipboard.SetDataObject(Flex.Clip)
 					DelFld()
 				ElseIf StrComp(strFlexName, "c1fgTblView") = 0 Then
 				ElseIf StrComp(strFlexName, "c1fgDataView") = 0 Then
 					Flex.Select(Flex.Row, Flex.Col, Flex.RowSel, Flex.ColSel, True)
 					System.Windows.Forms.Clipboard.SetDataObject(Flex.Clip, True)
-					m_CopyRow = Flex.RowSel - Flex.Row + 1
-					m_CopyCol = Flex.ColSel - Flex.Col + 1
+					m_CopyRow = Math.Abs(Flex.RowSel - Flex.Row) + 1
+					m_CopyCol = Math.Abs(Flex.ColSel - Flex.Col) + 1
 					Grid_DelData()
 				End If
 				m_PasteFlexName = Flex.Name
