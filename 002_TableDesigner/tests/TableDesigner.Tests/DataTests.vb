@@ -91,6 +91,20 @@ Public Class DataTests
     End Sub
 
     <Fact>
+    Public Sub CellsSelectedUpwardAreCopiedAndPasted()
+        Enter(1, 2, "1")
+        Enter(2, 2, "2")
+        d.Main.ActiveControl = d.Main.c1fgDataView
+        d.Main.c1fgDataView.Select(2, 2, 1, 2)
+        d.Run("cmdCopy_Click")
+        d.Main.c1fgDataView.Select(4, 2)
+        d.Run("cmdPaste_Click")
+
+        Assert.Equal({"1", "2", "", "1", "2"}, Cells(2, 5))
+        Assert.Equal(4, Relations().Length)
+    End Sub
+
+    <Fact>
     Public Sub ResizedColumnWidthIsKept()
         d.Main.c1fgDataView.Cols(2).Width = 123
         d.Run("c1fgDataView_AfterResizeColumn", d.Main.c1fgDataView, New C1.Win.C1FlexGrid.RowColEventArgs(-1, 2))
