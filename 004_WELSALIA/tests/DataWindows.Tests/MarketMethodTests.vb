@@ -78,30 +78,15 @@ Public Class MarketMethodTests
         PressButton(frm, 6)
         Dim g As C1FlexGrid = frm.cfgSJ_CalcData
         Dim weightRow As Integer = g.Rows.Count - 1
-
-        Type(g, weightRow, 5, "0.9")
-
-        Assert.Equal({"各参照物的权重之和已超过 1，请重新设定该权重！"}, Boxes.ToArray())
-        Assert.Equal(0.0, CDbl(g(weightRow, 5)))
-    End Sub
-
-    ''' <summary>
-    ''' The refused weight is stored as the 0 the grid shows, not as the row's sum of 1.7: only
-    ''' 5200 × 0.2 is left in the unit price.
-    ''' </summary>
-    <Fact>
-    Public Sub RefusedWeightIsStoredAsZeroForTheCalculation()
-        Dim frm As frmTrial_Market = OpenMarket()
-        AddObject(frm, "商铺A")
-        frm.cfgSJ_ObjectsList.Row = 1
-        PressButton(frm, 6)
-        Dim g As C1FlexGrid = frm.cfgSJ_CalcData
-        Dim weightRow As Integer = g.Rows.Count - 1
         Type(g, 1, 5, "5000")
         Type(g, 1, 6, "5200")
 
         Type(g, weightRow, 5, "0.9")
 
+        Assert.Equal({"各参照物的权重之和已超过 1，请重新设定该权重！"}, Boxes.ToArray())
+        Assert.Equal(0.0, CDbl(g(weightRow, 5)))
+        ' The refused weight is stored as the 0 the grid shows, not as the row's sum of 1.7: only
+        ' 5200 × 0.2 is left in the unit price.
         Assert.Equal(0.0, CDbl(ProjectData(frm).Tables("SJ_商铺A").Select("SJCal_RowType=5")(0)("参照物1")))
         Assert.Equal(Format(1040, "#,##0.00"), frm.txtSJ_EvaUnitPrice.Text)
     End Sub
