@@ -70,6 +70,19 @@ Public Class PriceTests
         Press(f, "查询")
     End Sub
 
+    Private Sub ReplaceAll(ByVal f As frmMain, ByVal strFind As String, ByVal strReplace As String)
+        WhenShown(Function(x) TypeOf x Is frmFind,
+                  Sub(x)
+                      Dim dlg = CType(x, frmFind)
+                      dlg.txtFind.Text = strFind
+                      dlg.txtReplace.Text = strReplace
+                      Answer(DialogResult.OK)
+                      dlg.cmdReplaceAll.PerformClick()
+                      dlg.cmdClose.PerformClick()
+                  End Sub)
+        Press(f, "替换")
+    End Sub
+
     Private Shared Function Column(ByVal f As frmMain, ByVal iCol As Integer) As String()
         Dim g = f.C1FlexGrid1
         Return Enumerable.Range(1, g.Rows.Count - 1).Select(Function(r) CStr(g(r, iCol))).ToArray()
@@ -169,16 +182,7 @@ Public Class PriceTests
         AddRecord(f, "轴流泵", "3")
         f.C1FlexGrid1.Row = 1
         f.C1FlexGrid1.Col = 3
-        WhenShown(Function(x) TypeOf x Is frmFind,
-                  Sub(x)
-                      Dim dlg = CType(x, frmFind)
-                      dlg.txtFind.Text = "泵"
-                      dlg.txtReplace.Text = "机"
-                      Answer(DialogResult.OK)
-                      dlg.cmdReplaceAll.PerformClick()
-                      dlg.cmdClose.PerformClick()
-                  End Sub)
-        Press(f, "替换")
+        ReplaceAll(f, "泵", "机")
         Press(f, "保存")
         f.Close()
         Assert.Equal({"离心机", "轴流机", "闸阀"}.OrderBy(Function(s) s), Column(Start(), 3).OrderBy(Function(s) s))
@@ -191,16 +195,7 @@ Public Class PriceTests
         AddRecord(f, "闸阀", "2")
         f.C1FlexGrid1.Row = Array.IndexOf(Column(f, 3), "闸阀") + 1
         f.C1FlexGrid1.Col = 3
-        WhenShown(Function(x) TypeOf x Is frmFind,
-                  Sub(x)
-                      Dim dlg = CType(x, frmFind)
-                      dlg.txtFind.Text = "闸阀"
-                      dlg.txtReplace.Text = "球阀"
-                      Answer(DialogResult.OK)
-                      dlg.cmdReplaceAll.PerformClick()
-                      dlg.cmdClose.PerformClick()
-                  End Sub)
-        Press(f, "替换")
+        ReplaceAll(f, "闸阀", "球阀")
         Assert.Equal({"全部替换完毕。"}, m_messages)
         Assert.Equal({"球阀", "离心泵"}.OrderBy(Function(s) s), Column(f, 3).OrderBy(Function(s) s))
     End Sub
