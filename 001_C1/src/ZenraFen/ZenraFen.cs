@@ -779,7 +779,7 @@ namespace C1.ZenraFen
 				XLRow row = _sheet.Rows[i];
 
 				// prepare data
-				int crwmax = _sheet.Columns.Count; // _colMac
+				int colMac = _sheet.Columns.Count; // _colMac
 				int miyRw			= 0x80FF; //height
 
 				int grbit = 256;  //fGhostDirty + fUnsynced
@@ -798,7 +798,7 @@ namespace C1.ZenraFen
 				bw.Open(BiffCode.ROWINFO);
 				bw.Write((ushort)i);//rowNumber							
 				bw.Write((ushort)0);//_colMic	
-				bw.Write((ushort)crwmax);//_colMac	
+				bw.Write((ushort)colMac);//_colMac	
 				bw.Write((ushort)miyRw);//_rowHeight	
 				bw.Write((ushort)0);//_reserved1	
 				bw.Write((ushort)0);//_initial	
