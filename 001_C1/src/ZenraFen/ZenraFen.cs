@@ -163,8 +163,8 @@ namespace C1.ZenraFen
 				if (unknown[0] == 0x03)
 				{
 					br.ReadInt16();
-					int nUp = br.ReadInt32();
-					for (int i = 0; i < nUp; i++)
+					int cbAnsi = br.ReadInt32();
+					for (int i = 0; i < cbAnsi; i++)
 						br.ReadByte();
 					br.ReadBytes(24);
 					int l3 = br.ReadInt32();
