@@ -136,15 +136,15 @@ namespace C1.ZenraFen
 			_colLast	= br.ReadUInt16();
 
 			// get a bunch of flags
-			byte[] l1 = br.ReadBytes(16);
-			int l2 = br.ReadInt32();
+			byte[] guid = br.ReadBytes(16);
+			int version = br.ReadInt32();
 			int options = br.ReadInt32();
 			
 			// get optional target frame property
 			if (HasTargetFrame(options))
 			{
-				int n2 = br.ReadInt32();
-				string targetFrame = ReadText(br, n2, true);
+				int cch = br.ReadInt32();
+				string targetFrame = ReadText(br, cch, true);
 			}
 
 			// get optional description
@@ -157,10 +157,10 @@ namespace C1.ZenraFen
 			// get actual link
 			if (IsLink(options))
 			{
-				byte[] unknown = br.ReadBytes(16);
+				byte[] monikerGuid = br.ReadBytes(16);
 
 				// file link or UNC path ...
-				if (unknown[0] == 0x03)
+				if (monikerGuid[0] == 0x03)
 				{
 					br.ReadInt16();
 					int cbAnsi = br.ReadInt32();
