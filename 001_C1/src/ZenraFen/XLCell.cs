@@ -116,9 +116,9 @@ namespace C1.ZenraFen
 			// save optional HLINK
 			if (cell.Hyperlink != null && cell.Hyperlink.Length > 0)
 			{
-				XLHyperlink t = new XLHyperlink(rowIndex, colIndex, cell.Hyperlink);
+				XLHyperlink lnk = new XLHyperlink(rowIndex, colIndex, cell.Hyperlink);
 				bw.Open(BiffCode.HLINK);
-				t.Save(bw);
+				lnk.Save(bw);
 				bw.Close();
 			}
 
