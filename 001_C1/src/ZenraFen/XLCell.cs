@@ -205,7 +205,7 @@ namespace C1.ZenraFen
 					bw.Write((ushort)rowIndex);
 					bw.Write((ushort)colIndex);
 					bw.Write((ushort)ixfe);
-					bw.Write((double)d);
+					bw.Write(d);
 					bw.Close();
 				}
 			}
@@ -277,9 +277,9 @@ namespace C1.ZenraFen
 						// in 0xFFFF, the result is not a number. The first byte then gives its
 						// type.
 						long lPos = br.Position;
-						byte ptgExp = (byte)br.ReadByte();
+						byte ptgExp = br.ReadByte();
 						br.ReadByte();
-						byte boolValue = (byte)br.ReadByte();
+						byte boolValue = br.ReadByte();
 						br.ReadByte();
 						br.ReadByte();
 						br.ReadByte();
