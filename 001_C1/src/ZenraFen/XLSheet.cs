@@ -376,7 +376,7 @@ namespace C1.ZenraFen
 			}
 			bw.Open(BiffCode.DIMENSIONS);
 			bw.Write((int)0);
-			bw.Write((int)rows);
+			bw.Write(rows);
 			bw.Write((short)0);
 			bw.Write((short)cols);
 			bw.Write((short)0);
