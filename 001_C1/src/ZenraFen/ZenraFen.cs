@@ -217,7 +217,7 @@ namespace C1.ZenraFen
 			// write optional target frame property
 			if (HasTargetFrame(options)) //Target Frame
 			{
-				bw.Write((int)(_link.Length + 1));
+				bw.Write(_link.Length + 1);
 				WriteText(bw, _link, true);
 			}
 			
@@ -258,7 +258,7 @@ namespace C1.ZenraFen
 						bw.Write((byte)0);
 
 					// Count of characters
-					bw.Write((int)(6 + 2 * fileLink.Length));	
+					bw.Write(6 + 2 * fileLink.Length);	
 
 					// Length of full path in bytes
 					bw.Write(2 * fileLink.Length);
@@ -288,7 +288,7 @@ namespace C1.ZenraFen
 			//write unc path
 			else if (IsUncPath(options))
 			{
-				bw.Write((int)(_link.Length + 1));
+				bw.Write(_link.Length + 1);
 				WriteText(bw, _link, true);
 			}
 
