@@ -277,20 +277,20 @@ namespace C1.ZenraFen
 						// in 0xFFFF, the result is not a number. The first byte then gives its
 						// type.
 						long lPos = br.Position;
-						byte ptgExp = br.ReadByte();
+						byte resultType = br.ReadByte();
 						br.ReadByte();
 						byte boolValue = br.ReadByte();
 						br.ReadByte();
 						br.ReadByte();
 						br.ReadByte();
-						ushort cch = br.ReadUInt16();
+						ushort lastWord = br.ReadUInt16();
 
 						// a special result type is stored in the first byte:
 						// 0=STRING, 1=BOOLEAN, 2=ERROR, 3=BLANK
 						br.Position = lPos;
-						if (cch == 0xFFFF)
+						if (lastWord == 0xFFFF)
 						{
-							if (ptgExp == 0)
+							if (resultType == 0)
 							{
 								// A string result lives in the following STRINGRESULT record. If a
 								// different record follows, the cell is stored as blank.
@@ -300,17 +300,17 @@ namespace C1.ZenraFen
 								value = br.ReadString(); // No ixfe for string results
 								goto case BiffCode.BLANK;
 							}
-							if (ptgExp == 1)
+							if (resultType == 1)
 							{
 								value = (boolValue != 0);
 								goto case BiffCode.BLANK;
 							}
-							if (ptgExp == 2)
+							if (resultType == 2)
 							{
 								value = Double.NaN;
 								goto case BiffCode.BLANK;
 							}
-							if (ptgExp == 3)
+							if (resultType == 3)
 							{
 								value = null;
 								goto case BiffCode.BLANK;
