@@ -324,11 +324,11 @@ namespace C1.ZenraFen
 						goto case BiffCode.BLANK;
 					}
 				case BiffCode.BOOLERR:
-					byte n1 = br.ReadByte();
-					byte n2 = br.ReadByte();
+					byte boolOrError = br.ReadByte();
+					byte errorFlag = br.ReadByte();
 					// A nonzero second byte means an error code, which is stored as NaN.
-					if (n2 == 0)
-						value = n1 == 0 ? false : true;
+					if (errorFlag == 0)
+						value = boolOrError == 0 ? false : true;
 					else
 						value = Double.NaN;
 					goto case BiffCode.BLANK;
