@@ -397,11 +397,11 @@ namespace C1.ZenraFen
 			if (_author != null && _author.Length > 0)
 			{
 				bw.Open(BiffCode.WRITEACCESS);
-				string a = _author;
+				string author = _author;
 				// Shorter strings are padded with spaces to 109 characters.
-				if (a.Length < 109) // pad string, otherwise Excel fails
-					a += new string(' ', 109 - a.Length);
-				bw.Write(a);
+				if (author.Length < 109) // pad string, otherwise Excel fails
+					author += new string(' ', 109 - author.Length);
+				bw.Write(author);
 				bw.Close();
 			}
 
