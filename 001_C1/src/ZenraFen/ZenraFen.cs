@@ -36,7 +36,7 @@ namespace C1.ZenraFen
 			_bReserved		= br.ReadByte();
 			_name			= br.ReadString(true);
 
-			FontStyle fstyle = (FontStyle)0;
+			FontStyle fstyle = FontStyle.Regular;
 			if ((_grbit & 1) != 0) fstyle |= FontStyle.Bold;
 			if ((_grbit & 2) != 0) fstyle |= FontStyle.Italic;
 			if ((_grbit & 4) != 0) fstyle |= FontStyle.Underline;
