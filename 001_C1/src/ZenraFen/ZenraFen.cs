@@ -244,9 +244,9 @@ namespace C1.ZenraFen
 					bw.Write((short)nUp);	//1 provides the number of directory levels to go up.
 
 					// Parameter 4
-					byte[] lengthAndArray = System.Text.Encoding.Default.GetBytes(parameter3);
-					bw.Write(lengthAndArray.Length + 1);	// pathlength
-					bw.Write(lengthAndArray);	// ANSIPath				
+					byte[] ansiPath = System.Text.Encoding.Default.GetBytes(parameter3);
+					bw.Write(ansiPath.Length + 1);	// pathlength
+					bw.Write(ansiPath);	// ANSIPath				
 					bw.Write((byte)0);		// terminating zero byte of ANSIPath
 					
 					// Magic
