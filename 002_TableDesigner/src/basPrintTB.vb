@@ -25,9 +25,9 @@ Module basPrintTB
     Private m_iTableTop As Integer
     Public m_bTextInPoints As Boolean
 
-    Private Const HEAD_FONT_WEIGHT As Integer = 28
-    Private Const ROW_HEAD_FONT_WEIGHT As Integer = 12
-    Private Const ROW_FONT_WEIGHT As Integer = 10
+    Private Const HEAD_FONT_SIZE As Integer = 28
+    Private Const ROW_HEAD_FONT_SIZE As Integer = 12
+    Private Const ROW_FONT_SIZE As Integer = 10
     Private Const PAGE_HEAD_HEIGHT As Integer = 40
     Private Const COL_HEAD_HEIGHT As Integer = 50
     Private Const COL_HEIGHT As Integer = 18
@@ -126,7 +126,7 @@ Module basPrintTB
         '输出表格名称
         drOneTB = m_dataSet.Tables("TableInf").Rows.Find(strTBUID)
         If Not drOneTB Is Nothing Then
-            PrintString(e, CString(drOneTB("TBUName"), ""), HEAD_FONT_WEIGHT, m_iMarginLeft, m_iMarginTop, m_iPrintAreaWidth, (m_iTableTop - m_iMarginTop), StringAlignment.Center)
+            PrintString(e, CString(drOneTB("TBUName"), ""), HEAD_FONT_SIZE, m_iMarginLeft, m_iMarginTop, m_iPrintAreaWidth, (m_iTableTop - m_iMarginTop), StringAlignment.Center)
         End If
 
         '表格网络线
@@ -152,9 +152,9 @@ Module basPrintTB
     ''' Center uses the full width. The font shrinks until the unwrapped text fits the width or the
     ''' size reaches 2.
     ''' </summary>
-    Private Sub PrintString(ByVal e As PrintPageEventArgs, ByVal strPrint As String, ByVal iFontWeight As Integer, ByVal X As Integer, ByVal Y As Integer, ByVal Width As Integer, ByVal Height As Integer, ByVal iType As System.Drawing.StringAlignment)
+    Private Sub PrintString(ByVal e As PrintPageEventArgs, ByVal strPrint As String, ByVal iFontSize As Integer, ByVal X As Integer, ByVal Y As Integer, ByVal Width As Integer, ByVal Height As Integer, ByVal iType As System.Drawing.StringAlignment)
         Dim iLine, iChar As Integer
-        Dim fntPrint As New System.Drawing.Font(PRINT_FONT, iFontWeight)
+        Dim fntPrint As New System.Drawing.Font(PRINT_FONT, iFontSize)
         Dim rectf As New RectangleF()
         Dim sf As New StringFormat(StringFormatFlags.MeasureTrailingSpaces)
         sf.LineAlignment = System.Drawing.StringAlignment.Center
@@ -174,10 +174,10 @@ Module basPrintTB
         rectf.Height = Height
 
         While (e.Graphics.MeasureString(strPrint, fntPrint, New SizeF(9999, rectf.Height), sf, iLine, iChar)).Width > rectf.Width
-            If iFontWeight > 2 Then
-                iFontWeight = iFontWeight - 1
+            If iFontSize > 2 Then
+                iFontSize = iFontSize - 1
                 fntPrint.Dispose()
-                fntPrint = New System.Drawing.Font(PRINT_FONT, iFontWeight)
+                fntPrint = New System.Drawing.Font(PRINT_FONT, iFontSize)
             Else
                 Exit While
             End If
@@ -205,13 +205,13 @@ Module basPrintTB
         iLastLine = IIf(m_iCurrentPage * MAX_LINES > m_iDataCount, m_iDataCount, m_iCurrentPage * MAX_LINES)
         '输出行序号
         For iTempOne = 1 To iLastLine - (m_iCurrentPage - 1) * MAX_LINES
-            PrintString(e, CString(iTempOne + (m_iCurrentPage - 1) * MAX_LINES, ""), ROW_FONT_WEIGHT, m_stCol(0).X, m_iTableTop + COL_HEAD_HEIGHT + COL_HEIGHT * (iTempOne - 1), m_stCol(0).Width, COL_HEIGHT, StringAlignment.Center)
+            PrintString(e, CString(iTempOne + (m_iCurrentPage - 1) * MAX_LINES, ""), ROW_FONT_SIZE, m_stCol(0).X, m_iTableTop + COL_HEAD_HEIGHT + COL_HEIGHT * (iTempOne - 1), m_stCol(0).Width, COL_HEIGHT, StringAlignment.Center)
         Next
 
         '输出列头
-        PrintString(e, m_stCol(0).Name, ROW_HEAD_FONT_WEIGHT, m_stCol(0).X, m_iTableTop, m_stCol(0).Width, COL_HEAD_HEIGHT, StringAlignment.Center)
+        PrintString(e, m_stCol(0).Name, ROW_HEAD_FONT_SIZE, m_stCol(0).X, m_iTableTop, m_stCol(0).Width, COL_HEAD_HEIGHT, StringAlignment.Center)
         For iTempOne = 1 To m_iColCount
-            PrintString(e, m_stCol(iTempOne).Name & "(" & GetFormulaShowFD(m_stCol(iTempOne).strFDUID) & ")", ROW_HEAD_FONT_WEIGHT, m_stCol(iTempOne).X, m_iTableTop, m_stCol(iTempOne).Width, COL_HEAD_HEIGHT, StringAlignment.Center)
+            PrintString(e, m_stCol(iTempOne).Name & "(" & GetFormulaShowFD(m_stCol(iTempOne).strFDUID) & ")", ROW_HEAD_FONT_SIZE, m_stCol(iTempOne).X, m_iTableTop, m_stCol(iTempOne).Width, COL_HEAD_HEIGHT, StringAlignment.Center)
         Next
 
         '输出数据
@@ -239,13 +239,13 @@ Module basPrintTB
                             strContent = RTrim(CString(tblRowInf(0)("REFormula"), ""))
                         End If
                     End If
-                    PrintString(e, strContent, ROW_FONT_WEIGHT, m_stCol(iTempOne).X, m_iTableTop + COL_HEAD_HEIGHT + COL_HEIGHT * (iRORowNo - 1), m_stCol(iTempOne).Width, COL_HEIGHT, m_stCol(iTempOne).Alignment)
+                    PrintString(e, strContent, ROW_FONT_SIZE, m_stCol(iTempOne).X, m_iTableTop + COL_HEAD_HEIGHT + COL_HEIGHT * (iRORowNo - 1), m_stCol(iTempOne).Width, COL_HEIGHT, m_stCol(iTempOne).Alignment)
                 End If
             Next
         Next
 
         '输出页脚
-        PrintString(e, String.Format(FOOT_TEXT, m_iPage, m_iCurrentPage), ROW_FONT_WEIGHT, m_iMarginLeft, m_iMarginTop + m_iPrintAreaHeight - FOOT_HEIGHT, m_iPrintAreaWidth, FOOT_HEIGHT, StringAlignment.Far)
+        PrintString(e, String.Format(FOOT_TEXT, m_iPage, m_iCurrentPage), ROW_FONT_SIZE, m_iMarginLeft, m_iMarginTop + m_iPrintAreaHeight - FOOT_HEIGHT, m_iPrintAreaWidth, FOOT_HEIGHT, StringAlignment.Far)
     End Sub
 
     ''' <summary>
