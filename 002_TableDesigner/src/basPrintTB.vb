@@ -73,7 +73,7 @@ Module basPrintTB
         Dim tblFieldInf As New DataView(m_dataSet.Tables("FieldInf"))
         Dim drOneTB As DataRow
         Dim iTempOne As Integer
-        Dim m_iTotalWidth As Integer
+        Dim iTotalWidth As Integer
 
         '根据最大行号算页数
         m_iDataCount = GetMaxRENo(strTBUID)
@@ -84,7 +84,7 @@ Module basPrintTB
 
         ' The total display width is the divisor that scales each field to the printable width.
         For Each drOneTB In m_dataSet.Tables("FieldInf").Select("TBUID='" & strTBUID & "'")
-            m_iTotalWidth = m_iTotalWidth + CInteger(drOneTB("FDDisplayWidth"), 0)
+            iTotalWidth = iTotalWidth + CInteger(drOneTB("FDDisplayWidth"), 0)
             m_iColCount = m_iColCount + 1
         Next
 
@@ -108,7 +108,7 @@ Module basPrintTB
                 ' Each field gets its share of the width left after the row-number column. For
                 ' example, a width of 650 minus 50 gives 600; a field of 30 out of 120 gets 150.
                 ' The result is rounded to an Integer.
-                m_stCol(iTempOne).Width = (m_iPrintAreaWidth - LINE_HEAD_WIDTH) * CInteger(drvOneFD("FDDisplayWidth"), 0) / m_iTotalWidth
+                m_stCol(iTempOne).Width = (m_iPrintAreaWidth - LINE_HEAD_WIDTH) * CInteger(drvOneFD("FDDisplayWidth"), 0) / iTotalWidth
                 m_stCol(iTempOne).Alignment = StringAlignment.Near
                 iTempOne = iTempOne + 1
             Next
