@@ -69,7 +69,7 @@ Module basPrintTB
     End Function
 
     Private Sub GetTableInfo(ByVal strTBUID As String)
-        Dim tblRowInf As New DataView(m_dataSet.Tables("RelationInf"))
+        Dim tblRelationInf As New DataView(m_dataSet.Tables("RelationInf"))
         Dim tblFieldInf As New DataView(m_dataSet.Tables("FieldInf"))
         Dim drOneTB As DataRow
         Dim iTempOne As Integer
@@ -194,7 +194,7 @@ Module basPrintTB
     End Sub
 
     Private Sub PrintData(ByVal strTBUID As String, ByVal e As PrintPageEventArgs)
-        Dim tblRowInf As New DataView(m_dataSet.Tables("RelationInf"))
+        Dim tblRelationInf As New DataView(m_dataSet.Tables("RelationInf"))
         Dim tblRowDeep As New DataView(m_dataSet.Tables("RowInf"))
         Dim iTempOne, iTempTwo As Integer
         Dim iLastLine As Integer
@@ -221,22 +221,22 @@ Module basPrintTB
         tblRowDeep.RowFilter = "TBUID='" & strTBUID & "' And RORowNo>" & (m_iCurrentPage - 1) * MAX_LINES & " And RORowNo<=" & iLastLine
         For iTempTwo = 0 To tblRowDeep.Count - 1
             For iTempOne = 1 To m_iColCount
-                tblRowInf.RowFilter = "TBUID='" & strTBUID & "' And FDUID='" & m_stCol(iTempOne).strFDUID & _
+                tblRelationInf.RowFilter = "TBUID='" & strTBUID & "' And FDUID='" & m_stCol(iTempOne).strFDUID & _
                                       "' And ROUID='" & GetGuidString(tblRowDeep(iTempTwo)("ROUID")) & "'"
 
                 ' A cell is printed only when exactly one relation row matches the table, field
                 ' and row. No match or duplicates leave the cell blank.
-                If tblRowInf.Count = 1 Then
+                If tblRelationInf.Count = 1 Then
                     Dim iRORowNo As Integer
                     Dim strContent As String
                     ' Slot on this page: RORowNo 53 on page 3 goes in slot 3.
                     iRORowNo = CInteger(tblRowDeep(iTempTwo)("RORowNo"), 0) - (m_iCurrentPage - 1) * MAX_LINES
-                    strContent = RTrim(CString(tblRowInf(0)("REFormula"), ""))
+                    strContent = RTrim(CString(tblRelationInf(0)("REFormula"), ""))
                     ' Formulas with state 0 are turned into display form. On a non-zero return,
                     ' the stored text is printed as it is.
-                    If CInteger(tblRowInf(0)("REFormulaState"), 0) = 0 Then
+                    If CInteger(tblRelationInf(0)("REFormulaState"), 0) = 0 Then
                         If ChangeFormulaToShow(strContent, strTBUID) <> 0 Then
-                            strContent = RTrim(CString(tblRowInf(0)("REFormula"), ""))
+                            strContent = RTrim(CString(tblRelationInf(0)("REFormula"), ""))
                         End If
                     End If
                     PrintString(e, strContent, ROW_FONT_SIZE, m_stCol(iTempOne).X, m_iTableTop + COL_HEAD_HEIGHT + COL_HEIGHT * (iRORowNo - 1), m_stCol(iTempOne).Width, COL_HEIGHT, m_stCol(iTempOne).Alignment)
@@ -264,7 +264,7 @@ Module basPrintTB
     ''' </summary>
     Public Function GetAllPages() As Integer
         Dim strTBUID As String
-        Dim tblRowInf As New DataView(m_dataSet.Tables("RelationInf"))
+        Dim tblRelationInf As New DataView(m_dataSet.Tables("RelationInf"))
         Dim tblFieldInf As New DataView(m_dataSet.Tables("FieldInf"))
         Dim drowOneRO As DataRowView
         Dim drOneTB As DataRow
