@@ -486,7 +486,7 @@ Partial Public Class frmTBInfo
         m_DvVal = New DataView(m_dataSet.Tables("TableInf"))
         Select Case cbxTB_GroupAnalysis.SelectedIndex
             Case 1
-                m_DvVal.RowFilter = "TBReckonMode=" + CStr(1) + " AND TBUID<>'" + CStr(m_strSelTBUID) + "'"
+                m_DvVal.RowFilter = "TBReckonMode=" + CStr(1) + " AND TBUID<>'" + m_strSelTBUID + "'"
                 If m_DvVal.Count > 0 Then
                     MsgBox(LTrim(RTrim(CType(m_DvVal.Item(0).Row.Item("TBUName"), String))) + "  已近设置了该标记，每一个模版中只允许有一张表设置为--长期投资清查评估明细表。", MsgBoxStyle.Information + MsgBoxStyle.OKOnly, "提示：")
 
@@ -494,7 +494,7 @@ Partial Public Class frmTBInfo
                 End If
 
             Case 2
-                m_DvVal.RowFilter = "TBReckonMode=" + CStr(2) + " AND TBUID<>'" + CStr(m_strSelTBUID) + "'"
+                m_DvVal.RowFilter = "TBReckonMode=" + CStr(2) + " AND TBUID<>'" + m_strSelTBUID + "'"
                 If m_DvVal.Count > 0 Then
                     MsgBox(LTrim(RTrim(CType(m_DvVal.Item(0).Row.Item("TBUName"), String))) + "  已近设置了该标记，每一个模版中只允许有一张表设置为--资产评估结果分类汇总表。", MsgBoxStyle.Information + MsgBoxStyle.OKOnly, "提示：")
 
@@ -502,7 +502,7 @@ Partial Public Class frmTBInfo
                 End If
 
             Case 3
-                m_DvVal.RowFilter = "TBReckonMode=" + CStr(5) + " AND TBUID<>'" + CStr(m_strSelTBUID) + "'"
+                m_DvVal.RowFilter = "TBReckonMode=" + CStr(5) + " AND TBUID<>'" + m_strSelTBUID + "'"
                 If m_DvVal.Count > 0 Then
                     MsgBox(LTrim(RTrim(CType(m_DvVal.Item(0).Row.Item("TBUName"), String))) + "  已近设置了该标记，每一个模版中只允许有一张表设置为--固定资产清查评估汇总表。", MsgBoxStyle.Information + MsgBoxStyle.OKOnly, "提示：")
 
