@@ -309,16 +309,16 @@ Partial Public Class frmTBInfo
         If Not m_CurDataRow Is Nothing Then
             If CInteger(Val(Microsoft.VisualBasic.Right(cbxTB_type.Text, 1)), 0) = 2 Then
                 If CInteger(m_CurDataRow.Item("TBPreDefineWXHkm"), 0) = 0 Then
-                    Dim m_rows() As DataRow, m_drw As DataRow
+                    Dim arrRowInf() As DataRow, drRow As DataRow
                     Dim i As Integer
 
                     ' For an unlimited-row detail table without predefined subjects, every RowInf
                     ' row after row 1 is deleted. Rows the DataSet has not yet committed are
                     ' removed outright; the others are only marked deleted.
-                    m_rows = m_dataSet.Tables("RowInf").Select("TBUID='" + m_strSelTBUID + "' And RORowNo>1")
-                    For i = 0 To m_rows.Length - 1
-                        m_drw = m_rows(i)
-                        m_drw.Delete()
+                    arrRowInf = m_dataSet.Tables("RowInf").Select("TBUID='" + m_strSelTBUID + "' And RORowNo>1")
+                    For i = 0 To arrRowInf.Length - 1
+                        drRow = arrRowInf(i)
+                        drRow.Delete()
                     Next
 
                 End If
@@ -402,18 +402,18 @@ Partial Public Class frmTBInfo
 
     '获取当前表的所有字段
     Private Function GetCurTB_Fields(ByVal strCurTBUID As String, ByRef intPreFldsNames() As Integer) As Boolean
-        Dim m_DvVal As DataView
+        Dim dvVal As DataView
         Dim intI As Integer
 
-        m_DvVal = New DataView(m_dataSet.Tables("FieldInf"))
-        m_DvVal.RowFilter = "TBUID='" + strCurTBUID + "'"
+        dvVal = New DataView(m_dataSet.Tables("FieldInf"))
+        dvVal.RowFilter = "TBUID='" + strCurTBUID + "'"
 
         '重新初始化字段数组 |>
-        If m_DvVal.Count > 0 Then
-            For intI = 0 To m_DvVal.Count - 1
+        If dvVal.Count > 0 Then
+            For intI = 0 To dvVal.Count - 1
                 ' Grows the array one slot per field row. A null FDAnalysisUsed is stored as 0.
                 ReDim Preserve intPreFldsNames(intI)
-                intPreFldsNames(intI) = CInteger(m_DvVal.Item(intI).Item("FDAnalysisUsed"), 0)
+                intPreFldsNames(intI) = CInteger(dvVal.Item(intI).Item("FDAnalysisUsed"), 0)
             Next
             GetCurTB_Fields = True
         Else
@@ -463,10 +463,10 @@ Partial Public Class frmTBInfo
             If m_strSelTBUID = "" Then
                 cbxTB_type.Enabled = True
             Else
-                Dim m_rows As System.Data.DataRow
-                m_rows = m_dataSet.Tables("TableInf").Rows.Find(m_strSelTBUID)
-                If Not m_rows Is Nothing Then
-                    If m_rows.RowState = DataRowState.Added Then
+                Dim drTable As System.Data.DataRow
+                drTable = m_dataSet.Tables("TableInf").Rows.Find(m_strSelTBUID)
+                If Not drTable Is Nothing Then
+                    If drTable.RowState = DataRowState.Added Then
                         cbxTB_type.Enabled = True
                     Else
                         cbxTB_type.Enabled = False
@@ -481,37 +481,37 @@ Partial Public Class frmTBInfo
     ''' table holds reverts to index 0, and that re-entry hits no Case.
     ''' </summary>
     Private Sub cbxTB_GroupAnalysis_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbxTB_GroupAnalysis.SelectedIndexChanged
-        Dim m_DvVal As DataView
+        Dim dvVal As DataView
 
-        m_DvVal = New DataView(m_dataSet.Tables("TableInf"))
+        dvVal = New DataView(m_dataSet.Tables("TableInf"))
         Select Case cbxTB_GroupAnalysis.SelectedIndex
             Case 1
-                m_DvVal.RowFilter = "TBReckonMode=" + CStr(1) + " AND TBUID<>'" + m_strSelTBUID + "'"
-                If m_DvVal.Count > 0 Then
-                    MsgBox(LTrim(RTrim(CType(m_DvVal.Item(0).Row.Item("TBUName"), String))) + "  已近设置了该标记，每一个模版中只允许有一张表设置为--长期投资清查评估明细表。", MsgBoxStyle.Information + MsgBoxStyle.OKOnly, "提示：")
+                dvVal.RowFilter = "TBReckonMode=" + CStr(1) + " AND TBUID<>'" + m_strSelTBUID + "'"
+                If dvVal.Count > 0 Then
+                    MsgBox(LTrim(RTrim(CType(dvVal.Item(0).Row.Item("TBUName"), String))) + "  已近设置了该标记，每一个模版中只允许有一张表设置为--长期投资清查评估明细表。", MsgBoxStyle.Information + MsgBoxStyle.OKOnly, "提示：")
 
                     cbxTB_GroupAnalysis.SelectedIndex = 0
                 End If
 
             Case 2
-                m_DvVal.RowFilter = "TBReckonMode=" + CStr(2) + " AND TBUID<>'" + m_strSelTBUID + "'"
-                If m_DvVal.Count > 0 Then
-                    MsgBox(LTrim(RTrim(CType(m_DvVal.Item(0).Row.Item("TBUName"), String))) + "  已近设置了该标记，每一个模版中只允许有一张表设置为--资产评估结果分类汇总表。", MsgBoxStyle.Information + MsgBoxStyle.OKOnly, "提示：")
+                dvVal.RowFilter = "TBReckonMode=" + CStr(2) + " AND TBUID<>'" + m_strSelTBUID + "'"
+                If dvVal.Count > 0 Then
+                    MsgBox(LTrim(RTrim(CType(dvVal.Item(0).Row.Item("TBUName"), String))) + "  已近设置了该标记，每一个模版中只允许有一张表设置为--资产评估结果分类汇总表。", MsgBoxStyle.Information + MsgBoxStyle.OKOnly, "提示：")
 
                     cbxTB_GroupAnalysis.SelectedIndex = 0
                 End If
 
             Case 3
-                m_DvVal.RowFilter = "TBReckonMode=" + CStr(5) + " AND TBUID<>'" + m_strSelTBUID + "'"
-                If m_DvVal.Count > 0 Then
-                    MsgBox(LTrim(RTrim(CType(m_DvVal.Item(0).Row.Item("TBUName"), String))) + "  已近设置了该标记，每一个模版中只允许有一张表设置为--固定资产清查评估汇总表。", MsgBoxStyle.Information + MsgBoxStyle.OKOnly, "提示：")
+                dvVal.RowFilter = "TBReckonMode=" + CStr(5) + " AND TBUID<>'" + m_strSelTBUID + "'"
+                If dvVal.Count > 0 Then
+                    MsgBox(LTrim(RTrim(CType(dvVal.Item(0).Row.Item("TBUName"), String))) + "  已近设置了该标记，每一个模版中只允许有一张表设置为--固定资产清查评估汇总表。", MsgBoxStyle.Information + MsgBoxStyle.OKOnly, "提示：")
 
                     cbxTB_GroupAnalysis.SelectedIndex = 0
                 End If
 
         End Select
-        m_DvVal.Dispose()
-        m_DvVal = Nothing
+        dvVal.Dispose()
+        dvVal = Nothing
     End Sub
 
 End Class
