@@ -401,7 +401,7 @@ Partial Public Class frmTBInfo
     End Sub
 
     '获取当前表的所有字段
-    Private Function GetCurTB_Fields(ByVal strCurTBUID As String, ByRef intPreFldsNames() As Integer) As Boolean
+    Private Function GetCurTB_Fields(ByVal strCurTBUID As String, ByRef intAnalysisUsed() As Integer) As Boolean
         Dim dvVal As DataView
         Dim intI As Integer
 
@@ -412,8 +412,8 @@ Partial Public Class frmTBInfo
         If dvVal.Count > 0 Then
             For intI = 0 To dvVal.Count - 1
                 ' Grows the array one slot per field row. A null FDAnalysisUsed is stored as 0.
-                ReDim Preserve intPreFldsNames(intI)
-                intPreFldsNames(intI) = CInteger(dvVal.Item(intI).Item("FDAnalysisUsed"), 0)
+                ReDim Preserve intAnalysisUsed(intI)
+                intAnalysisUsed(intI) = CInteger(dvVal.Item(intI).Item("FDAnalysisUsed"), 0)
             Next
             GetCurTB_Fields = True
         Else
