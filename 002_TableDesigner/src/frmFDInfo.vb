@@ -481,9 +481,9 @@ Partial Public Class frmFDInfo
     End Function
 
     '设置 字段分析类型的值
-    Private Function SetFD_AnalysisUsed(ByVal intPreDefFDName As Integer) As Integer
+    Private Function SetFD_AnalysisUsed(ByVal intFXIndex As Integer) As Integer
         ' A SelectedIndex of -1, or any index not listed, returns 0.
-        Select Case intPreDefFDName
+        Select Case intFXIndex
             Case 1          '     0x0100
                 Return 256
             Case 2          '     0x0200
