@@ -206,9 +206,7 @@ Partial Public Class frmFDInfo
             m_bClose = False
             Exit Sub
         Else
-            Dim Tempstr As String = RTrim(txtFD_Name.Text)
-
-            If Tempstr.IndexOfAny(InvalidChar) <> -1 Then
+            If RTrim(txtFD_Name.Text).IndexOfAny(InvalidChar) <> -1 Then
                 MsgBox(USW_FDNM_IS_NOT_VALID, MsgBoxStyle.Exclamation, Me.Text)
                 txtFD_Name.Focus()
                 txtFD_Name.SelectAll()
