@@ -999,10 +999,8 @@ Module basDBio
 	'//         strGuid             -返回的值
 	'//********************************************************************
 	Function GetGuidString(gGuid As Object) As String
-		Dim strGuid As String
 		Try
-			strGuid = gGuid.ToString
-			GetGuidString = strGuid
+			GetGuidString = gGuid.ToString
 		Catch ex As System.Exception
 			GetGuidString = ""
 		End Try
