@@ -875,7 +875,7 @@ Module basDBio
 	Function ReNewDataset(ByRef objDataSetAll As System.Data.DataSet, objDataSet As System.Data.DataSet) As Integer
 		
 		Dim iCou As Integer
-		Dim iRow As Integer
+		Dim iTable As Integer
 		Try
 			If objDataSet.Tables.Count < 1 Then
 				Throw New System.Exception
@@ -884,12 +884,12 @@ Module basDBio
 			' Constraint checks are turned off on the source set only; the target keeps its own.
 			objDataSet.EnforceConstraints = False
 			
-			For iRow = 0 To objDataSet.Tables.Count - 1
-				For iCou = 0 To objDataSet.Tables(iRow).Rows.Count - 1
+			For iTable = 0 To objDataSet.Tables.Count - 1
+				For iCou = 0 To objDataSet.Tables(iTable).Rows.Count - 1
 					' Tables are matched by name. A table missing from the target ends in the
 					' catch inside ReNewOneDataRow. Errors are swallowed, and the function always
 					' returns 0.
-					ReNewOneDataRow(objDataSetAll.Tables(objDataSet.Tables(iRow).TableName), objDataSet.Tables(iRow).Rows(iCou))
+					ReNewOneDataRow(objDataSetAll.Tables(objDataSet.Tables(iTable).TableName), objDataSet.Tables(iTable).Rows(iCou))
 				Next
 			Next
 		Catch ex As System.Exception
