@@ -312,7 +312,7 @@ Module basDBio
 		
 		Dim iCou As Integer
 		Dim intErr As Integer = FORMULAR_ERR_DEFINE
-		Dim lenFormula As Integer
+		Dim iExclPos As Integer
 		Dim iRet As Integer
 		Dim nowTBrow As System.Data.DataRow
 		Dim resultrows() As System.Data.DataRow
@@ -352,12 +352,12 @@ Module basDBio
 					'将变量转换为数据库读取的格式
 					strSearchFrom = CStr(varVariable(iCou))
 					'找到
-					lenFormula = strSearchFrom.IndexOf("!")
+					iExclPos = strSearchFrom.IndexOf("!")
 					' "Table!B3" names another table. The name must come before "!", so IndexOf
 					' has to be greater than 0. With no "!", the reference is to the current
 					' table.
-					If lenFormula > 0 Then
-						strSearch = Left(strSearchFrom, lenFormula)
+					If iExclPos > 0 Then
+						strSearch = Left(strSearchFrom, iExclPos)
 						' Doubling the quote keeps a table name that contains ' a valid filter
 						' literal. If names repeat, the first row wins.
 						resultrows = m_dataSet.Tables("TableInf").Select("TBUName='" & Replace(strSearch, "'", "''") & "'")
@@ -386,7 +386,7 @@ Module basDBio
 								End If
 							End If
 						End If
-						strTemp = Mid(strSearchFrom, lenFormula + 2)
+						strTemp = Mid(strSearchFrom, iExclPos + 2)
 					Else
 						tbto = nowTBrow
 						strTemp = strSearchFrom
@@ -483,7 +483,7 @@ Module basDBio
 		
 		Dim iCou As Integer
 		Dim lenshow As Integer
-		Dim lenFormula As Integer
+		Dim iExclPos As Integer
 		Dim iRet As Integer
 		Dim rowTB As System.Data.DataRow
 		Dim rowFD As System.Data.DataRow
@@ -510,12 +510,12 @@ Module basDBio
 					'将变量转换为显示的格式
 					strVariable = CStr(varVariable(iCou))
 					'找到
-					lenFormula = strVariable.IndexOf("!")
+					iExclPos = strVariable.IndexOf("!")
 					' Stored references are [FDUID!ROUID] for one cell and [FDUID] for a whole
 					' column.
-					If lenFormula > 0 Then
-						strFDUID = Left(strVariable, lenFormula)
-						strROWUID = Mid(strVariable, lenFormula + 2)
+					If iExclPos > 0 Then
+						strFDUID = Left(strVariable, iExclPos)
+						strROWUID = Mid(strVariable, iExclPos + 2)
 					Else
 						strFDUID = strVariable
 					End If
@@ -553,7 +553,7 @@ Module basDBio
 						strTemp = "[" & RTrim(CStr(rowTB2.Item("TBUName"))) & "!" & GetFormulaShowFD(strFDUID)
 					End If
 					
-					If lenFormula > 0 Then
+					If iExclPos > 0 Then
 						rowROW = m_dataSet.Tables("RowInf").Rows.Find(strROWUID)
 						If rowROW Is Nothing Then
 							Throw New System.Exception
