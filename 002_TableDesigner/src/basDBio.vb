@@ -189,7 +189,7 @@ Module basDBio
 	'//********************************************************************
 	Function GetFormulaShowFD(strFDUID As String) As String
 		Dim rowsor As System.Data.DataRowView
-		Dim lenFDDisplayNo As Integer
+		Dim iColIndex As Integer
 		Dim rTemp As System.Data.DataRow
 		Dim strparm As String = "ABCDEFGHIJKLMNOPQRSTUVWXYZ"
 		
@@ -198,15 +198,15 @@ Module basDBio
 			rTemp = m_dataSet.Tables("FieldInf").Rows.Find(strFDUID)
 			If (Not rTemp Is Nothing) Then
 				' FDDisplayNo is 1-based, so column 1 is A.
-				lenFDDisplayNo = CInteger(rTemp.Item("FDDisplayNo"), 0) - 1
-				If (lenFDDisplayNo > 25) Then
+				iColIndex = CInteger(rTemp.Item("FDDisplayNo"), 0) - 1
+				If (iColIndex > 25) Then
 					' Turns the 0-based index into column letters. Index 26 (FDDisplayNo 27) gives
 					' Chars(0) & Chars(0) = "AA", and index 27 gives "AB". Only two letters are
 					' built, so index 702 and above throws and the catch returns "". A FDDisplayNo
 					' of 0 or null becomes -1, which also throws and returns "".
-					GetFormulaShowFD = strparm.Chars(CInt(Fix(lenFDDisplayNo / 26) - 1)) & strparm.Chars(lenFDDisplayNo Mod 26)
+					GetFormulaShowFD = strparm.Chars(CInt(Fix(iColIndex / 26) - 1)) & strparm.Chars(iColIndex Mod 26)
 				Else
-					GetFormulaShowFD = strparm.Chars(lenFDDisplayNo)
+					GetFormulaShowFD = strparm.Chars(iColIndex)
 				End If
 			End If
 		Catch ex As System.Exception
@@ -224,11 +224,11 @@ Module basDBio
 		Dim rowsor As System.Data.DataRowView
 		Dim strInfAphas As String
 		Dim iCou As Integer
-		Dim lenFD As Integer
+		Dim iFDDisplayNo As Integer
 		
 		Dim dvSearch As New System.Data.DataView(m_dataSet.Tables("FieldInf"))
 		Dim strparm As String = "ABCDEFGHIJKLMNOPQRSTUVWXYZ"
-		lenFD = 0
+		iFDDisplayNo = 0
 		GetFormulaFDUID = ""
 		
 		For iCou = 0 To strFDShow.Length - 1
@@ -236,10 +236,10 @@ Module basDBio
 			' Reads the letters as base 26 with A=1, the inverse of GetFormulaShowFD. "AB" gives
 			' 0*26+1 = 1, then 1*26+2 = 28. A character outside A–Z adds 0, because IndexOf
 			' returns -1 and 1 is then added.
-			lenFD = lenFD * 26 + strparm.IndexOf(strInfAphas) + 1
+			iFDDisplayNo = iFDDisplayNo * 26 + strparm.IndexOf(strInfAphas) + 1
 		Next
 		
-		dvSearch.RowFilter = "TBUID='" & strTBUID & "' And FDDisplayNo=" & CStr(lenFD)
+		dvSearch.RowFilter = "TBUID='" & strTBUID & "' And FDDisplayNo=" & CStr(iFDDisplayNo)
 		' Exactly one match is required. If two fields in one table share a display number, the
 		' result is "".
 		If (dvSearch.Count = 1) Then
