@@ -1296,7 +1296,7 @@ Module basDBio
 		BasSysDataRow("FDUID") = System.Guid.NewGuid
 		BasSysDataRow("FDName") = "项目"
 		BasSysDataRow("FDDescribe") = "资产评估结果--汇总表Field1"
-		BasSysDataRow("FDType") = 8
+		BasSysDataRow("FDType") = DB_FDTYPE_STRING
 		' FDDisplayNo values 1 to 6 appear in formulas as columns A to F. Table 2 runs to G.
 		BasSysDataRow("FDDisplayNo") = 1
 		BasSysDataRow("FDDisplayWidth") = 80
@@ -1313,7 +1313,7 @@ Module basDBio
 		BasSysDataRow("FDUID") = System.Guid.NewGuid
 		BasSysDataRow("FDName") = "账面价值"
 		BasSysDataRow("FDDescribe") = "资产评估结果--汇总表Field2"
-		BasSysDataRow("FDType") = 5
+		BasSysDataRow("FDType") = DB_FDTYPE_DOUBLE
 		BasSysDataRow("FDDisplayNo") = 2
 		BasSysDataRow("FDDisplayWidth") = 80
 		BasSysDataRow("FDDigitsOfDecimal") = 2
@@ -1329,7 +1329,7 @@ Module basDBio
 		BasSysDataRow("FDUID") = System.Guid.NewGuid
 		BasSysDataRow("FDName") = "调整后账面值"
 		BasSysDataRow("FDDescribe") = "资产评估结果--汇总表Field3"
-		BasSysDataRow("FDType") = 5
+		BasSysDataRow("FDType") = DB_FDTYPE_DOUBLE
 		BasSysDataRow("FDDisplayNo") = 3
 		BasSysDataRow("FDDisplayWidth") = 80
 		BasSysDataRow("FDDigitsOfDecimal") = 2
@@ -1345,7 +1345,7 @@ Module basDBio
 		BasSysDataRow("FDUID") = System.Guid.NewGuid
 		BasSysDataRow("FDName") = "评估价值"
 		BasSysDataRow("FDDescribe") = "资产评估结果--汇总表Field4"
-		BasSysDataRow("FDType") = 5
+		BasSysDataRow("FDType") = DB_FDTYPE_DOUBLE
 		BasSysDataRow("FDDisplayNo") = 4
 		BasSysDataRow("FDDisplayWidth") = 80
 		BasSysDataRow("FDDigitsOfDecimal") = 2
@@ -1361,7 +1361,7 @@ Module basDBio
 		BasSysDataRow("FDUID") = System.Guid.NewGuid
 		BasSysDataRow("FDName") = "增值额"
 		BasSysDataRow("FDDescribe") = "资产评估结果--汇总表Field5"
-		BasSysDataRow("FDType") = 5
+		BasSysDataRow("FDType") = DB_FDTYPE_DOUBLE
 		BasSysDataRow("FDDisplayNo") = 5
 		BasSysDataRow("FDDisplayWidth") = 100
 		BasSysDataRow("FDDigitsOfDecimal") = 2
@@ -1377,7 +1377,7 @@ Module basDBio
 		BasSysDataRow("FDUID") = System.Guid.NewGuid
 		BasSysDataRow("FDName") = "增值率%"
 		BasSysDataRow("FDDescribe") = "资产评估结果--汇总表Field6"
-		BasSysDataRow("FDType") = 5
+		BasSysDataRow("FDType") = DB_FDTYPE_DOUBLE
 		BasSysDataRow("FDDisplayNo") = 6
 		BasSysDataRow("FDDisplayWidth") = 100
 		BasSysDataRow("FDDigitsOfDecimal") = 2
@@ -1394,7 +1394,7 @@ Module basDBio
 		BasSysDataRow("FDUID") = System.Guid.NewGuid
 		BasSysDataRow("FDName") = "科目名称"
 		BasSysDataRow("FDDescribe") = "资产评估结果--分类汇总表Field1"
-		BasSysDataRow("FDType") = 8
+		BasSysDataRow("FDType") = DB_FDTYPE_STRING
 		BasSysDataRow("FDDisplayNo") = 1
 		BasSysDataRow("FDDisplayWidth") = 80
 		BasSysDataRow("FDDigitsOfDecimal") = 0
@@ -1410,7 +1410,7 @@ Module basDBio
 		BasSysDataRow("FDUID") = System.Guid.NewGuid
 		BasSysDataRow("FDName") = "账面价值"
 		BasSysDataRow("FDDescribe") = "资产评估结果--分类汇总表Field2"
-		BasSysDataRow("FDType") = 5
+		BasSysDataRow("FDType") = DB_FDTYPE_DOUBLE
 		BasSysDataRow("FDDisplayNo") = 2
 		BasSysDataRow("FDDisplayWidth") = 80
 		BasSysDataRow("FDDigitsOfDecimal") = 2
@@ -1426,7 +1426,7 @@ Module basDBio
 		BasSysDataRow("FDUID") = System.Guid.NewGuid
 		BasSysDataRow("FDName") = "账面调整值"
 		BasSysDataRow("FDDescribe") = "资产评估结果--分类汇总表Field3"
-		BasSysDataRow("FDType") = 5
+		BasSysDataRow("FDType") = DB_FDTYPE_DOUBLE
 		BasSysDataRow("FDDisplayNo") = 3
 		BasSysDataRow("FDDisplayWidth") = 80
 		BasSysDataRow("FDDigitsOfDecimal") = 2
@@ -1442,7 +1442,7 @@ Module basDBio
 		BasSysDataRow("FDUID") = System.Guid.NewGuid
 		BasSysDataRow("FDName") = "调整后账面值"
 		BasSysDataRow("FDDescribe") = "资产评估结果--分类汇总表Field4"
-		BasSysDataRow("FDType") = 5
+		BasSysDataRow("FDType") = DB_FDTYPE_DOUBLE
 		BasSysDataRow("FDDisplayNo") = 4
 		BasSysDataRow("FDDisplayWidth") = 80
 		BasSysDataRow("FDDigitsOfDecimal") = 2
@@ -1458,7 +1458,7 @@ Module basDBio
 		BasSysDataRow("FDUID") = System.Guid.NewGuid
 		BasSysDataRow("FDName") = "评估价值"
 		BasSysDataRow("FDDescribe") = "资产评估结果--分类汇总表Field5"
-		BasSysDataRow("FDType") = 5
+		BasSysDataRow("FDType") = DB_FDTYPE_DOUBLE
 		BasSysDataRow("FDDisplayNo") = 5
 		BasSysDataRow("FDDisplayWidth") = 80
 		BasSysDataRow("FDDigitsOfDecimal") = 2
@@ -1474,7 +1474,7 @@ Module basDBio
 		BasSysDataRow("FDUID") = System.Guid.NewGuid
 		BasSysDataRow("FDName") = "增值额"
 		BasSysDataRow("FDDescribe") = "资产评估结果--分类汇总表Field6"
-		BasSysDataRow("FDType") = 5
+		BasSysDataRow("FDType") = DB_FDTYPE_DOUBLE
 		BasSysDataRow("FDDisplayNo") = 6
 		BasSysDataRow("FDDisplayWidth") = 100
 		BasSysDataRow("FDDigitsOfDecimal") = 2
@@ -1490,7 +1490,7 @@ Module basDBio
 		BasSysDataRow("FDUID") = System.Guid.NewGuid
 		BasSysDataRow("FDName") = "增值率%"
 		BasSysDataRow("FDDescribe") = "资产评估结果--分类汇总表Field7"
-		BasSysDataRow("FDType") = 5
+		BasSysDataRow("FDType") = DB_FDTYPE_DOUBLE
 		BasSysDataRow("FDDisplayNo") = 7
 		BasSysDataRow("FDDisplayWidth") = 100
 		BasSysDataRow("FDDigitsOfDecimal") = 2
