@@ -1303,7 +1303,7 @@ Module basDBio
 		BasSysDataRow("FDDigitsOfDecimal") = 0
 		BasSysDataRow("FDRowState") = 0
 		BasSysDataRow("FDTextLength") = 255
-		BasSysDataRow("FDPrintFlag") = 1
+		BasSysDataRow("FDPrintFlag") = DEF_FDPRINTFLAG_PRINT
 		BasSysDataRow("FDAnalysisUsed") = 0
 		BasSysDataRow("FDPrintName") = "项目"
 		dsNewBasSysDataSet.Tables("FieldInf").Rows.Add(BasSysDataRow)
@@ -1319,7 +1319,7 @@ Module basDBio
 		BasSysDataRow("FDDigitsOfDecimal") = 2
 		BasSysDataRow("FDRowState") = 0
 		BasSysDataRow("FDTextLength") = 50
-		BasSysDataRow("FDPrintFlag") = 1
+		BasSysDataRow("FDPrintFlag") = DEF_FDPRINTFLAG_PRINT
 		BasSysDataRow("FDAnalysisUsed") = 0
 		BasSysDataRow("FDPrintName") = "账面价值"
 		dsNewBasSysDataSet.Tables("FieldInf").Rows.Add(BasSysDataRow)
@@ -1335,7 +1335,7 @@ Module basDBio
 		BasSysDataRow("FDDigitsOfDecimal") = 2
 		BasSysDataRow("FDRowState") = 0
 		BasSysDataRow("FDTextLength") = 50
-		BasSysDataRow("FDPrintFlag") = 1
+		BasSysDataRow("FDPrintFlag") = DEF_FDPRINTFLAG_PRINT
 		BasSysDataRow("FDAnalysisUsed") = 0
 		BasSysDataRow("FDPrintName") = "调整后账面值"
 		dsNewBasSysDataSet.Tables("FieldInf").Rows.Add(BasSysDataRow)
@@ -1351,7 +1351,7 @@ Module basDBio
 		BasSysDataRow("FDDigitsOfDecimal") = 2
 		BasSysDataRow("FDRowState") = 0
 		BasSysDataRow("FDTextLength") = 50
-		BasSysDataRow("FDPrintFlag") = 1
+		BasSysDataRow("FDPrintFlag") = DEF_FDPRINTFLAG_PRINT
 		BasSysDataRow("FDAnalysisUsed") = 0
 		BasSysDataRow("FDPrintName") = "评估价值"
 		dsNewBasSysDataSet.Tables("FieldInf").Rows.Add(BasSysDataRow)
@@ -1367,7 +1367,7 @@ Module basDBio
 		BasSysDataRow("FDDigitsOfDecimal") = 2
 		BasSysDataRow("FDRowState") = 0
 		BasSysDataRow("FDTextLength") = 50
-		BasSysDataRow("FDPrintFlag") = 1
+		BasSysDataRow("FDPrintFlag") = DEF_FDPRINTFLAG_PRINT
 		BasSysDataRow("FDAnalysisUsed") = 0
 		BasSysDataRow("FDPrintName") = "增值额"
 		dsNewBasSysDataSet.Tables("FieldInf").Rows.Add(BasSysDataRow)
@@ -1383,7 +1383,7 @@ Module basDBio
 		BasSysDataRow("FDDigitsOfDecimal") = 2
 		BasSysDataRow("FDRowState") = 0
 		BasSysDataRow("FDTextLength") = 50
-		BasSysDataRow("FDPrintFlag") = 1
+		BasSysDataRow("FDPrintFlag") = DEF_FDPRINTFLAG_PRINT
 		BasSysDataRow("FDAnalysisUsed") = 0
 		BasSysDataRow("FDPrintName") = "增值率%"
 		dsNewBasSysDataSet.Tables("FieldInf").Rows.Add(BasSysDataRow)
@@ -1400,7 +1400,7 @@ Module basDBio
 		BasSysDataRow("FDDigitsOfDecimal") = 0
 		BasSysDataRow("FDRowState") = 0
 		BasSysDataRow("FDTextLength") = 255
-		BasSysDataRow("FDPrintFlag") = 1
+		BasSysDataRow("FDPrintFlag") = DEF_FDPRINTFLAG_PRINT
 		BasSysDataRow("FDAnalysisUsed") = 0
 		BasSysDataRow("FDPrintName") = "科目名称"
 		dsNewBasSysDataSet.Tables("FieldInf").Rows.Add(BasSysDataRow)
@@ -1416,7 +1416,7 @@ Module basDBio
 		BasSysDataRow("FDDigitsOfDecimal") = 2
 		BasSysDataRow("FDRowState") = 0
 		BasSysDataRow("FDTextLength") = 50
-		BasSysDataRow("FDPrintFlag") = 1
+		BasSysDataRow("FDPrintFlag") = DEF_FDPRINTFLAG_PRINT
 		BasSysDataRow("FDAnalysisUsed") = 0
 		BasSysDataRow("FDPrintName") = "账面价值"
 		dsNewBasSysDataSet.Tables("FieldInf").Rows.Add(BasSysDataRow)
@@ -1432,7 +1432,7 @@ Module basDBio
 		BasSysDataRow("FDDigitsOfDecimal") = 2
 		BasSysDataRow("FDRowState") = 0
 		BasSysDataRow("FDTextLength") = 50
-		BasSysDataRow("FDPrintFlag") = 1
+		BasSysDataRow("FDPrintFlag") = DEF_FDPRINTFLAG_PRINT
 		BasSysDataRow("FDAnalysisUsed") = 0
 		BasSysDataRow("FDPrintName") = "账面调整值"
 		dsNewBasSysDataSet.Tables("FieldInf").Rows.Add(BasSysDataRow)
@@ -1448,7 +1448,7 @@ Module basDBio
 		BasSysDataRow("FDDigitsOfDecimal") = 2
 		BasSysDataRow("FDRowState") = 0
 		BasSysDataRow("FDTextLength") = 50
-		BasSysDataRow("FDPrintFlag") = 1
+		BasSysDataRow("FDPrintFlag") = DEF_FDPRINTFLAG_PRINT
 		BasSysDataRow("FDAnalysisUsed") = 0
 		BasSysDataRow("FDPrintName") = "调整后账面值"
 		dsNewBasSysDataSet.Tables("FieldInf").Rows.Add(BasSysDataRow)
@@ -1464,7 +1464,7 @@ Module basDBio
 		BasSysDataRow("FDDigitsOfDecimal") = 2
 		BasSysDataRow("FDRowState") = 0
 		BasSysDataRow("FDTextLength") = 50
-		BasSysDataRow("FDPrintFlag") = 1
+		BasSysDataRow("FDPrintFlag") = DEF_FDPRINTFLAG_PRINT
 		BasSysDataRow("FDAnalysisUsed") = 0
 		BasSysDataRow("FDPrintName") = "评估价值"
 		dsNewBasSysDataSet.Tables("FieldInf").Rows.Add(BasSysDataRow)
@@ -1480,7 +1480,7 @@ Module basDBio
 		BasSysDataRow("FDDigitsOfDecimal") = 2
 		BasSysDataRow("FDRowState") = 0
 		BasSysDataRow("FDTextLength") = 50
-		BasSysDataRow("FDPrintFlag") = 1
+		BasSysDataRow("FDPrintFlag") = DEF_FDPRINTFLAG_PRINT
 		BasSysDataRow("FDAnalysisUsed") = 0
 		BasSysDataRow("FDPrintName") = "增值额"
 		dsNewBasSysDataSet.Tables("FieldInf").Rows.Add(BasSysDataRow)
@@ -1496,7 +1496,7 @@ Module basDBio
 		BasSysDataRow("FDDigitsOfDecimal") = 2
 		BasSysDataRow("FDRowState") = 0
 		BasSysDataRow("FDTextLength") = 50
-		BasSysDataRow("FDPrintFlag") = 1
+		BasSysDataRow("FDPrintFlag") = DEF_FDPRINTFLAG_PRINT
 		BasSysDataRow("FDAnalysisUsed") = 0
 		BasSysDataRow("FDPrintName") = "增值率%"
 		dsNewBasSysDataSet.Tables("FieldInf").Rows.Add(BasSysDataRow)
