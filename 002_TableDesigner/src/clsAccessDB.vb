@@ -336,7 +336,6 @@ Public Class clsAccessDB
 			Dim dtUserDataTable As DataTable
 			Dim intCnt As Integer
 			Dim strCnnString As String, strCommand As String
-			Dim strErrorMessageTmp As String, strErrorMessageTmp1 As String
 			Dim e As Exception
 
 			Try
@@ -358,15 +357,13 @@ Public Class clsAccessDB
 							cmdAccess.ExecuteNonQuery()
 							cmdAccess.Dispose()
 						Else
-							strErrorMessageTmp = String.Format(USR_INF_TBCREATESQL, dtUserDataTable.TableName)
 							' Messages are prepended, so the latest problem is listed first. A
 							' warning does not stop the loop.
-							strErrorMessage = strErrorMessageTmp & vbCrLf & strErrorMessage
+							strErrorMessage = String.Format(USR_INF_TBCREATESQL, dtUserDataTable.TableName) & vbCrLf & strErrorMessage
 						End If
 					Else
 						'表已存在，不首先创建
-						strErrorMessageTmp1 = String.Format(USR_INF_TBNMISEXIST, dtUserDataTable.TableName)
-						strErrorMessage = strErrorMessageTmp1 & vbCrLf & strErrorMessage
+						strErrorMessage = String.Format(USR_INF_TBNMISEXIST, dtUserDataTable.TableName) & vbCrLf & strErrorMessage
 					End If
 
 				Next
@@ -752,7 +749,6 @@ Public Class clsAccessDB
 
 		Try
 			Dim intCnt As Integer
-			Dim strErrorMessageTmp As String
 			Dim drErrorRow As DataRow
 			Dim e As Exception
 			Try
@@ -805,15 +801,13 @@ Public Class clsAccessDB
 
 						Else
 							'Table不匹配，直接退出
-							strErrorMessageTmp = String.Format(USR_INF_TBDATANOTMATCH, dtModifiedTbl.TableName)
 							' Messages are prepended, and a failing table does not stop the rest
 							' from being written.
-							strErrorMessage = strErrorMessageTmp & vbCrLf & strErrorMessage
+							strErrorMessage = String.Format(USR_INF_TBDATANOTMATCH, dtModifiedTbl.TableName) & vbCrLf & strErrorMessage
 						End If
 					Else
 						'Table名称都不存在!
-						strErrorMessageTmp = String.Format(USR_INF_TBNMNOTEXIST, dtModifiedTbl.TableName)
-						strErrorMessage = strErrorMessageTmp & vbCrLf & strErrorMessage
+						strErrorMessage = String.Format(USR_INF_TBNMNOTEXIST, dtModifiedTbl.TableName) & vbCrLf & strErrorMessage
 					End If
 				Next
 
