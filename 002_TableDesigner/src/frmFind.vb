@@ -165,7 +165,7 @@ Partial Public Class frmFind
         Dim bFind As Boolean
         Dim ret As Integer
         Dim iSetp As Integer
-        Dim str1 As String
+        Dim strCell As String
 
         ret = RET_FAILED
         If m_iDirect = DIRECT_DOWN Then
@@ -223,13 +223,13 @@ Partial Public Class frmFind
             '解决当有隐藏列的时候造成的回车处理问题
             If m_FlexGird.Cols(i).Width > 0 Then
                 '不是隐藏的列
-                str1 = RTrim(CString(m_FlexGird.Item(j, i), ""))
+                strCell = RTrim(CString(m_FlexGird.Item(j, i), ""))
                 If m_bCellCompare Then
-                    If StrComp(str1, strFindStr) = 0 Then
+                    If StrComp(strCell, strFindStr) = 0 Then
                         bFind = True
                     End If
                 Else
-                    If InStr(str1, strFindStr) > 0 Then
+                    If InStr(strCell, strFindStr) > 0 Then
                         bFind = True
                     End If
                 End If
@@ -268,28 +268,28 @@ Partial Public Class frmFind
     Private Function ReplaceOneCell(ByVal strFindStr As String) As Integer
         Dim ret As Integer
         Dim iPos As Integer
-        Dim str1 As String
+        Dim strCell As String
 
         ret = RET_FAILED
-        str1 = RTrim(m_FlexGird.Item(m_FlexGird.Row, m_FlexGird.Col))
+        strCell = RTrim(m_FlexGird.Item(m_FlexGird.Row, m_FlexGird.Col))
         If m_bCellCompare Then
-            If StrComp(str1, strFindStr) = 0 Then
+            If StrComp(strCell, strFindStr) = 0 Then
                 m_FlexGird.Item(m_FlexGird.Row, m_FlexGird.Col) = RTrim(txtReplace.Text)
                 ret = RET_SUCCESS
             End If
         Else
             ' Each search resumes after the inserted text, so a replacement that contains the
             ' search string is not replaced again. For example, with "a" replaced by "ba" in "a":
-            ' iPos=1, str1="ba", and the next search starts at 3 and finds nothing.
-            iPos = InStr(str1, strFindStr)
+            ' iPos=1, strCell="ba", and the next search starts at 3 and finds nothing.
+            iPos = InStr(strCell, strFindStr)
             Do While iPos > 0
-                str1 = Mid(str1, 1, iPos - 1) + RTrim(txtReplace.Text) + Mid(str1, iPos + Len(strFindStr))
-                iPos = InStr(iPos + Len(RTrim(txtReplace.Text)), str1, strFindStr)
+                strCell = Mid(strCell, 1, iPos - 1) + RTrim(txtReplace.Text) + Mid(strCell, iPos + Len(strFindStr))
+                iPos = InStr(iPos + Len(RTrim(txtReplace.Text)), strCell, strFindStr)
                 ret = RET_SUCCESS
             Loop
             ' The cell is written back only when something matched.
             If ret = RET_SUCCESS Then
-                m_FlexGird.Item(m_FlexGird.Row, m_FlexGird.Col) = str1
+                m_FlexGird.Item(m_FlexGird.Row, m_FlexGird.Col) = strCell
             End If
         End If
 
