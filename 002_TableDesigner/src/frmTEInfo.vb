@@ -45,7 +45,7 @@ Public Class frmTEInfo
 
             txtTE_ID.Text = m_TEGuid.ToString
             txtTE_usercnt.Text = CStr(0)
-            txtTE_ver.Text = "Ver0.9"
+            txtTE_ver.Text = TEMPLATE_DATABASE_VERSION9
         Else
             ' Edit mode reads row 0 of TemplateInf, so that table must already hold a row.
             m_TEGuid = CType(basDBio.m_dataSet.Tables("TemplateInf").Rows(0).Item("TEUID"), Guid)
