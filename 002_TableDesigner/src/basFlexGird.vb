@@ -95,7 +95,7 @@ Module basFlexGird
     ''' unchanged.
     ''' </summary>
     Public Function SetColData(ByRef objflexGird As C1.Win.C1FlexGrid.C1FlexGrid, ByVal iColNo As Integer, ByVal strTitle As String, ByVal dColWidth As Double, ByVal iCellType As Integer, Optional ByVal strValue1 As String = "", Optional ByVal strValue2 As String = "", Optional ByVal bTreeCol As Boolean = False)
-        Dim iTempOne, iTempTwo As Integer
+        Dim iRow, iLastRow As Integer
         Try
             objflexGird.Item(0, iColNo) = strTitle
             With objflexGird
@@ -116,12 +116,12 @@ Module basFlexGird
                 ' 11 rows.
                 If bTreeCol Then
                     .Tree.Column = iColNo
-                    iTempTwo = .Rows.Count - 1
+                    iLastRow = .Rows.Count - 1
                     .Rows.Count = 2
 
-                    For iTempOne = 1 To iTempTwo
-                        .Rows.InsertNode(iTempOne, 0)
-                    Next iTempOne
+                    For iRow = 1 To iLastRow
+                        .Rows.InsertNode(iRow, 0)
+                    Next iRow
                 End If
             End With
         Catch ex As Exception
