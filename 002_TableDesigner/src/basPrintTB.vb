@@ -72,7 +72,7 @@ Module basPrintTB
         Dim tblRelationInf As New DataView(m_dataSet.Tables("RelationInf"))
         Dim tblFieldInf As New DataView(m_dataSet.Tables("FieldInf"))
         Dim drOneTB As DataRow
-        Dim iTempOne As Integer
+        Dim iCol As Integer
         Dim iTotalWidth As Integer
 
         '根据最大行号算页数
@@ -100,17 +100,17 @@ Module basPrintTB
             ' starts where the previous one ends.
             tblFieldInf.Sort = "FDDisplayNo"
             tblFieldInf.RowFilter = "TBUID='" & strTBUID & "'"
-            iTempOne = 1
+            iCol = 1
             For Each drvOneFD As System.Data.DataRowView In tblFieldInf
-                m_stCol(iTempOne).X = m_stCol(iTempOne - 1).X + m_stCol(iTempOne - 1).Width
-                m_stCol(iTempOne).Name = RTrim(CString(drvOneFD("FDName"), ""))
-                m_stCol(iTempOne).strFDUID = GetGuidString(drvOneFD("FDUID"))
+                m_stCol(iCol).X = m_stCol(iCol - 1).X + m_stCol(iCol - 1).Width
+                m_stCol(iCol).Name = RTrim(CString(drvOneFD("FDName"), ""))
+                m_stCol(iCol).strFDUID = GetGuidString(drvOneFD("FDUID"))
                 ' Each field gets its share of the width left after the row-number column. For
                 ' example, a width of 650 minus 50 gives 600; a field of 30 out of 120 gets 150.
                 ' The result is rounded to an Integer.
-                m_stCol(iTempOne).Width = (m_iPrintAreaWidth - LINE_HEAD_WIDTH) * CInteger(drvOneFD("FDDisplayWidth"), 0) / iTotalWidth
-                m_stCol(iTempOne).Alignment = StringAlignment.Near
-                iTempOne = iTempOne + 1
+                m_stCol(iCol).Width = (m_iPrintAreaWidth - LINE_HEAD_WIDTH) * CInteger(drvOneFD("FDDisplayWidth"), 0) / iTotalWidth
+                m_stCol(iCol).Alignment = StringAlignment.Near
+                iCol = iCol + 1
             Next
             m_iTableTop = TABLE_HEAD_TOP
             m_iCurrentPage = 1
