@@ -8,7 +8,7 @@ Public Class clsUndo
     Private Const UNDO_MAX_COUNT As Integer = 10
 
     Private m_UndoCollection As New Collection
-    Private m_bAddDataSet As DataSet
+    Private m_dsBackup As DataSet
     Private m_iPos As Integer = 0
     Private m_bAdd As Boolean = False
 
@@ -33,16 +33,16 @@ Public Class clsUndo
                 ' The change subset may lack parent rows its child rows point to, so constraints
                 ' are switched off during GetChanges. Finally always turns them back on.
                 objdataset.EnforceConstraints = False
-                m_bAddDataSet = objdataset.GetChanges
+                m_dsBackup = objdataset.GetChanges
             Catch ex As Exception
-                m_bAddDataSet = Nothing
+                m_dsBackup = Nothing
             Finally
                 objdataset.EnforceConstraints = True
             End Try
         Else
             ' With no pending changes a Nothing snapshot is stored, and Undo then only rejects
             ' changes.
-            m_bAddDataSet = Nothing
+            m_dsBackup = Nothing
         End If
         m_bAdd = False
     End Sub
@@ -70,7 +70,7 @@ Public Class clsUndo
                 End If
             End If
         End If
-        m_UndoCollection.Add(m_bAddDataSet, Nothing, Nothing, Nothing)
+        m_UndoCollection.Add(m_dsBackup, Nothing, Nothing, Nothing)
         m_iPos = m_UndoCollection.Count
     End Sub
 
