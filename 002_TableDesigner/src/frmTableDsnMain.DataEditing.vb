@@ -210,15 +210,15 @@ Partial Public Class frmTableDsnMain
     ''' equal to Nothing, so both mean no row.
     ''' </summary>
     Private Function GetROUID(ByVal strTBUID As String, ByVal iRow As Integer) As String
-        Dim drTmp As System.Data.DataView
+        Dim dvRowInf As System.Data.DataView
         Dim strROUID As String
 
         Try
-            drTmp = New System.Data.DataView(m_dataSet.Tables("RowInf"))
-            drTmp.RowFilter = "TBUID='" & strTBUID & "' AND RORowNo=" & CStr(iRow)
+            dvRowInf = New System.Data.DataView(m_dataSet.Tables("RowInf"))
+            dvRowInf.RowFilter = "TBUID='" & strTBUID & "' AND RORowNo=" & CStr(iRow)
 
-            If drTmp.Count > 0 Then
-                strROUID = GetGuidString(drTmp(0)("ROUID"))
+            If dvRowInf.Count > 0 Then
+                strROUID = GetGuidString(dvRowInf(0)("ROUID"))
             End If
         Catch ex As System.Exception
             strROUID = ""
