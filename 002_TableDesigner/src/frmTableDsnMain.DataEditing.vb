@@ -254,7 +254,7 @@ Partial Public Class frmTableDsnMain
         Dim strTBUID As String
         Dim strFDUID As String
         Dim dr As System.Data.DataRow
-        Dim frmTmpt As frmFormula
+        Dim dlgFormula As frmFormula
         Dim strREUID As String
 
         strTBUID = RTrim(basCommon.CString(c1fgTblView.GetData(c1fgTblView.Row, 1), ""))
@@ -270,12 +270,12 @@ Partial Public Class frmTableDsnMain
             strREUID = GetGuidString(dr("REUID"))
         End If
 
-        frmTmpt = New frmFormula(strTBUID, RTrim(CStr(c1fgDataView(c1fgDataView.Row, c1fgDataView.Col))), strREUID)
+        dlgFormula = New frmFormula(strTBUID, RTrim(CStr(c1fgDataView(c1fgDataView.Row, c1fgDataView.Col))), strREUID)
         ' The values are held in fields, and m_bDbClick is set only for a non-empty formula.
-        If frmTmpt.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-            m_strFormula = frmTmpt.GetFormula
-            m_intREIsCalcNull = CInt(frmTmpt.GetREInf)
-            m_intROIsAllowEdit = CInt(frmTmpt.GetROInf)
+        If dlgFormula.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+            m_strFormula = dlgFormula.GetFormula
+            m_intREIsCalcNull = CInt(dlgFormula.GetREInf)
+            m_intROIsAllowEdit = CInt(dlgFormula.GetROInf)
             If m_strFormula <> "" Then m_bDbClick = True
             ' Mono gives the focus back to the grid only after this handler, too late for the grid
             ' to open its editor on the cell after the double click.
@@ -426,7 +426,7 @@ Partial Public Class frmTableDsnMain
         Dim strTBUID As String
         Dim strFDUID As String
         Dim dr As System.Data.DataRow
-        Dim frmTmpt As frmFormula
+        Dim dlgFormula As frmFormula
         Dim strREUID As String
 
         strTBUID = RTrim(basCommon.CString(c1fgTblView.GetData(c1fgTblView.Row, 1), ""))
@@ -441,13 +441,13 @@ Partial Public Class frmTableDsnMain
                     strREUID = GetGuidString(dr("REUID"))
                 End If
 
-                frmTmpt = New frmFormula(strTBUID, RTrim(CStr(c1fgDataView(c1fgDataView.Row, c1fgDataView.Col))), strREUID)
+                dlgFormula = New frmFormula(strTBUID, RTrim(CStr(c1fgDataView(c1fgDataView.Row, c1fgDataView.Col))), strREUID)
                 ' The values are held in fields, and m_bDbClick is set only for a non-empty
                 ' formula.
-                If frmTmpt.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-                    m_strFormula = frmTmpt.GetFormula
-                    m_intREIsCalcNull = CInt(frmTmpt.GetREInf)
-                    m_intROIsAllowEdit = CInt(frmTmpt.GetROInf)
+                If dlgFormula.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                    m_strFormula = dlgFormula.GetFormula
+                    m_intREIsCalcNull = CInt(dlgFormula.GetREInf)
+                    m_intROIsAllowEdit = CInt(dlgFormula.GetROInf)
                     If m_strFormula <> "" Then m_bDbClick = True
                     ' No cell edit follows the button, so the formula goes in through AfterEdit now
                     ' (it waited for the next edit, of whatever cell).
