@@ -419,7 +419,7 @@ Partial Public Class frmTableDsnMain
                         cmdDataAddRow.Enabled = True
                         cmdDataDelRow.Enabled = True
                     End If
-                    SetColData(c1fgDataView, 0, "序号", 30, CELL_NUMBER, "", "", False)
+                    SetColData(c1fgDataView, 0, RE_COL_HEAD_NO, 30, CELL_NUMBER, "", "", False)
                     For Each rowFd In m_dataSet.Tables("FieldInf").Select("TBUID='" & strTbuid & "'")
                         ' FDDisplayNo is used both as the grid column and, minus one, as the slot
                         ' in m_arrFDUID, so a table's fields must number 1..N with no gaps or

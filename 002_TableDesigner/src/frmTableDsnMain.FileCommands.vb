@@ -35,7 +35,7 @@ Partial Public Class frmTableDsnMain
 
         Call basFlexGird.Initialize(c1fgTblView, TABLEVIEW_MAXROWS, 5, 1, 1, 35, 0)  '初始化表头的GRID
 
-        Call basFlexGird.SetColData(c1fgTblView, 0, "序号", 30, CELL_NUMBER, "", "", False)
+        Call basFlexGird.SetColData(c1fgTblView, 0, TB_COL_HEAD_NO, 30, CELL_NUMBER, "", "", False)
         Call basFlexGird.SetColData(c1fgTblView, 1, TB_COL_HEAD_ID, 0, CELL_HIDE, "", "", False)
         Call basFlexGird.SetColData(c1fgTblView, 2, TB_COL_HEAD_NAME, 80, CELL_TEXTSTRING, "", "", True)
         ' Dropdown entries are separated by "|", and their order is the order shown in the list.
@@ -54,7 +54,7 @@ Partial Public Class frmTableDsnMain
 
         Call basFlexGird.Initialize(c1fgFldView, FIELDSVIEW_MAXROWS, 6, 1, 1, 35, 0)  '初始化字段的GRID
 
-        Call basFlexGird.SetColData(c1fgFldView, 0, "序号", 30, CELL_NUMBER, "", "", False)
+        Call basFlexGird.SetColData(c1fgFldView, 0, FD_COL_HEAD_NO, 30, CELL_NUMBER, "", "", False)
         Call basFlexGird.SetColData(c1fgFldView, 1, FD_COL_HEAD_ID, 0, CELL_HIDE, "", "", False)
         Call basFlexGird.SetColData(c1fgFldView, 2, FD_COL_HEAD_NAME, 90, CELL_TEXTSTRING, "", "", False)
         Call basFlexGird.SetColData(c1fgFldView, 3, FD_COL_HEAD_TYPE, 80, CELL_COMBO, "整数|双精度|日期|文字", "", False)
