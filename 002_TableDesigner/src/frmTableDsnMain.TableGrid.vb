@@ -201,7 +201,7 @@ Partial Public Class frmTableDsnMain
         Dim strGUID As String
         Dim objDataRow As DataRow
         Dim strUpGradeUID As String
-        Dim dbType As Boolean
+        Dim bTableMXY As Boolean
 
         Debug.WriteLine("用户操作：删除表")
         Debug.Flush()
@@ -211,19 +211,19 @@ Partial Public Class frmTableDsnMain
         End If
         '根据表ID（隐含列1）来删除表数据
         strGUID = CString(c1fgTblView.GetData(c1fgTblView.Row, 1), "")
-        dbType = False
+        bTableMXY = False
         If RTrim(CStr(strGUID <> "")) Then
             '备份此时对话框状态
             m_InputUndo.Backup(m_dataSet)
 
             objDataRow = m_dataSet.Tables("TableInf").Rows.Find(strGUID)
-            ' If the GUID is not found, strUpGradeUID stays Nothing and dbType stays False for
+            ' If the GUID is not found, strUpGradeUID stays Nothing and bTableMXY stays False for
             ' ReCheckFormular.
             If Not (objDataRow Is Nothing) Then
                 strUpGradeUID = GetGuidString(objDataRow("TBUIDUpLevel"))
-                ' dbType records whether the deleted table had TBType 1.
+                ' bTableMXY records whether the deleted table had TBType 1.
                 If CInteger(objDataRow("TBType"), 0) = 1 Then
-                    dbType = True
+                    bTableMXY = True
                 End If
             End If
             ' Positions are adjusted while the grid row still shows the table, before DelChildTbl
@@ -231,7 +231,7 @@ Partial Public Class frmTableDsnMain
             RowsLeverPositionChange(c1fgTblView.Row, False)
             '2.删除此表的所有子表
             DelChildTbl(strGUID)
-            ReCheckFormular(strUpGradeUID, FORMULAR_TB_DEL, dbType)
+            ReCheckFormular(strUpGradeUID, FORMULAR_TB_DEL, bTableMXY)
             AddUndo()
             '刷新显示
             ShowTBView()
