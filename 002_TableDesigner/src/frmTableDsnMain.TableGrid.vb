@@ -586,7 +586,7 @@ Partial Public Class frmTableDsnMain
     Private Sub cmdUpgrd_Click(ByVal eventSender As System.Object, ByVal eventArgs As C1.Win.C1Command.ClickEventArgs) Handles cmdUpgrd.Click
         Dim strGUID As String
         Dim objDataRow As DataRow
-        Dim intLevelPositionStr As String
+        Dim strLevelPosition As String
         Dim intNewPosition As Integer
         Dim strUPGradeUIDStr As String
 
@@ -604,7 +604,7 @@ Partial Public Class frmTableDsnMain
                         strUPGradeUIDStr = GetGuidString(objDataRow("TBUIDUpLevel"))
                         ' The old position is captured before any change, because SetUpGradeDBUID
                         ' needs the position under the old parent.
-                        intLevelPositionStr = CStr(CInteger(objDataRow("TBLevelPosition"), 0))
+                        strLevelPosition = CStr(CInteger(objDataRow("TBLevelPosition"), 0))
 
                         ChangeGrade(c1fgTblView, FLEXGIRD_MOVEOUT)
                         ChangeChildGrade(strGUID, True)
@@ -621,7 +621,7 @@ Partial Public Class frmTableDsnMain
                         ' intNewPosition whatever that call did to sibling positions.
                         objDataRow("TBLevelPosition") = intNewPosition
 
-                        SetUpGradeDBUID(strGUID, strUPGradeUIDStr, CInt(intLevelPositionStr))
+                        SetUpGradeDBUID(strGUID, strUPGradeUIDStr, CInt(strLevelPosition))
                         ReCheckFormular(strUPGradeUIDStr, FORMULAR_TB_GRADECHANGE_CHECKRIGHT, False)
 
                         ReCheckFormular(strGUID, FORMULAR_TB_GRADECHANGE_CHECKERR, False)
