@@ -207,7 +207,7 @@ Partial Public Class frmTableDsnMain
         End If
     End Sub
     Public Sub Grid_EditTbl(ByVal iEditRow As Integer, Optional ByVal bCopy As Boolean = False)
-        Dim rowFd As DataRow
+        Dim rowTb As DataRow
         Dim rowNew As DataRow
         Dim strTbname As String
         Dim strOldTBUID As String
@@ -283,24 +283,24 @@ Partial Public Class frmTableDsnMain
             c1fgTblView.Rows(c1fgTblView.Row).Item(0) = iEditRow
         Else
             '修改现有记录
-            rowFd = m_dataSet.Tables("TableInf").Rows.Find(strOldTBUID)
+            rowTb = m_dataSet.Tables("TableInf").Rows.Find(strOldTBUID)
             strTbname = RTrim(CStr(c1fgTblView.Rows(iEditRow).Item(2)))
-            If Not (rowFd Is Nothing) Then
+            If Not (rowTb Is Nothing) Then
                 If strTbname = "" Then
                     MsgBox(USW_TBNM_IS_NULL, MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation, Me.Text)
                     ' On rejection, an existing table gets its stored name back in the grid. A new
                     ' row has its name blanked instead.
-                    c1fgTblView.Rows(iEditRow).Item(2) = RTrim(CStr(rowFd("TBUName"))) '保持表名称的原始值
+                    c1fgTblView.Rows(iEditRow).Item(2) = RTrim(CStr(rowTb("TBUName"))) '保持表名称的原始值
                     Exit Sub
                 ElseIf strTbname.IndexOfAny(aiIvalidChar) <> -1 Then '表名称中的非法字符
                     MsgBox(USW_TBNM_IS_INVALID, MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation, Me.Text)
-                    strTbname = RTrim(CStr(rowFd("TBUName"))) '保持表名称的原始值
+                    strTbname = RTrim(CStr(rowTb("TBUName"))) '保持表名称的原始值
                     c1fgTblView.Rows(iEditRow).Item(2) = strTbname
                     Exit Sub
                 Else
                     ' Uniqueness is checked only when the name has changed, so saving a table
                     ' under its own name does not clash with itself.
-                    If RTrim(CStr(rowFd("TBUName"))) <> strTbname Then
+                    If RTrim(CStr(rowTb("TBUName"))) <> strTbname Then
                         If bCopy Then
                             Do While (IsTBNameExist(strTbname) = True)
                                 If strTbname.Length < 64 Then
@@ -313,28 +313,28 @@ Partial Public Class frmTableDsnMain
                         Else
                             If (IsTBNameExist(strTbname) = True) Then
                                 MsgBox(USW_TBNM_HAS_EXISTED, MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation, Me.Text)
-                                c1fgTblView.Rows(iEditRow).Item(2) = RTrim(CStr(rowFd("TBUName")))
+                                c1fgTblView.Rows(iEditRow).Item(2) = RTrim(CStr(rowTb("TBUName")))
                                 Exit Sub
                             End If
                         End If
                     End If
-                    rowFd("TBUName") = strTbname
+                    rowTb("TBUName") = strTbname
                 End If
 
-                rowFd("TBDescribe") = RTrim(CStr(c1fgTblView.Rows(iEditRow).Item(4))) + ""
+                rowTb("TBDescribe") = RTrim(CStr(c1fgTblView.Rows(iEditRow).Item(4))) + ""
                 If RTrim(CStr(c1fgTblView.Rows(iEditRow).Item(3))) = TABLAE_KIND_MXY Then
-                    rowFd("TBType") = 1
+                    rowTb("TBType") = 1
                     ' TBPreDefineWXHkm is reset to 0 for every kind except the unlimited-row kind.
                     ' For that kind, extra rows are removed only while the value is still 0.
-                    rowFd("TBPreDefineWXHkm") = 0
+                    rowTb("TBPreDefineWXHkm") = 0
                 ElseIf RTrim(CStr(c1fgTblView.Rows(iEditRow).Item(3))) = TABLAE_KIND_MXW Then
-                    rowFd("TBType") = 2
-                    If CInteger(rowFd("TBPreDefineWXHkm"), 0) = 0 Then
+                    rowTb("TBType") = 2
+                    If CInteger(rowTb("TBPreDefineWXHkm"), 0) = 0 Then
                         Call DelRow(strOldTBUID)
                     End If
                 Else
-                    rowFd("TBType") = 0
-                    rowFd("TBPreDefineWXHkm") = 0
+                    rowTb("TBType") = 0
+                    rowTb("TBPreDefineWXHkm") = 0
                 End If
                 Call ReCheckFormular(strOldTBUID, FORMULAR_TB_TABLELVCHANGE, False)
                 ' Unlike the new-row branch, an existing row is marked for undo only when
@@ -350,14 +350,14 @@ Partial Public Class frmTableDsnMain
     ''' otherwise. The relative depths stay the same; example: children at 3 and 4 become 2 and 3.
     ''' </summary>
     Private Sub ChangeChildGrade(ByVal strUpGradeDBUID As String, ByVal bGrade As Boolean)
-        Dim rowFd As DataRow
+        Dim rowTb As DataRow
         Dim rowChild As DataRow
         Dim arowChilds() As DataRow
         Dim strFind As String
         Dim i As Integer
 
-        rowFd = m_dataSet.Tables("TableInf").Rows.Find(strUpGradeDBUID)
-        If Not (rowFd Is Nothing) Then
+        rowTb = m_dataSet.Tables("TableInf").Rows.Find(strUpGradeDBUID)
+        If Not (rowTb Is Nothing) Then
             strFind = "TBUIDUpLevel='" & strUpGradeDBUID & "'"
             arowChilds = m_dataSet.Tables("TableInf").Select(strFind)
             For i = 0 To arowChilds.Length - 1
@@ -365,9 +365,9 @@ Partial Public Class frmTableDsnMain
                 Me.ChangeChildGrade(GetGuidString(CType(rowChild("TBUID"), Guid)), bGrade)
             Next
             If bGrade Then
-                rowFd("TBLevel") = CInteger(rowFd("TBLevel"), 0) - 1
+                rowTb("TBLevel") = CInteger(rowTb("TBLevel"), 0) - 1
             Else
-                rowFd("TBLevel") = CInteger(rowFd("TBLevel"), 0) + 1
+                rowTb("TBLevel") = CInteger(rowTb("TBLevel"), 0) + 1
             End If
         End If
     End Sub
@@ -504,7 +504,7 @@ Partial Public Class frmTableDsnMain
     End Sub
 
     Private Sub ShowFDView()
-        Dim fd As DataRow
+        Dim rowTb As DataRow
         Dim fdrows() As DataRow
         Dim fdrow As DataRow
 
@@ -520,7 +520,7 @@ Partial Public Class frmTableDsnMain
 
             strTBUID = CString(Me.c1fgTblView.GetData(Me.c1fgTblView.Row, 1), "")
             If RTrim(strTBUID) <> "" Then
-                fd = m_dataSet.Tables("TableInf").Rows.Find(strTBUID)
+                rowTb = m_dataSet.Tables("TableInf").Rows.Find(strTBUID)
                 m_iMaxFdNo = 0
                 fdrows = m_dataSet.Tables("FieldInf").Select("TBUID='" & strTBUID & "'")
                 For iRow = 0 To fdrows.Length - 1
