@@ -410,15 +410,15 @@ Partial Public Class frmTableDsnMain
     '删除行（只能删除预定义无限行的子行）
     Private Sub DelRow(ByVal strTBUID As String)
         Dim rowRow As DataRow
-        Dim arowFds() As DataRow
+        Dim arowRows() As DataRow
         Dim strFind As String
         Dim i As Integer
 
         ' Only RowInf rows numbered above 1 are deleted, so the first row of the table is kept.
         strFind = "TBUID=" & "'" & strTBUID & "'" & " And RORowNo>1"
-        arowFds = m_dataSet.Tables("RowInf").Select(strFind)
-        For i = 0 To arowFds.Length - 1
-            rowRow = arowFds(i)
+        arowRows = m_dataSet.Tables("RowInf").Select(strFind)
+        For i = 0 To arowRows.Length - 1
+            rowRow = arowRows(i)
             rowRow.Delete()
         Next
     End Sub
