@@ -378,16 +378,16 @@ Partial Public Class frmTableDsnMain
             ' Column 3 holds the type text. Any text other than the three known types, including
             ' empty, is stored as type 8 with width 120.
             If Microsoft.VisualBasic.RTrim(c1fgFldView.Rows(iEditRow).Item(3)) = FDTYPE_INT Then
-                dr.Item(4) = 2   '整数
+                dr.Item(4) = DB_FDTYPE_INT   '整数
                 dr.Item(6) = 60
             ElseIf Microsoft.VisualBasic.RTrim(c1fgFldView.Rows(iEditRow).Item(3)) = FDTYPE_DBL Then
-                dr.Item(4) = 5   '实数
+                dr.Item(4) = DB_FDTYPE_DOUBLE   '实数
                 dr.Item(6) = 80
             ElseIf Microsoft.VisualBasic.RTrim(c1fgFldView.Rows(iEditRow).Item(3)) = FDTYPE_DATE Then
-                dr.Item(4) = 7   '日期
+                dr.Item(4) = DB_FDTYPE_DATE   '日期
                 dr.Item(6) = 80
             Else
-                dr.Item(4) = 8   '字符
+                dr.Item(4) = DB_FDTYPE_STRING   '字符
                 dr.Item(6) = 120
             End If
 
@@ -441,16 +441,16 @@ Partial Public Class frmTableDsnMain
                 drFind("FDDescribe") = Microsoft.VisualBasic.RTrim(c1fgFldView.Rows(iEditRow).Item(4)) & ""
 
                 If Microsoft.VisualBasic.RTrim(c1fgFldView.Rows(iEditRow).Item(3)) = FDTYPE_INT Then
-                    drFind("FDType") = 2   '整数
+                    drFind("FDType") = DB_FDTYPE_INT   '整数
                     drFind("FDDisplayWidth") = 60
                 ElseIf Microsoft.VisualBasic.RTrim(c1fgFldView.Rows(iEditRow).Item(3)) = FDTYPE_DBL Then
-                    drFind("FDType") = 5   '实数
+                    drFind("FDType") = DB_FDTYPE_DOUBLE   '实数
                     drFind("FDDisplayWidth") = 80
                 ElseIf Microsoft.VisualBasic.RTrim(c1fgFldView.Rows(iEditRow).Item(3)) = FDTYPE_DATE Then
-                    drFind("FDType") = 7   '日期
+                    drFind("FDType") = DB_FDTYPE_DATE   '日期
                     drFind("FDDisplayWidth") = 80
                 Else
-                    drFind("FDType") = 8   '字符
+                    drFind("FDType") = DB_FDTYPE_STRING   '字符
                     drFind("FDDisplayWidth") = 120
                 End If
 

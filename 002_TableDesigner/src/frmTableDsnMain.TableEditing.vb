@@ -534,13 +534,13 @@ Partial Public Class frmTableDsnMain
                     .Item(intFdNo, 2) = fdrow("FDName")
                     ' Only FDType codes 2, 5, 7 and 8 have labels. Any other code leaves column 3
                     ' empty.
-                    If Val(fdrow("FDType")) = 2 Then
+                    If Val(fdrow("FDType")) = DB_FDTYPE_INT Then
                         .Item(intFdNo, 3) = FDTYPE_INT
-                    ElseIf Val(fdrow("FDType")) = 5 Then
+                    ElseIf Val(fdrow("FDType")) = DB_FDTYPE_DOUBLE Then
                         .Item(intFdNo, 3) = FDTYPE_DBL
-                    ElseIf Val(fdrow("FDType")) = 7 Then
+                    ElseIf Val(fdrow("FDType")) = DB_FDTYPE_DATE Then
                         .Item(intFdNo, 3) = FDTYPE_DATE
-                    ElseIf Val(fdrow("FDType")) = 8 Then
+                    ElseIf Val(fdrow("FDType")) = DB_FDTYPE_STRING Then
                         .Item(intFdNo, 3) = FDTYPE_STR
                     End If
                     .Item(intFdNo, 4) = fdrow("FDDescribe")
