@@ -288,29 +288,29 @@ Partial Public Class frmTableDsnMain
         Dim objRow As DataRow, objNewRow As DataRow
 
         Dim iModObject As Integer
-        Dim strName As String, strNewName As String
+        Dim strName As String, strUIDColumn As String
         Dim iRowState As DataRowState
 
         Select Case dtModifiedTable.TableName
 
             Case "TableInf"
-                ' strNewName names the UID column of the changed item, and strName names its name
+                ' strUIDColumn names the UID column of the changed item, and strName names its name
                 ' column. RelationInf has no name column, so its added and modified records leave
                 ' both name columns unset.
-                strNewName = "TBUID"
+                strUIDColumn = "TBUID"
                 strName = "TBUName"
                 iModObject = DEF_MODOBJECT_TB
             Case "FieldInf"
-                strNewName = "FDUID"
+                strUIDColumn = "FDUID"
                 strName = "FDName"
                 iModObject = DEF_MODOBJECT_FD
             Case "RelationInf"
-                strNewName = "REUID"
+                strUIDColumn = "REUID"
                 strName = ""
                 iModObject = DEF_MODOBJECT_RE
 
             Case "RowInf"
-                strNewName = "ROUID"
+                strUIDColumn = "ROUID"
                 strName = "RORowNo"
                 iModObject = DEF_MODOBJECT_RO
         End Select
@@ -321,7 +321,7 @@ Partial Public Class frmTableDsnMain
                 Case DataRowState.Added
                     objNewRow = dtTempRecordTable.NewRow
                     objNewRow.Item("TMPTBUID") = objRow.Item("TBUID")
-                    objNewRow.Item("TMPModUID") = objRow.Item(strNewName)
+                    objNewRow.Item("TMPModUID") = objRow.Item(strUIDColumn)
                     objNewRow.Item("TMPModObject") = iModObject
                     objNewRow.Item("TMPModType") = 1
                     If strName <> "" Then
@@ -337,7 +337,7 @@ Partial Public Class frmTableDsnMain
                 Case DataRowState.Modified
                     objNewRow = dtTempRecordTable.NewRow
                     objNewRow.Item("TMPTBUID") = objRow.Item("TBUID")
-                    objNewRow.Item("TMPModUID") = objRow.Item(strNewName)
+                    objNewRow.Item("TMPModUID") = objRow.Item(strUIDColumn)
 
                     '目前有些表更新当作删除、增加处理，先做个变通处理。
                     Dim iRowModObject As Integer = iModObject
@@ -373,7 +373,7 @@ Partial Public Class frmTableDsnMain
                     Debug.Flush()
                     objNewRow = dtTempRecordTable.NewRow
                     objNewRow.Item("TMPTBUID") = objRow.Item("TBUID")
-                    objNewRow.Item("TMPModUID") = objRow.Item(strNewName)
+                    objNewRow.Item("TMPModUID") = objRow.Item(strUIDColumn)
                     objNewRow.Item("TMPModObject") = iModObject
                     objNewRow.Item("TMPModType") = 4
 
