@@ -63,10 +63,10 @@ Module basMain
                     ' "-tID=" and "-tNM=" take the text after index 5. For example, "-tID=abc"
                     ' gives "abc". Other "-t" arguments are ignored.
                     If arg.StartsWith("-t") Then
-                        Dim arg1 As String = Mid(arg, 3, 3)
-                        If arg1 = "ID=" Then
+                        Dim argKey As String = Mid(arg, 3, 3)
+                        If argKey = "ID=" Then
                             G_FromZCPGTableId = arg.Substring(5)
-                        ElseIf arg1 = "NM=" Then
+                        ElseIf argKey = "NM=" Then
                             G_FromZCPGTableNm = arg.Substring(5)
                         End If
                     ElseIf G_FromZCPGFileName.Length = 0 Then
