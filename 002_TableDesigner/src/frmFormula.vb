@@ -128,43 +128,43 @@ Public Class frmFormula
 
 	Private Sub AddTBlist()
 		'增加表格 包括自身及其所有的从表
-		Dim object1 As DataRow
-		Dim objectv1 As DataRowView
-		Dim objectView1 As DataView
+		Dim rowTB As DataRow
+		Dim drvTB As DataRowView
+		Dim dvTB As DataView
 		Dim intCount As Integer
-		objectView1 = New DataView(m_dataSet.Tables("TableInf"))
-		object1 = m_dataSet.Tables("TableInf").Rows.Find(GetGUIDByStr(m_strTBUID))
-		If Not object1 Is Nothing Then
+		dvTB = New DataView(m_dataSet.Tables("TableInf"))
+		rowTB = m_dataSet.Tables("TableInf").Rows.Find(GetGUIDByStr(m_strTBUID))
+		If Not rowTB Is Nothing Then
 			' m_strTB runs parallel to the cmbTB items, and index 0 is always the current table.
 			' cmdAddFD_Click relies on this to decide whether to prefix the table name.
 			ReDim m_strTB(0)
 			m_strTB(0) = m_strTBUID
-			cmbTB.Items.Add(RTrim(CString(object1("TBUName"), "")))
+			cmbTB.Items.Add(RTrim(CString(rowTB("TBUName"), "")))
 			intCount = 1
 
-			objectView1.Sort = "TBLevelPosition"
+			dvTB.Sort = "TBLevelPosition"
 			' First pass: direct children of this table whose TBType is not 1, in TBLevelPosition
 			' order.
-			objectView1.RowFilter = "TBUIDUpLevel='" & m_strTBUID & "' And TBType<>" & CStr(1)
-			For Each objectv1 In objectView1
-				If GetFldNumber(GetGuidString(CType(objectv1("TBUID"), Guid))) > 0 Then
+			dvTB.RowFilter = "TBUIDUpLevel='" & m_strTBUID & "' And TBType<>" & CStr(1)
+			For Each drvTB In dvTB
+				If GetFldNumber(GetGuidString(CType(drvTB("TBUID"), Guid))) > 0 Then
 					ReDim Preserve m_strTB(intCount)
-					m_strTB(intCount) = GetGuidString(CType(objectv1("TBUID"), Guid))
-					cmbTB.Items.Add(RTrim(CString(objectv1("TBUName"), "")))
+					m_strTB(intCount) = GetGuidString(CType(drvTB("TBUID"), Guid))
+					cmbTB.Items.Add(RTrim(CString(drvTB("TBUName"), "")))
 					intCount = intCount + 1
 				End If
 			Next
 
-			objectView1.Sort = "TBLevel,TBLevelPosition"
+			dvTB.Sort = "TBLevel,TBLevelPosition"
 			' Second pass: every TBType 1 table except this one, sorted by level then position. In
 			' both passes, tables where GetFldNumber returns 0 or less are skipped.
-			objectView1.RowFilter = "TBType=" & CStr(1)
-			For Each objectv1 In objectView1
-				If GetGuidString(CType(objectv1("TBUID"), Guid)) <> m_strTBUID Then
-					If GetFldNumber(GetGuidString(CType(objectv1("TBUID"), Guid))) > 0 Then
+			dvTB.RowFilter = "TBType=" & CStr(1)
+			For Each drvTB In dvTB
+				If GetGuidString(CType(drvTB("TBUID"), Guid)) <> m_strTBUID Then
+					If GetFldNumber(GetGuidString(CType(drvTB("TBUID"), Guid))) > 0 Then
 						ReDim Preserve m_strTB(intCount)
-						m_strTB(intCount) = GetGuidString(CType(objectv1("TBUID"), Guid))
-						cmbTB.Items.Add(RTrim(CString(objectv1("TBUName"), "")))
+						m_strTB(intCount) = GetGuidString(CType(drvTB("TBUID"), Guid))
+						cmbTB.Items.Add(RTrim(CString(drvTB("TBUName"), "")))
 						intCount = intCount + 1
 					End If
 				End If
@@ -178,24 +178,24 @@ Public Class frmFormula
 
 	Private Sub AddFDlist(ByVal iIndex As Integer)
 		'添加相关表的字段列表
-		Dim objectv1 As DataRowView
-		Dim objectView1 As DataView
+		Dim drvFD As DataRowView
+		Dim dvFD As DataView
 		Dim intCount As Integer
-		objectView1 = New DataView(m_dataSet.Tables("FieldInf"))
-		objectView1.Sort = "FDDisplayNo"
-		objectView1.RowFilter = "TBUID='" & m_strTB(iIndex) & "'"
+		dvFD = New DataView(m_dataSet.Tables("FieldInf"))
+		dvFD.Sort = "FDDisplayNo"
+		dvFD.RowFilter = "TBUID='" & m_strTB(iIndex) & "'"
 
 		intCount = 0
-		For Each objectv1 In objectView1
+		For Each drvFD In dvFD
 			' m_strFD grows but is never shrunk. After switching to a table with fewer fields,
 			' entries past cmbFD's item count belong to the previous table and are not indexed.
 			ReDim Preserve m_strFD(intCount)
-			m_strFD(intCount) = GetGuidString(CType(objectv1("FDUID"), Guid))
-			cmbFD.Items.Add(RTrim(CString(objectv1("FDName"), "")))
+			m_strFD(intCount) = GetGuidString(CType(drvFD("FDUID"), Guid))
+			cmbFD.Items.Add(RTrim(CString(drvFD("FDName"), "")))
 			intCount = intCount + 1
 		Next
 		' A table with no fields disables cmbFD instead of selecting an item.
-		If objectView1.Count < 1 Then
+		If dvFD.Count < 1 Then
 			cmbFD.Enabled = False
 		Else
 			cmbFD.Enabled = True
