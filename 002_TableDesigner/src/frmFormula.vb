@@ -79,12 +79,12 @@ Public Class frmFormula
 	End Sub
 
 	Private Sub LoadRERowInf()
-		Dim row1, row2 As DataRow
-		Dim tempDataRow As DataRow
-		tempDataRow = m_dataSet.Tables("TableInf").Rows.Find(GetGUIDByStr((m_strTBUID)))
-		If Not tempDataRow Is Nothing Then
+		Dim rowRE, rowRO As DataRow
+		Dim rowTB As DataRow
+		rowTB = m_dataSet.Tables("TableInf").Rows.Find(GetGUIDByStr((m_strTBUID)))
+		If Not rowTB Is Nothing Then
 			' When the table row is not found, the check box keeps its designed visibility.
-			If CInteger(tempDataRow("TBType"), 0) = 2 Then
+			If CInteger(rowTB("TBType"), 0) = 2 Then
 				'变量主表
 				Me.ckbIsAllowEdit.Visible = False
 			Else
@@ -97,19 +97,19 @@ Public Class frmFormula
 		If m_strREUID = "" Then
 			Exit Sub
 		End If
-		row1 = m_dataSet.Tables("RelationInf").Rows.Find(GetGUIDByStr(m_strREUID))
-		If Not row1 Is Nothing Then
+		rowRE = m_dataSet.Tables("RelationInf").Rows.Find(GetGUIDByStr(m_strREUID))
+		If Not rowRE Is Nothing Then
 			'好的 读出来 显示
 			'空值计算
-			If CInteger(row1("RECalcNull"), 0) = 1 Then
+			If CInteger(rowRE("RECalcNull"), 0) = 1 Then
 				ckbIsCalcNull.CheckState = System.Windows.Forms.CheckState.Checked
 			Else
 				ckbIsCalcNull.CheckState = System.Windows.Forms.CheckState.Unchecked
 			End If
 			'此行可以编辑
-			row2 = m_dataSet.Tables("RowInf").Rows.Find(row1("ROUID"))
-			If Not row2 Is Nothing Then
-				If CInteger(row2("RORowEditable"), 0) = 1 Then
+			rowRO = m_dataSet.Tables("RowInf").Rows.Find(rowRE("ROUID"))
+			If Not rowRO Is Nothing Then
+				If CInteger(rowRO("RORowEditable"), 0) = 1 Then
 					ckbIsAllowEdit.CheckState = System.Windows.Forms.CheckState.Checked
 				Else
 					ckbIsAllowEdit.CheckState = System.Windows.Forms.CheckState.Unchecked
@@ -367,7 +367,7 @@ Public Class frmFormula
 
 	Private Sub cmdOK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdOK.Click
 		'就这一个操作 改写公式 然后退出
-		Dim tempDataRow1, tempDataRow2 As DataRow
+		Dim rowRE, rowRO As DataRow
 		' Cancel skips this handler, so GetFormula then returns the formula passed in. cmdOK's
 		' DialogResult closes the form after this handler.
 		m_strFormula = RTrim(txtFormula.Text)
@@ -375,22 +375,22 @@ Public Class frmFormula
 		If m_strREUID <> "" Then
 			' An existing relation is updated directly in m_dataSet, and both Integer fields stay
 			' 0 on this path.
-			tempDataRow1 = m_dataSet.Tables("RelationInf").Rows.Find(GetGUIDByStr(m_strREUID))
-			If Not tempDataRow1 Is Nothing Then
+			rowRE = m_dataSet.Tables("RelationInf").Rows.Find(GetGUIDByStr(m_strREUID))
+			If Not rowRE Is Nothing Then
 				'空值计算
 				If ckbIsCalcNull.CheckState = System.Windows.Forms.CheckState.Checked Then
-					tempDataRow1("RECalcNull") = 1
+					rowRE("RECalcNull") = 1
 				Else
-					tempDataRow1("RECalcNull") = 0
+					rowRE("RECalcNull") = 0
 				End If
-				tempDataRow2 = m_dataSet.Tables("RowInf").Rows.Find(tempDataRow1("ROUID"))
-				If Not tempDataRow2 Is Nothing Then
+				rowRO = m_dataSet.Tables("RowInf").Rows.Find(rowRE("ROUID"))
+				If Not rowRO Is Nothing Then
 					'此行可以编辑
 					'通过方程确认的某些数据列以后要存为此表的非编辑列
 					If ckbIsAllowEdit.CheckState = System.Windows.Forms.CheckState.Checked Then
-						tempDataRow2("RORowEditable") = 1
+						rowRO("RORowEditable") = 1
 					Else
-						tempDataRow2("RORowEditable") = 0
+						rowRO("RORowEditable") = 0
 					End If
 				End If
 			End If
