@@ -1029,7 +1029,7 @@ Module basDBio
 	Private Sub AddTablePrtGrpDefine(ByRef dsDataSet As System.Data.DataSet)
 		
 		Dim newrow As System.Data.DataRow
-		Dim rowDtTable As System.Data.DataTable
+		Dim dtPrintGroup As System.Data.DataTable
 		
 		Try
 			
@@ -1037,15 +1037,15 @@ Module basDBio
 			' 为打印时使用，在用户定义打印时，使用分组定义具体定制的打印格式
 			Try
 				
-				rowDtTable = dsDataSet.Tables.Add("PrintGroupInf")
-				rowDtTable.Columns.Add("PGIUID", GetType(System.Guid))
-				rowDtTable.Columns.Add("PGIFDGroupName", GetType(String))
-				rowDtTable.Columns.Add("PGIFDGpIdx", GetType(Short))
+				dtPrintGroup = dsDataSet.Tables.Add("PrintGroupInf")
+				dtPrintGroup.Columns.Add("PGIUID", GetType(System.Guid))
+				dtPrintGroup.Columns.Add("PGIFDGroupName", GetType(String))
+				dtPrintGroup.Columns.Add("PGIFDGpIdx", GetType(Short))
 				' 0 - 预留， 1 - 定制， 2 - 一般只是预定义
-				rowDtTable.Columns.Add("PGIType", GetType(Short))
-				rowDtTable.Columns.Add("PGIMemo", GetType(String))
-				rowDtTable.PrimaryKey = New System.Data.DataColumn() {rowDtTable.Columns.Item("PGIUID")}
-				rowDtTable = Nothing
+				dtPrintGroup.Columns.Add("PGIType", GetType(Short))
+				dtPrintGroup.Columns.Add("PGIMemo", GetType(String))
+				dtPrintGroup.PrimaryKey = New System.Data.DataColumn() {dtPrintGroup.Columns.Item("PGIUID")}
+				dtPrintGroup = Nothing
 				
 				' 默认的打印分组记录
 				newrow = dsDataSet.Tables("PrintGroupInf").NewRow()
