@@ -42,26 +42,26 @@ Module DEBUG_Module
     Public Function DEBUGAddTbl_DT()  'DataTable
 
         Dim objAccessDB As clsAccessDB
-        Dim drColumn As DataColumn
+        Dim dcColumn As DataColumn
         Dim dtDataTable As New DataTable
         Dim maColumn(2) As DataColumn
 
         'created datatable
         dtDataTable.TableName = "mytsttbl"
-        drColumn = New DataColumn()
-        drColumn.DataType = Type.GetType("System.String")
-        drColumn.ColumnName = "name"
-        drColumn.MaxLength = 30
+        dcColumn = New DataColumn()
+        dcColumn.DataType = Type.GetType("System.String")
+        dcColumn.ColumnName = "name"
+        dcColumn.MaxLength = 30
 
-        dtDataTable.Columns.Add(drColumn)
-        maColumn(0) = drColumn
+        dtDataTable.Columns.Add(dcColumn)
+        maColumn(0) = dcColumn
 
-        drColumn = New DataColumn()
-        drColumn.DataType = Type.GetType("System.Boolean")
-        drColumn.ColumnName = "gender"
-        drColumn.AllowDBNull = True
+        dcColumn = New DataColumn()
+        dcColumn.DataType = Type.GetType("System.Boolean")
+        dcColumn.ColumnName = "gender"
+        dcColumn.AllowDBNull = True
 
-        dtDataTable.Columns.Add(drColumn)
+        dtDataTable.Columns.Add(dcColumn)
 
         dtDataTable.PrimaryKey = maColumn
 
@@ -86,25 +86,25 @@ Module DEBUG_Module
 
         Dim dstDataSet As New DataSet()
         Dim dtTable1 As DataTable = New DataTable("ttt")
-        Dim drColumn As DataColumn
+        Dim dcColumn As DataColumn
         Dim objAccessDB As clsAccessDB
 
         'create table
-        drColumn = New DataColumn()
-        drColumn.DataType = Type.GetType("System.String")
-        drColumn.ColumnName = "sname"
-        drColumn.MaxLength = 15
+        dcColumn = New DataColumn()
+        dcColumn.DataType = Type.GetType("System.String")
+        dcColumn.ColumnName = "sname"
+        dcColumn.MaxLength = 15
 
-        dtTable1.Columns.Add(drColumn)
+        dtTable1.Columns.Add(dcColumn)
         dstDataSet.Tables.Add(dtTable1)
 
         Dim dtTable2 As DataTable = New DataTable("sss")
-        drColumn = New DataColumn()
-        drColumn.DataType = Type.GetType("System.String")
-        drColumn.ColumnName = "lname"
-        drColumn.MaxLength = -1
+        dcColumn = New DataColumn()
+        dcColumn.DataType = Type.GetType("System.String")
+        dcColumn.ColumnName = "lname"
+        dcColumn.MaxLength = -1
 
-        dtTable2.Columns.Add(drColumn)
+        dtTable2.Columns.Add(dcColumn)
         dstDataSet.Tables.Add(dtTable2)
 
         'create access database object
