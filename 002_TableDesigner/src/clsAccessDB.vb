@@ -548,7 +548,7 @@ Public Class clsAccessDB
 		'      发生错误，返回RET_FAILED_USERWARNING，系统提示错误信息，可以继续执行；
 		'      或返回RET_FAILED_SYSTEMERROR，系统错误，提示并终止执行
 
-		Dim cmdAccess As OleDbDataAdapter
+		Dim daAccess As OleDbDataAdapter
 		Dim cnnDatabase As OleDbConnection
 		Dim strCnnString As String
 
@@ -583,20 +583,20 @@ Public Class clsAccessDB
 				cnnDatabase.ConnectionString = strCnnString
 				cnnDatabase.Open()
 				' 获取所有现有数据
-				cmdAccess = New OleDbDataAdapter(strSQLCMDString, cnnDatabase)
+				daAccess = New OleDbDataAdapter(strSQLCMDString, cnnDatabase)
 				' FillSchema brings in the key and column constraints first, so Fill merges rows
 				' by primary key instead of appending duplicates on repeated calls.
 				If blnIsSchema Then
-					cmdAccess.FillSchema(_dtUserByRef, SchemaType.Source)
+					daAccess.FillSchema(_dtUserByRef, SchemaType.Source)
 				End If
 				' Fill adds to the table the caller passed; rows already in it are kept.
-				cmdAccess.Fill(_dtUserByRef)
-				cmdAccess.Dispose()
+				daAccess.Fill(_dtUserByRef)
+				daAccess.Dispose()
 
 				GetData = RET_SUCCESS
 
 			Catch e
-				If cmdAccess IsNot Nothing Then cmdAccess.Dispose()
+				If daAccess IsNot Nothing Then daAccess.Dispose()
 				strErrorMessage = String.Format(SYS_ERR_EXCEPTION, e.Source & ":" & e.Message)
 				Debug.WriteLine("GetData出错：" & strErrorMessage)
 				Debug.Flush()
