@@ -298,7 +298,7 @@ Partial Public Class frmTableDsnMain
 #Region "表格UI,失去焦点 检查错误状态"
     '失去焦点 检查错误状态
     Private Sub c1fgDataView_EnterCell(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles c1fgDataView.EnterCell
-        Dim drv As System.Data.DataView
+        Dim dvRelationInf As System.Data.DataView
         Dim strTbuid, strFduid, strRouid As String
         Dim ErrState As System.Int32
 
@@ -310,7 +310,7 @@ Partial Public Class frmTableDsnMain
             '当前数据库中不存在
             If m_dataSet Is Nothing Then Throw New System.Exception()
 
-            drv = New System.Data.DataView(m_dataSet.Tables("RelationInf"))
+            dvRelationInf = New System.Data.DataView(m_dataSet.Tables("RelationInf"))
 
             ' Cleared on every cell entry; CellChanged sets it again once the cell's content
             ' changes.
@@ -338,9 +338,9 @@ Partial Public Class frmTableDsnMain
 
                     ' Only the first relation row matching table, field and row UIDs supplies the
                     ' error state.
-                    drv.RowFilter = "TBUID='" & strTbuid & "' AND FDUID='" & strFduid & "' AND ROUID='" & strRouid & "'"
-                    If drv.Count > 0 Then
-                        ErrState = CInteger(drv(0)("REFormulaState"), 0)
+                    dvRelationInf.RowFilter = "TBUID='" & strTbuid & "' AND FDUID='" & strFduid & "' AND ROUID='" & strRouid & "'"
+                    If dvRelationInf.Count > 0 Then
+                        ErrState = CInteger(dvRelationInf(0)("REFormulaState"), 0)
                         StatusBarPanelErrInfo.Text = GetErrText(ErrState)
                     Else
                         StatusBarPanelErrInfo.Text = ""
