@@ -703,7 +703,7 @@ Partial Public Class frmTableDsnMain
 
         Dim iTmp As Integer
 
-        Dim iCurPageCount As Integer
+        Dim iMorePages As Integer
 
         If m_dataSet Is Nothing Then Exit Sub
 
@@ -736,19 +736,19 @@ Partial Public Class frmTableDsnMain
             ' Pages before FromPage are run with drawing off. This only advances the table and
             ' page position so the first printed page is the right one.
             Do While m_iCurrentPage < e.PageSettings.PrinterSettings.FromPage
-                iCurPageCount = basPrintTB.PrintTable(m_CurrentPrintTBUID, e, False)
-                If iCurPageCount = 0 Then
+                iMorePages = basPrintTB.PrintTable(m_CurrentPrintTBUID, e, False)
+                If iMorePages = 0 Then
                     Call GetNextTBUID()
                 End If
                 m_iCurrentPage = m_iCurrentPage + 1
             Loop
         End If
 
-        iCurPageCount = basPrintTB.PrintTable(m_CurrentPrintTBUID, e, True)
+        iMorePages = basPrintTB.PrintTable(m_CurrentPrintTBUID, e, True)
         m_iCurrentPage = m_iCurrentPage + 1
         ' A return of 1 keeps the same table for the next page. Any other value moves on to the
         ' next table, and printing ends when none is left.
-        If iCurPageCount = 1 Then
+        If iMorePages = 1 Then
 
             e.HasMorePages = True
 
