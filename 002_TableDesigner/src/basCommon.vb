@@ -113,23 +113,23 @@ Module basCommon
         ' to, not replaced.
         Dim strFile As String
         strFile = DEBUG_PATH & System.DateTime.Today.ToShortDateString.Replace("/", "-") & DEBUG_NAME
-        Dim strWriter As StreamWriter
-        Dim strTrac As TextWriterTraceListener
+        Dim objWriter As StreamWriter
+        Dim objListener As TextWriterTraceListener
         If File.Exists(strFile) Then
-            strWriter = File.AppendText(strFile)
+            objWriter = File.AppendText(strFile)
         Else
             If Not Directory.Exists(DEBUG_PATH) Then
                 Directory.CreateDirectory(DEBUG_PATH)
             End If
-            strWriter = File.CreateText(strFile)
+            objWriter = File.CreateText(strFile)
         End If
 
         ' Removing the "Default" listener keeps Debug output from going to the attached debugger.
         ' The StreamWriter buffers its text, so lines reach the file only on Flush, which is why
         ' the callers flush after writing.
-        strTrac = New TextWriterTraceListener(strWriter)
+        objListener = New TextWriterTraceListener(objWriter)
         System.Diagnostics.Debug.Listeners.Remove("Default")
-        System.Diagnostics.Debug.Listeners.Add(strTrac)
+        System.Diagnostics.Debug.Listeners.Add(objListener)
         '标记开始调试
         System.Diagnostics.Debug.WriteLine("")
         System.Diagnostics.Debug.WriteLine("")
