@@ -318,7 +318,7 @@ Partial Public Class frmTableDsnMain
         Dim sFdName As String
         Dim sUID As String
         ' A name containing any of these characters is rejected and the name cell is emptied.
-        Dim strBadString As Char() = {"["c, "]"c, "!"c, "."c, "'"c, "~"c, "`"c}
+        Dim cBadChars As Char() = {"["c, "]"c, "!"c, "."c, "'"c, "~"c, "`"c}
         Dim sTbUID As String
 
         sTbUID = CString(c1fgTblView.GetData(c1fgTblView.Row, 1), "")
@@ -335,7 +335,7 @@ Partial Public Class frmTableDsnMain
             MsgBox(USW_FDNM_IS_NULL, MsgBoxStyle.Exclamation, Me.Text)
             Exit Sub
         Else
-            If sFdName.IndexOfAny(strBadString) <> -1 Then
+            If sFdName.IndexOfAny(cBadChars) <> -1 Then
                 MsgBox(USW_FDNM_IS_NOT_VALID, MsgBoxStyle.Exclamation, Me.Text)
                 c1fgFldView.Rows(iEditRow).Item(2) = ""
                 Exit Sub
