@@ -371,24 +371,24 @@ Partial Public Class frmTBInfo
 
     '获取分析方法
     Private Function GetTBAnalysMethods() As Integer
-        Dim intTempValue As Integer = 0
+        Dim intMethods As Integer = 0
         If ckbH01.Checked Then
-            intTempValue += ANALYSIS_ZMJE    '账面金额的Bit值为1
+            intMethods += ANALYSIS_ZMJE    '账面金额的Bit值为1
         End If
         If ckbH02.Checked Then
-            intTempValue += ANALYSIS_TZJE    '调整金额的Bit值为2
+            intMethods += ANALYSIS_TZJE    '调整金额的Bit值为2
         End If
         If ckbH04.Checked Then
-            intTempValue += ANALYSIS_CXTJ    '重新统计的Bit值为4
+            intMethods += ANALYSIS_CXTJ    '重新统计的Bit值为4
         End If
         If ckbH08.Checked Then
-            intTempValue += ANALYSIS_FZTZ    '负值调整的Bit值为8
+            intMethods += ANALYSIS_FZTZ    '负值调整的Bit值为8
         End If
         If ckbH16.Checked Then
-            intTempValue += ANALYSIS_ZLPX    '账龄排序的Bit值为16
+            intMethods += ANALYSIS_ZLPX    '账龄排序的Bit值为16
         End If
 
-        GetTBAnalysMethods = intTempValue
+        GetTBAnalysMethods = intMethods
     End Function
 
     '读取分析方法
