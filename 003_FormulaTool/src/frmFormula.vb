@@ -850,8 +850,8 @@ err:
 
 #Region "cmdInsert        事件"
     Private Sub cmdInsert_Click(ByVal sender As Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdInsert.Click
-        Dim strGroupID As Guid          '保存组的ID号
-        Dim strFormulaID As Guid        '保存公式的ID号
+        Dim guidGroupID As Guid         '保存组的ID号
+        Dim guidFormulaID As Guid       '保存公式的ID号
         Dim intRowView As Integer
         Dim intCurGTOrder As Integer    '保存当前组的Order值
         Dim tmpDataView As DataView
@@ -861,13 +861,13 @@ err:
 
         If c1fgFormulaView.Item(c1fgFormulaView.Row, 6) = 2 Then     '选中的是公式，插入新的公式
             '先把排在后面的组或公式顺序加1
-            strGroupID = c1fgFormulaView.Item(c1fgFormulaView.Row, 0)
+            guidGroupID = c1fgFormulaView.Item(c1fgFormulaView.Row, 0)
             tmpDataView = New DataView(m_dsFormula.Tables("FML_FormulaTable(FT)"))
             intCurGTOrder = c1fgFormulaView.Item(c1fgFormulaView.Row, 7)
             ' Formulas at or after the current position shift up one, and the new formula takes
             ' the current Order, so it appears above the selection. With Orders 1 to 3 and 2
             ' selected, the old 2 and 3 become 3 and 4, and the new formula is 2.
-            tmpDataView.RowFilter = "GTUID='" & strGroupID.ToString & "' and Order>=" & intCurGTOrder
+            tmpDataView.RowFilter = "GTUID='" & guidGroupID.ToString & "' and Order>=" & intCurGTOrder
             tmpDataView.Sort = "order desc"
             If tmpDataView.Count > 0 Then
                 For Each tmpDataRowView In tmpDataView
@@ -876,15 +876,15 @@ err:
             End If
 
             tmpDataRow = m_dsFormula.Tables("FML_FormulaTable(FT)").NewRow
-            strFormulaID = Guid.NewGuid
-            tmpDataRow("FTUID") = strFormulaID
+            guidFormulaID = Guid.NewGuid
+            tmpDataRow("FTUID") = guidFormulaID
             tmpDataRow("FTFormulaName") = "新建公式" & m_AddFTNum.ToString
             ' m_AddFTNum numbers both new formula names and new group names. A formula inserted
             ' first gets suffix 1, and a group inserted next gets suffix 2.
             m_AddFTNum += 1
             tmpDataRow("FTFormula") = ""
             tmpDataRow("FTFormulaRemark") = ""
-            tmpDataRow("GTUID") = strGroupID
+            tmpDataRow("GTUID") = guidGroupID
             tmpDataRow("Order") = intCurGTOrder
             m_dsFormula.Tables("FML_FormulaTable(FT)").Rows.Add(tmpDataRow)
 
@@ -892,9 +892,9 @@ err:
             intRowView = c1fgFormulaView.Row
             ' A level-1 node is inserted at the selected index, pushing the selected row down.
             c1fgFormulaView.Rows.InsertNode(intRowView, 1)
-            c1fgFormulaView.Item(intRowView, 0) = strGroupID
+            c1fgFormulaView.Item(intRowView, 0) = guidGroupID
             c1fgFormulaView.Item(intRowView, 2) = tmpDataRow("FTFormulaName")
-            c1fgFormulaView.Item(intRowView, 5) = strFormulaID
+            c1fgFormulaView.Item(intRowView, 5) = guidFormulaID
             c1fgFormulaView.Item(intRowView, 2) = tmpDataRow("FTFormulaName")
             c1fgFormulaView.Item(intRowView, 6) = 2
             c1fgFormulaView.Item(intRowView, 7) = tmpDataRow("Order")
@@ -916,10 +916,10 @@ err:
             End If
 
             tmpDataRow = m_dsFormula.Tables("FML_GroupingTable(GT)").NewRow
-            strGroupID = Guid.NewGuid
+            guidGroupID = Guid.NewGuid
             tmpDataRow("GTGroupName") = "分组" & m_AddFTNum.ToString
             tmpDataRow("GTGroupRemark") = ""
-            tmpDataRow("GTUID") = strGroupID
+            tmpDataRow("GTUID") = guidGroupID
             tmpDataRow("Order") = intCurGTOrder
             m_dsFormula.Tables("FML_GroupingTable(GT)").Rows.Add(tmpDataRow)
             m_AddFTNum += 1
@@ -927,7 +927,7 @@ err:
             m_sign = 1
             intRowView = c1fgFormulaView.Row
             c1fgFormulaView.Rows.InsertNode(intRowView, 0)
-            c1fgFormulaView.Item(intRowView, 0) = strGroupID
+            c1fgFormulaView.Item(intRowView, 0) = guidGroupID
             c1fgFormulaView.Item(intRowView, 5) = ""
             c1fgFormulaView.Item(intRowView, 2) = tmpDataRow("GTGroupName")
             c1fgFormulaView.Item(intRowView, 6) = 1
