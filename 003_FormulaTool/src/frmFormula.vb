@@ -1572,7 +1572,7 @@ err:
         ' returns 0.
         Dim xlBook As C1.ZenraFen.C1XLBook
         Dim sheet As C1.ZenraFen.XLSheet
-        Dim intRowFlexGrid As Integer
+        Dim intRowSheet As Integer
         Dim RowView As DataView
         Dim RowGroup As DataRowView
         Dim RowFormula As DataRowView
@@ -1603,20 +1603,20 @@ err:
         sheet.Columns(3).Width = 4000
         sheet.Columns(4).Width = 0
 
-        intRowFlexGrid = 1
+        intRowSheet = 1
         RowView = New DataView(dsFormulas.Tables("FML_GroupingTable(GT)"))
         ' Only rows with a positive Order are exported. Column 0 is written as a running number
         ' from 1, which import reads back as the group Order, so group Orders come back as 1 to n.
         RowView.RowFilter = "Order>0"
         RowView.Sort = "order"
         For Each RowGroup In RowView
-            sheet(intRowFlexGrid, 0).Value = intRowFlexGrid     '设置显示的序号
-            sheet(intRowFlexGrid, 1).Value = CType(RowGroup("GTUID"), Guid).ToString       '设置分组ID
-            sheet(intRowFlexGrid, 2).Value = Trim(DataOperate.CString(RowGroup("GTGroupName"), ""))         '设置分组名称
-            sheet(intRowFlexGrid, 3).Value = Trim(DataOperate.CString(RowGroup("GTGroupRemark"), ""))       '设置分组说明
-            sheet(intRowFlexGrid, 4).Value = Trim(DataOperate.CString(RowGroup("Order"), ""))               '设置分组Order
+            sheet(intRowSheet, 0).Value = intRowSheet     '设置显示的序号
+            sheet(intRowSheet, 1).Value = CType(RowGroup("GTUID"), Guid).ToString       '设置分组ID
+            sheet(intRowSheet, 2).Value = Trim(DataOperate.CString(RowGroup("GTGroupName"), ""))         '设置分组名称
+            sheet(intRowSheet, 3).Value = Trim(DataOperate.CString(RowGroup("GTGroupRemark"), ""))       '设置分组说明
+            sheet(intRowSheet, 4).Value = Trim(DataOperate.CString(RowGroup("Order"), ""))               '设置分组Order
 
-            intRowFlexGrid = intRowFlexGrid + 1
+            intRowSheet = intRowSheet + 1
         Next
 
         '公式表
@@ -1638,20 +1638,20 @@ err:
         sheet.Columns(5).Width = 0
         sheet.Columns(6).Width = 0
 
-        intRowFlexGrid = 1
+        intRowSheet = 1
         RowView = New DataView(dsFormulas.Tables("FML_FormulaTable(FT)"))
         RowView.RowFilter = "Order>0"
         RowView.Sort = "order"
         For Each RowFormula In RowView
-            sheet(intRowFlexGrid, 0).Value = intRowFlexGrid         '设置显示的序号
-            sheet(intRowFlexGrid, 1).Value = CType(RowFormula("FTUID"), Guid).ToString             '设置公式ID
-            sheet(intRowFlexGrid, 2).Value = Trim(DataOperate.CString(RowFormula("FTFormulaName"), ""))    '设置公式名称
-            sheet(intRowFlexGrid, 3).Value = Trim(DataOperate.CString(RowFormula("FTFormula"), ""))        '设置公式定义
-            sheet(intRowFlexGrid, 4).Value = Trim(DataOperate.CString(RowFormula("FTFormulaRemark"), ""))    '设置公式说明
-            sheet(intRowFlexGrid, 5).Value = CType(RowFormula("GTUID"), Guid).ToString     '设置分组ID
-            sheet(intRowFlexGrid, 6).Value = Trim(DataOperate.CString(RowFormula("Order"), ""))             '设置公式Order
+            sheet(intRowSheet, 0).Value = intRowSheet         '设置显示的序号
+            sheet(intRowSheet, 1).Value = CType(RowFormula("FTUID"), Guid).ToString             '设置公式ID
+            sheet(intRowSheet, 2).Value = Trim(DataOperate.CString(RowFormula("FTFormulaName"), ""))    '设置公式名称
+            sheet(intRowSheet, 3).Value = Trim(DataOperate.CString(RowFormula("FTFormula"), ""))        '设置公式定义
+            sheet(intRowSheet, 4).Value = Trim(DataOperate.CString(RowFormula("FTFormulaRemark"), ""))    '设置公式说明
+            sheet(intRowSheet, 5).Value = CType(RowFormula("GTUID"), Guid).ToString     '设置分组ID
+            sheet(intRowSheet, 6).Value = Trim(DataOperate.CString(RowFormula("Order"), ""))             '设置公式Order
 
-            intRowFlexGrid = intRowFlexGrid + 1
+            intRowSheet = intRowSheet + 1
         Next
 
         xlBook.Save(strExportFileName)
