@@ -1456,7 +1456,7 @@ err:
         Dim FormulaView As DataView
         Dim tmpDataRow As DataRowView
         Dim tmpRow As DataRowView
-        Dim intRowFormula As Integer
+        Dim intCol As Integer
         Dim FontColor As CellStyle
 
         Dim intRowGroup As Integer = 0      '控制组所在行
@@ -1475,9 +1475,9 @@ err:
             c1fgFormulaView.Rows(intRowGroup).Node.Level = 0
 
             '行号为c1fgFormulaView.Row列设置默认的格式
-            For intRowFormula = 3 To 4
+            For intCol = 3 To 4
                 Dim Style As CellStyle = c1fgFormulaView.Styles.Normal
-                c1fgFormulaView.SetCellStyle(intRowGroup, intRowFormula, Style)
+                c1fgFormulaView.SetCellStyle(intRowGroup, intCol, Style)
             Next
         Next
 
