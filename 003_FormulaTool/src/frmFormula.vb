@@ -123,12 +123,12 @@ Public Class frmFormula
     End Sub
 
     Private Sub frmFormula_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
-        Dim intIF As Windows.Forms.DialogResult
+        Dim result As Windows.Forms.DialogResult
         ' HasChanges covers both tables. Yes saves and then lets the form close, while Cancel
         ' keeps it open.
         If m_dsFormula.HasChanges = True Then
-            intIF = MsgBox("公式已修改，是否保存？", MsgBoxStyle.YesNoCancel, "提示：")
-            Select Case intIF
+            result = MsgBox("公式已修改，是否保存？", MsgBoxStyle.YesNoCancel, "提示：")
+            Select Case result
                 Case MsgBoxResult.Yes
                     SaveToDataBase()
                 Case MsgBoxResult.No
@@ -1102,7 +1102,7 @@ err:
         Dim openFileDlg As System.Windows.Forms.OpenFileDialog
         Dim tmpRow As DataRow
         Dim strFileName As String
-        Dim intIF As Integer
+        Dim intResult As Integer
 
         openFileDlg = New Windows.Forms.OpenFileDialog
         openFileDlg.RestoreDirectory = True
@@ -1111,8 +1111,8 @@ err:
         openFileDlg.InitialDirectory = Directory.GetCurrentDirectory
 
         If openFileDlg.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            intIF = MsgBox("导入公式将清除现有公式，确定要导入？", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "提示：")
-            If intIF = MsgBoxResult.Yes Then
+            intResult = MsgBox("导入公式将清除现有公式，确定要导入？", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "提示：")
+            If intResult = MsgBoxResult.Yes Then
                 strFileName = openFileDlg.FileName
                 ' As in cmdClear, the loops run over a copy of the rows and pending edits stay
                 ' pending.
