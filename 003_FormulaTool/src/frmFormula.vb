@@ -1222,7 +1222,7 @@ err:
     ''' position back into the grid.
     ''' </summary>
     Private Sub PasteGrid(ByVal intEditRow As Integer)
-        Dim strFMLName As String            '粘贴公式名称
+        Dim strGTName As String             '粘贴公式名称
         Dim tmpPasteRow As DataRow          '粘贴的数据行
         Dim tmpGUID As Guid
         Dim tmpGTID As Guid
@@ -1230,14 +1230,14 @@ err:
         '对类型为分组的行进行粘贴处理
         If c1fgFormulaView.Rows(intEditRow)(6) = 1 Then
             '仅把原组名称加到组表中，公式可以在弹出窗体中根据需要进行添加
-            strFMLName = Trim(c1fgFormulaView.Rows(intEditRow)(2))
+            strGTName = Trim(c1fgFormulaView.Rows(intEditRow)(2))
 
             ' On a name clash, "1" is appended until the name is unique. If Tax and Tax1 exist,
             ' the pasted group becomes Tax11. The loop stops at 64 characters, the MaxLength of
             ' GTGroupName.
-            Do While IsGTNameExist(strFMLName) = True
-                If strFMLName.Length < DEF_FDSTR_MAXLEN64 Then
-                    strFMLName = strFMLName + "1"
+            Do While IsGTNameExist(strGTName) = True
+                If strGTName.Length < DEF_FDSTR_MAXLEN64 Then
+                    strGTName = strGTName + "1"
                 Else
                     MsgBox("您复制的分组名称太长了!", vbExclamation, Me.Text)
                     Exit Sub
@@ -1252,13 +1252,13 @@ err:
             tmpPasteRow = m_dsFormula.Tables("FML_GroupingTable(GT)").NewRow
             tmpGTID = Guid.NewGuid()
             tmpPasteRow("GTUID") = tmpGTID                                                  '分组ID 
-            tmpPasteRow("GTGroupName") = strFMLName                                         '分组名称
+            tmpPasteRow("GTGroupName") = strGTName                                         '分组名称
             tmpPasteRow("GTGroupRemark") = Trim(DataOperate.CString(c1fgFormulaView.Item(intEditRow, 4), ""))     '分组说明
             tmpPasteRow("Order") = tmpOrder + 1
             m_dsFormula.Tables("FML_GroupingTable(GT)").Rows.Add(tmpPasteRow)
 
             c1fgFormulaView.Item(intEditRow, 0) = tmpGTID
-            c1fgFormulaView.Item(intEditRow, 2) = strFMLName
+            c1fgFormulaView.Item(intEditRow, 2) = strGTName
             c1fgFormulaView.Item(intEditRow, 7) = tmpPasteRow("Order")
             tmpPasteRow = Nothing
 
@@ -1294,11 +1294,11 @@ err:
             c1fgFormulaView.Item(intEditRow, 7) = tmpPasteRow("Order")
             c1fgFormulaView.Rows(intEditRow).Node.Level = 1
         Else
-            strFMLName = Trim(c1fgFormulaView.Rows(intEditRow)(2))
+            strGTName = Trim(c1fgFormulaView.Rows(intEditRow)(2))
 
-            Do While IsGTNameExist(strFMLName) = True
-                If strFMLName.Length < DEF_FDSTR_MAXLEN64 Then
-                    strFMLName = strFMLName + "1"
+            Do While IsGTNameExist(strGTName) = True
+                If strGTName.Length < DEF_FDSTR_MAXLEN64 Then
+                    strGTName = strGTName + "1"
                 Else
                     MsgBox("您复制的分组名称太长了!", vbExclamation, Me.Text)
                     Exit Sub
@@ -1312,13 +1312,13 @@ err:
             tmpPasteRow = m_dsFormula.Tables("FML_GroupingTable(GT)").NewRow
             tmpGTID = Guid.NewGuid()
             tmpPasteRow("GTUID") = tmpGTID                                                  '分组ID 
-            tmpPasteRow("GTGroupName") = strFMLName                                         '分组名称
+            tmpPasteRow("GTGroupName") = strGTName                                         '分组名称
             tmpPasteRow("GTGroupRemark") = Trim(DataOperate.CString(c1fgFormulaView.Item(intEditRow, 4), ""))     '分组说明
             tmpPasteRow("Order") = tmpOrder + 1                  '分组序号
             m_dsFormula.Tables("FML_GroupingTable(GT)").Rows.Add(tmpPasteRow)
 
             c1fgFormulaView.Item(intEditRow, 0) = tmpGTID
-            c1fgFormulaView.Item(intEditRow, 2) = strFMLName
+            c1fgFormulaView.Item(intEditRow, 2) = strGTName
             c1fgFormulaView.Item(intEditRow, 7) = tmpPasteRow("Order")
             tmpPasteRow = Nothing
 
