@@ -1339,7 +1339,7 @@ err:
         Dim tmpRow As DataRow
         Dim tmpNewRow As DataRow
         Dim tmpDataRowView As DataRowView
-        Dim intCurGTOrder As Integer
+        Dim intPrevGTOrder As Integer
         Dim objTmpRow As DataRow()
         Dim prevGUID As Guid
         Dim groupID As Guid
@@ -1371,8 +1371,8 @@ err:
                     tmpRowView = New DataView(m_dsFormula.Tables("FML_GroupingTable(GT)"))
                     ' The group above must have an Order exactly one less. If there is not exactly
                     ' one such group, the cut stops with a message.
-                    intCurGTOrder = CInt(tmpRow("Order")) - 1                     '获取被删除组的前一组的Order值
-                    tmpRowView.RowFilter = "Order=" & intCurGTOrder
+                    intPrevGTOrder = CInt(tmpRow("Order")) - 1                     '获取被删除组的前一组的Order值
+                    tmpRowView.RowFilter = "Order=" & intPrevGTOrder
                     intCount = 0
                     If tmpRowView.Count = 1 Then
                         tmpGTUID = tmpRowView(0).Item("GTUID")
