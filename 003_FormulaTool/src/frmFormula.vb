@@ -385,7 +385,7 @@ err1:
                 c1fgFormulaView.Item(e.Row, 2) = tmpRow("FTFormulaName")
                 m_sign = 0
                 Exit Sub
-            ElseIf Trim(c1fgFormulaView.Item(e.Row, 3)).ToString <> Trim(DataOperate.CString(tmpRow("FTFormula"), "")) Then
+            ElseIf Trim(c1fgFormulaView.Item(e.Row, 3)) <> Trim(DataOperate.CString(tmpRow("FTFormula"), "")) Then
                 If DataOperate.CheckFormula(c1fgFormulaView.Item(e.Row, 3)) = True Then
                     tmpRow("FTFormulaName") = Trim(DataOperate.CString(c1fgFormulaView.Item(e.Row, 2), ""))             '公式名称
                     tmpRow("FTFormula") = Trim(DataOperate.CString(c1fgFormulaView.Item(e.Row, 3), ""))                 '公式定义
