@@ -205,12 +205,12 @@ Module basCommon
     ''' One file per day and kind. Returns 0 on success and -1 on any failure. Debug calls compile
     ''' only when DEBUG is defined.
     ''' </summary>
-    Public Function WriteDebugInformation(ByVal strMsg As String, ByVal intMenthod As enumDebugInfo) As Integer
+    Public Function WriteDebugInformation(ByVal strMsg As String, ByVal enumKind As enumDebugInfo) As Integer
         Dim strFileName As String = Nothing
         Dim objStream As StreamWriter
         Dim myTextListener As System.Diagnostics.TextWriterTraceListener
         Try
-            Select Case intMenthod
+            Select Case enumKind
                 Case enumDebugInfo.DebugError
                     strFileName = DEBUG_PATH & Date.Today().ToString("yyyy-MM-dd") & STR_DEBUG_ERROR & DEBUG_NAME
                 Case enumDebugInfo.DebugInformation
