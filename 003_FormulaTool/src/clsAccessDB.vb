@@ -1137,11 +1137,11 @@ Public Class clsAccessDB
 
             Return intRowsAffected
 
-        Catch oledbE As Exception
+        Catch except As Exception
             If Not cmdExecSQL Is Nothing Then
                 cmdExecSQL.Dispose()
             End If
-            p_strErrorMessage = String.Format(SYS_ERR_EXCEPTION, oledbE.Source & ":" & oledbE.Message)
+            p_strErrorMessage = String.Format(SYS_ERR_EXCEPTION, except.Source & ":" & except.Message)
             Debug.WriteLine("错误信息：数据库接口函数 ExecSQLCmd " & p_strErrorMessage)
             Debug.Flush()
             Return -1
