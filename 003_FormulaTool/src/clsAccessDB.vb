@@ -892,7 +892,6 @@ Public Class clsAccessDB
         Dim dtType As Type
         Dim strColumnType As String
         Dim strSQLCreateTable As String = ""
-        Dim strSQLNewTbl As String = ""
 
         For Each dccUserDataColumn In dtUserDataTable.Columns
             strColumnName = dccUserDataColumn.ColumnName
@@ -1034,9 +1033,7 @@ Public Class clsAccessDB
         ' this cut always removes exactly one spare character. Example: "[id] INTEGER NOT NULL,[n]
         ' CHAR(50),PRIMARY KEY([id]) " loses only its final space.
         strSQLCreateTable = Mid(strSQLCreateTable, 1, Len(strSQLCreateTable) - 1)
-        strSQLNewTbl = "CREATE TABLE [" & dtUserDataTable.TableName & "](" & strSQLCreateTable & ")"
-
-        Return strSQLNewTbl
+        Return "CREATE TABLE [" & dtUserDataTable.TableName & "](" & strSQLCreateTable & ")"
     End Function
 
     ' 取得更新数据的SQL语句
