@@ -193,7 +193,7 @@ Public Class frmMain
         Try
             ' Any result other than OK adds nothing.
             If frmInput.ShowDialog = DialogResult.OK Then
-                arycP = CType(frmInput.AllData, String())
+                arycP = frmInput.AllData
                 Dim iNewRow As Integer = Math.Max(C1FlexGrid1.Row, 1)
                 If C1FlexGrid1.Rows.Count > 1 Then
                     C1FlexGrid1.Rows.Insert(iNewRow)
@@ -471,7 +471,7 @@ Public Class frmMain
         frmInput.AllData = arycP
 
         If frmInput.ShowDialog() = DialogResult.OK Then
-            arycP = CType(frmInput.AllData, String())
+            arycP = frmInput.AllData
             If frmInput.IsTextChanged = False Then
                 Exit Sub
             End If
