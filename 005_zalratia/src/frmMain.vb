@@ -181,7 +181,7 @@ Public Class frmMain
         '第二步:在grid中当前行的下面添加一行
         '======================================
         Dim rowNew As DataRow
-        Dim lengthstr As Integer
+        Dim iGridCol As Integer
         ' Indexes 0..13 give 14 fields for table columns 0..13. Table column 14 is the GUID.
         Dim arycP(13) As String
         Dim frmInput As Frmnew = New Frmnew
@@ -205,18 +205,18 @@ Public Class frmMain
                     C1FlexGrid1.Row = 2
                     C1FlexGrid1.AllowAddNew = False
                 End If
-                ' Example: lengthstr = 1 writes grid column 1 and table column 0. Only String,
+                ' Example: iGridCol = 1 writes grid column 1 and table column 0. Only String,
                 ' Int32 and Double columns are copied, and any other type is left empty.
-                For lengthstr = 1 To arycP.Length
-                    If m_grdtbl.Columns(lengthstr - 1).DataType.Name = STR Then
-                        C1FlexGrid1.Rows(iNewRow).Item(lengthstr) = CString(arycP(lengthstr - 1), "")
-                        rowNew.Item(lengthstr - 1) = CString(arycP(lengthstr - 1), "")
-                    ElseIf m_grdtbl.Columns(lengthstr - 1).DataType.Name = iNT Then
-                        C1FlexGrid1.Rows(iNewRow).Item(lengthstr) = CInteger(arycP(lengthstr - 1), 0)
-                        rowNew.Item(lengthstr - 1) = CInteger(arycP(lengthstr - 1), 0)
-                    ElseIf m_grdtbl.Columns(lengthstr - 1).DataType Is GetType(Double) Then
-                        C1FlexGrid1.Rows(iNewRow).Item(lengthstr) = Val(arycP(lengthstr - 1))
-                        rowNew.Item(lengthstr - 1) = Val(arycP(lengthstr - 1))
+                For iGridCol = 1 To arycP.Length
+                    If m_grdtbl.Columns(iGridCol - 1).DataType.Name = STR Then
+                        C1FlexGrid1.Rows(iNewRow).Item(iGridCol) = CString(arycP(iGridCol - 1), "")
+                        rowNew.Item(iGridCol - 1) = CString(arycP(iGridCol - 1), "")
+                    ElseIf m_grdtbl.Columns(iGridCol - 1).DataType.Name = iNT Then
+                        C1FlexGrid1.Rows(iNewRow).Item(iGridCol) = CInteger(arycP(iGridCol - 1), 0)
+                        rowNew.Item(iGridCol - 1) = CInteger(arycP(iGridCol - 1), 0)
+                    ElseIf m_grdtbl.Columns(iGridCol - 1).DataType Is GetType(Double) Then
+                        C1FlexGrid1.Rows(iNewRow).Item(iGridCol) = Val(arycP(iGridCol - 1))
+                        rowNew.Item(iGridCol - 1) = Val(arycP(iGridCol - 1))
                     End If
                 Next
                 '添加编号列值
@@ -459,13 +459,13 @@ Public Class frmMain
     Private Sub EditRowInfo()
         Dim rowFind As DataRow
         Dim frmInput As Frmnew = New Frmnew
-        Dim lengthstr As Integer
+        Dim iGridCol As Integer
         Dim arycP(13) As String
         frmInput.Text = "编辑"
 
         ' Grid columns 1..14 are loaded into fields 0..13.
-        For lengthstr = 1 To arycP.Length
-            arycP(lengthstr - 1) = CStr(Me.C1FlexGrid1.Rows(Me.C1FlexGrid1.Row).Item(lengthstr))
+        For iGridCol = 1 To arycP.Length
+            arycP(iGridCol - 1) = CStr(Me.C1FlexGrid1.Rows(Me.C1FlexGrid1.Row).Item(iGridCol))
         Next
 
         frmInput.AllData = arycP
@@ -478,16 +478,16 @@ Public Class frmMain
 
             ' The row is located by the GUID key in hidden grid column 15.
             rowFind = m_grdtbl.Rows.Find(Me.C1FlexGrid1.Rows(Me.C1FlexGrid1.Row).Item(15))
-            For lengthstr = 1 To arycP.Length
-                If m_grdtbl.Columns(lengthstr - 1).DataType.Name = STR Then
-                    Me.C1FlexGrid1.Rows(Me.C1FlexGrid1.Row).Item(lengthstr) = CString(arycP(lengthstr - 1), "")
-                    rowFind.Item(lengthstr - 1) = CString(arycP(lengthstr - 1), "")
-                ElseIf m_grdtbl.Columns(lengthstr - 1).DataType.Name = iNT Then
-                    Me.C1FlexGrid1.Rows(Me.C1FlexGrid1.Row).Item(lengthstr) = CInteger(arycP(lengthstr - 1), 0)
-                    rowFind.Item(lengthstr - 1) = CString(arycP(lengthstr - 1), "")
-                ElseIf m_grdtbl.Columns(lengthstr - 1).DataType Is GetType(Double) Then
-                    Me.C1FlexGrid1.Rows(Me.C1FlexGrid1.Row).Item(lengthstr) = Val(arycP(lengthstr - 1))
-                    rowFind.Item(lengthstr - 1) = Val(arycP(lengthstr - 1))
+            For iGridCol = 1 To arycP.Length
+                If m_grdtbl.Columns(iGridCol - 1).DataType.Name = STR Then
+                    Me.C1FlexGrid1.Rows(Me.C1FlexGrid1.Row).Item(iGridCol) = CString(arycP(iGridCol - 1), "")
+                    rowFind.Item(iGridCol - 1) = CString(arycP(iGridCol - 1), "")
+                ElseIf m_grdtbl.Columns(iGridCol - 1).DataType.Name = iNT Then
+                    Me.C1FlexGrid1.Rows(Me.C1FlexGrid1.Row).Item(iGridCol) = CInteger(arycP(iGridCol - 1), 0)
+                    rowFind.Item(iGridCol - 1) = CString(arycP(iGridCol - 1), "")
+                ElseIf m_grdtbl.Columns(iGridCol - 1).DataType Is GetType(Double) Then
+                    Me.C1FlexGrid1.Rows(Me.C1FlexGrid1.Row).Item(iGridCol) = Val(arycP(iGridCol - 1))
+                    rowFind.Item(iGridCol - 1) = Val(arycP(iGridCol - 1))
                 End If
             Next
         End If
