@@ -183,7 +183,7 @@ Public Class frmMain
         Dim rowNew As DataRow
         Dim iGridCol As Integer
         ' Indexes 0..13 give 14 fields for table columns 0..13. Table column 14 is the GUID.
-        Dim arycP(13) As String
+        Dim aryFields(13) As String
         Dim frmInput As Frmnew = New Frmnew
         Dim iAddDBIndex As Integer = 0
         Dim strTemp As String
@@ -193,7 +193,7 @@ Public Class frmMain
         Try
             ' Any result other than OK adds nothing.
             If frmInput.ShowDialog = DialogResult.OK Then
-                arycP = frmInput.AllData
+                aryFields = frmInput.AllData
                 Dim iNewRow As Integer = Math.Max(C1FlexGrid1.Row, 1)
                 If C1FlexGrid1.Rows.Count > 1 Then
                     C1FlexGrid1.Rows.Insert(iNewRow)
@@ -207,16 +207,16 @@ Public Class frmMain
                 End If
                 ' Example: iGridCol = 1 writes grid column 1 and table column 0. Only String,
                 ' Int32 and Double columns are copied, and any other type is left empty.
-                For iGridCol = 1 To arycP.Length
+                For iGridCol = 1 To aryFields.Length
                     If m_grdtbl.Columns(iGridCol - 1).DataType.Name = STR Then
-                        C1FlexGrid1.Rows(iNewRow).Item(iGridCol) = CString(arycP(iGridCol - 1), "")
-                        rowNew.Item(iGridCol - 1) = CString(arycP(iGridCol - 1), "")
+                        C1FlexGrid1.Rows(iNewRow).Item(iGridCol) = CString(aryFields(iGridCol - 1), "")
+                        rowNew.Item(iGridCol - 1) = CString(aryFields(iGridCol - 1), "")
                     ElseIf m_grdtbl.Columns(iGridCol - 1).DataType.Name = iNT Then
-                        C1FlexGrid1.Rows(iNewRow).Item(iGridCol) = CInteger(arycP(iGridCol - 1), 0)
-                        rowNew.Item(iGridCol - 1) = CInteger(arycP(iGridCol - 1), 0)
+                        C1FlexGrid1.Rows(iNewRow).Item(iGridCol) = CInteger(aryFields(iGridCol - 1), 0)
+                        rowNew.Item(iGridCol - 1) = CInteger(aryFields(iGridCol - 1), 0)
                     ElseIf m_grdtbl.Columns(iGridCol - 1).DataType Is GetType(Double) Then
-                        C1FlexGrid1.Rows(iNewRow).Item(iGridCol) = Val(arycP(iGridCol - 1))
-                        rowNew.Item(iGridCol - 1) = Val(arycP(iGridCol - 1))
+                        C1FlexGrid1.Rows(iNewRow).Item(iGridCol) = Val(aryFields(iGridCol - 1))
+                        rowNew.Item(iGridCol - 1) = Val(aryFields(iGridCol - 1))
                     End If
                 Next
                 '添加编号列值
@@ -460,34 +460,34 @@ Public Class frmMain
         Dim rowFind As DataRow
         Dim frmInput As Frmnew = New Frmnew
         Dim iGridCol As Integer
-        Dim arycP(13) As String
+        Dim aryFields(13) As String
         frmInput.Text = "编辑"
 
         ' Grid columns 1..14 are loaded into fields 0..13.
-        For iGridCol = 1 To arycP.Length
-            arycP(iGridCol - 1) = CStr(Me.C1FlexGrid1.Rows(Me.C1FlexGrid1.Row).Item(iGridCol))
+        For iGridCol = 1 To aryFields.Length
+            aryFields(iGridCol - 1) = CStr(Me.C1FlexGrid1.Rows(Me.C1FlexGrid1.Row).Item(iGridCol))
         Next
 
-        frmInput.AllData = arycP
+        frmInput.AllData = aryFields
 
         If frmInput.ShowDialog() = DialogResult.OK Then
-            arycP = frmInput.AllData
+            aryFields = frmInput.AllData
             If frmInput.IsTextChanged = False Then
                 Exit Sub
             End If
 
             ' The row is located by the GUID key in hidden grid column 15.
             rowFind = m_grdtbl.Rows.Find(Me.C1FlexGrid1.Rows(Me.C1FlexGrid1.Row).Item(15))
-            For iGridCol = 1 To arycP.Length
+            For iGridCol = 1 To aryFields.Length
                 If m_grdtbl.Columns(iGridCol - 1).DataType.Name = STR Then
-                    Me.C1FlexGrid1.Rows(Me.C1FlexGrid1.Row).Item(iGridCol) = CString(arycP(iGridCol - 1), "")
-                    rowFind.Item(iGridCol - 1) = CString(arycP(iGridCol - 1), "")
+                    Me.C1FlexGrid1.Rows(Me.C1FlexGrid1.Row).Item(iGridCol) = CString(aryFields(iGridCol - 1), "")
+                    rowFind.Item(iGridCol - 1) = CString(aryFields(iGridCol - 1), "")
                 ElseIf m_grdtbl.Columns(iGridCol - 1).DataType.Name = iNT Then
-                    Me.C1FlexGrid1.Rows(Me.C1FlexGrid1.Row).Item(iGridCol) = CInteger(arycP(iGridCol - 1), 0)
-                    rowFind.Item(iGridCol - 1) = CString(arycP(iGridCol - 1), "")
+                    Me.C1FlexGrid1.Rows(Me.C1FlexGrid1.Row).Item(iGridCol) = CInteger(aryFields(iGridCol - 1), 0)
+                    rowFind.Item(iGridCol - 1) = CString(aryFields(iGridCol - 1), "")
                 ElseIf m_grdtbl.Columns(iGridCol - 1).DataType Is GetType(Double) Then
-                    Me.C1FlexGrid1.Rows(Me.C1FlexGrid1.Row).Item(iGridCol) = Val(arycP(iGridCol - 1))
-                    rowFind.Item(iGridCol - 1) = Val(arycP(iGridCol - 1))
+                    Me.C1FlexGrid1.Rows(Me.C1FlexGrid1.Row).Item(iGridCol) = Val(aryFields(iGridCol - 1))
+                    rowFind.Item(iGridCol - 1) = Val(aryFields(iGridCol - 1))
                 End If
             Next
         End If
