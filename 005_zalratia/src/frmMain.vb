@@ -263,11 +263,11 @@ Public Class frmMain
         '第二步:按照指定的两个条件进行查找，用数据库的sql语句进行查询
         '=============================================================
         Dim strSql As String
-        Dim cmp As frmSearch
+        Dim dlgSearch As frmSearch
         Dim cls As clsAccessDB
         Dim strTemp As String
         Try
-            cmp = New frmSearch()
+            dlgSearch = New frmSearch()
             cls = New clsAccessDB
 
             ' The search clears m_grdtbl, so unsaved edits are offered for saving first. Answering
@@ -287,9 +287,9 @@ Public Class frmMain
             End If
 
             cls.DBName = strDeviceInfo
-            If cmp.ShowDialog(C1FlexGrid1) = Windows.Forms.DialogResult.OK Then
+            If dlgSearch.ShowDialog(C1FlexGrid1) = Windows.Forms.DialogResult.OK Then
 
-                strSql = cmp.ExecSQLCMD
+                strSql = dlgSearch.ExecSQLCMD
 
                 If strSql <> "" Then
 
