@@ -103,7 +103,7 @@ Public Class frmMain
         Call SetColData(C1FlexGrid1, 15, FLEX_GUID, 80, CELL_TEXTSTRING, "", "", False, False, False)
 
         '读取数据库中表
-        Call submain(m_grdtbl)
+        Call LoadRecords(m_grdtbl)
         '显示数据
         ShowRecords(m_grdtbl)
 
@@ -373,7 +373,7 @@ Public Class frmMain
     ''' Loads every record into a new table and hands it back through ByRef. Returns 1 if the read
     ''' fails and 0 if it succeeds.
     ''' </summary>
-    Private Function submain(ByRef dtflxtbl As DataTable) As Integer
+    Private Function LoadRecords(ByRef dtflxtbl As DataTable) As Integer
 
         '第一步:读取数据库中表
         '============================
@@ -520,7 +520,7 @@ Public Class frmMain
     Private Sub ReLoad()
         Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
 
-        Call submain(m_grdtbl)
+        Call LoadRecords(m_grdtbl)
         '显示数据
         ShowRecords(m_grdtbl)
 
