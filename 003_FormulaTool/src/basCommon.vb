@@ -184,18 +184,17 @@ Module basCommon
     End Function
 
     ''' <summary>
-    ''' m_strDR is a "|"-separated list matched by index to m_DRGuid. The first case-sensitive match
+    ''' strDR is a "|"-separated list matched by index to DRGuid. The first case-sensitive match
     ''' wins, and no match returns the default Guid.
     ''' </summary>
-    Public Function GetDirectoryID(ByVal strDirectory As String, ByVal m_strDR As String, ByVal m_DRGuid() As Guid) As Guid
-        Dim strDR As String = m_strDR
+    Public Function GetDirectoryID(ByVal strDirectory As String, ByVal strDR As String, ByVal DRGuid() As Guid) As Guid
         Dim guidRet As Guid
         Dim i As Integer
         Dim strItems() As String
         strItems = strDR.Split(New Char() {"|"c})
         For i = 0 To strItems.Length - 1
             If strDirectory = strItems(i) Then
-                Return m_DRGuid(i)
+                Return DRGuid(i)
             End If
         Next
         Return guidRet
