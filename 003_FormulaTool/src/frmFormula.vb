@@ -1163,12 +1163,12 @@ err:
 
 #Region "SavetoDataBase"
     Private Sub SaveToDataBase()
-        Dim oConn As New clsAccessDB
+        Dim oDB As New clsAccessDB
 
-        oConn.DBName = Directory.GetCurrentDirectory + "\Formula.mdb"
+        oDB.DBName = Directory.GetCurrentDirectory + "\Formula.mdb"
         ' Changes are committed only when SetData returns 0. Otherwise they stay pending, and
         ' closing asks again.
-        If oConn.SetData(m_dsFormula) = 0 Then
+        If oDB.SetData(m_dsFormula) = 0 Then
             m_dsFormula.AcceptChanges()
         End If
     End Sub
