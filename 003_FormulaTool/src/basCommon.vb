@@ -27,12 +27,12 @@ Module basCommon
     ''' Returns DBNull both for DBNull input and for input CDate cannot convert, so the result can
     ''' go straight into a data column.
     ''' </summary>
-    Public Function CDateTime(ByVal objNumber As Object) As Object
+    Public Function CDateTime(ByVal objDate As Object) As Object
         Try
-            If IsDBNull(objNumber) Then
+            If IsDBNull(objDate) Then
                 Return DBNull.Value
             End If
-            Return CDate(objNumber)
+            Return CDate(objDate)
         Catch ex As Exception
             Return DBNull.Value
         End Try
