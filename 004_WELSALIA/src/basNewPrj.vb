@@ -25,7 +25,7 @@ Module basNewPrj
 		' of these table names.
 		Dim cColumn As System.Data.DataColumn
 		Dim rowNew As System.Data.DataRow
-        Dim strNewGuid As Guid
+        Dim guidPIUID As Guid
 		Dim tbAdd As DataTable
 		
 		'----------------------------------------------------
@@ -158,15 +158,15 @@ Module basNewPrj
 
         '向两基本表插入记录
         rowNew = dsNew.Tables("INF_ProjectInf").NewRow()
-        strNewGuid = System.Guid.NewGuid()
-        rowNew("PIUID") = strNewGuid
+        guidPIUID = System.Guid.NewGuid()
+        rowNew("PIUID") = guidPIUID
         rowNew("PISubjectNo") = strPrjNo
         dsNew.Tables("INF_ProjectInf").Rows.Add(rowNew)
         rowNew = Nothing
 
         rowNew = dsNew.Tables("INF_AssetFirmInf").NewRow()
         ' Using the same GUID as the project row links the two tables one to one.
-        rowNew("PIUID") = strNewGuid
+        rowNew("PIUID") = guidPIUID
         dsNew.Tables("INF_AssetFirmInf").Rows.Add(rowNew)
         rowNew = Nothing
 
@@ -191,7 +191,7 @@ Module basNewPrj
         Dim vTable As DataView
         Dim ForeignKeyConstraint As System.Data.ForeignKeyConstraint
         Dim nMaxLen As Integer
-        Dim strTBUID As System.Guid
+        Dim guidTBUID As System.Guid
 
         ' Each TableInf row becomes a data table named by its trimmed TBUName. If a name is used
         ' twice, or matches a table already in dsPrj or one added further down such as
@@ -205,11 +205,11 @@ Module basNewPrj
 
 
             '获取表信息
-            strTBUID = CType(rowFind.Item("TBUID"), System.Guid)
+            guidTBUID = CType(rowFind.Item("TBUID"), System.Guid)
 
             '获取字段信息 
             vTable = New DataView(dsPrj.Tables("FieldInf"))
-            vTable.RowFilter = "TBUID='" & strTBUID.ToString & "'"
+            vTable.RowFilter = "TBUID='" & guidTBUID.ToString & "'"
             ' Sorting by FDDisplayNo makes the column order follow the display order.
             vTable.Sort = "FDDisplayNo"
             For Each rowvTable In vTable
