@@ -1036,8 +1036,8 @@ Module basNewPrj
         Dim rowCOS() As DataRow
 
         Dim vTbCS As DataView
-        Dim mmm As Integer
-        Dim nn As Integer
+        Dim intRowNo As Integer
+        Dim intMaxRowNo As Integer
 
         '获取第一行行号
         rowCOS = dtEditDataTable.Select("", "COSRowNo DESC")
@@ -1050,15 +1050,15 @@ Module basNewPrj
         ' After the descending sort, the first row holds the highest COSRowNo.
         If rowCOS.Length > 0 Then
             vTbCS = New DataView(dtEditDataTable)
-            nn = CInteger(rowCOS(0).Item("COSRowNo"), 0)
+            intMaxRowNo = CInteger(rowCOS(0).Item("COSRowNo"), 0)
             ' Gaps below the highest number get blank rows: if rows 2 and 5 exist, rows 1, 3 and 4
             ' are added. Numbers of zero or less are never added, and an empty table gets nothing.
-            For mmm = 1 To nn - 1
-                vTbCS.RowFilter = "COSRowNo=" & mmm
+            For intRowNo = 1 To intMaxRowNo - 1
+                vTbCS.RowFilter = "COSRowNo=" & intRowNo
                 If vTbCS.Count = 0 Then
                     rowData = dtEditDataTable.NewRow
                     rowData.Item("COSRowID") = System.Guid.NewGuid()
-                    rowData.Item("COSRowNo") = mmm
+                    rowData.Item("COSRowNo") = intRowNo
                     dtEditDataTable.Rows.Add(rowData)
                     rowData = Nothing
                 End If
