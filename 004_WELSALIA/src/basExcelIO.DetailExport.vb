@@ -41,9 +41,9 @@ Partial Module basExcelIO
         Dim iTmp As Integer
         Dim lngRow As Long
         '
-        Dim sngProcStep As Date
-        Dim lngSicount2 As Date
-        Dim lngTotalStep As Date
+        Dim timeStart As Date
+        Dim timeStep As Date
+        Dim timeNext As Date
         Dim sngSubStep As Single
         Dim iSubStep As Integer
         Dim iLeft, iTop As Integer
@@ -69,7 +69,7 @@ Partial Module basExcelIO
         ' *************************************************************
         ' ***  验证Excel 文件是否存在..
         Try
-            Call MyDebugTime(0, sngProcStep, lngTotalStep, lngSicount2, "开始")
+            Call MyDebugTime(0, timeStart, timeNext, timeStep, "开始")
             If System.IO.File.Exists(strXlSFileName) Then
                 ' 开始着手设定所读入的环境系统资源..
                 ' ************************************************************************
@@ -244,13 +244,13 @@ Partial Module basExcelIO
                         End If
 
                         .Rows(1 & ":" & 2).Hidden = True
-                        Call MyDebugTime(1, sngProcStep, lngTotalStep, lngSicount2, "隐藏列开始")
+                        Call MyDebugTime(1, timeStart, timeNext, timeStep, "隐藏列开始")
 
                         ' These are the metadata rows. They stay locked even when type 2 unlocks
                         ' whole columns.
                         .Range(ChangCell(1, 1), ChangCell(2, iRowStart)).Locked = True
 
-                        Call MyDebugTime(1, sngProcStep, lngTotalStep, lngSicount2, "隐藏列")
+                        Call MyDebugTime(1, timeStart, timeNext, timeStep, "隐藏列")
                         iTop = 3 : iLeft = 1
                         With .Range(ChangCell(iTop, iLeft))
                             .Value = strTableDescribe '
@@ -462,7 +462,7 @@ Partial Module basExcelIO
                                 ' The progress bar is refreshed every 10 rows and runs from 15 to
                                 ' 85. For example, at row 40 of 80 it shows 15 + 35 = 50.
                                 If (iTop - 7) Mod 10 = 0 Then
-                                    Call MyDebugTime(1, sngProcStep, lngTotalStep, lngSicount2, " (" & iTop & ")行 写数据")
+                                    Call MyDebugTime(1, timeStart, timeNext, timeStep, " (" & iTop & ")行 写数据")
                                     cpAllProcess.ConvertTitle = String.Format("正在转换 ......" & vbCrLf & "({1}/{2}) {0} 数据转换 ({3}/{4})", strTableName, _
                                                                 iTables + 1, cllExportTBList.Count, iTop - 7, dvT.Count)
                                     cpAllProcess.ConvertSubPercent = 15 + ((iTop - 7) * 70 / dvT.Count)
@@ -529,7 +529,7 @@ Partial Module basExcelIO
                             ' data.
                             iRowCount = .UsedRange.Rows.Count
                         End If
-                        Call MyDebugTime(1, sngProcStep, lngTotalStep, lngSicount2, "最终 sheet格式设置")
+                        Call MyDebugTime(1, timeStart, timeNext, timeStep, "最终 sheet格式设置")
 
                         Select Case strTableName
                             Case "表1"
@@ -591,7 +591,7 @@ Partial Module basExcelIO
                             End If
                         End With
 
-                        Call MyDebugTime(1, sngProcStep, lngTotalStep, lngSicount2, "画预定义 表格线")
+                        Call MyDebugTime(1, timeStart, timeNext, timeStep, "画预定义 表格线")
                         If strTableName = "表2" Then
                             Dim strTemplate, strTemp As String
                             Dim iRow, iLeft2, iRight As Integer
@@ -653,18 +653,18 @@ Partial Module basExcelIO
                             .Range(ChangCell(iRow + 2 + 2, iRight)).Value = "共 2 页 第 2 页"
 
                         End If
-                        Call MyDebugTime(1, sngProcStep, lngTotalStep, lngSicount2, "Page 设置")
+                        Call MyDebugTime(1, timeStart, timeNext, timeStep, "Page 设置")
                         ' 6.----
                         cpAllProcess.ConvertTitle = String.Format("正在转换 ......" & vbCrLf & "({1}/{2}) {0} 结束转换", strTableName, iTables + 1, cllExportTBList.Count)
                         cpAllProcess.ConvertSubPercent = 100
 
-                        Call MyDebugTime(1, sngProcStep, lngTotalStep, lngSicount2, "工作表保护 End")
+                        Call MyDebugTime(1, timeStart, timeNext, timeStep, "工作表保护 End")
                     End With
                     ' 释放一下内存.. 
                     strFoot = ""
                     strLR = ""
                     dvTemp.Dispose() : dvTemp = Nothing
-                    Call MyDebugTime(-1, sngProcStep, lngTotalStep, lngSicount2, "添加明细表,结束 ---(" & strTableName & ")")
+                    Call MyDebugTime(-1, timeStart, timeNext, timeStep, "添加明细表,结束 ---(" & strTableName & ")")
                 Next
                 cpAllProcess.ConvertTitle = String.Format("正在保存 Excel 文件 ......" & vbCrLf & "'{0}'", strXlSFileName)
                 cpAllProcess.ConvertPercent = iTables + 1
@@ -675,7 +675,7 @@ Partial Module basExcelIO
                 cpAllProcess.ConvertPercent = iTables + 2
                 cpAllProcess.ConvertSubPercent = 100
 
-                Call MyDebugTime(-2, sngProcStep, lngTotalStep, lngSicount2, "结束 导出完成 End ***")
+                Call MyDebugTime(-2, timeStart, timeNext, timeStep, "结束 导出完成 End ***")
 
                 ' Return codes are 0 for success, 1 when the template file does not exist, and -1
                 ' for any error.

@@ -26,7 +26,7 @@ Partial Module basExcelIO
         Dim strLetter As String = "ABCDEFGHIJKLMNOPQRSTUVWXYZ"
 
         '0 调试时间
-        Dim dtTemp1 As DateTime, dtTemp2 As DateTime, dtTemp3 As DateTime
+        Dim timeNext As DateTime, timeStart As DateTime, timeStep As DateTime
 
         Dim drReceipts_Inf() As DataRow, drReceipts_Inf1 As DataRow
         Dim drReceipts_RowInf() As DataRow, drReceipts_RowInf1 As DataRow
@@ -91,7 +91,7 @@ Partial Module basExcelIO
 
         Try
 
-            MyDebugTime(0, dtTemp2, dtTemp1, dtTemp3, "开始")
+            MyDebugTime(0, timeStart, timeNext, timeStep, "开始")
 
             If File.Exists(strXlSFileName) Then
 
@@ -235,12 +235,12 @@ Partial Module basExcelIO
                         '5 隐藏科目 和 行类型 行
                         .Rows(1 & ":" & 2).Hidden = True
 
-                        MyDebugTime(1, dtTemp2, dtTemp1, dtTemp3, "隐藏列开始")
+                        MyDebugTime(1, timeStart, timeNext, timeStep, "隐藏列开始")
 
                         ' Locked flags take effect only once the sheet is protected at the end.
                         .Range(ChangCell(1, 1), ChangCell(2, intColUBound)).Locked = True
 
-                        MyDebugTime(1, dtTemp2, dtTemp1, dtTemp3, "隐藏列")
+                        MyDebugTime(1, timeStart, timeNext, timeStep, "隐藏列")
 
                         '*****1 标题表头-----------------------------------------------------------------
                         intPos = 3
@@ -473,7 +473,7 @@ Partial Module basExcelIO
                                 ' 85. For example, 50 of 100 rows gives 15+50*70/100 = 50.
                                 If (intPos - 7) Mod XLSROWSPACE = 0 Then '当行数被XLSROWSPACE除尽后，显示
 
-                                    MyDebugTime(1, dtTemp2, dtTemp1, dtTemp3, " (" & intPos & ")行 写数据")
+                                    MyDebugTime(1, timeStart, timeNext, timeStep, " (" & intPos & ")行 写数据")
 
                                     frmCP.ConvertTitle = String.Format("正在转换 ......" + vbCrLf + "({1}/{2}) {0} 数据转换 ({3}/{4})", strTableName, H + 1, cllExportTBList.Count _
                                                                        , intPos - 7, drReceipts_RowInf.Length)
@@ -751,7 +751,7 @@ Partial Module basExcelIO
 
                         End If
 
-                        MyDebugTime(1, dtTemp2, dtTemp1, dtTemp3, "最终 sheet格式设置")
+                        MyDebugTime(1, timeStart, timeNext, timeStep, "最终 sheet格式设置")
 
                         '画线 8
                         intPos = 8
@@ -770,8 +770,8 @@ Partial Module basExcelIO
 
                         End With
 
-                        MyDebugTime(1, dtTemp2, dtTemp1, dtTemp3, "画预定义 表格线")
-                        MyDebugTime(1, dtTemp2, dtTemp1, dtTemp3, "Page 设置")
+                        MyDebugTime(1, timeStart, timeNext, timeStep, "画预定义 表格线")
+                        MyDebugTime(1, timeStart, timeNext, timeStep, "Page 设置")
 
                         '0 填充百分比进度
                         frmCP.ConvertTitle = String.Format("正在转换 ......" + vbCrLf + "({1}/{2}) {0} 结束转换", strTableName, H + 1, cllExportTBList.Count)
@@ -780,11 +780,11 @@ Partial Module basExcelIO
                         ' Protection last, so that all the writes and Locked settings above are
                         ' already applied.
                         .Protect()
-                        MyDebugTime(1, dtTemp2, dtTemp1, dtTemp3, "工作表保护 End")
+                        MyDebugTime(1, timeStart, timeNext, timeStep, "工作表保护 End")
 
                     End With
 
-                    MyDebugTime(-1, dtTemp2, dtTemp1, dtTemp3, "添加明细表,结束 ---(" + strTableName + ")")
+                    MyDebugTime(-1, timeStart, timeNext, timeStep, "添加明细表,结束 ---(" + strTableName + ")")
 
                 Next 'tableName
 
@@ -805,7 +805,7 @@ Partial Module basExcelIO
                 frmCP.ConvertPercent = H + 2
                 frmCP.ConvertSubPercent = 100
 
-                MyDebugTime(-2, dtTemp2, dtTemp1, dtTemp3, "结束 导出完成 End ***")
+                MyDebugTime(-2, timeStart, timeNext, timeStep, "结束 导出完成 End ***")
 
                 Return 0
             Else
