@@ -57,7 +57,7 @@ Partial Module basExcelIO
         Dim strTemp1 As String
         Dim strTemp2 As String
         Dim strYMD As String
-        Dim strZLJFFH As Date
+        Dim dateBenchmark As Date
         Dim intMsgBoxResult As MsgBoxResult
 
         Try
@@ -366,14 +366,14 @@ Partial Module basExcelIO
                                         If intDisplayNo > 0 Then
                                             If dsImport.Tables(strTBName).Rows.Count > 0 Then
                                                 If Not IsDBNull(G_DataSet.Tables("INF_ProjectInf").Rows(0).Item("PIBenchmark")) Then
-                                                    strZLJFFH = CDate(G_DataSet.Tables("INF_ProjectInf").Rows(0).Item("PIBenchmark"))   '项目基期
+                                                    dateBenchmark = CDate(G_DataSet.Tables("INF_ProjectInf").Rows(0).Item("PIBenchmark"))   '项目基期
                                                     For Each objRow In dsImport.Tables(strTBName).Rows
                                                         ' Reading an item of a Deleted row throws, so
                                                         ' deleted rows must be skipped.
                                                         If objRow.RowState <> DataRowState.Deleted Then
                                                             If IsDBNull(objRow.Item(intDisplayNo + 1 - 1)) = False AndAlso Trim(CString(objRow.Item(intDisplayNo + 1 - 1), "")) <> "" Then  '价格项
                                                                 If objRow.Item(intDisplayNo + 1 - 1).GetType Is GetType(Date) Then  '日期型，要进行转换
-                                                                    objRow.Item(intDisplayNo + 1) = CalcZL(CDate(objRow.Item(intDisplayNo + 1 - 1)), strZLJFFH)
+                                                                    objRow.Item(intDisplayNo + 1) = CalcZL(CDate(objRow.Item(intDisplayNo + 1 - 1)), dateBenchmark)
                                                                 End If
                                                             Else
                                                                 objRow.Item(intDisplayNo + 1) = ""
