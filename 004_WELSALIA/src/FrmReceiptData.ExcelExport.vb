@@ -25,7 +25,7 @@ Partial Public Class FrmReceiptData
         '         -1 失败
         '-------------------------------------------------------------------------
         Dim arr_ps As System.Collections.ArrayList
-        Dim Line_Num As Integer
+        Dim intXLSProcID As Integer
         Dim XLSApp As Object
         Dim XLSBook As Object
         Dim XLSSheet As Object
@@ -70,7 +70,7 @@ Partial Public Class FrmReceiptData
                 .SheetsInNewWorkbook = 1
             End With
             '----------------------------------------------------------------------------------------
-            Line_Num = GetNewXLSProcessID(arr_ps)
+            intXLSProcID = GetNewXLSProcessID(arr_ps)
             XLSBook = CType(XLSApp.Workbooks.Add, Excel.Workbook)
             '根据字体名称更改字体大小------------20041117-----------------
             If Not (XLSBook.Styles("常规") Is Nothing) Then
@@ -363,8 +363,8 @@ Partial Public Class FrmReceiptData
 
             ' A value of 0 means no new Excel process was identified. Otherwise that process is
             ' killed even after Quit.
-            If Line_Num <> 0 Then
-                Call KillNewXLSProcById(Line_Num)
+            If intXLSProcID <> 0 Then
+                Call KillNewXLSProcById(intXLSProcID)
             End If
             If Not arr_ps Is Nothing Then arr_ps = Nothing
             ' Forces collection so any leftover COM wrappers let go of Excel.

@@ -71,8 +71,8 @@ Partial Module basExcelIO
         Dim RSUid As Guid
         Dim RSStruct As Integer
 
-        Dim strXLProcID As ArrayList
-        Dim intThNo As Integer                          '导出明细表线程序号 XLS
+        Dim aryXLSProc As ArrayList
+        Dim intXLSProcID As Integer                     '导出明细表线程序号 XLS
         Dim xlsapp As Excel.Application = Nothing
         Dim BookXls As Excel.Workbook = Nothing
         Dim SheetXls As Excel.Worksheet = Nothing
@@ -98,10 +98,10 @@ Partial Module basExcelIO
                 lngStart = Now.TimeOfDay.Ticks
 
                 '同时打开多个excel文件时避免将原excel进程误杀
-                strXLProcID = New ArrayList
+                aryXLSProc = New ArrayList
                 ' The process list must be taken before Excel starts, so that GetNewXLSProcessID
                 ' can tell the new process apart from Excel instances already open.
-                Call GetXLSProcInSystem(strXLProcID)
+                Call GetXLSProcInSystem(aryXLSProc)
 
                 xlsapp = New Excel.ApplicationClass()
 
@@ -111,7 +111,7 @@ Partial Module basExcelIO
                 xlsapp.ScreenUpdating = False
 
                 '获取新开进程号
-                intThNo = GetNewXLSProcessID(strXLProcID)
+                intXLSProcID = GetNewXLSProcessID(aryXLSProc)
 
                 If xlsapp Is Nothing Then
                 End If
@@ -849,10 +849,10 @@ Partial Module basExcelIO
 
             ' Ends only the Excel process started here, in case Quit leaves it running. 0 means
             ' none was found.
-            If intThNo <> 0 Then
-                Call KillNewXLSProcById(intThNo)
+            If intXLSProcID <> 0 Then
+                Call KillNewXLSProcById(intXLSProcID)
             End If
-            If Not strXLProcID Is Nothing Then strXLProcID = Nothing
+            If Not aryXLSProc Is Nothing Then aryXLSProc = Nothing
 
             GC.Collect()
         End Try
