@@ -33,7 +33,7 @@ Partial Public Class FrmReceiptData
         Dim I, J, K, nCols As Integer
         Dim lTcik As Long
         Dim strFormat As String
-        Dim strTmp As System.Array
+        Dim arrCellValues As System.Array
         Dim arrLengths() As Integer
         Dim arrLowerBounds() As Integer
         Dim arrTotalLengths() As Integer
@@ -266,23 +266,23 @@ Partial Public Class FrmReceiptData
             If nDataRow > 0 AndAlso nCols > 0 Then
                 arrLengths = New Integer() {nDataRow, nCols}
                 arrLowerBounds = New Integer() {1, 1}
-                strTmp = Nothing
-                strTmp = System.Array.CreateInstance(GetType(Object), arrLengths, arrLowerBounds)
+                arrCellValues = Nothing
+                arrCellValues = System.Array.CreateInstance(GetType(Object), arrLengths, arrLowerBounds)
                 For K = 1 To nDataRow
-                    strTmp.SetValue(K, K, 1)
+                    arrCellValues.SetValue(K, K, 1)
                     If m_intTblType = 2 Then
                         For J = 2 To cfgTableData.Cols.Count - 2
-                            If Not cfgTableData(K, J) Is Nothing Then strTmp.SetValue(cfgTableData(K, J), K, J)
+                            If Not cfgTableData(K, J) Is Nothing Then arrCellValues.SetValue(cfgTableData(K, J), K, J)
                         Next J
                     Else
                         For J = 2 To cfgTableData.Cols.Count - 1
-                            If Not cfgTableData(K, J) Is Nothing Then strTmp.SetValue(cfgTableData(K, J), K, J)
+                            If Not cfgTableData(K, J) Is Nothing Then arrCellValues.SetValue(cfgTableData(K, J), K, J)
                         Next J
                     End If
                 Next K
 
-                XLSSheet.Range(ChangCell(8, 1) & ":" & ChangCell(nDataRow + 7, nCols)).Value = strTmp
-                strTmp = Nothing
+                XLSSheet.Range(ChangCell(8, 1) & ":" & ChangCell(nDataRow + 7, nCols)).Value = arrCellValues
+                arrCellValues = Nothing
 
                 If m_intTblType = 1 Then
                     ' Total rows follow the data rows directly, and their numbering continues from
@@ -290,17 +290,17 @@ Partial Public Class FrmReceiptData
                     ' throws.
                     arrTotalLengths = New Integer() {cfgDataTotal.Rows.Count, nCols}
                     arrTotalLowerBounds = New Integer() {1, 1}
-                    strTmp = System.Array.CreateInstance(GetType(Object), arrTotalLengths, arrTotalLowerBounds)
+                    arrCellValues = System.Array.CreateInstance(GetType(Object), arrTotalLengths, arrTotalLowerBounds)
                     For K = 1 To cfgDataTotal.Rows.Count
-                        strTmp.SetValue(nDataRow + K, K, 1)
+                        arrCellValues.SetValue(nDataRow + K, K, 1)
                         For J = 2 To cfgDataTotal.Cols.Count - 1
                             If Not cfgDataTotal(K - 1, J) Is Nothing Then
-                                strTmp.SetValue(cfgDataTotal(K - 1, J), K, J)
+                                arrCellValues.SetValue(cfgDataTotal(K - 1, J), K, J)
                             End If
                         Next J
                     Next K
-                    XLSSheet.range(ChangCell(nDataRow + 7 + 1, 1) & ":" & ChangCell(nDataRow + 7 + cfgDataTotal.Rows.Count, nCols)).value = strTmp
-                    strTmp = Nothing
+                    XLSSheet.range(ChangCell(nDataRow + 7 + 1, 1) & ":" & ChangCell(nDataRow + 7 + cfgDataTotal.Rows.Count, nCols)).value = arrCellValues
+                    arrCellValues = Nothing
                     ' nDataRow now counts the total rows too, so the borders cover them.
                     nDataRow = nDataRow + cfgDataTotal.Rows.Count
                 End If
