@@ -290,7 +290,7 @@ Module basCommon
     ''' </summary>
     Public Function ChangeFormulaToShow(ByRef strFormula As String, ByVal strTBUID As String) As Integer
         Dim eval As New ExpressionParser.Expression.ExpressionParser '计算式解析
-        Dim avAyy As ArrayList
+        Dim alstVariables As ArrayList
         Dim i As Integer, l As Integer, m As Integer, n As Integer
         Dim r As DataRow, r1 As DataRow, rowCurTB As DataRow, rowRow As DataRow
         Dim strShow As String
@@ -302,10 +302,10 @@ Module basCommon
             ChangeFormulaToShow = 0
             n = -1
             If Left(RTrim(strFormula), 1) = "=" Then
-                avAyy = eval.GetVariables(strFormula)
-                If avAyy Is Nothing Then Exit Function
-                For i = 0 To avAyy.Count - 1
-                    strVar = avAyy(i)
+                alstVariables = eval.GetVariables(strFormula)
+                If alstVariables Is Nothing Then Exit Function
+                For i = 0 To alstVariables.Count - 1
+                    strVar = alstVariables(i)
                     m = strVar.IndexOf("!")
                     If m > 0 Then
                         strKey = Left(strVar, m)
@@ -375,7 +375,7 @@ Module basCommon
     Public Function ChangeFormulaToShow_Income(ByRef strFormula As String, ByVal strTBUID As String, ByVal intCol As Integer, ByVal intEndRow As Integer, ByVal arrRowID As ArrayList, ByVal cllExportTBList As ArrayList, ByVal intRowsPerPage As Integer, Optional ByVal intNum As Integer = 0) As Integer
 
         Dim eval As New ExpressionParser.Expression.ExpressionParser '计算式解析
-        Dim avAyy As ArrayList
+        Dim alstVariables As ArrayList
         Dim i As Integer, l As Integer, m As Integer, n As Integer
         Dim r As DataRow, r1 As DataRow, rowCurTB As DataRow, rowRow As DataRow
         Dim strShow As String
@@ -393,10 +393,10 @@ Module basCommon
             ChangeFormulaToShow_Income = 0
             n = -1
             If Left(RTrim(strFormula), 1) = "=" Then
-                avAyy = eval.GetVariables(strFormula)
-                If avAyy Is Nothing Then Exit Function
-                For i = 0 To avAyy.Count - 1
-                    strVar = avAyy(i)
+                alstVariables = eval.GetVariables(strFormula)
+                If alstVariables Is Nothing Then Exit Function
+                For i = 0 To alstVariables.Count - 1
+                    strVar = alstVariables(i)
                     strShow = ""
                     m = strVar.IndexOf("!")
                     If m > 0 Then

@@ -441,7 +441,7 @@ Partial Friend Module basExcelIO
         Dim tmpTrueDataRow As DataRow
         Dim result As Double = 0.0#
         Dim tmpParameters As ArrayList
-        Dim strVar As ArrayList
+        Dim alstVariables As ArrayList
         Dim intPos As Integer
         Dim intLocationRowNo, intLocationColNo As Integer
         Dim tmpStr As String
@@ -451,13 +451,13 @@ Partial Friend Module basExcelIO
 
         Try
             result = 0
-            strVar = New ArrayList
+            alstVariables = New ArrayList
             tmpParameters = New ArrayList
             If strFormula.StartsWith("=") Then
-                strVar = exp.GetVariables(strFormula)
-                If Not strVar Is Nothing Then
-                    For intPos = 0 To strVar.Count - 1
-                        tmpStr = CStr(strVar.Item(intPos))
+                alstVariables = exp.GetVariables(strFormula)
+                If Not alstVariables Is Nothing Then
+                    For intPos = 0 To alstVariables.Count - 1
+                        tmpStr = CStr(alstVariables.Item(intPos))
                         ' A variable has the form "<row GUID>!<column number>". A variable with no
                         ' "!", or with "!" first, adds no parameter.
                         intLocationRowNo = tmpStr.IndexOf("!")
@@ -522,7 +522,7 @@ Partial Friend Module basExcelIO
         Catch ex As Exception
             WriteDebugInformation("CalFormula 出错！", enumDebugInfo.DebugError)
         Finally
-            strVar = Nothing
+            alstVariables = Nothing
             tmpParameters = Nothing
         End Try
         Return result
