@@ -249,15 +249,15 @@ Module basCommon
     '获取Excel的列名称
     '通过转换得到显示列号
     Public Function GetExcelColDispChar(ByVal intColNum As Integer) As String
-        Dim strTemp As String = "ABCDEFGHIJKLMNOPQRSTUVWXYZ"
+        Dim strColLetters As String = "ABCDEFGHIJKLMNOPQRSTUVWXYZ"
         Dim intLeft As Integer
         Try
             GetExcelColDispChar = ""
             intLeft = intColNum - 1
             If intLeft > 25 Then
-                GetExcelColDispChar = strTemp(Fix(intLeft / 26) - 1) + strTemp(intLeft Mod 26)
+                GetExcelColDispChar = strColLetters(Fix(intLeft / 26) - 1) + strColLetters(intLeft Mod 26)
             Else
-                GetExcelColDispChar = strTemp(intLeft)
+                GetExcelColDispChar = strColLetters(intLeft)
             End If
         Catch ex As Exception
             GetExcelColDispChar = ""
@@ -383,7 +383,7 @@ Module basCommon
         Dim strVar As String
         Dim strTB As String
         Dim strKey As String
-        Dim strTmp As String = "ABCDEFGHIJKLMNOPQRSTUVWXYZ"
+        Dim strColLetters As String = "ABCDEFGHIJKLMNOPQRSTUVWXYZ"
         Dim i_row As Integer
         Dim i_col As Integer
         Dim i_RowNum As Integer
@@ -439,14 +439,14 @@ Module basCommon
                             ' or an empty Receipts_CS, throws and gives -1.
                             Select Case strRowInf
                                 Case CType(3, String)
-                                    strShow = "[" & strTmp(2) & i_row & "]"
+                                    strShow = "[" & strColLetters(2) & i_row & "]"
                                 Case CType(4, String) '前期
                                     If intNum > 0 Then
-                                        strShow = "[" & strTmp(intNum - 1) & i_row & "]"
+                                        strShow = "[" & strColLetters(intNum - 1) & i_row & "]"
                                     End If
                                 Case CType(5, String), CType(6, String)
                                     i_RowNum = CInteger(G_DataSet.Tables("Receipts_CS").Rows(0)("CSForecastYearCount"), 0)
-                                    strShow = "[" & strTmp(i_RowNum + intCol - 1) & i_row & "]"
+                                    strShow = "[" & strColLetters(i_RowNum + intCol - 1) & i_row & "]"
 
                             End Select
                         Else
@@ -473,14 +473,14 @@ Module basCommon
 
                                 Select Case strRowInf
                                     Case CType(3, String)
-                                        strShow += "[" & strTmp(2) & i_row & "]"
+                                        strShow += "[" & strColLetters(2) & i_row & "]"
                                     Case CType(4, String) '前期
                                         If intNum > 0 Then
-                                            strShow += "[" & strTmp(intNum - 1) & i_row & "]"
+                                            strShow += "[" & strColLetters(intNum - 1) & i_row & "]"
                                         End If
                                     Case CType(5, String), CType(6, String)
                                         i_RowNum = CInteger(G_DataSet.Tables("Receipts_CS").Rows(0)("CSForecastYearCount"), 0)
-                                        strShow += "[" & strTmp(i_RowNum + intCol - 1) & i_row & "]"
+                                        strShow += "[" & strColLetters(i_RowNum + intCol - 1) & i_row & "]"
 
                                 End Select
                             Else
@@ -498,14 +498,14 @@ Module basCommon
                                 Case CType(3, String)
                                     ' A range on the same sheet runs from row 8 to intEndRow, e.g.
                                     ' "[C8:C20]".
-                                    strShow = "[" & strTmp(2) & "8:" & strTmp(2) & intEndRow & "]"
+                                    strShow = "[" & strColLetters(2) & "8:" & strColLetters(2) & intEndRow & "]"
                                 Case CType(4, String) '前期
                                     If intNum > 0 Then
-                                        strShow = "[" & strTmp(intNum - 1) & "8:" & strTmp(intNum - 1) & intEndRow & "]"
+                                        strShow = "[" & strColLetters(intNum - 1) & "8:" & strColLetters(intNum - 1) & intEndRow & "]"
                                     End If
                                 Case CType(5, String), CType(6, String)
                                     i_RowNum = CInteger(G_DataSet.Tables("Receipts_CS").Rows(0)("CSForecastYearCount"), 0)
-                                    strShow = "[" & strTmp(i_RowNum + intCol - 1) & "8:" & strTmp(i_RowNum + intCol - 1) & intEndRow & "]"
+                                    strShow = "[" & strColLetters(i_RowNum + intCol - 1) & "8:" & strColLetters(i_RowNum + intCol - 1) & intEndRow & "]"
                             End Select
                         Else
                             rowCurTB = G_DataSet.Tables("Receipts_Inf").Rows.Find(r.Item("RSUID"))
@@ -523,14 +523,14 @@ Module basCommon
 
                                 Select Case strRowInf
                                     Case CType(3, String)
-                                        strShow += "[" & strTmp(2) & "8:" & strTmp(2) & i_row & "]"
+                                        strShow += "[" & strColLetters(2) & "8:" & strColLetters(2) & i_row & "]"
                                     Case CType(4, String) '前期
                                         If intNum > 0 Then
-                                            strShow += "[" & strTmp(intNum - 1) & "8:" & strTmp(intNum - 1) & i_row & "]"
+                                            strShow += "[" & strColLetters(intNum - 1) & "8:" & strColLetters(intNum - 1) & i_row & "]"
                                         End If
                                     Case CType(5, String), CType(6, String)
                                         i_RowNum = CInteger(G_DataSet.Tables("Receipts_CS").Rows(0)("CSForecastYearCount"), 0)
-                                        strShow += "[" & strTmp(i_RowNum + intCol - 1) & "8:" & strTmp(i_RowNum + intCol - 1) & i_row & "]"
+                                        strShow += "[" & strColLetters(i_RowNum + intCol - 1) & "8:" & strColLetters(i_RowNum + intCol - 1) & i_row & "]"
                                 End Select
                             Else
                                 ChangeFormulaToShow_Income = -1
@@ -560,7 +560,7 @@ Module basCommon
     ''' range ends at 701 ("ZZ"). An unknown field or a larger number gives "".
     ''' </summary>
     Public Function GetFormulaShowFD(ByVal strFDUID As String) As String
-        Dim strTmp As String = "ABCDEFGHIJKLMNOPQRSTUVWXYZ"
+        Dim strColLetters As String = "ABCDEFGHIJKLMNOPQRSTUVWXYZ"
         Dim intNum As Integer
         Dim rowField As DataRow
         Dim rowff As DataRowView
@@ -570,9 +570,9 @@ Module basCommon
             If rowField Is Nothing Then Exit Function
             intNum = CInteger(rowField.Item("FDDisplayNo"), 0)
             If intNum > 25 Then
-                GetFormulaShowFD = strTmp((Fix(intNum / 26) - 1)) + strTmp(intNum Mod 26)
+                GetFormulaShowFD = strColLetters((Fix(intNum / 26) - 1)) + strColLetters(intNum Mod 26)
             Else
-                GetFormulaShowFD = strTmp(intNum)
+                GetFormulaShowFD = strColLetters(intNum)
             End If
         Catch ex As Exception
             GetFormulaShowFD = ""
@@ -583,7 +583,7 @@ Module basCommon
     ''' Same mapping and limits as GetFormulaShowFD.
     ''' </summary>
     Public Function GetFormulaShowFD_Income(ByVal strFDUID As String) As String
-        Dim strTmp As String = "ABCDEFGHIJKLMNOPQRSTUVWXYZ"
+        Dim strColLetters As String = "ABCDEFGHIJKLMNOPQRSTUVWXYZ"
         Dim intNum As Integer
         Dim rowField As DataRow
         Dim rowff As DataRowView
@@ -593,9 +593,9 @@ Module basCommon
             If rowField Is Nothing Then Exit Function
             intNum = CInteger(rowField.Item("FDDisplayNo"), 0)
             If intNum > 25 Then
-                GetFormulaShowFD_Income = strTmp((Fix(intNum / 26) - 1)) + strTmp(intNum Mod 26)
+                GetFormulaShowFD_Income = strColLetters((Fix(intNum / 26) - 1)) + strColLetters(intNum Mod 26)
             Else
-                GetFormulaShowFD_Income = strTmp(intNum)
+                GetFormulaShowFD_Income = strColLetters(intNum)
             End If
         Catch ex As Exception
             GetFormulaShowFD_Income = ""
