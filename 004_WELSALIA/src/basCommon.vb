@@ -386,7 +386,7 @@ Module basCommon
         Dim strColLetters As String = "ABCDEFGHIJKLMNOPQRSTUVWXYZ"
         Dim i_row As Integer
         Dim i_col As Integer
-        Dim i_RowNum As Integer
+        Dim i_ForecastYearCount As Integer
         Dim drFixRow As DataRow()
 
         Try
@@ -445,8 +445,8 @@ Module basCommon
                                         strShow = "[" & strColLetters(intNum - 1) & i_row & "]"
                                     End If
                                 Case CType(5, String), CType(6, String)
-                                    i_RowNum = CInteger(G_DataSet.Tables("Receipts_CS").Rows(0)("CSForecastYearCount"), 0)
-                                    strShow = "[" & strColLetters(i_RowNum + intCol - 1) & i_row & "]"
+                                    i_ForecastYearCount = CInteger(G_DataSet.Tables("Receipts_CS").Rows(0)("CSForecastYearCount"), 0)
+                                    strShow = "[" & strColLetters(i_ForecastYearCount + intCol - 1) & i_row & "]"
 
                             End Select
                         Else
@@ -479,8 +479,8 @@ Module basCommon
                                             strShow += "[" & strColLetters(intNum - 1) & i_row & "]"
                                         End If
                                     Case CType(5, String), CType(6, String)
-                                        i_RowNum = CInteger(G_DataSet.Tables("Receipts_CS").Rows(0)("CSForecastYearCount"), 0)
-                                        strShow += "[" & strColLetters(i_RowNum + intCol - 1) & i_row & "]"
+                                        i_ForecastYearCount = CInteger(G_DataSet.Tables("Receipts_CS").Rows(0)("CSForecastYearCount"), 0)
+                                        strShow += "[" & strColLetters(i_ForecastYearCount + intCol - 1) & i_row & "]"
 
                                 End Select
                             Else
@@ -504,8 +504,8 @@ Module basCommon
                                         strShow = "[" & strColLetters(intNum - 1) & "8:" & strColLetters(intNum - 1) & intEndRow & "]"
                                     End If
                                 Case CType(5, String), CType(6, String)
-                                    i_RowNum = CInteger(G_DataSet.Tables("Receipts_CS").Rows(0)("CSForecastYearCount"), 0)
-                                    strShow = "[" & strColLetters(i_RowNum + intCol - 1) & "8:" & strColLetters(i_RowNum + intCol - 1) & intEndRow & "]"
+                                    i_ForecastYearCount = CInteger(G_DataSet.Tables("Receipts_CS").Rows(0)("CSForecastYearCount"), 0)
+                                    strShow = "[" & strColLetters(i_ForecastYearCount + intCol - 1) & "8:" & strColLetters(i_ForecastYearCount + intCol - 1) & intEndRow & "]"
                             End Select
                         Else
                             rowCurTB = G_DataSet.Tables("Receipts_Inf").Rows.Find(r.Item("RSUID"))
@@ -529,8 +529,8 @@ Module basCommon
                                             strShow += "[" & strColLetters(intNum - 1) & "8:" & strColLetters(intNum - 1) & i_row & "]"
                                         End If
                                     Case CType(5, String), CType(6, String)
-                                        i_RowNum = CInteger(G_DataSet.Tables("Receipts_CS").Rows(0)("CSForecastYearCount"), 0)
-                                        strShow += "[" & strColLetters(i_RowNum + intCol - 1) & "8:" & strColLetters(i_RowNum + intCol - 1) & i_row & "]"
+                                        i_ForecastYearCount = CInteger(G_DataSet.Tables("Receipts_CS").Rows(0)("CSForecastYearCount"), 0)
+                                        strShow += "[" & strColLetters(i_ForecastYearCount + intCol - 1) & "8:" & strColLetters(i_ForecastYearCount + intCol - 1) & i_row & "]"
                                 End Select
                             Else
                                 ChangeFormulaToShow_Income = -1
