@@ -34,7 +34,7 @@ Public Class clsRegistry
 	End Property
 
 	Public Function GetRegKeyInt32(ByVal rkPath As String, ByVal strItemName As String, ByRef intItemVal As Integer) As Integer
-		Dim intIndex As String, rkSection As String, regKey As RegistryKey, intDotPos As Integer
+		Dim strSubKey As String, rkSection As String, regKey As RegistryKey, intDotPos As Integer
 
 		ErrorMsg = ""
 		intItemVal = 0
@@ -42,21 +42,21 @@ Public Class clsRegistry
 			'获取rkPath向量中每一个元素的值
 			intDotPos = InStr(rkPath, "\")
 			rkSection = Mid(rkPath, 1, intDotPos - 1)
-			intIndex = Mid(rkPath, intDotPos + 1)
+			strSubKey = Mid(rkPath, intDotPos + 1)
 			If rkSection = HCC Then
-				regKey = Registry.CurrentConfig.OpenSubKey(intIndex)
+				regKey = Registry.CurrentConfig.OpenSubKey(strSubKey)
 			ElseIf rkSection = HCR Then
-				regKey = Registry.ClassesRoot.OpenSubKey(intIndex)
+				regKey = Registry.ClassesRoot.OpenSubKey(strSubKey)
 			ElseIf rkSection = HCU Then
-				regKey = Registry.CurrentUser.OpenSubKey(intIndex)
+				regKey = Registry.CurrentUser.OpenSubKey(strSubKey)
 			ElseIf rkSection = HDD Then
-				regKey = Registry.DynData.OpenSubKey(intIndex)
+				regKey = Registry.DynData.OpenSubKey(strSubKey)
 			ElseIf rkSection = HLM Then
-				regKey = Registry.LocalMachine.OpenSubKey(intIndex)
+				regKey = Registry.LocalMachine.OpenSubKey(strSubKey)
 			ElseIf rkSection = HPD Then
-				regKey = Registry.PerformanceData.OpenSubKey(intIndex)
+				regKey = Registry.PerformanceData.OpenSubKey(strSubKey)
 			ElseIf rkSection = HUS Then
-				regKey = Registry.Users.OpenSubKey(intIndex)
+				regKey = Registry.Users.OpenSubKey(strSubKey)
 			Else
 				ErrorMsg = USER_INFO_ROOTNOTMATCH
 				Return RET_FAILED_USERWARNING
@@ -84,7 +84,7 @@ Public Class clsRegistry
 	End Function
 
 	Public Function GetRegKeyString(ByVal rkPath As String, ByVal strItemName As String, ByRef strItemVal As String) As Integer
-		Dim intIndex As String, rkSection As String, regKey As RegistryKey, intDotPos As Integer
+		Dim strSubKey As String, rkSection As String, regKey As RegistryKey, intDotPos As Integer
 
 		ErrorMsg = ""
 		strItemVal = ""
@@ -92,21 +92,21 @@ Public Class clsRegistry
 			'获取rkPath向量中每一个元素的值
 			intDotPos = InStr(rkPath, "\")
 			rkSection = Mid(rkPath, 1, intDotPos - 1)
-			intIndex = Mid(rkPath, intDotPos + 1)
+			strSubKey = Mid(rkPath, intDotPos + 1)
 			If rkSection = HCC Then
-				regKey = Registry.CurrentConfig.OpenSubKey(intIndex)
+				regKey = Registry.CurrentConfig.OpenSubKey(strSubKey)
 			ElseIf rkSection = HCR Then
-				regKey = Registry.ClassesRoot.OpenSubKey(intIndex)
+				regKey = Registry.ClassesRoot.OpenSubKey(strSubKey)
 			ElseIf rkSection = HCU Then
-				regKey = Registry.CurrentUser.OpenSubKey(intIndex)
+				regKey = Registry.CurrentUser.OpenSubKey(strSubKey)
 			ElseIf rkSection = HDD Then
-				regKey = Registry.DynData.OpenSubKey(intIndex)
+				regKey = Registry.DynData.OpenSubKey(strSubKey)
 			ElseIf rkSection = HLM Then
-				regKey = Registry.LocalMachine.OpenSubKey(intIndex)
+				regKey = Registry.LocalMachine.OpenSubKey(strSubKey)
 			ElseIf rkSection = HPD Then
-				regKey = Registry.PerformanceData.OpenSubKey(intIndex)
+				regKey = Registry.PerformanceData.OpenSubKey(strSubKey)
 			ElseIf rkSection = HUS Then
-				regKey = Registry.Users.OpenSubKey(intIndex)
+				regKey = Registry.Users.OpenSubKey(strSubKey)
 			Else
 				ErrorMsg = USER_INFO_ROOTNOTMATCH
 				Return RET_FAILED_USERWARNING
@@ -138,48 +138,48 @@ Public Class clsRegistry
 	End Function
 
 	Public Function SetRegKeyInt32(ByVal rkPath As String, ByVal strItemName As String, ByVal intItemVal As Integer) As Integer
-		Dim intIndex As String, rkSection As String, regkey As RegistryKey, intDotPos As Integer
+		Dim strSubKey As String, rkSection As String, regkey As RegistryKey, intDotPos As Integer
 
 		ErrorMsg = ""
 		Try
 			'获取rkPath向量中每一个元素的值
 			intDotPos = InStr(rkPath, "\")
 			rkSection = Mid(rkPath, 1, intDotPos - 1)
-			intIndex = Mid(rkPath, intDotPos + 1)
+			strSubKey = Mid(rkPath, intDotPos + 1)
 			If rkSection = HCC Then
-				regkey = Registry.CurrentConfig.OpenSubKey(intIndex, True)
+				regkey = Registry.CurrentConfig.OpenSubKey(strSubKey, True)
 				If regkey Is Nothing Then
-					regkey = Registry.CurrentConfig.CreateSubKey(intIndex)
+					regkey = Registry.CurrentConfig.CreateSubKey(strSubKey)
 				End If
 			ElseIf rkSection = HCR Then
-				regkey = Registry.ClassesRoot.OpenSubKey(intIndex, True)
+				regkey = Registry.ClassesRoot.OpenSubKey(strSubKey, True)
 				If regkey Is Nothing Then
-					regkey = Registry.ClassesRoot.CreateSubKey(intIndex)
+					regkey = Registry.ClassesRoot.CreateSubKey(strSubKey)
 				End If
 			ElseIf rkSection = HCU Then
-				regkey = Registry.CurrentUser.OpenSubKey(intIndex, True)
+				regkey = Registry.CurrentUser.OpenSubKey(strSubKey, True)
 				If regkey Is Nothing Then
-					regkey = Registry.CurrentUser.CreateSubKey(intIndex)
+					regkey = Registry.CurrentUser.CreateSubKey(strSubKey)
 				End If
 			ElseIf rkSection = HDD Then
-				regkey = Registry.DynData.OpenSubKey(intIndex, True)
+				regkey = Registry.DynData.OpenSubKey(strSubKey, True)
 				If regkey Is Nothing Then
-					regkey = Registry.DynData.CreateSubKey(intIndex)
+					regkey = Registry.DynData.CreateSubKey(strSubKey)
 				End If
 			ElseIf rkSection = HLM Then
-				regkey = Registry.LocalMachine.OpenSubKey(intIndex, True)
+				regkey = Registry.LocalMachine.OpenSubKey(strSubKey, True)
 				If regkey Is Nothing Then
-					regkey = Registry.LocalMachine.CreateSubKey(intIndex)
+					regkey = Registry.LocalMachine.CreateSubKey(strSubKey)
 				End If
 			ElseIf rkSection = HPD Then
-				regkey = Registry.PerformanceData.OpenSubKey(intIndex, True)
+				regkey = Registry.PerformanceData.OpenSubKey(strSubKey, True)
 				If regkey Is Nothing Then
-					regkey = Registry.PerformanceData.CreateSubKey(intIndex)
+					regkey = Registry.PerformanceData.CreateSubKey(strSubKey)
 				End If
 			ElseIf rkSection = HUS Then
-				regkey = Registry.Users.OpenSubKey(intIndex, True)
+				regkey = Registry.Users.OpenSubKey(strSubKey, True)
 				If regkey Is Nothing Then
-					regkey = Registry.Users.CreateSubKey(intIndex)
+					regkey = Registry.Users.CreateSubKey(strSubKey)
 				End If
 			Else
 				ErrorMsg = USER_INFO_ROOTNOTMATCH
@@ -204,48 +204,48 @@ Public Class clsRegistry
 	End Function
 
 	Public Function SetRegKeyString(ByVal rkPath As String, ByVal strItemName As String, ByVal strItemVal As String) As Integer
-		Dim intIndex As String, rkSection As String, regkey As RegistryKey, intDotPos As Integer
+		Dim strSubKey As String, rkSection As String, regkey As RegistryKey, intDotPos As Integer
 
 		ErrorMsg = ""
 		Try
 			'获取rkPath向量中每一个元素的值
 			intDotPos = InStr(rkPath, "\")
 			rkSection = Mid(rkPath, 1, intDotPos - 1)
-			intIndex = Mid(rkPath, intDotPos + 1)
+			strSubKey = Mid(rkPath, intDotPos + 1)
 			If rkSection = HCC Then
-				regkey = Registry.CurrentConfig.OpenSubKey(intIndex, True)
+				regkey = Registry.CurrentConfig.OpenSubKey(strSubKey, True)
 				If regkey Is Nothing Then
-					regkey = Registry.CurrentConfig.CreateSubKey(intIndex)
+					regkey = Registry.CurrentConfig.CreateSubKey(strSubKey)
 				End If
 			ElseIf rkSection = HCR Then
-				regkey = Registry.ClassesRoot.OpenSubKey(intIndex, True)
+				regkey = Registry.ClassesRoot.OpenSubKey(strSubKey, True)
 				If regkey Is Nothing Then
-					regkey = Registry.ClassesRoot.CreateSubKey(intIndex)
+					regkey = Registry.ClassesRoot.CreateSubKey(strSubKey)
 				End If
 			ElseIf rkSection = HCU Then
-				regkey = Registry.CurrentUser.OpenSubKey(intIndex, True)
+				regkey = Registry.CurrentUser.OpenSubKey(strSubKey, True)
 				If regkey Is Nothing Then
-					regkey = Registry.CurrentUser.CreateSubKey(intIndex)
+					regkey = Registry.CurrentUser.CreateSubKey(strSubKey)
 				End If
 			ElseIf rkSection = HDD Then
-				regkey = Registry.DynData.OpenSubKey(intIndex, True)
+				regkey = Registry.DynData.OpenSubKey(strSubKey, True)
 				If regkey Is Nothing Then
-					regkey = Registry.DynData.CreateSubKey(intIndex)
+					regkey = Registry.DynData.CreateSubKey(strSubKey)
 				End If
 			ElseIf rkSection = HLM Then
-				regkey = Registry.LocalMachine.OpenSubKey(intIndex, True)
+				regkey = Registry.LocalMachine.OpenSubKey(strSubKey, True)
 				If regkey Is Nothing Then
-					regkey = Registry.LocalMachine.CreateSubKey(intIndex)
+					regkey = Registry.LocalMachine.CreateSubKey(strSubKey)
 				End If
 			ElseIf rkSection = HPD Then
-				regkey = Registry.PerformanceData.OpenSubKey(intIndex, True)
+				regkey = Registry.PerformanceData.OpenSubKey(strSubKey, True)
 				If regkey Is Nothing Then
-					regkey = Registry.PerformanceData.CreateSubKey(intIndex)
+					regkey = Registry.PerformanceData.CreateSubKey(strSubKey)
 				End If
 			ElseIf rkSection = HUS Then
-				regkey = Registry.Users.OpenSubKey(intIndex, True)
+				regkey = Registry.Users.OpenSubKey(strSubKey, True)
 				If regkey Is Nothing Then
-					regkey = Registry.Users.CreateSubKey(intIndex)
+					regkey = Registry.Users.CreateSubKey(strSubKey)
 				End If
 			Else
 				ErrorMsg = USER_INFO_ROOTNOTMATCH
