@@ -521,7 +521,7 @@ Module basBackup
         Dim bf As BinaryReader
         Dim fs As FileStream
         Dim zipr As C1ZStreamReader
-        Dim dsBackDat As MemoryStream
+        Dim mstmBackDat As MemoryStream
         Try
             If GetBkUpTblDat() Is Nothing Then
             Else
@@ -571,8 +571,8 @@ Module basBackup
                 ElseIf iDataType <> PRJBK_XMLDATATYPE_PRJINFO Then
                     If strMarkDescribe <> "" Then
                         abytBackUpData = obj
-                        dsBackDat = New MemoryStream(abytBackUpData)
-                        zipr1 = New C1ZStreamReader(dsBackDat, False)
+                        mstmBackDat = New MemoryStream(abytBackUpData)
+                        zipr1 = New C1ZStreamReader(mstmBackDat, False)
                         bfBackUpData = New BinaryReader(zipr1)
                         iXmlLen = bfBackUpData.ReadInt32
                         Select Case iDataType
@@ -1130,9 +1130,9 @@ Module basBackup
         abytBackUpData = objData
         Dim iXmlLen As Integer
         Dim db As clsAccessDB
-        Dim dsMemory As New MemoryStream(abytBackUpData)
+        Dim mstmZipped As New MemoryStream(abytBackUpData)
         '获取解压缩数据的长度和内容
-        Dim zipr As New C1ZStreamReader(dsMemory, False)
+        Dim zipr As New C1ZStreamReader(mstmZipped, False)
         Dim bf As New BinaryReader(zipr)
         ' Reverse of PrjtoXml: the Int32 length, then the XML bytes. There is no Try here, so a
         ' corrupt entry throws to the caller.
@@ -1140,8 +1140,8 @@ Module basBackup
         Dim abytXmlData() As Byte = bf.ReadBytes(iXmlLen)
         '将数据存入新的数据库中
         '保存到文件中
-        Dim dsMemory1 As New MemoryStream(abytXmlData)
-        dsOutput.ReadXml(dsMemory1)
+        Dim mstmXml As New MemoryStream(abytXmlData)
+        dsOutput.ReadXml(mstmXml)
         Return dsOutput
     End Function
 
@@ -1157,9 +1157,9 @@ Module basBackup
             Dim abytBackUpData() As Byte    '备份数据
             abytBackUpData = objdata
             Dim iXmlLen As Integer
-            Dim dsMemory As New MemoryStream(abytBackUpData)
+            Dim mstmZipped As New MemoryStream(abytBackUpData)
             '获取解压缩数据的长度和内容
-            Dim zipr As New C1ZStreamReader(dsMemory, False)
+            Dim zipr As New C1ZStreamReader(mstmZipped, False)
             Dim bf As New BinaryReader(zipr)
             ' Reads the Int32 length written by AttachZip before the bytes.
             iXmlLen = bf.ReadInt32
