@@ -1068,16 +1068,16 @@ Module basBackup
             strOriPrjData = strOriPrjData + "的文档"
             If dvBKUPDAT.Count > 0 Then
                 For iIdx = 0 To dvBKUPDAT.Count - 1
-                    Dim objAbty As Object
+                    Dim objXmlData As Object
                     Dim strFilePthNm As String
-                    objAbty = (dvBKUPDAT(iIdx))("BKXMLData")
+                    objXmlData = (dvBKUPDAT(iIdx))("BKXMLData")
                     strFilePthNm = dvBKUPDAT(iIdx)("BKMarkDescribe")
                     strFilePthNm = strPrjDataPth & TEXT_DOC_ADDTION_PATH & strPrj & "\" & strFilePthNm
                     ' Same containment check. A failure here ends the document and attachment
                     ' restore after the .zpg has already been written.
                     If Not IsPathInFolder(strPrjDataPth & TEXT_DOC_ADDTION_PATH & strPrj, strFilePthNm) Then Throw New Exception
                     '将文档从数据集中还原
-                    If XmlUnziptoFile(objAbty, strFilePthNm, strOriPrjData) <> 0 Then Throw New Exception
+                    If XmlUnziptoFile(objXmlData, strFilePthNm, strOriPrjData) <> 0 Then Throw New Exception
                 Next
             End If
 
@@ -1088,15 +1088,15 @@ Module basBackup
 
             If dvBKUPDAT.Count > 0 Then
                 For iIdx = 0 To dvBKUPDAT.Count - 1
-                    Dim objAbty As Object
+                    Dim objXmlData As Object
                     Dim strFilePthNm As String
-                    objAbty = (dvBKUPDAT(iIdx))("BKXMLData")
+                    objXmlData = (dvBKUPDAT(iIdx))("BKXMLData")
                     strFilePthNm = dvBKUPDAT(iIdx)("BKMarkDescribe")
                     strFilePthNm = strPrjDataPth & TEXT_ATTACH_ADDTION_PATH & strPrj & "\" & strFilePthNm
                     If Not IsPathInFolder(strPrjDataPth & TEXT_ATTACH_ADDTION_PATH & strPrj, strFilePthNm) Then Throw New Exception
                     strOriPrjData = String.Format("项目""{0}""的附件", strPrj)
                     '将附件从数据集中还原
-                    If XmlUnziptoFile(objAbty, strFilePthNm, strOriPrjData) <> 0 Then Throw New Exception
+                    If XmlUnziptoFile(objXmlData, strFilePthNm, strOriPrjData) <> 0 Then Throw New Exception
                 Next
             End If
 
@@ -1198,8 +1198,8 @@ Module basBackup
     ''' </summary>
     ''' <remarks></remarks>
     Public Sub AutoBackUpPrj()
-        Dim prpDts As DataRow
-        Dim newDts As DataRow
+        Dim rowAdjust As DataRow
+        Dim rowNewAdjust As DataRow
         Dim abytBackUpData() As Byte
         Dim iSubIdx As Integer
         Dim dsBack As DataSet
@@ -1240,10 +1240,10 @@ Module basBackup
             '表中有记录,则更新，没有记录，则添加
             If Not dsBack.Tables("BK_of_ADJUST") Is Nothing Then
                 dsBack.Tables("BK_of_ADJUST").Clear()
-                For Each prpDts In tblPrjinf.Rows
-                    newDts = dsBack.Tables("BK_of_ADJUST").NewRow
-                    newDts.ItemArray = prpDts.ItemArray
-                    dsBack.Tables("BK_of_ADJUST").Rows.Add(newDts)
+                For Each rowAdjust In tblPrjinf.Rows
+                    rowNewAdjust = dsBack.Tables("BK_of_ADJUST").NewRow
+                    rowNewAdjust.ItemArray = rowAdjust.ItemArray
+                    dsBack.Tables("BK_of_ADJUST").Rows.Add(rowNewAdjust)
                 Next
             Else
                 dsBack.Tables.Add(tblPrjinf)
