@@ -1219,7 +1219,7 @@ Module basBackup
             '项目所有信息的数据集
             Dim strFind As String    '查找的条件
 
-            iIndex = DEL_DUEAUTO_TIME
+            iIndex = AUTO_BKUP
             strPrj = Path.GetFileNameWithoutExtension(basGlobalVar.G_ProjectFileName)
             strPrjDBNm = Path.Combine(basGlobalVar.G_RegInfo.strSysBackupPath, "DataBack.zbk")
 
@@ -1259,7 +1259,6 @@ Module basBackup
             ' INF_ProjectInf needs at least one row. An empty table throws here, and the backup
             ' ends with the warning.
             drNew("BKMarkDescribe") = RTrim(CString(dsBack.Tables("INF_ProjectInf").Rows(0).Item("PISubjectName"), ""))
-            ' DEL_DUEAUTO_TIME is 1, the same value as AUTO_BKUP.
             drNew("BKTYPE") = iIndex
 
             '确保自动备份只有指定的数量
