@@ -1206,7 +1206,7 @@ Module basBackup
         Dim tblPrjinf As DataTable
         Dim dtBack As DataTable
         Dim dvBKUPDAT As DataView
-        Dim iIndex As Integer
+        Dim iBackupKind As Integer
         Dim drNew As DataRow
         Dim drDel As DataRow
         Dim strPrj As String
@@ -1219,7 +1219,7 @@ Module basBackup
             '项目所有信息的数据集
             Dim strFind As String    '查找的条件
 
-            iIndex = AUTO_BKUP
+            iBackupKind = AUTO_BKUP
             strPrj = Path.GetFileNameWithoutExtension(basGlobalVar.G_ProjectFileName)
             strPrjDBNm = Path.Combine(basGlobalVar.G_RegInfo.strSysBackupPath, "DataBack.zbk")
 
@@ -1259,7 +1259,7 @@ Module basBackup
             ' INF_ProjectInf needs at least one row. An empty table throws here, and the backup
             ' ends with the warning.
             drNew("BKMarkDescribe") = RTrim(CString(dsBack.Tables("INF_ProjectInf").Rows(0).Item("PISubjectName"), ""))
-            drNew("BKTYPE") = iIndex
+            drNew("BKTYPE") = iBackupKind
 
             '确保自动备份只有指定的数量
             dvBKUPDAT = New DataView(dtBack)
