@@ -480,7 +480,7 @@ Module basCalculate
     Public Function AddTable(ByRef dsCaculate As DataSet, ByVal strTblName As String) As Integer
         Dim bExist As Boolean
         Dim row As DataRow
-        Dim rowTable As DataTable
+        Dim dtTable As DataTable
 
         AddTable = 0
 
@@ -489,8 +489,8 @@ Module basCalculate
         End If
 
         bExist = False
-        For Each rowTable In dsCaculate.Tables
-            If rowTable.TableName = strTblName Then
+        For Each dtTable In dsCaculate.Tables
+            If dtTable.TableName = strTblName Then
                 bExist = True
             End If
         Next
@@ -550,14 +550,14 @@ Module basCalculate
     ''</summary>
     ''<param name="intCaculateMethod">计算方法(SB/HB)</param>
     Public Sub CaculateAllTable(ByVal intCaculateMethod As Integer, Optional ByVal strAftOldPrjTransFlag As String = "")
-        Dim rowDataView As DataView
+        Dim dvTableInf As DataView
         Dim rowFormula() As DataRow
         Dim row As DataRow
         Dim rowInfo As DataRow
         Dim rowView As DataRowView
         Dim rowRelation As DataRow
         Dim guidTable As Guid
-        Dim intMinRow As Integer
+        Dim intTBLevel As Integer
         Dim intMaxRow As Integer
         Dim strTblname As String
         Dim formData As DataSet
@@ -570,17 +570,17 @@ Module basCalculate
             formData = G_DataSet
         End If
 
-        rowDataView = New DataView(formData.Tables("TableInf"))
-        rowDataView = New DataView(formData.Tables("TableInf"))
+        dvTableInf = New DataView(formData.Tables("TableInf"))
+        dvTableInf = New DataView(formData.Tables("TableInf"))
 
         '1.取出所有表名存入集合
-        rowDataView.RowFilter = String.Format("{0}={1}", "TBType", 1)
+        dvTableInf.RowFilter = String.Format("{0}={1}", "TBType", 1)
 
         ' Step 1 gathers formulas of the TBType 1 tables.
         collTemp = New Collection
 
         '所有表第一步归集
-        For Each rowView In rowDataView
+        For Each rowView In dvTableInf
             strTblname = RTrim(CString(rowView("TBUName"), ""))
             guidTable = rowView("TBUID")
 
@@ -620,11 +620,11 @@ Module basCalculate
         collTemp = Nothing
 
         '2.根据表底级次从小到大归集计算各表公式
-        For intMinRow = 9 To 1 Step -1
+        For intTBLevel = 9 To 1 Step -1
             ' The loop runs TBLevel 9 down to 1. This replaces the TBType 1 filter from step 1.
-            rowDataView.RowFilter = "TBType=" & 0 & " And TBLevel=" & intMinRow
-            If rowDataView.Count > 0 Then
-                For Each rowView In rowDataView
+            dvTableInf.RowFilter = "TBType=" & 0 & " And TBLevel=" & intTBLevel
+            If dvTableInf.Count > 0 Then
+                For Each rowView In dvTableInf
                     CaculateOneTable(rowView("TBUID"), formData, intCaculateMethod)
                 Next
             End If
@@ -634,14 +634,14 @@ Module basCalculate
         If strAftOldPrjTransFlag <> "Need to ReCalcLastRowTotal" Then
             ' Only the first level-0 table with an upper-level UID is calculated, then only the
             ' first one without.
-            rowDataView.RowFilter = "TBUIDUpLevel<>'' And TBLevel=0"
-            If rowDataView.Count > 0 Then
-                CaculateOneTable(rowDataView(0)("TBUID"), formData, intCaculateMethod)
+            dvTableInf.RowFilter = "TBUIDUpLevel<>'' And TBLevel=0"
+            If dvTableInf.Count > 0 Then
+                CaculateOneTable(dvTableInf(0)("TBUID"), formData, intCaculateMethod)
             End If
 
-            rowDataView.RowFilter = String.Format("{0}=0 AND {1} IS NULL", "TBLevel", "TBUIDUpLevel")
-            If rowDataView.Count > 0 Then
-                CaculateOneTable(rowDataView(0)("TBUID"), formData, intCaculateMethod)
+            dvTableInf.RowFilter = String.Format("{0}=0 AND {1} IS NULL", "TBLevel", "TBUIDUpLevel")
+            If dvTableInf.Count > 0 Then
+                CaculateOneTable(dvTableInf(0)("TBUID"), formData, intCaculateMethod)
             End If
         End If
 
