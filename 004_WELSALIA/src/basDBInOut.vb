@@ -4,7 +4,7 @@ Imports System.IO
 
 Module basDBInOut
     Public Function SteTableDefault(ByVal strEnCryptFileName As String, _
-                                    ByVal dsDBInfo As DataTable, ByVal strCmd As String, _
+                                    ByVal dtDBInfo As DataTable, ByVal strCmd As String, _
                                     ByVal strTbName As String, _
                                     Optional ByVal blnIsNewDataBase As Boolean = False) As Integer
         Dim objAccessDB As clsAccessDB
@@ -31,7 +31,7 @@ Module basDBInOut
                 Call objAccessDB.DropTable(strTbName)
             End If
             '创建表 
-            If objAccessDB.CreateTableEx(dsDBInfo, strCmd) <> 0 Then
+            If objAccessDB.CreateTableEx(dtDBInfo, strCmd) <> 0 Then
 
             End If
 

@@ -146,7 +146,7 @@ Public Class clsAccessDB
     ''' Runs strSQLCmd as given. The DataTable supplies only the name used for the existence check,
     ''' so the SQL must create a table of that same name.
     ''' </summary>
-    Public Function CreateTableEx(ByVal dsUserDataTable As DataTable, ByVal strSQLCmd As String) As Integer
+    Public Function CreateTableEx(ByVal dtUserDataTable As DataTable, ByVal strSQLCmd As String) As Integer
         Dim cmdCreateTable As OleDbCommand = Nothing
         Dim cnnDatabase As OleDbConnection = Nothing
 
@@ -164,7 +164,7 @@ Public Class clsAccessDB
                 cnnDatabase = New OleDbConnection
                 cnnDatabase.ConnectionString = strCnn
                 cnnDatabase.Open()
-                If IsTableExist(cnnDatabase, dsUserDataTable.TableName) <> True Then     '如果表不存在，创建表
+                If IsTableExist(cnnDatabase, dtUserDataTable.TableName) <> True Then     '如果表不存在，创建表
                     If strSQLCmd <> "" Then     '如果strSQLCmd不是空串，执行strSQLCmd
                         ' The transaction covers one statement. If ExecuteNonQuery throws, Commit
                         ' is skipped, and closing the connection in Finally discards the
@@ -175,11 +175,11 @@ Public Class clsAccessDB
                         tsn.Commit()
                         cmdCreateTable.Dispose()
                     Else
-                        Dim tmpInfo As String = String.Format(USR_INF_TBCREATESQL, dsUserDataTable.TableName)
+                        Dim tmpInfo As String = String.Format(USR_INF_TBCREATESQL, dtUserDataTable.TableName)
                         p_strErrorMessage = tmpInfo & vbCrLf & p_strErrorMessage
                     End If
                 Else
-                    Dim tmpInfo As String = String.Format(USR_INF_TBNMISEXIST, dsUserDataTable.TableName)
+                    Dim tmpInfo As String = String.Format(USR_INF_TBNMISEXIST, dtUserDataTable.TableName)
                     p_strErrorMessage = tmpInfo & vbCrLf & p_strErrorMessage
                 End If
 
@@ -975,7 +975,7 @@ Public Class clsAccessDB
         '      If fails, the error information is stored in p_strErrorMessage
 
         '1. Declare variables for the data components of the schema
-        Dim dttp1 As System.Data.DataColumn
+        Dim dcColumn As System.Data.DataColumn
         Dim strColname As String
         Dim strColSQL As String
         Dim strTypeName As String = ""
@@ -986,7 +986,7 @@ Public Class clsAccessDB
         'the constraint
         Dim strForeign As String
         Dim cnsForeign As ForeignKeyConstraint      ' the foreign constraint
-        Dim dtParentColumn() As DataColumn      ' the foreign key's columns
+        Dim foreignCols() As DataColumn      ' the foreign key's columns
         Dim cnsSqlCreate As String
 
         Dim strUnique As String
@@ -997,46 +997,46 @@ Public Class clsAccessDB
         Dim strUniqueCol As String
 
         '2. Get SQL for columns defined in the table
-        For Each dttp1 In dtUserDataTable.Columns
-            strColname = dttp1.ColumnName
+        For Each dcColumn In dtUserDataTable.Columns
+            strColname = dcColumn.ColumnName
 
-            If dttp1.DataType Is GetType(Boolean) Then
+            If dcColumn.DataType Is GetType(Boolean) Then
                 strTypeName = FLD_TYPE_BIT
-            ElseIf dttp1.DataType Is GetType(Byte) Then
+            ElseIf dcColumn.DataType Is GetType(Byte) Then
                 strTypeName = FLD_TYPE_TINYINT
-            ElseIf dttp1.DataType Is GetType(Guid) Then
+            ElseIf dcColumn.DataType Is GetType(Guid) Then
                 strTypeName = FLD_TYPE_UNIQUEIDENTIFIER
-            ElseIf dttp1.DataType Is GetType(DateTime) Then
+            ElseIf dcColumn.DataType Is GetType(DateTime) Then
                 strTypeName = FLD_TYPE_DATETIME
-            ElseIf dttp1.DataType Is GetType(Double) Then
+            ElseIf dcColumn.DataType Is GetType(Double) Then
                 strTypeName = FLD_TYPE_FLOAT
-            ElseIf dttp1.DataType Is GetType(Int16) Then
+            ElseIf dcColumn.DataType Is GetType(Int16) Then
                 strTypeName = FLD_TYPE_SMALLINT
-            ElseIf dttp1.DataType Is GetType(Int32) Then
+            ElseIf dcColumn.DataType Is GetType(Int32) Then
                 strTypeName = FLD_TYPE_INTEGER
-            ElseIf dttp1.DataType Is GetType(Int64) Then
+            ElseIf dcColumn.DataType Is GetType(Int64) Then
                 ' AutoIncrement is honoured only for Int64 columns; an Int32 column with
                 ' AutoIncrement set still becomes a plain INTEGER.
-                If dttp1.AutoIncrement = True Then
+                If dcColumn.AutoIncrement = True Then
                     strTypeName = FLD_TYPE_AUTOINCREMENT
                 Else
                     strTypeName = FLD_TYPE_LONG
                 End If
-            ElseIf dttp1.DataType Is GetType(Single) Then
+            ElseIf dcColumn.DataType Is GetType(Single) Then
                 strTypeName = FLD_TYPE_REAL
-            ElseIf dttp1.DataType Is GetType(String) Then
+            ElseIf dcColumn.DataType Is GetType(String) Then
                 ' MaxLength -1 (the DataColumn default for no limit) becomes 255 and gives
                 ' VARCHAR(255); 100 gives VARCHAR(100); 1000 gives TEXT. The assignment below
                 ' changes the caller's column, not a copy.
-                If dttp1.MaxLength <= 255 Then
-                    If dttp1.MaxLength <= -1 Then
-                        dttp1.MaxLength = 255
+                If dcColumn.MaxLength <= 255 Then
+                    If dcColumn.MaxLength <= -1 Then
+                        dcColumn.MaxLength = 255
                     End If
-                    strTypeName = FLD_TYPE_CHAR & "(" & CString(dttp1.MaxLength, "") & ")"
+                    strTypeName = FLD_TYPE_CHAR & "(" & CString(dcColumn.MaxLength, "") & ")"
                 Else
                     strTypeName = FLD_TYPE_TEXT
                 End If
-            ElseIf dttp1.DataType Is GetType(Object) Then
+            ElseIf dcColumn.DataType Is GetType(Object) Then
                 strTypeName = FLD_TYPE_OBJECT
             Else
                 ' Any other column type, such as Decimal or a byte array, records the column name
@@ -1046,7 +1046,7 @@ Public Class clsAccessDB
             End If
             ' NOT NULL is appended after the type, so the string case gives e.g. "VARCHAR(50) NOT
             ' NULL".
-            If dttp1.AllowDBNull = False Then strTypeName = strTypeName & " NOT NULL"
+            If dcColumn.AllowDBNull = False Then strTypeName = strTypeName & " NOT NULL"
             strColSQL = "[" & strColname & "] " & strTypeName
             strTableSQL = strTableSQL & strColSQL & ","
         Next
@@ -1074,11 +1074,11 @@ Public Class clsAccessDB
                 If TypeOf cns Is ForeignKeyConstraint Then
                     cnsForeign = CType(cns, ForeignKeyConstraint)
 
-                    dtParentColumn = cnsForeign.Columns
+                    foreignCols = cnsForeign.Columns
 
                     strForeign = ""
-                    For j = 0 To dtParentColumn.Length - 1
-                        strForeign = strForeign & "[" & dtParentColumn(j).ColumnName & "],"
+                    For j = 0 To foreignCols.Length - 1
+                        strForeign = strForeign & "[" & foreignCols(j).ColumnName & "],"
                     Next
 
                     ' REFERENCES names only the parent table, so Jet links the listed child
