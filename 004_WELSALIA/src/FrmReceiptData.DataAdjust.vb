@@ -23,7 +23,7 @@ Partial Public Class FrmReceiptData
         Dim brAssets As DataRowView
         Dim dtTemp As DataTable
         Dim dtvAimFileds As DataView
-        Dim lngTBLID As Object
+        Dim objTBLID As Object
         Dim strMDIText As String
         Dim frmChind As FrmMdiChild
 
@@ -199,9 +199,9 @@ Partial Public Class FrmReceiptData
 
                 strMDIText = frmSelect.SelectedTable
 
-                lngTBLID = GetTBLID(strMDIText)
+                objTBLID = GetTBLID(strMDIText)
 
-                If lngTBLID Is Nothing Then
+                If objTBLID Is Nothing Then
 
                     Throw New Exception
                 End If
@@ -209,7 +209,7 @@ Partial Public Class FrmReceiptData
                 ' If the target schedule is open, it is saved and closed before rows are added to
                 ' its table. Choosing No leaves everything unchanged, because nothing has been
                 ' written yet.
-                frmChind = SearchMDIChild(5, lngTBLID)
+                frmChind = SearchMDIChild(5, objTBLID)
 
                 If frmChind Is Nothing Then
 
@@ -262,7 +262,7 @@ Partial Public Class FrmReceiptData
                         End If
 
                         drRow("AJOutTblGuid") = m_TBUID
-                        drRow("AJInTblGuid") = CType(lngTBLID, System.Guid)
+                        drRow("AJInTblGuid") = CType(objTBLID, System.Guid)
 
                         dtTemp.Rows.Add(drRow)
                     Else
@@ -286,7 +286,7 @@ Partial Public Class FrmReceiptData
                         End If
 
                         drRow("AJOutTblGuid") = m_TBUID
-                        drRow("AJInTblGuid") = CType(lngTBLID, System.Guid)
+                        drRow("AJInTblGuid") = CType(objTBLID, System.Guid)
 
                     End If
                 Next
@@ -307,8 +307,8 @@ Partial Public Class FrmReceiptData
 
                 ' The target's layout can differ from the source's. The four combinations of the
                 ' two layout flags pick the branch below.
-                blAjustGroup = CHKIsSpecialAsserts(CType(lngTBLID, System.Guid))
-                dtvAimFileds.RowFilter = "TBUID='" & CType(lngTBLID, System.Guid).ToString & "'"
+                blAjustGroup = CHKIsSpecialAsserts(CType(objTBLID, System.Guid))
+                dtvAimFileds.RowFilter = "TBUID='" & CType(objTBLID, System.Guid).ToString & "'"
                 dtvAimFileds.Sort = "FDDisplayNo"
 
                 If blAjustGroup Then
@@ -395,7 +395,7 @@ Partial Public Class FrmReceiptData
                                     cfgTableData.Item(iStartRow, INTPjslo) = 0
                                     cfgTableData.Item(iStartRow, INTPjbmhy) = 0
                                     cfgTableData.Item(iStartRow, k) = 0
-                                    drCur.Item("COSDataDescribe") = CType(lngTBLID, System.Guid).ToString
+                                    drCur.Item("COSDataDescribe") = CType(objTBLID, System.Guid).ToString
                                     ' Flags are combined with Or: the source row gets 32 and the
                                     ' target row gets 16, each with 1024 and the adjust type. For
                                     ' example, with intAdjust 8 the source gets 1 Or 1024 Or 32 =
@@ -409,7 +409,7 @@ Partial Public Class FrmReceiptData
                                         ' This is written only when the source has a 4097 field.
                                         ' It takes the adjust text with code 32, and the target
                                         ' counterpart at the 4097 field gets code 16.
-                                        cfgTableData.Item(iStartRow, iPgep) = (GetAdjustStr(CType(lngTBLID, System.Guid).ToString, DB_ADJUST_OUT))
+                                        cfgTableData.Item(iStartRow, iPgep) = (GetAdjustStr(CType(objTBLID, System.Guid).ToString, DB_ADJUST_OUT))
                                     End If
                                     '对方目标调整
                                     drRow = dtCount.NewRow
@@ -455,11 +455,11 @@ Partial Public Class FrmReceiptData
                                     cfgTableData.Item(iStartRow, INTPjbmhy) = 0
                                     cfgTableData.Item(iStartRow, k) = 0
 
-                                    drCur.Item("COSDataDescribe") = CType(lngTBLID, System.Guid).ToString
+                                    drCur.Item("COSDataDescribe") = CType(objTBLID, System.Guid).ToString
                                     drCur.Item("COSDataSource") = iADJUSTYPE Or DB_DATASOURCE_ADJUST Or DB_ADJUST_OUT
                                     If iPgep > 0 Then
 
-                                        cfgTableData.Item(iStartRow, iPgep) = (GetAdjustStr(CType(lngTBLID, System.Guid).ToString, DB_ADJUST_OUT))
+                                        cfgTableData.Item(iStartRow, iPgep) = (GetAdjustStr(CType(objTBLID, System.Guid).ToString, DB_ADJUST_OUT))
                                     End If
                                     '对方目标调整
                                     drRow = dtCount.NewRow
@@ -500,11 +500,11 @@ Partial Public Class FrmReceiptData
 
                                     cfgTableData.Item(iStartRow, iTPgep) = 0
                                     cfgTableData.Item(iStartRow, iPyd) = 0
-                                    drCur.Item("COSDataDescribe") = CType(lngTBLID, System.Guid).ToString
+                                    drCur.Item("COSDataDescribe") = CType(objTBLID, System.Guid).ToString
                                     drCur.Item("COSDataSource") = iADJUSTYPE Or DB_DATASOURCE_ADJUST Or DB_ADJUST_OUT
                                     If iPgep > 0 Then
 
-                                        cfgTableData.Item(iStartRow, iPgep) = (GetAdjustStr(CType(lngTBLID, System.Guid).ToString, DB_ADJUST_OUT))
+                                        cfgTableData.Item(iStartRow, iPgep) = (GetAdjustStr(CType(objTBLID, System.Guid).ToString, DB_ADJUST_OUT))
                                     End If
                                     '对方目标调整
                                     drRow = dtCount.NewRow
@@ -547,11 +547,11 @@ Partial Public Class FrmReceiptData
 
                                     cfgTableData.Item(iStartRow, iTPgep) = 0
                                     cfgTableData.Item(iStartRow, iPyd) = 0
-                                    drCur.Item("COSDataDescribe") = CType(lngTBLID, System.Guid).ToString
+                                    drCur.Item("COSDataDescribe") = CType(objTBLID, System.Guid).ToString
                                     drCur.Item("COSDataSource") = iADJUSTYPE Or DB_DATASOURCE_ADJUST Or DB_ADJUST_OUT
                                     If iPgep > 0 Then
 
-                                        cfgTableData.Item(iStartRow, iPgep) = (GetAdjustStr(CType(lngTBLID, System.Guid).ToString, DB_ADJUST_OUT))
+                                        cfgTableData.Item(iStartRow, iPgep) = (GetAdjustStr(CType(objTBLID, System.Guid).ToString, DB_ADJUST_OUT))
                                     End If
                                     '对方目标调整
                                     drRow = dtCount.NewRow
@@ -595,9 +595,9 @@ Partial Public Class FrmReceiptData
 
                     ' The target is opened as a child form so that SaveData can save the rows
                     ' added to its table. The source schedule is saved after it.
-                    G_MainForm.CreateChildForm(5, lngTBLID, 0, 0, 0, False, False, True)
+                    G_MainForm.CreateChildForm(5, objTBLID, 0, 0, 0, False, False, True)
 
-                    frmChind = SearchMDIChild(5, lngTBLID)
+                    frmChind = SearchMDIChild(5, objTBLID)
                     CType(frmChind, FrmDataChild).SaveData(False)
 
                     frmChind = SearchMDIChild(5, m_TBUID)
