@@ -57,7 +57,7 @@ Partial Public Class FrmReceiptData
         Dim vstrFilter As String
         Dim vstySpecRow As CellStyle
         Dim vstrFormat As String
-        Dim intIntCnt As Integer
+        Dim intSubTotal As Integer
         Dim intColCnt As Integer
         Try
             If m_bReLoad Then   ''如果需要重新载入，则重新复制一次数据
@@ -121,7 +121,7 @@ Partial Public Class FrmReceiptData
             lngCalcRow = 0
 
             '当前的计算行
-            intIntCnt = 0
+            intSubTotal = 0
 
             For Each drv In dvSub
                 If m_intTblType = 1 Then
@@ -129,21 +129,21 @@ Partial Public Class FrmReceiptData
                     '小计行
                     '?附表一如果为小计行，此行有序号,将变色
                     If CInteger(drv("ReSubTotal"), 0) <> 0 Then
-                        If intIntCnt = 0 Then
-                            intIntCnt = CInteger(drv("ReSubTotal"), 0)
+                        If intSubTotal = 0 Then
+                            intSubTotal = CInteger(drv("ReSubTotal"), 0)
                         Else
-                            If intIntCnt <> CInteger(drv("ReSubTotal"), 0) Then
+                            If intSubTotal <> CInteger(drv("ReSubTotal"), 0) Then
                                 '上一个小计行更新
-                                CreatSubTotal(intIntCnt, lngCalcRow, lngDispRow - 1)
+                                CreatSubTotal(intSubTotal, lngCalcRow, lngDispRow - 1)
                                 lngDispRow = lngDispRow + 1
                                 lngCalcRow = lngDispRow
-                                intIntCnt = CInteger(drv("ReSubTotal"), 0)
+                                intSubTotal = CInteger(drv("ReSubTotal"), 0)
                             End If
 
                         End If
 
                         ''将当前小计行数据加入到小计的集合(主要是记录相应的小计明细行是那些行)
-                        AddToSubTotalCollection(cfgTableData.Rows.Item(lngDispRow), intIntCnt, drv("RowID"))
+                        AddToSubTotalCollection(cfgTableData.Rows.Item(lngDispRow), intSubTotal, drv("RowID"))
 
                         If lngCalcRow = 0 Then
                             lngCalcRow = lngDispRow
@@ -152,10 +152,10 @@ Partial Public Class FrmReceiptData
                         '如果小计行结束，重置小计行标识
                         If lngCalcRow <> 0 Then
                             '????　结算最后一行
-                            CreatSubTotal(intIntCnt, lngCalcRow, lngDispRow - 1)
+                            CreatSubTotal(intSubTotal, lngCalcRow, lngDispRow - 1)
                             lngDispRow = lngDispRow + 1
                             lngCalcRow = 0
-                            intIntCnt = 0
+                            intSubTotal = 0
                         End If
                     End If
                 Else
@@ -246,7 +246,7 @@ Partial Public Class FrmReceiptData
             If lngCalcRow <> 0 Then
                 ' A group still open after the last record is closed here, and no row is skipped
                 ' after it.
-                CreatSubTotal(intIntCnt, lngCalcRow, lngDispRow - 1)
+                CreatSubTotal(intSubTotal, lngCalcRow, lngDispRow - 1)
             End If
 
             ''基础数据行需要特殊行，特殊行的行号恢复序号
