@@ -17,7 +17,7 @@ Partial Public Class FrmReceiptData
         ' sequence of values.
         Dim R1 As New Random(intNumber * 100)  '产生随机种子
         Dim ncurRowNo As Integer
-        Dim iCount As Double
+        Dim dblRandom As Double
         ' New rows are numbered on from ncurRowNo, e.g. 1, 2, 3 past it.
         ncurRowNo = GetCurRowNo(cfgTableData.Rows.Count - 1) - 1    '最后一个行号
 
@@ -28,10 +28,10 @@ Partial Public Class FrmReceiptData
 
             For nCount1 = 2 To cfgTableData.Cols.Count - 1
                 If cfgTableData.Cols(nCount1).DataType Is GetType(Double) Or cfgTableData.Cols(nCount1).DataType Is GetType(String) Or cfgTableData.Cols(nCount1).DataType Is GetType(Integer) Then
-                    iCount = R1.Next() / (intNumber * 1000)
+                    dblRandom = R1.Next() / (intNumber * 1000)
                     ' Row 0 of the grid holds the field name used as the DataTable column; "0"
                     ' rounds the value to a whole number.
-                    cdrNew(Trim(cfgTableData(0, nCount1))) = iCount.ToString("0")
+                    cdrNew(Trim(cfgTableData(0, nCount1))) = dblRandom.ToString("0")
                 End If
             Next
             m_dtTable.Rows.Add(cdrNew)
