@@ -229,7 +229,7 @@ Partial Public Class FrmReceiptData
     Private Sub AddNewDataRow(ByVal iRow As Integer)
         '新增加了一行
         Dim drNew As DataRow
-        Dim drxxyx As DataRow
+        Dim drPushedDown As DataRow
         Dim i As Integer
         Dim j As Integer
 
@@ -243,11 +243,11 @@ Partial Public Class FrmReceiptData
 
         Else
             If Not cfgTableData.Item(iRow, 1) Is Nothing Then
-                drxxyx = m_dtTable.Rows.Find(cfgTableData.Item(iRow, 1))
-                If drxxyx Is Nothing Then
+                drPushedDown = m_dtTable.Rows.Find(cfgTableData.Item(iRow, 1))
+                If drPushedDown Is Nothing Then
                 Else
-                    If CInteger(drxxyx("ReSubTotal"), 0) > 0 Then
-                        intSubTotal = CInteger(drxxyx("ReSubTotal"), 0)
+                    If CInteger(drPushedDown("ReSubTotal"), 0) > 0 Then
+                        intSubTotal = CInteger(drPushedDown("ReSubTotal"), 0)
                     End If
                 End If
             End If
