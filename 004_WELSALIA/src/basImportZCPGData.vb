@@ -581,7 +581,7 @@ Module basImportZCPGData
         Dim arrZCPGFIeldName As ArrayList = Nothing
 
 
-        Dim DRV_Search As DataView = Nothing
+        Dim DV_Search As DataView = Nothing
 
 
         Dim DrGZDG_DI As DataRow
@@ -646,13 +646,13 @@ Module basImportZCPGData
 
                 '遍历所有数据行
 
-                DRV_Search = New DataView(DGTargetTable)
+                DV_Search = New DataView(DGTargetTable)
 
                 Dim strSql As String = String.Format("{0}='{1}'", "SampleID", SampleID)
-                DRV_Search.RowFilter = strSql
-                DRV_Search.Sort = "RowNo"
+                DV_Search.RowFilter = strSql
+                DV_Search.Sort = "RowNo"
 
-                For Each DRV_Item As DataRowView In DRV_Search
+                For Each DRV_Item As DataRowView In DV_Search
                     DrDataRow = ZPGSourceTable.NewRow
                     DrDataRow.Item("COSRowID") = Guid.NewGuid
                     ' COSRowNo keeps the source RowNo, and each imported row gets a new COSRowID.
@@ -689,7 +689,7 @@ Module basImportZCPGData
             If arrRowGUID IsNot Nothing Then arrRowGUID = Nothing
             If arrZCPGFIeldName IsNot Nothing Then arrZCPGFIeldName = Nothing
             If arrGZDGFIeldNo IsNot Nothing Then arrGZDGFIeldNo = Nothing
-            If DRV_Search IsNot Nothing Then DRV_Search.Dispose() : DRV_Search = Nothing
+            If DV_Search IsNot Nothing Then DV_Search.Dispose() : DV_Search = Nothing
 
         End Try
     End Function
@@ -721,7 +721,7 @@ Module basImportZCPGData
         Dim arrZCPGFIeldName As ArrayList = Nothing
 
 
-        Dim DRV_Search As DataView = Nothing
+        Dim DV_Search As DataView = Nothing
 
 
         Dim DrGZDG_DI As DataRow
@@ -796,7 +796,7 @@ Module basImportZCPGData
 
                 '遍历所有数据行
 
-                DRV_Search = New DataView(DGTargetTable)
+                DV_Search = New DataView(DGTargetTable)
 
                 If intChildTable > 0 Then
                     ' Child table rows are marked by a negative RowState. For example, child table
@@ -814,11 +814,11 @@ Module basImportZCPGData
                     strSql = String.Format("{0}='{1}' And {2} = {3}", "SampleID", SampleID, "RowState", 0)
                 End If
 
-                DRV_Search.RowFilter = strSql
-                DRV_Search.Sort = "RowNo"
+                DV_Search.RowFilter = strSql
+                DV_Search.Sort = "RowNo"
 
                 Dim intIndex As Integer = 1
-                For Each DRV_Item As DataRowView In DRV_Search
+                For Each DRV_Item As DataRowView In DV_Search
                     DrDataRow = ZPGSourceTable.NewRow
                     DrDataRow.Item("RowID") = Guid.NewGuid
                     ' RowNo is renumbered from 1 in RowNo sort order, rather than copying the
@@ -855,7 +855,7 @@ Module basImportZCPGData
             If arrRowGUID IsNot Nothing Then arrRowGUID = Nothing
             If arrZCPGFIeldName IsNot Nothing Then arrZCPGFIeldName = Nothing
             If arrGZDGFIeldNo IsNot Nothing Then arrGZDGFIeldNo = Nothing
-            If DRV_Search IsNot Nothing Then DRV_Search.Dispose() : DRV_Search = Nothing
+            If DV_Search IsNot Nothing Then DV_Search.Dispose() : DV_Search = Nothing
 
         End Try
     End Function
