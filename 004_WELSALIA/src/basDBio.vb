@@ -115,7 +115,7 @@ Module basDBio
     Public Function GetFormulaShowFD(ByVal strFDUID As String) As String
         Dim dr As DataRowView
         Dim iFDDisplayNo As Integer
-        Dim strFD As String = "ABCDEFGHIJKLMNOPQRSTUVWXYZ"
+        Dim strColLetters As String = "ABCDEFGHIJKLMNOPQRSTUVWXYZ"
         Dim dvrRow As DataRow
 
         Try
@@ -130,10 +130,10 @@ Module basDBio
                     ' gives index 26, so "A" & "A" = "AA"; 28 gives "AB". Only two letters are
                     ' produced. Index 702 or more, or a display number of 0, raises an index error
                     ' and returns an empty string.
-                    GetFormulaShowFD = strFD(Fix(iFDDisplayNo / 26) - 1) & _
-                                    strFD(iFDDisplayNo Mod 26)
+                    GetFormulaShowFD = strColLetters(Fix(iFDDisplayNo / 26) - 1) & _
+                                    strColLetters(iFDDisplayNo Mod 26)
                 Else
-                    GetFormulaShowFD = strFD(iFDDisplayNo)
+                    GetFormulaShowFD = strColLetters(iFDDisplayNo)
                 End If
             End If
 
@@ -146,7 +146,7 @@ Module basDBio
     Public Function GetFormulaFDUID(ByVal strTBUID As String, ByVal strFDShow As String) As String
         Dim dr As DataRowView
         Dim iFDDisplayNo As Integer
-        Dim strFD As String = "ABCDEFGHIJKLMNOPQRSTUVWXYZ"
+        Dim strColLetters As String = "ABCDEFGHIJKLMNOPQRSTUVWXYZ"
         Dim iIndex As Integer
         Dim dv As DataView
         Dim strDisplayNo As String
@@ -159,7 +159,7 @@ Module basDBio
             strDisplayNo = UCase(strFDShow.Chars(iIndex))
             ' Letters are read as a base-26 number with A=1. "B" gives 2 and "AB" gives 1*26+2 =
             ' 28, matching FDDisplayNo. A character outside A to Z adds 0 for its place.
-            iFDDisplayNo = iFDDisplayNo * 26 + strFD.IndexOf(strDisplayNo) + 1
+            iFDDisplayNo = iFDDisplayNo * 26 + strColLetters.IndexOf(strDisplayNo) + 1
         Next
 
         ' Two fields with the same display number count as not found, the same as no match.
