@@ -125,17 +125,17 @@ Public Class FrmMdiChild
     '激活时所有Tab一起变: 改变颜色
     Public Sub SetActiveTab(ByVal intTag As Integer, ByVal bActive As Boolean)
         Dim i As Integer
-        Dim icmd As Label
+        Dim labTab As Label
         For i = 1 To m_TabCollection.Count
-            icmd = m_TabCollection.Item(i)
-            If icmd.Tag = intTag Then
+            labTab = m_TabCollection.Item(i)
+            If labTab.Tag = intTag Then
                 If bActive Then
                     ' The active tab takes the toolbar colour and comes to the front so its
                     ' overlap covers the neighbouring tabs.
-                    icmd.BackColor = PanelTool.BackColor
-                    icmd.BringToFront()
+                    labTab.BackColor = PanelTool.BackColor
+                    labTab.BringToFront()
                 Else
-                    icmd.BackColor = Color.Wheat
+                    labTab.BackColor = Color.Wheat
                 End If
             End If
         Next i
@@ -143,11 +143,11 @@ Public Class FrmMdiChild
     '得到Tab的宽度
     Public Function GetTabsWidth() As Integer
         Dim i As Integer
-        Dim icmd As Label
+        Dim labTab As Label
         GetTabsWidth = 0
         For i = 1 To m_TabCollection.Count
-            icmd = m_TabCollection.Item(i)
-            GetTabsWidth = GetTabsWidth + icmd.Width - 10.0
+            labTab = m_TabCollection.Item(i)
+            GetTabsWidth = GetTabsWidth + labTab.Width - 10.0
         Next i
     End Function
 
@@ -241,13 +241,13 @@ Public Class FrmMdiChild
 
     Private Sub panHead_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles panHead.Resize
         Dim i As Integer
-        Dim icmd As Label
+        Dim labTab As Label
         Dim TabsWidth As Integer = 0
         For i = 1 To m_TabCollection.Count
-            icmd = m_TabCollection.Item(i)
+            labTab = m_TabCollection.Item(i)
             ' This must match the placement in AddTabBtn: the first tab added stays rightmost.
-            TabsWidth = TabsWidth + icmd.Width - 10.0
-            icmd.Left = panHead.Width - TabsWidth - TAB_RIGHTPAD
+            TabsWidth = TabsWidth + labTab.Width - 10.0
+            labTab.Left = panHead.Width - TabsWidth - TAB_RIGHTPAD
         Next i
     End Sub
 
