@@ -241,11 +241,11 @@ Public Class UserCtrlDataList
         Next
     End Sub
 
-    Public Sub ShowsjfTBView(ByVal drsjfTable As DataTable, ByVal intc1FlexDataWidth As Integer)
+    Public Sub ShowsjfTBView(ByVal dtsjfTable As DataTable, ByVal intc1FlexDataWidth As Integer)
         Dim intIdx As Integer = 0
         Dim drowTable As DataRowView
         m_intStyle = SEE_SJF_REPORT
-        Dim dviewTable As DataView = New DataView(drsjfTable)
+        Dim dviewTable As DataView = New DataView(dtsjfTable)
         If dviewTable Is Nothing Then Exit Sub
 
         With c1FlexData
