@@ -407,7 +407,7 @@ OnErrorEnd:
         Dim colSourceFDName As ArrayList        ' 被合并科目表的字段
         Dim rowsInfoSrcTable As DataRow()
         Dim rowsInfoTrgTable As DataRow()
-        Dim rowTrg As DataRow
+        Dim rowSrc As DataRow
         Dim dwYXHSrcTable As DataView
         Dim intRow As Integer
         Dim intCol As Integer
@@ -489,7 +489,7 @@ OnErrorEnd:
         ' 获取已存在的备注行的行号
         dwYXHSrcTable = New DataView(G_DataSet.Tables("RowInf"))
 
-        For Each rowTrg In dtYXHSourceTable.Select("", "COSRowNo")
+        For Each rowSrc In dtYXHSourceTable.Select("", "COSRowNo")
 
             ' 根据科目表类型不同，来确定导入的数据位置。
             Select Case iTBType
@@ -498,30 +498,30 @@ OnErrorEnd:
                     ' A row is merged only when exactly one RowInf entry exists for that row
                     ' number, it is editable, and exactly one target row has the same COSRowNo.
                     dwYXHSrcTable.RowFilter = _
-                                    String.Format("{0}='{1}' AND {2}={3}", "TBUID", GetGuidString(CType(rowTable.Item("TBUID"), Guid)), "RORowNo", CInteger(rowTrg.Item("COSRowNo"), 0))
+                                    String.Format("{0}='{1}' AND {2}={3}", "TBUID", GetGuidString(CType(rowTable.Item("TBUID"), Guid)), "RORowNo", CInteger(rowSrc.Item("COSRowNo"), 0))
                     If dwYXHSrcTable.Count = 1 Then
                         If CInteger(dwYXHSrcTable(0).Item("RORowEditable"), 0) = 1 Then
-                            Dim newRow() As DataRow
-                            newRow = dtYXHTargetTable.Select("COSRowNo=" & CInteger(rowTrg.Item("COSRowNo"), 0))
+                            Dim rowsTarget() As DataRow
+                            rowsTarget = dtYXHTargetTable.Select("COSRowNo=" & CInteger(rowSrc.Item("COSRowNo"), 0))
 
-                            If newRow.Length = 1 Then
+                            If rowsTarget.Length = 1 Then
                                 For IntIndex As Integer = 0 To colFDUID.Count - 1
-                                    Dim rowfilewd As DataRow
-                                    rowfilewd = G_DataSet.Tables("FieldInf").Rows.Find(colFDUID(IntIndex))
+                                    Dim rowField As DataRow
+                                    rowField = G_DataSet.Tables("FieldInf").Rows.Find(colFDUID(IntIndex))
                                     If _
-                                                    Not (rowfilewd Is Nothing) Then
+                                                    Not (rowField Is Nothing) Then
                                         Select Case _
-                                                        CInteger(rowfilewd.Item("FDType"), 0)
+                                                        CInteger(rowField.Item("FDType"), 0)
                                             ' Only percentage fields are summed here, with null
                                             ' counted as 0. Fields named from "增值率" are skipped,
                                             ' and other field types are left as they are.
                                             Case 5 '"字段类型为百分比"
                                                 '指标列的"比率"由程序自动运算填入
                                                 If Not _
-                                                                Trim(CString(rowfilewd.Item("FDName"), "")).StartsWith("增值率") _
+                                                                Trim(CString(rowField.Item("FDName"), "")).StartsWith("增值率") _
                                                         Then
-                                                    newRow(0).Item(colTargetFDName(IntIndex)) = CDouble(newRow(0).Item(colTargetFDName(IntIndex)), 0.0R) _
-                                                    + CDouble(rowTrg(colSourceFDName(IntIndex)), 0.0R)
+                                                    rowsTarget(0).Item(colTargetFDName(IntIndex)) = CDouble(rowsTarget(0).Item(colTargetFDName(IntIndex)), 0.0R) _
+                                                    + CDouble(rowSrc(colSourceFDName(IntIndex)), 0.0R)
                                                 End If
                                         End Select
                                     End If
@@ -532,7 +532,7 @@ OnErrorEnd:
                 Case 1 '"明细行（删行）"
 
                     If _
-                                    CInteger(rowTrg.Item("COSRowNo"), 0) = _
+                                    CInteger(rowSrc.Item("COSRowNo"), 0) = _
                                     dtYXHSourceTable.Select("", "COSRowNo").Length Then Exit For
 
                     Dim intFirstRowNo As Integer
@@ -540,49 +540,49 @@ OnErrorEnd:
                     ' With no field flagged 256, rows of a type 1 table are never merged.
                     If strPeriod <> "" Then
 
-                        intFirstRowNo = FindMergePositionRowNo(Trim(CString(rowTrg.Item(strPeriod), "")), strTrgPeriod, dtYXHTargetTable)
+                        intFirstRowNo = FindMergePositionRowNo(Trim(CString(rowSrc.Item(strPeriod), "")), strTrgPeriod, dtYXHTargetTable)
 
                         ' 有符合的
                         If intFirstRowNo > 0 Then
 
                             '目标表中符合条件（列科目名相同，行位置一致）
-                            Dim newRow() As DataRow
-                            newRow = dtYXHTargetTable.Select("COSRowNo=" & intFirstRowNo)
+                            Dim rowsTarget() As DataRow
+                            rowsTarget = dtYXHTargetTable.Select("COSRowNo=" & intFirstRowNo)
 
-                            If newRow.Length = 1 Then
+                            If rowsTarget.Length = 1 Then
                                 For IntIndex As Integer = 0 To colFDUID.Count - 1
-                                    Dim rowfilewd As DataRow
-                                    Dim IntField As Integer
-                                    rowfilewd = G_DataSet.Tables("FieldInf").Rows.Find(colFDUID(IntIndex))
-                                    If Not (rowfilewd Is Nothing) Then
+                                    Dim rowField As DataRow
+                                    Dim intFDType As Integer
+                                    rowField = G_DataSet.Tables("FieldInf").Rows.Find(colFDUID(IntIndex))
+                                    If Not (rowField Is Nothing) Then
 
-                                        IntField = CInteger(rowfilewd.Item("FDType"), 0)
+                                        intFDType = CInteger(rowField.Item("FDType"), 0)
 
-                                        Select Case IntField
+                                        Select Case intFDType
                                             ' Integer fields are summed, with null counted as 0.
                                             Case 2
-                                                newRow(0).Item(colTargetFDName(IntIndex)) = CInteger(newRow(0).Item(colTargetFDName(IntIndex)), 0) + _
-                                                                                            CInteger(rowTrg(colSourceFDName(IntIndex)), 0)
+                                                rowsTarget(0).Item(colTargetFDName(IntIndex)) = CInteger(rowsTarget(0).Item(colTargetFDName(IntIndex)), 0) + _
+                                                                                            CInteger(rowSrc(colSourceFDName(IntIndex)), 0)
 
                                             Case 5
                                                 If _
-                                                                CInteger(rowfilewd.Item("FDAnalysisUsed"), 0) _
+                                                                CInteger(rowField.Item("FDAnalysisUsed"), 0) _
                                                                 <> 4099 Then
                                                     ' A field flagged 4099 keeps the target value.
-                                                    newRow(0).Item(colTargetFDName(IntIndex)) = CDouble(newRow(0).Item(colTargetFDName(IntIndex)), 0.0R) _
-                                                    + CDouble(rowTrg(colSourceFDName(IntIndex)), 0.0R)
+                                                    rowsTarget(0).Item(colTargetFDName(IntIndex)) = CDouble(rowsTarget(0).Item(colTargetFDName(IntIndex)), 0.0R) _
+                                                    + CDouble(rowSrc(colSourceFDName(IntIndex)), 0.0R)
                                                 End If
                                             Case Else
                                                 '用空白行初始化指标行
                                                 If _
                                                                 IsDBNull( _
-                                                                            newRow(0).Item( _
+                                                                            rowsTarget(0).Item( _
                                                                                       colTargetFDName(IntIndex))) Then
                                                     ' Other fields are copied only into blank target
                                                     ' cells. When the position came from the first blank
                                                     ' row, this copies the subject name into it, so
                                                     ' later source rows with that name match it.
-                                                    newRow(0).Item(colTargetFDName(IntIndex)) = rowTrg.Item(colSourceFDName(IntIndex))
+                                                    rowsTarget(0).Item(colTargetFDName(IntIndex)) = rowSrc.Item(colSourceFDName(IntIndex))
 
                                                 End If
                                         End Select
@@ -594,7 +594,7 @@ OnErrorEnd:
                         End If
                     End If
             End Select
-        Next rowTrg
+        Next rowSrc
 
         dwYXHSrcTable.Dispose()
         dwYXHSrcTable = Nothing
