@@ -773,11 +773,11 @@ Module basBackup
                 '复核表
                 If frm.FormStyle = FrmMdiChild.EnumFormStyle.MARK Then
                     dtFrm = CType(frm, FrmDataChild).DataTable.Copy
-                    aryList.Add(CType(frm, FrmDataChild).Name)
+                    aryList.Add(frm.Name)
                     dsFrm.Tables.Add(dtFrm)
                 ElseIf frm.FormStyle = FrmMdiChild.EnumFormStyle.RCPTDATA Then
                     dtFrm = CType(frm, FrmReceiptData).DataTable.Copy
-                    aryList.Add(CType(frm, FrmReceiptData).Name)
+                    aryList.Add(frm.Name)
                     dsFrm.Tables.Add(dtFrm)
                 End If
             Next
