@@ -168,7 +168,7 @@ Partial Public Class FrmReceiptData
                     '添加打印预览窗体
                     Dim form As FrmMdiChild
                     ' Any open print preview is disposed first so only one preview exists.
-                    form = SearchMDIChild(6, Nothing)
+                    form = SearchMDIChild(FormStyleEnum.ChildPrintPreView, Nothing)
                     If Not form Is Nothing Then
                         form.Dispose()
                         form = Nothing
