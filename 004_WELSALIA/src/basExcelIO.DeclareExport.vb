@@ -12,9 +12,9 @@ Partial Module basExcelIO
         Dim blnISFZWTBL As Boolean
 
         Dim colFormulasBak1 As Collection
-        Dim dtStartTestTimer As DateTime
-        Dim dtStartBakFileTimer As DateTime
-        Dim dtEndTestTimer As DateTime
+        Dim timeStart As DateTime
+        Dim timeNext As DateTime
+        Dim timeStep As DateTime
 
         Dim drCurr As DataRow()
         Dim rowRowCurr As DataRow
@@ -68,7 +68,7 @@ Partial Module basExcelIO
         frmProcess.Refresh()
 
         Try
-            Call MyDebugTime(0, dtStartTestTimer, dtStartBakFileTimer, dtEndTestTimer, "Start ToExcelDeclare")
+            Call MyDebugTime(0, timeStart, timeNext, timeStep, "Start ToExcelDeclare")
             '------------------------------------------------------------------------------------
             If Not File.Exists(strXlSFileName) Then
                 Return 1
@@ -89,18 +89,18 @@ Partial Module basExcelIO
             xlApp.ScreenUpdating = False
 
             intXlsProcessID = GetNewXLSProcessID(aryListXLSProcessIDBak)        'Get new XLS Process ID
-            Call MyDebugTime(1, dtStartTestTimer, dtStartBakFileTimer, dtEndTestTimer, "Create Excel File")
+            Call MyDebugTime(1, timeStart, timeNext, timeStep, "Create Excel File")
             '------------------------------------------------------------------------------------
             xlApp.StandardFontSize = 10
-            Call MyDebugTime(1, dtStartTestTimer, dtStartBakFileTimer, dtEndTestTimer, "Default font set")
+            Call MyDebugTime(1, timeStart, timeNext, timeStep, "Default font set")
             '------------------------------------------------------------------------------------
             xlBook = xlApp.Workbooks.Open(strXlSFileName)
             xlBook.UpdateRemoteReferences = False
             xlBook.SaveLinkValues = False
             xlBook.KeepChangeHistory = False
-            Call MyDebugTime(1, dtStartTestTimer, dtStartBakFileTimer, dtEndTestTimer, "Open Book")
+            Call MyDebugTime(1, timeStart, timeNext, timeStep, "Open Book")
             '------------------------------------------------------------------------------------
-            Call MyDebugTime(1, dtStartTestTimer, dtStartBakFileTimer, dtEndTestTimer, "Unprotect")
+            Call MyDebugTime(1, timeStart, timeNext, timeStep, "Unprotect")
             '------------------------------------------------------------------------------------
             intPageRows = G_RegInfo.intSysPageRange
             ' A page row count outside 20 to 40 falls back to 20.
@@ -123,9 +123,9 @@ Partial Module basExcelIO
                     .Protect()
                 End With
             End If
-            Call MyDebugTime(1, dtStartTestTimer, dtStartBakFileTimer, dtEndTestTimer, "写excel工作表 封面 项目信息")
+            Call MyDebugTime(1, timeStart, timeNext, timeStep, "写excel工作表 封面 项目信息")
             '------------------------------------------------------------------------------------
-            Call MyDebugTime(-1, dtStartTestTimer, dtStartBakFileTimer, dtEndTestTimer, "开始转换 !!!")
+            Call MyDebugTime(-1, timeStart, timeNext, timeStep, "开始转换 !!!")
             '----------------------------------------------------------------  循环 单表导出
             For intSheetSums = 0 To cllExportTBList.Count - 1
                 '明细表 计算
@@ -173,12 +173,12 @@ Partial Module basExcelIO
                 End If
 
                 lngTimerEndDeclareT = Now.TimeOfDay.Ticks
-                Call MyDebugTime(1, dtStartTestTimer, dtStartBakFileTimer, dtEndTestTimer, "添加明细表,开始 ---(" & strTBName & ")")
+                Call MyDebugTime(1, timeStart, timeNext, timeStep, "添加明细表,开始 ---(" & strTBName & ")")
 
                 ' Adding after the last sheet keeps the exported tables in list order at the end
                 ' of the workbook.
                 xlSheet = xlBook.Worksheets.Add(, xlBook.Worksheets.Item(xlBook.Worksheets.Count))
-                Call MyDebugTime(1, dtStartTestTimer, dtStartBakFileTimer, dtEndTestTimer, "添加 Sheet")
+                Call MyDebugTime(1, timeStart, timeNext, timeStep, "添加 Sheet")
                 frmProcess.ConvertTitle = String.Format("正在转换 ......" & vbCrLf & "({1}/{2}) {0} 格式设置", strTBName, intSheetSums + 1, cllExportTBList.Count)
                 frmProcess.ConvertSubPercent = 5
                 '******* 添加Sheet并移在最后一个 *******
@@ -203,7 +203,7 @@ Partial Module basExcelIO
                     ' Columns past the spacer are hidden up to column 256, the last column of a
                     ' .xls sheet.
                     .Columns(GetExcelColDispChar(intColNums + 2) & ":" & GetExcelColDispChar(256)).Hidden = True
-                    Call MyDebugTime(1, dtStartTestTimer, dtStartBakFileTimer, dtEndTestTimer, "Excel 列Style设置)")
+                    Call MyDebugTime(1, timeStart, timeNext, timeStep, "Excel 列Style设置)")
                     '******* 输出 原始信息行1-2 列 1-XX *******
                     .Range(ChangCell(1, 1)).Value = gdTBUID.ToString
                     .Range(ChangCell(1, 256)).Value = intColNums
@@ -211,7 +211,7 @@ Partial Module basExcelIO
                     .Range(ChangCell(2, 1)).Value = GetGuidString(CType(G_DataSet.Tables("TemplateInf").Rows(0)("TEUID"), Guid))
                     .Rows(1 & ":" & 2).Hidden = True
                     .Range(ChangCell(1, 1), ChangCell(2, intColNums)).Locked = True
-                    Call MyDebugTime(1, dtStartTestTimer, dtStartBakFileTimer, dtEndTestTimer, "隐藏信息 1-2行")
+                    Call MyDebugTime(1, timeStart, timeNext, timeStep, "隐藏信息 1-2行")
                     '******* 表头标题 *******
                     intRow = 3
                     intCol = 1
@@ -225,7 +225,7 @@ Partial Module basExcelIO
                     .Rows(intRow).RowHeight = 30
                     ' Each header row from 3 to 7 gets the value 255 in the hidden column 255.
                     .Range(ChangCell(intRow, XLS_ROWFLAG_NOTDATA_SAVECOL)).Value = XLS_ROWFLAG_NOTDATA
-                    Call MyDebugTime(1, dtStartTestTimer, dtStartBakFileTimer, dtEndTestTimer, "表头标题")
+                    Call MyDebugTime(1, timeStart, timeNext, timeStep, "表头标题")
                     '******* 表名称 *******
                     intRow = 4
                     intCol = intColNums
@@ -261,7 +261,7 @@ Partial Module basExcelIO
                         .HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
                     End With
                     .Range(ChangCell(intRow, XLS_ROWFLAG_NOTDATA_SAVECOL)).Value = XLS_ROWFLAG_NOTDATA
-                    Call MyDebugTime(1, dtStartTestTimer, dtStartBakFileTimer, dtEndTestTimer, "表名称 页数 金额单位 公章")
+                    Call MyDebugTime(1, timeStart, timeNext, timeStep, "表名称 页数 金额单位 公章")
                     frmProcess.ConvertTitle = String.Format("正在转换 ......" & vbCrLf & "({1}/{2}) {0} 表头转换", strTBName, intSheetSums + 1, cllExportTBList.Count)
                     frmProcess.ConvertSubPercent = 10
                     intRow = 7
@@ -309,7 +309,7 @@ Partial Module basExcelIO
                     Next
                     rowCurr = Nothing
                     '-----------------------开始填每列-----循环 结束----------------
-                    Call MyDebugTime(1, dtStartTestTimer, dtStartBakFileTimer, dtEndTestTimer, "格式字段 表头")
+                    Call MyDebugTime(1, timeStart, timeNext, timeStep, "格式字段 表头")
                     '***************************************
                     With .Range(ChangCell(intRow, 1), ChangCell(intRow, intColNums))
                         .VerticalAlignment = Excel.XlVAlign.xlVAlignCenter
@@ -323,7 +323,7 @@ Partial Module basExcelIO
                         intCol = 1
                         .Range(ChangCell(intRow, intCol), ChangCell(intRow + 4, intColNums)).Locked = True
                     End If
-                    Call MyDebugTime(1, dtStartTestTimer, dtStartBakFileTimer, dtEndTestTimer, "表头字段 行格式设置")
+                    Call MyDebugTime(1, timeStart, timeNext, timeStep, "表头字段 行格式设置")
                     If intTBType = 1 Then
                         intRowNums = dsExport.Tables(strTBName).Rows.Count()    '行数
                         intRow = 8
@@ -334,7 +334,7 @@ Partial Module basExcelIO
                         .Range(ChangCell(intRow, intCol), ChangCell(intRowNums + 7, intColNums)).Locked = False
                     End If
 
-                    Call MyDebugTime(1, dtStartTestTimer, dtStartBakFileTimer, dtEndTestTimer, "明细表 数据导出，赋值给单元格 明细表 数据导出")
+                    Call MyDebugTime(1, timeStart, timeNext, timeStep, "明细表 数据导出，赋值给单元格 明细表 数据导出")
 
                     frmProcess.ConvertTitle = String.Format("正在转换 ......" & vbCrLf & "({1}/{2}) {0} 数据转换 ", strTBName, intSheetSums + 1, cllExportTBList.Count)
 
@@ -419,7 +419,7 @@ Partial Module basExcelIO
                             .Range(ChangCell(2, 3)).Value = intNumInformationX
                         End If
                     End If
-                    Call MyDebugTime(1, dtStartTestTimer, dtStartBakFileTimer, dtEndTestTimer, "写常量/公式")
+                    Call MyDebugTime(1, timeStart, timeNext, timeStep, "写常量/公式")
                     frmProcess.ConvertTitle = String.Format("正在转换 ......" & vbCrLf & "({1}/{2}) {0} 公式导出", strTBName, intSheetSums + 1, cllExportTBList.Count)
                     frmProcess.ConvertSubPercent = 85
                     intWidthIndex = 0
@@ -436,7 +436,7 @@ Partial Module basExcelIO
                             intWidthIndex = intWidthIndex + 1
                         End If
                     Next
-                    Call MyDebugTime(1, dtStartTestTimer, dtStartBakFileTimer, dtEndTestTimer, "最终 sheet格式设置:列宽设定")
+                    Call MyDebugTime(1, timeStart, timeNext, timeStep, "最终 sheet格式设置:列宽设定")
                     intSheetRows = 0
                     If intTBType = 2 Then
                         ' Type 2 tables get a fixed blank grid of page-range rows below the header
@@ -461,16 +461,16 @@ Partial Module basExcelIO
                             .Borders(Excel.XlBordersIndex.xlInsideVertical).LineStyle = Excel.XlLineStyle.xlContinuous
                         End If
                     End With
-                    Call MyDebugTime(1, dtStartTestTimer, dtStartBakFileTimer, dtEndTestTimer, "画预定义 表格线")
-                    Call MyDebugTime(1, dtStartTestTimer, dtStartBakFileTimer, dtEndTestTimer, "Page 设置")
+                    Call MyDebugTime(1, timeStart, timeNext, timeStep, "画预定义 表格线")
+                    Call MyDebugTime(1, timeStart, timeNext, timeStep, "Page 设置")
                     frmProcess.ConvertTitle = String.Format("正在转换 ......" & vbCrLf & "({1}/{2}) {0} 结束转换", strTBName, intSheetSums + 1, cllExportTBList.Count)
                     frmProcess.ConvertSubPercent = 100
                     ' Locked flags only take effect once the sheet is protected, so this must come
                     ' after every lock and unlock above.
                     .Protect()
-                    Call MyDebugTime(1, dtStartTestTimer, dtStartBakFileTimer, dtEndTestTimer, "工作表保护 End")
+                    Call MyDebugTime(1, timeStart, timeNext, timeStep, "工作表保护 End")
                 End With
-                Call MyDebugTime(-1, dtStartTestTimer, dtStartBakFileTimer, dtEndTestTimer, "添加申报表,结束 ---(" & strTBName & ")")
+                Call MyDebugTime(-1, timeStart, timeNext, timeStep, "添加申报表,结束 ---(" & strTBName & ")")
                 ' These strings are built up by appending, so they must be cleared before the next
                 ' table.
                 strFDDisplayWidth = ""
@@ -479,7 +479,7 @@ Partial Module basExcelIO
                 dvFieldInf = Nothing
             Next
             frmProcess.ConvertTitle = "正在转换公式表 ......"
-            Call MyDebugTime(1, dtStartTestTimer, dtStartBakFileTimer, dtEndTestTimer, "***写公式备份表数据")
+            Call MyDebugTime(1, timeStart, timeNext, timeStep, "***写公式备份表数据")
             If colFormulasBak1.Count > 0 Then
                 xlSheet = xlBook.Worksheets.Add(, xlBook.Worksheets.Item(xlBook.Worksheets.Count))
                 With xlSheet
@@ -515,11 +515,11 @@ Partial Module basExcelIO
             ' Protecting the workbook structure stops sheets from being added, removed, renamed or
             ' unhidden, which keeps the formula backup sheet hidden.
             xlBook.Protect(, True)
-            Call MyDebugTime(-1, dtStartTestTimer, dtStartBakFileTimer, dtEndTestTimer, "***写公式备份表数据结束")
+            Call MyDebugTime(-1, timeStart, timeNext, timeStep, "***写公式备份表数据结束")
             frmProcess.ConvertTitle = String.Format("正在保存 Excel 文件 ......" & vbCrLf & "'{0}'", strXlSFileName)
             frmProcess.ConvertPercent = cllExportTBList.Count + 1
             xlBook.Save()
-            Call MyDebugTime(-2, dtStartTestTimer, dtStartBakFileTimer, dtEndTestTimer, "End ToExcelFile")
+            Call MyDebugTime(-2, timeStart, timeNext, timeStep, "End ToExcelFile")
             frmProcess.ConvertTitle = String.Format("正在完成变换" & vbCrLf & "'{0}'", strXlSFileName)
             frmProcess.ConvertPercent = cllExportTBList.Count + 2
             frmProcess.Hide()
