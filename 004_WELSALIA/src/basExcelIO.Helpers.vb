@@ -19,7 +19,7 @@ Partial Module basExcelIO
     Private Function GetNmFormat(ByVal drrow As DataRow) As String
         ' RWAfterPoint is read late-bound, so a non-numeric or DBNull value fails at run time
         ' rather than at compile time.
-        Dim Len As Integer
+        Dim i As Integer
         Dim strFormat As String
 
         ' With 2 decimals this gives "#,##0.00" and with 0 gives "#,##0", so the thousands
@@ -28,7 +28,7 @@ Partial Module basExcelIO
             strFormat = "#,##0"
         Else
             strFormat = "#,##0."
-            For Len = 1 To drrow("RWAfterPoint")
+            For i = 1 To drrow("RWAfterPoint")
                 strFormat = strFormat & "0"
             Next
         End If
