@@ -17,7 +17,7 @@ Partial Friend Module basExcelIO
     Public Function ImportExcelFile_Income(ByVal strXlSFileName As String)
         If Not System.IO.File.Exists(strXlSFileName) Then Return 1
         Dim MyArray As System.Array
-        Dim arrPid As ArrayList
+        Dim arrRSNames As ArrayList
         Dim tmpDataRow As System.Data.DataRow
         Dim tmpDataColumn As System.Data.DataColumn
         Dim tmpRow As DataRow
@@ -54,10 +54,10 @@ Partial Friend Module basExcelIO
         Dim objWorkBook As Excel.Workbook = Nothing
         Dim objWorkSheet As Excel.Worksheet = Nothing
         Dim objArrProcInSystem As ArrayList
-        Dim objNewProcIDXLS As Integer
+        Dim intXLSProcID As Integer
 #End Region
         Try
-            arrPid = New ArrayList
+            arrRSNames = New ArrayList
             objArrProcInSystem = New ArrayList
             ' The list of running Excel processes is taken before the Excel instance below is
             ' created. The new process ID is read after it, and that ID is what the Finally block
@@ -73,7 +73,7 @@ Partial Friend Module basExcelIO
             objExcel.Visible = False
 
 
-            objNewProcIDXLS = GetNewXLSProcessID(objArrProcInSystem)
+            intXLSProcID = GetNewXLSProcessID(objArrProcInSystem)
             objWorkBook = objExcel.Workbooks.Open(strXlSFileName)
             Dim strLocalPrjNo As String = RTrim(CString(G_DataSet.Tables("INF_ProjectInf").Rows(0)("PISubjectNo"), ""))
 
@@ -119,20 +119,20 @@ Partial Friend Module basExcelIO
                         RowGuid = GetGUIDByStr(Trim(CString(objWorkSheet.Range(ChangCell(1, 1)).Value, "")))
                         '依据文件标识从模板信息表中查找单元信息
                         tmpRow = G_DataSet.Tables("Receipts_Inf").Rows.Find(RowGuid)
-                        If Not tmpRow Is Nothing Then arrPid.Add(RTrim(CString(tmpRow("RSName"), "")))
+                        If Not tmpRow Is Nothing Then arrRSNames.Add(RTrim(CString(tmpRow("RSName"), "")))
                         tmpRow = Nothing
                     End If
                 Next
                 '选择单元对话框
-                frmSelectTable = New frmTableSelect(3, arrPid, 1)
+                frmSelectTable = New frmTableSelect(3, arrRSNames, 1)
                 If frmSelectTable.ShowDialog = Windows.Forms.DialogResult.OK Then
                     G_MainForm.Cursor = Cursors.WaitCursor
                     G_MainForm.Invalidate()
                     G_MainForm.Update()
-                    If arrPid.Count > 0 Then
+                    If arrRSNames.Count > 0 Then
                         ' The progress maximum is the sheet count plus 2. The final step sets k +
                         ' 2 when the import completes.
-                        frmConvert = New frmConvertProcess(arrPid.Count + 2)
+                        frmConvert = New frmConvertProcess(arrRSNames.Count + 2)
                         frmConvert.ConvertTitle = "正在初始化 ......"
                         frmConvert.Show()
                         frmConvert.Refresh()
@@ -154,7 +154,7 @@ Partial Friend Module basExcelIO
                             If Not tmpRow Is Nothing Then
                                 strRecName = RTrim(CString(tmpRow("RSName"), ""))
                                 intMatchRowCls = CInteger(tmpRow("RSType"), 0)
-                                If arrPid.Contains(strRecName) Then
+                                If arrRSNames.Contains(strRecName) Then
 
                                     k = k + 1
                                     intExcelCurRow = 1
@@ -191,7 +191,7 @@ Partial Friend Module basExcelIO
                                         NextAlert = MsgBoxResult.Yes
                                     End If
                                     If NextAlert = MsgBoxResult.Yes Then
-                                        frmConvert.ConvertTitle = String.Format("正在作导入准备 ......" + ControlChars.CrLf + "({1}/{2}) {0} ", strRecName, k, arrPid.Count)
+                                        frmConvert.ConvertTitle = String.Format("正在作导入准备 ......" + ControlChars.CrLf + "({1}/{2}) {0} ", strRecName, k, arrRSNames.Count)
                                         frmConvert.ConvertPercent = k
                                         ' Only RSType 1 tables are replaced. Sheets of other types
                                         ' still advance the progress count, but their rows are
@@ -205,7 +205,7 @@ Partial Friend Module basExcelIO
 
                                             intSelectedRow = 0
                                             intTotalCols = CInteger(MyArray.GetValue(1, 256), 0)
-                                            frmConvert.ConvertTitle = String.Format("正在导入数据 ......" + ControlChars.CrLf + "({1}/{2}) {0} 数据转换 ({3}/{4})", strRecName, k, arrPid.Count, 1, intExcelCurRow)
+                                            frmConvert.ConvertTitle = String.Format("正在导入数据 ......" + ControlChars.CrLf + "({1}/{2}) {0} 数据转换 ({3}/{4})", strRecName, k, arrRSNames.Count, 1, intExcelCurRow)
                                             frmConvert.ConvertSubPercent = 10
 
                                             For intRows = intActionCol To intExcelCurRow
@@ -294,7 +294,7 @@ Partial Friend Module basExcelIO
                                                 ' runs from 10 to 80; for example, row 20 of 40
                                                 ' gives 10 + 35 = 45.
                                                 If intRows Mod 10 = 0 Then
-                                                    frmConvert.ConvertTitle = String.Format("正在导入数据 ......" + ControlChars.CrLf + "({1}/{2}) {0} 数据转换 ({3}/{4})", strRecName, k, arrPid.Count, intRows, intExcelCurRow)
+                                                    frmConvert.ConvertTitle = String.Format("正在导入数据 ......" + ControlChars.CrLf + "({1}/{2}) {0} 数据转换 ({3}/{4})", strRecName, k, arrRSNames.Count, intRows, intExcelCurRow)
                                                     frmConvert.ConvertSubPercent = 10 + ((intRows * 70) / intExcelCurRow)
                                                 End If
                                             Next
@@ -341,7 +341,7 @@ Partial Friend Module basExcelIO
                                             End If
                                         End If
                                     End If
-                                    frmConvert.ConvertTitle = String.Format("正在完成导入 ......" + ControlChars.CrLf + "({1}/{2}) {0} ", strRecName, k, arrPid.Count)
+                                    frmConvert.ConvertTitle = String.Format("正在完成导入 ......" + ControlChars.CrLf + "({1}/{2}) {0} ", strRecName, k, arrRSNames.Count)
                                     frmConvert.ConvertSubPercent = 100
                                     MyArray = Nothing
                                 End If
@@ -392,9 +392,9 @@ Partial Friend Module basExcelIO
                 frmSelectTable = Nothing
             End If
             If Not MyArray Is Nothing Then MyArray = Nothing
-            If Not arrPid Is Nothing Then
-                arrPid.Clear()
-                arrPid = Nothing
+            If Not arrRSNames Is Nothing Then
+                arrRSNames.Clear()
+                arrRSNames = Nothing
             End If
             If Not frmConvert Is Nothing Then
                 frmConvert.Close()
@@ -424,8 +424,8 @@ Partial Friend Module basExcelIO
                 NAR(objExcel)
             End If
             ' The process kill runs only for a nonzero ID.
-            If objNewProcIDXLS Then
-                KillNewXLSProcById(objNewProcIDXLS)
+            If intXLSProcID Then
+                KillNewXLSProcById(intXLSProcID)
             End If
             objArrProcInSystem = Nothing
             GC.Collect()
