@@ -535,21 +535,21 @@ Module basNewPrj
     '********************************************************************
     Public Sub AddSysTables_PersonInf(ByRef dsAddPerInfo As DataSet)
 
-        Dim objTbFoft As System.Data.DataTable
+        Dim tbAdd As System.Data.DataTable
         Dim cColumn As System.Data.DataColumn
 
-        objTbFoft = dsAddPerInfo.Tables.Add("PER_ALLPersonalInf")
-        objTbFoft.Columns.Add("APIUID", GetType(System.Guid))
-        cColumn = objTbFoft.Columns.Add("APIName", GetType(String))
+        tbAdd = dsAddPerInfo.Tables.Add("PER_ALLPersonalInf")
+        tbAdd.Columns.Add("APIUID", GetType(System.Guid))
+        cColumn = tbAdd.Columns.Add("APIName", GetType(String))
         cColumn.MaxLength = DEF_FDSTR_MAXLEN64
-        objTbFoft.Columns.Add("APIKind", GetType(Short))  'Personal kind,1 Business ,2 Market,3 Financial
-        cColumn = objTbFoft.Columns.Add("APIContact", GetType(String))
+        tbAdd.Columns.Add("APIKind", GetType(Short))  'Personal kind,1 Business ,2 Market,3 Financial
+        cColumn = tbAdd.Columns.Add("APIContact", GetType(String))
         cColumn.MaxLength = DEF_FDSTR_MAXLEN64
-        cColumn = objTbFoft.Columns.Add("APIDescribe", GetType(String))
+        cColumn = tbAdd.Columns.Add("APIDescribe", GetType(String))
         cColumn.MaxLength = DEF_FDSTR_MAXLEN255
 
-        objTbFoft.PrimaryKey = New DataColumn() {objTbFoft.Columns("APIUID")}
-        objTbFoft = Nothing
+        tbAdd.PrimaryKey = New DataColumn() {tbAdd.Columns("APIUID")}
+        tbAdd = Nothing
 
     End Sub
 
