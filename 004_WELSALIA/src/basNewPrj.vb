@@ -1320,7 +1320,7 @@ Module basNewPrj
     '绘制收益法明细表
     Private Sub AddReceiptMXB(ByRef dsNewPrj As DataSet, ByVal drvRS As DataRowView, ByVal dsReceipt As DataSet)
         Dim dtNew As DataTable
-        Dim cYearKind As DataColumn
+        Dim cItem As DataColumn
         Dim nYearNum As Integer
         Dim strTBName As String
         Dim nYear As Integer
@@ -1334,8 +1334,8 @@ Module basNewPrj
         With dtNew
             .Columns.Add("RowID", GetType(Guid))  '行ID
             .Columns.Add("RowNo", GetType(Integer))   '行序号
-            cYearKind = .Columns.Add("项目", GetType(String))   '列1 项目 
-            cYearKind.MaxLength = DEF_FDSTR_MAXLEN32
+            cItem = .Columns.Add("项目", GetType(String))   '列1 项目 
+            cItem.MaxLength = DEF_FDSTR_MAXLEN32
             For nYear = 1 To nYearNum
                 .Columns.Add("第" & CStr(nYear) & "年", GetType(Double))    '列3 金额 
             Next
@@ -1348,7 +1348,7 @@ Module basNewPrj
     '绘制用户自定义表
     Private Sub AddReceiptZJJS(ByVal dsNewPrj As DataSet, ByVal drvRS As DataRowView, ByVal dsReceipt As DataSet)
         Dim dtNew As DataTable
-        Dim cYearKind As DataColumn
+        Dim cItem As DataColumn
         Dim nYearNum As Integer
         Dim strTBName As String
         Dim nYear As Integer
@@ -1360,8 +1360,8 @@ Module basNewPrj
         With dtNew
             .Columns.Add("RowID", GetType(Guid))  '行ID
             .Columns.Add("RowNo", GetType(Integer))   '行序号
-            cYearKind = .Columns.Add("项目", GetType(String))   '列1 项目 
-            cYearKind.MaxLength = DEF_FDSTR_MAXLEN32
+            cItem = .Columns.Add("项目", GetType(String))   '列1 项目 
+            cItem.MaxLength = DEF_FDSTR_MAXLEN32
             .Columns.Add("各年相等参数设置", GetType(Double))    '列2 折现率
             For nYear = 1 To nYearNum
                 .Columns.Add("第" & CStr(nYear) & "年", GetType(Double))    '列3 金额
@@ -1394,7 +1394,7 @@ Module basNewPrj
     '绘制直接变现收益法
     Private Sub AddReceiptHZJS(ByRef dsNewPrj As DataSet, ByVal drvRS As DataRowView, ByVal dsReceipt As DataSet)
         Dim dtNew As DataTable
-        Dim cYearKind As DataColumn
+        Dim cItem As DataColumn
         Dim nYearNum As Integer
         Dim strTBName As String
         Dim nYear As Integer
@@ -1406,8 +1406,8 @@ Module basNewPrj
         With dtNew
             .Columns.Add("RowID", GetType(Guid))  '行ID
             .Columns.Add("RowNo", GetType(Integer))   '行序号
-            cYearKind = .Columns.Add("项目", GetType(String))   '列1 项目 
-            cYearKind.MaxLength = DEF_FDSTR_MAXLEN32
+            cItem = .Columns.Add("项目", GetType(String))   '列1 项目 
+            cItem.MaxLength = DEF_FDSTR_MAXLEN32
             For nYear = 1 To nYearNum
                 .Columns.Add("第" & CStr(nYear) & "年", GetType(Double))    '列3 金额
             Next
@@ -1435,7 +1435,7 @@ Module basNewPrj
     '2.7.Add Fixed Row Table
     Public Sub AddReceiptFixRow(ByRef dsNewPrj As DataSet)
         Dim dtNew As DataTable
-        Dim cYearKind As DataColumn
+        Dim cItem As DataColumn
 
         Dim nYearNum As Integer
         Dim strTBName As String
@@ -1450,8 +1450,8 @@ Module basNewPrj
             .Columns.Add("RowID", GetType(Guid))  '行ID
             .Columns.Add("RowNo", GetType(Integer))   '行序号
             .Columns.Add("RSUID", GetType(Guid))  '表ID
-            cYearKind = .Columns.Add("项目", GetType(String))   '列1 项目 
-            cYearKind.MaxLength = DEF_FDSTR_MAXLEN32
+            cItem = .Columns.Add("项目", GetType(String))   '列1 项目 
+            cItem.MaxLength = DEF_FDSTR_MAXLEN32
 
             For nYear = 1 To nYearNum
                 .Columns.Add("第" & CStr(nYear) & "年", GetType(Double))    '列3 金额
