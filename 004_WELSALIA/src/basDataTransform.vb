@@ -516,12 +516,12 @@ Module basDataTransform
                         dvDDest = New DataView(dtDest)
                         dvDDest.Sort = "COSRowNo"
 
-                        Dim nI1 As Integer
+                        Dim nDestRow As Integer
                         Dim i As Integer
-                        Dim nTmp2 As Integer
+                        Dim nCol As Integer
                         Dim strTmp As String
 
-                        nI1 = 0
+                        nDestRow = 0
 
                         ' Only these table names are copied for each model type. Any other type-1
                         ' table, and every type-1 table under model type 3, is left unchanged.
@@ -536,33 +536,33 @@ Module basDataTransform
 
                                     '后面的列数应该在数组dtDest中去掉一列
                                     '因为前面有一列为"序号"，在dtSource中的数据未包括此列数据
-                                    For nTmp2 = 2 To dvData.Table.Columns.Count - 1
+                                    For nCol = 2 To dvData.Table.Columns.Count - 1
                                         Select Case CInteger(dvFields(i)("FDType"), 0)
                                             Case 2  '数字
-                                                dvDDest(nI1).Row(nTmp2 + 1) = CInteger(rowVar.Row(nTmp2), 0)
+                                                dvDDest(nDestRow).Row(nCol + 1) = CInteger(rowVar.Row(nCol), 0)
                                             Case 5  '货币
                                                 Try
-                                                    dvDDest(nI1).Row(nTmp2 + 1) = CDouble(rowVar.Row(nTmp2), 0)
+                                                    dvDDest(nDestRow).Row(nCol + 1) = CDouble(rowVar.Row(nCol), 0)
                                                 Catch exp As InvalidCastException
                                                 End Try
 
                                             Case 7  '日期
                                                 Try
-                                                    dvDDest(nI1).Row(nTmp2 + 1) = CDate(rowVar.Row(nTmp2))
+                                                    dvDDest(nDestRow).Row(nCol + 1) = CDate(rowVar.Row(nCol))
                                                 Catch exp As InvalidCastException
                                                 End Try
                                             Case Else
                                                 '对于其它默认值相应的字段长度
-                                                strTmp = Trim(CString(rowVar.Row(nTmp2), ""))
+                                                strTmp = Trim(CString(rowVar.Row(nCol), ""))
                                                 If strTmp.Length > CInteger(dvFields(i)("FDTextLength"), 0) Then
                                                     strTmp = strTmp.Substring(0, CInteger(dvFields(i)("FDTextLength"), 0))
                                                 End If
-                                                dvDDest(nI1).Row(nTmp2 + 1) = strTmp
+                                                dvDDest(nDestRow).Row(nCol + 1) = strTmp
 
                                         End Select
                                         i = i + 1
-                                    Next nTmp2
-                                    nI1 = nI1 + 1
+                                    Next nCol
+                                    nDestRow = nDestRow + 1
                                 Next
 
                             End If
@@ -573,35 +573,35 @@ Module basDataTransform
 
                                     '后面的列数应该在数组dtDest中去掉一列
                                     '因为前面有一列为"序号"，在dtSource中的数据未包括此列数据
-                                    For nTmp2 = 2 To dvData.Table.Columns.Count - 1
+                                    For nCol = 2 To dvData.Table.Columns.Count - 1
                                         Select Case CInteger(dvFields(i)("FDType"), 0)
                                             Case 2  '数字
-                                                dvDDest(nI1).Row(nTmp2 + 1) = CInteger(rowVar.Row(nTmp2), 0)
+                                                dvDDest(nDestRow).Row(nCol + 1) = CInteger(rowVar.Row(nCol), 0)
                                             Case 5  '货币
                                                 Try
-                                                    dvDDest(nI1).Row(nTmp2 + 1) = CDouble(rowVar.Row(nTmp2), 0)
+                                                    dvDDest(nDestRow).Row(nCol + 1) = CDouble(rowVar.Row(nCol), 0)
                                                 Catch exp As InvalidCastException
                                                 End Try
 
                                             Case 7  '日期
                                                 Try
-                                                    dvDDest(nI1).Row(nTmp2 + 1) = CDate(rowVar.Row(nTmp2))
+                                                    dvDDest(nDestRow).Row(nCol + 1) = CDate(rowVar.Row(nCol))
                                                 Catch exp As InvalidCastException
                                                 End Try
 
                                             Case Else
 
                                                 '对于其它默认值相应的字段长度
-                                                strTmp = Trim(CString(rowVar.Row(nTmp2), ""))
+                                                strTmp = Trim(CString(rowVar.Row(nCol), ""))
                                                 If strTmp.Length > CInteger(dvFields(i)("FDTextLength"), 0) Then
                                                     strTmp = strTmp.Substring(0, CInteger(dvFields(i)("FDTextLength"), 0))
                                                 End If
-                                                dvDDest(nI1).Row(nTmp2 + 1) = strTmp
+                                                dvDDest(nDestRow).Row(nCol + 1) = strTmp
                                         End Select
                                         i = i + 1
 
-                                    Next nTmp2
-                                    nI1 = nI1 + 1
+                                    Next nCol
+                                    nDestRow = nDestRow + 1
                                 Next
                             End If
                         ElseIf m_Model_Type = 2 Then
@@ -611,37 +611,37 @@ Module basDataTransform
 
                                     '后面的列数应该在数组dtDest中去掉一列
                                     '因为前面有一列为"序号"，在dtSource中的数据未包括此列数据
-                                    For nTmp2 = 2 To dvData.Table.Columns.Count - 1
+                                    For nCol = 2 To dvData.Table.Columns.Count - 1
                                         Select Case CInteger(dvFields(i)("FDType"), 0)
                                             Case 2  '数字
-                                                dvDDest(nI1).Row(nTmp2 + 1) = CInteger(rowVar.Row(nTmp2), 0)
+                                                dvDDest(nDestRow).Row(nCol + 1) = CInteger(rowVar.Row(nCol), 0)
                                             Case 5  '货币
                                                 Try
-                                                    dvDDest(nI1).Row(nTmp2 + 1) = CDouble(rowVar.Row(nTmp2), 0)
+                                                    dvDDest(nDestRow).Row(nCol + 1) = CDouble(rowVar.Row(nCol), 0)
                                                 Catch exp As InvalidCastException
                                                     '对不符合输入要求的默认为 地址0 的 0
-                                                    dvDDest(nI1).Row(nTmp2 + 1) = CInteger(rowVar.Row(nTmp2), 0)
+                                                    dvDDest(nDestRow).Row(nCol + 1) = CInteger(rowVar.Row(nCol), 0)
                                                 End Try
 
                                             Case 7  '日期
                                                 Try
-                                                    dvDDest(nI1).Row(nTmp2 + 1) = CDate(rowVar.Row(nTmp2))
+                                                    dvDDest(nDestRow).Row(nCol + 1) = CDate(rowVar.Row(nCol))
                                                 Catch exp As InvalidCastException
                                                 End Try
 
                                             Case Else
 
                                                 '对于其它默认值相应的字段长度
-                                                strTmp = Trim(CString(rowVar.Row(nTmp2), ""))
+                                                strTmp = Trim(CString(rowVar.Row(nCol), ""))
                                                 If strTmp.Length > CInteger(dvFields(i)("FDTextLength"), 0) Then
                                                     strTmp = strTmp.Substring(0, CInteger(dvFields(i)("FDTextLength"), 0))
                                                 End If
-                                                dvDDest(nI1).Row(nTmp2 + 1) = strTmp
+                                                dvDDest(nDestRow).Row(nCol + 1) = strTmp
                                         End Select
                                         i = i + 1
 
-                                    Next nTmp2
-                                    nI1 = nI1 + 1
+                                    Next nCol
+                                    nDestRow = nDestRow + 1
                                 Next
                             End If
                         End If
@@ -650,7 +650,7 @@ Module basDataTransform
 
                     Case 0
                         '表层次为0，表格类型为标准表历史遗留问题，类型为2的已经自动转为1
-                        Dim nI1 As Integer
+                        Dim nDestRow As Integer
                         Dim bFlag As Boolean = False
                         Dim dvDest As DataView
                         ' Type-0 tables are also filled in place, so the destination rows must
@@ -659,12 +659,12 @@ Module basDataTransform
                         dvDest.Sort = "COSRowNo"
 
                         Dim i As Integer
-                        Dim nTmp2 As Integer
+                        Dim nCol As Integer
                         Dim nRow As Integer
                         Dim strTmp As String
                         Dim strTmp2 As String
 
-                        nI1 = 0
+                        nDestRow = 0
 
                         If m_Model_Type = 1 Then
                             If CInteger(dvTable(0).Row("TBLevel"), 0) = 0 Then
@@ -684,10 +684,10 @@ Module basDataTransform
 
                                 ' Source column n, counted from 1, lands in destination column n +
                                 ' 2 and uses dvFields(n): column 1 goes to 3.
-                                For nTmp2 = 1 To dvData.Table.Columns.Count - 1
+                                For nCol = 1 To dvData.Table.Columns.Count - 1
                                     Select Case CInteger(dvFields(i)("FDType"), 0)
                                         Case 2  '数字
-                                            dvDest(nI1).Row(nTmp2 + 2) = CInteger(rowVar.Row(nTmp2), 0)
+                                            dvDest(nDestRow).Row(nCol + 2) = CInteger(rowVar.Row(nCol), 0)
                                         Case 5  '货币
                                             ' For a level-0 table with no upper-level table under
                                             ' model type 1, the currency values of the row
@@ -698,41 +698,41 @@ Module basDataTransform
                                             ' places in the destination.
                                             If bFlag Then
                                                 If strTmp.Equals("在建工程") Then
-                                                    nRow = nI1 + 1
+                                                    nRow = nDestRow + 1
                                                 ElseIf strTmp.Equals("固定资产减值准备") Then
-                                                    nRow = nI1 - 1
+                                                    nRow = nDestRow - 1
                                                 Else
-                                                    nRow = nI1
+                                                    nRow = nDestRow
                                                 End If
                                             Else
-                                                nRow = nI1
+                                                nRow = nDestRow
                                             End If
                                             ' A 固定资产减值准备 label on the first source row gives nRow
                                             ' = -1, and its currency values are dropped.
                                             If nRow >= 0 Then
                                                 Try
-                                                    dvDest(nRow).Row(nTmp2 + 2) = CDouble(rowVar.Row(nTmp2), 0)
+                                                    dvDest(nRow).Row(nCol + 2) = CDouble(rowVar.Row(nCol), 0)
                                                 Catch exp As InvalidCastException
 
                                                 End Try
                                             End If
                                         Case 7  '日期
                                             Try
-                                                dvDest(nI1).Row(nTmp2 + 2) = CDate(rowVar.Row(nTmp2))
+                                                dvDest(nDestRow).Row(nCol + 2) = CDate(rowVar.Row(nCol))
                                             Catch exp As InvalidCastException
                                             End Try
                                         Case Else
                                             '对于其它默认值相应的字段长度
-                                            strTmp2 = Trim(CString(rowVar.Row(nTmp2), ""))
+                                            strTmp2 = Trim(CString(rowVar.Row(nCol), ""))
                                             If strTmp2.Length > CInteger(dvFields(i)("FDTextLength"), 0) Then
                                                 strTmp2 = strTmp2.Substring(0, CInteger(dvFields(i)("FDTextLength"), 0))
                                             End If
-                                            dvDest(nI1).Row(nTmp2 + 2) = strTmp2
+                                            dvDest(nDestRow).Row(nCol + 2) = strTmp2
                                     End Select
                                     i = i + 1
 
-                                Next nTmp2
-                                nI1 = nI1 + 1
+                                Next nCol
+                                nDestRow = nDestRow + 1
                             Next
                         ElseIf (CInteger(dvTable(0).Row("TBLevel"), 0) > 0 AndAlso CInteger(dvTable(0).Row("TBType"), 0) = 0) Then
                             For Each rowVar As System.Data.DataRowView In dvData
@@ -741,32 +741,32 @@ Module basDataTransform
 
                                 ' For tables with a level above 0, the first two source columns
                                 ' are not copied; column 2 goes to 4 using dvFields(2).
-                                For nTmp2 = 2 To dvData.Table.Columns.Count - 1
+                                For nCol = 2 To dvData.Table.Columns.Count - 1
                                     Select Case CInteger(dvFields(i)("FDType"), 0)
                                         Case 2  '数字
-                                            dvDest(nI1).Row(nTmp2 + 2) = CInteger(rowVar.Row(nTmp2), 0)
+                                            dvDest(nDestRow).Row(nCol + 2) = CInteger(rowVar.Row(nCol), 0)
                                         Case 5  '货币
                                             Try
-                                                dvDest(nI1).Row(nTmp2 + 2) = CDouble(rowVar.Row(nTmp2), 0)
+                                                dvDest(nDestRow).Row(nCol + 2) = CDouble(rowVar.Row(nCol), 0)
                                             Catch exp As InvalidCastException
                                             End Try
                                         Case 7  '日期
                                             Try
-                                                dvDest(nI1).Row(nTmp2 + 2) = CDate(rowVar.Row(nTmp2))
+                                                dvDest(nDestRow).Row(nCol + 2) = CDate(rowVar.Row(nCol))
                                             Catch exp As InvalidCastException
                                             End Try
                                         Case Else
                                             '对于其它默认值相应的字段长度
-                                            strTmp2 = Trim(CString(rowVar.Row(nTmp2), ""))
+                                            strTmp2 = Trim(CString(rowVar.Row(nCol), ""))
                                             If strTmp2.Length > CInteger(dvFields(i)("FDTextLength"), 0) Then
                                                 strTmp2 = strTmp2.Substring(0, CInteger(dvFields(i)("FDTextLength"), 0))
                                             End If
-                                            dvDest(nI1).Row(nTmp2 + 2) = strTmp2
+                                            dvDest(nDestRow).Row(nCol + 2) = strTmp2
                                     End Select
                                     i = i + 1
 
-                                Next nTmp2
-                                nI1 = nI1 + 1
+                                Next nCol
+                                nDestRow = nDestRow + 1
                             Next
 
                         End If
