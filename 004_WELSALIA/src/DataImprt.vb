@@ -44,11 +44,11 @@ Module DataImprt
                 TBSelect.ShowDialog()
                 TBName = TBSelect.SelectedTable
                 If TBName Is Nothing Then Return 1
-                Dim TBAC() As DataRow = G_DataSet.Tables("TableInf").Select("TBUName='" & TBName & "'")
+                Dim rowsTableInf() As DataRow = G_DataSet.Tables("TableInf").Select("TBUName='" & TBName & "'")
                 ' Zero or several TableInf rows for the chosen name are treated as an abort.
-                If TBAC.Length <> 1 Then Return 1
+                If rowsTableInf.Length <> 1 Then Return 1
                 '关闭其他子窗体
-                Dim frmM As FrmMdiChild = SearchMDIChild(5, TBAC(0)("TBUID"))
+                Dim frmM As FrmMdiChild = SearchMDIChild(5, rowsTableInf(0)("TBUID"))
                 If Not frmM Is Nothing Then
                     ' Unsaved edits in the open editor are rolled back, not saved, before it
                     ' closes.
@@ -58,8 +58,8 @@ Module DataImprt
                 End If
                 ' The workbook stays open while the import window reads it, and is closed only in
                 ' Finally after that window returns.
-                Dim DataSetF As New FrmExceltoAccess(TBName, strFn, MyWb)
-                If DataSetF.ShowDialog() = DialogResult.OK Then
+                Dim frmImport As New FrmExceltoAccess(TBName, strFn, MyWb)
+                If frmImport.ShowDialog() = DialogResult.OK Then
                     Return 0
                 Else
                     Return 1
