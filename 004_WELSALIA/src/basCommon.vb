@@ -215,8 +215,7 @@ Module basCommon
 
         Try
             If Trim(strGuid) <> "" Then
-                Dim gTem As New System.Guid(strGuid)
-                gGuid = gTem
+                gGuid = New System.Guid(strGuid)
                 GetGUIDByStr = gGuid
             Else
                 GetGUIDByStr = gGuid
