@@ -353,10 +353,10 @@ continuefor1:
         Dim dtrTBInf() As DataRow, dtrCols() As DataRow
         Dim adwRowfilter1() As DataRow
         Dim intCos As Integer
-        Dim intArrangeNumber As Integer, intArrangeMoney As Double, intArrangeTZ As Double
+        Dim intArrangeNumber As Integer, dblArrangeMoney As Double, dblArrangeTZ As Double
         Dim intArrangeInNumber As Integer
         Dim strSJMC As String, strJSMC As String, strFieldKM As String, strFieldJS As String
-        Dim dtrTBUID, dtrCOSDataFlt As String
+        Dim strTBUID, strCOSDataFlt As String
         Dim objFilterPara() As Object
         Dim curUsedFlag As Integer
 
@@ -392,28 +392,28 @@ continuefor1:
             If strFieldKM = "" OrElse strFieldJS = "" Then
                 GoTo continuefor1
             End If
-            intArrangeNumber = 0 : intArrangeMoney = 0 : intArrangeTZ = 0
+            intArrangeNumber = 0 : dblArrangeMoney = 0 : dblArrangeTZ = 0
             strSJMC = Trim(CString(dtrTBL.Item("TBUName"), ""))
             For Each dtrAsserts In G_DataSet.Tables(strSJMC).Rows
                 intCos = CInteger(dtrAsserts.Item("COSDataSource"), 0)
                 If (intCos And &H400) <> 0 Then
-                    dtrTBUID = Trim(CString(dtrAsserts.Item("COSDataDescribe"), ""))
+                    strTBUID = Trim(CString(dtrAsserts.Item("COSDataDescribe"), ""))
                     ' Rows.Find needs a primary key on TableInf. Rows whose COSDataDescribe
                     ' matches no key are left out of both the in and out totals.
-                    dtrJSTable = G_DataSet.Tables("TableInf").Rows.Find(dtrTBUID)
+                    dtrJSTable = G_DataSet.Tables("TableInf").Rows.Find(strTBUID)
                     If dtrJSTable IsNot Nothing Then
                         ' Bit &H10 is tested before &H20, so a row with both bits set is counted
                         ' only as a transfer in.
                         If (intCos And &H10) <> 0 Then    '调入
                             intArrangeInNumber += 1
-                            dtrCOSDataFlt = "{0} = '{1}' And {2} = '{3}'"
+                            strCOSDataFlt = "{0} = '{1}' And {2} = '{3}'"
                             ' Transfers in are grouped by (科目, 备注), with 备注 set to the source
                             ' table name plus 转入. Single quotes are doubled so the names can sit
                             ' inside the Select filter.
                             objFilterPara = New Object() {DB_FLD_KM, Trim(CString(dtrTBL.Item("TBDescribe"), "")).Replace("'", "''"), _
                                                           DB_FLD_BZ, (RTrim(CString(dtrJSTable.Item("TBUName"), "")) & STR_IN).Replace("'", "''")}
 
-                            strJSMC = String.Format(dtrCOSDataFlt, objFilterPara)
+                            strJSMC = String.Format(strCOSDataFlt, objFilterPara)
                             adwRowfilter1 = m_Dataset.Tables(DB_TBL_FSWHZ).Select(strJSMC)
                             ' A new row is added only when no row matches, so each (科目, 备注) pair
                             ' has at most one row.
@@ -442,8 +442,8 @@ continuefor1:
 
                         ElseIf (intCos And &H20) <> 0 Then    '调出
                             intArrangeNumber += 1
-                            intArrangeMoney += CDouble(dtrAsserts.Item(strFieldKM), 0)
-                            intArrangeTZ += CDouble(dtrAsserts.Item(strFieldJS), 0)
+                            dblArrangeMoney += CDouble(dtrAsserts.Item(strFieldKM), 0)
+                            dblArrangeTZ += CDouble(dtrAsserts.Item(strFieldJS), 0)
                         End If
                     End If
                 End If
@@ -455,9 +455,9 @@ continuefor1:
                 dtrJSNew.Item(DB_FLD_NO) = GetMaxRowNo(DB_TBL_FSWHZ) + 1
                 dtrJSNew.Item(DB_FLD_KM) = Trim(CString(dtrTBL.Item("TBDescribe"), ""))
                 dtrJSNew.Item(DB_FLD_XS) = intArrangeNumber
-                dtrJSNew.Item(DB_FLD_ZMJZ) = intArrangeMoney
-                dtrJSNew.Item(DB_FLD_TZHZMZ) = intArrangeTZ
-                dtrJSNew.Item(DB_FLD_TZZ) = intArrangeTZ - intArrangeMoney
+                dtrJSNew.Item(DB_FLD_ZMJZ) = dblArrangeMoney
+                dtrJSNew.Item(DB_FLD_TZHZMZ) = dblArrangeTZ
+                dtrJSNew.Item(DB_FLD_TZZ) = dblArrangeTZ - dblArrangeMoney
                 dtrJSNew.Item(DB_FLD_BZ) = TEXT_ARRANGE_OUT
                 m_Dataset.Tables(DB_TBL_FSWHZ).Rows.Add(dtrJSNew)
             End If
