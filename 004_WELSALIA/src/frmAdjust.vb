@@ -244,9 +244,9 @@ Public Class frmAdjust
                     Select Case curUsedFlag
                         Case 4097
                             strFieldZMJZ = Trim(CString(dtrRow.Item("FDName"), ""))
-                        Case 512
+                        Case ANALYSIS_FD_ZJ
                             strFieldSJ = Trim(CString(dtrRow.Item("FDName"), ""))
-                        Case 1024
+                        Case ANALYSIS_FD_TZZJ
                             strFieldTZ = Trim(CString(dtrRow.Item("FDName"), ""))
                     End Select
                 Next
@@ -257,9 +257,9 @@ Public Class frmAdjust
                     Select Case lngAdjustFlag
                         Case 4097
                             strFieldZMJZ = Trim(CString(dtrRow.Item("FDName"), ""))
-                        Case 513
+                        Case ANALYSIS_FD_ZY
                             strFieldSJ = Trim(CString(dtrRow.Item("FDName"), ""))
-                        Case 1025
+                        Case ANALYSIS_FD_TZZY
                             strFieldTZ = Trim(CString(dtrRow.Item("FDName"), ""))
                     End Select
                 Next
@@ -370,9 +370,9 @@ continuefor1:
                 For Each dtrAsserts In dtrCols
                     curUsedFlag = CInteger(dtrAsserts.Item("FDAnalysisUsed"), 0)
                     Select Case curUsedFlag
-                        Case 512
+                        Case ANALYSIS_FD_ZJ
                             strFieldKM = Trim(CString(dtrAsserts.Item("FDName"), ""))
-                        Case 1024
+                        Case ANALYSIS_FD_TZZJ
                             strFieldJS = Trim(CString(dtrAsserts.Item("FDName"), ""))
                     End Select
                 Next
@@ -381,9 +381,9 @@ continuefor1:
                 For Each dtrAsserts In dtrCols
                     curUsedFlag = CInteger(dtrAsserts.Item("FDAnalysisUsed"), 0)
                     Select Case curUsedFlag
-                        Case 513
+                        Case ANALYSIS_FD_ZY
                             strFieldKM = Trim(CString(dtrAsserts.Item("FDName"), ""))
-                        Case 1025
+                        Case ANALYSIS_FD_TZZY
                             strFieldJS = Trim(CString(dtrAsserts.Item("FDName"), ""))
                     End Select
                 Next
@@ -396,7 +396,7 @@ continuefor1:
             strSJMC = Trim(CString(dtrTBL.Item("TBUName"), ""))
             For Each dtrAsserts In G_DataSet.Tables(strSJMC).Rows
                 intCos = CInteger(dtrAsserts.Item("COSDataSource"), 0)
-                If (intCos And &H400) <> 0 Then
+                If (intCos And DB_DATASOURCE_ADJUST) <> 0 Then
                     strTBUID = Trim(CString(dtrAsserts.Item("COSDataDescribe"), ""))
                     ' Rows.Find needs a primary key on TableInf. Rows whose COSDataDescribe
                     ' matches no key are left out of both the in and out totals.
@@ -404,7 +404,7 @@ continuefor1:
                     If dtrJSTable IsNot Nothing Then
                         ' Bit &H10 is tested before &H20, so a row with both bits set is counted
                         ' only as a transfer in.
-                        If (intCos And &H10) <> 0 Then    '调入
+                        If (intCos And DB_ADJUST_IN) <> 0 Then    '调入
                             intArrangeInNumber += 1
                             strCOSDataFlt = "{0} = '{1}' And {2} = '{3}'"
                             ' Transfers in are grouped by (科目, 备注), with 备注 set to the source
@@ -440,7 +440,7 @@ continuefor1:
                                     adwRowfilter1(0).Item(DB_FLD_TZZ) = CDouble(adwRowfilter1(0).Item(DB_FLD_TZHZMZ), 0) - CDouble(adwRowfilter1(0).Item(DB_FLD_ZMJZ), 0)
                             End Select
 
-                        ElseIf (intCos And &H20) <> 0 Then    '调出
+                        ElseIf (intCos And DB_ADJUST_OUT) <> 0 Then    '调出
                             intArrangeNumber += 1
                             dblArrangeMoney += CDouble(dtrAsserts.Item(strFieldKM), 0)
                             dblArrangeTZ += CDouble(dtrAsserts.Item(strFieldJS), 0)
@@ -529,9 +529,9 @@ continuefor1:
                 For Each dtrRow In dtrCols
                     curUsedFlag = CInteger(dtrRow.Item("FDAnalysisUsed"), 0)
                     Select Case curUsedFlag
-                        Case 512
+                        Case ANALYSIS_FD_ZJ
                             strFieldSJ = Trim(CString(dtrRow.Item("FDName"), ""))
-                        Case 1024
+                        Case ANALYSIS_FD_TZZJ
                             strFieldTZ = Trim(CString(dtrRow.Item("FDName"), ""))
                     End Select
                 Next
@@ -540,9 +540,9 @@ continuefor1:
                 For Each dtrRow In dtrCols
                     curUsedFlag = CInteger(dtrRow.Item("FDAnalysisUsed"), 0)
                     Select Case curUsedFlag
-                        Case 513
+                        Case ANALYSIS_FD_ZY
                             strFieldSJ = Trim(CString(dtrRow.Item("FDName"), ""))
-                        Case 1025
+                        Case ANALYSIS_FD_TZZY
                             strFieldTZ = Trim(CString(dtrRow.Item("FDName"), ""))
                     End Select
                 Next
@@ -559,13 +559,13 @@ continuefor1:
                 intCos = CInteger(dtrTR.Item("COSDataSource"), 0)
                 ' A row counts only when bits &H400 and &H2 are both set. &H10 is then checked
                 ' before &H20, so a row with both counts as in.
-                If (intCos And &H400) <> 0 Then
+                If (intCos And DB_DATASOURCE_ADJUST) <> 0 Then
                     If (intCos And &H2) <> 0 Then
-                        If (intCos And &H10) <> 0 Then
+                        If (intCos And DB_ADJUST_IN) <> 0 Then
                             lngAdjustTRXS += 1
                             dblAdjustZMTR += CDouble(dtrTR.Item(strFieldSJ), 0)
                             dblAdjustSJTR += CDouble(dtrTR.Item(strFieldTZ), 0)
-                        ElseIf (intCos And &H20) <> 0 Then
+                        ElseIf (intCos And DB_ADJUST_OUT) <> 0 Then
                             lngAdjustTCXS += 1
                             dblAdjustZMTC += CDouble(dtrTR.Item(strFieldSJ), 0)
                             dblAdjustSJTC += CDouble(dtrTR.Item(strFieldTZ), 0)
@@ -650,7 +650,7 @@ continuefor1:
         dtvTmp.RowFilter = "TBUID='" & gTbl.ToString & "'"
         dtvTmp.Sort = "FDDisplayNo"
         For Each dtrvField In dtvTmp
-            If CInteger(dtrvField.Item("FDAnalysisUsed"), 0) = 514 Then
+            If CInteger(dtrvField.Item("FDAnalysisUsed"), 0) = ANALYSIS_FD_ZJZ Then
                 blnReturn = True
             End If
         Next
