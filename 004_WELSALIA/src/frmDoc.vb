@@ -1129,13 +1129,13 @@ Public Class frmDoc
 
 
                                     Else
-                                        Dim strUID As Guid
-                                        Dim strRowID As Guid
+                                        Dim guidUID As Guid
+                                        Dim guidRowID As Guid
                                         ' Column 0 of VAR_VarManager is taken as the row ID. It
                                         ' has to be VARRowNoID to compare with grid column 1.
-                                        strUID = CType(m_dsDoc.Tables("VAR_VarManager").Select(strFilter)(0)(0), Guid)
-                                        strRowID = CType(cfgDoc_Temp_Var.GetData(cfgDoc_Temp_Var.Row, FD_UIDNO), Guid)
-                                        If strUID.Equals(strRowID) Then
+                                        guidUID = CType(m_dsDoc.Tables("VAR_VarManager").Select(strFilter)(0)(0), Guid)
+                                        guidRowID = CType(cfgDoc_Temp_Var.GetData(cfgDoc_Temp_Var.Row, FD_UIDNO), Guid)
+                                        If guidUID.Equals(guidRowID) Then
                                             If CheckFormula(strVarFormula) Then
                                                 Dim intret As Integer
                                                 intret = ChangeFormulaToDB(strFormulaDB)
@@ -1627,11 +1627,11 @@ Public Class frmDoc
                                 End If
 
                             Else
-                                Dim strUID As Guid
-                                Dim strRowID As Guid
-                                strUID = CType(m_dsDoc.Tables("VAR_VarManager").Select(strFilter)(0)(0), Guid)
-                                strRowID = CType(cfgDoc_Temp_Var.GetData(intRowNo, FD_UIDNO), Guid)
-                                If strUID.Equals(strRowID) Then
+                                Dim guidUID As Guid
+                                Dim guidRowID As Guid
+                                guidUID = CType(m_dsDoc.Tables("VAR_VarManager").Select(strFilter)(0)(0), Guid)
+                                guidRowID = CType(cfgDoc_Temp_Var.GetData(intRowNo, FD_UIDNO), Guid)
+                                If guidUID.Equals(guidRowID) Then
                                     If CheckFormula(strVarFormula) Then
                                         If ChangeFormulaToDB(strFormulaDB) = 0 Then
                                             objRow = cfgDoc_Temp_Var.Rows(intRowNo)
@@ -2327,7 +2327,7 @@ Public Class frmDoc
         Dim intValue As Integer
 
         Dim dvTable As DataView
-        Dim strTableUID As Guid
+        Dim guidTableUID As Guid
         Dim intRows As Integer
         Dim intColumn As Integer
         Dim strCondition As String
@@ -2420,7 +2420,7 @@ Public Class frmDoc
                             strCondition = String.Format("{0} = '{1}'", "TBUName", dtTemp.TableName)
                             drTbl = G_DataSet.Tables("TableInf").Select(strCondition)
                             If drTbl.Length > 0 Then
-                                strTableUID = drTbl(0)("TBUID")
+                                guidTableUID = drTbl(0)("TBUID")
                             End If
 
                             ' The field name must be a column of the data table at index 1 or
@@ -2428,7 +2428,7 @@ Public Class frmDoc
                             ' cell is only cleared.
                             If dtTemp.Columns.IndexOf(strTemp) > 0 Then
 
-                                strCondition = String.Format("{0} = '{1}' And {2} = '{3}'", "TBUID", strTableUID.ToString, "FDName", strTemp)
+                                strCondition = String.Format("{0} = '{1}' And {2} = '{3}'", "TBUID", guidTableUID.ToString, "FDName", strTemp)
                                 drVarFiled = G_DataSet.Tables("FieldInf").Select(strCondition)
                                 If drVarFiled.Length > 0 Then
 
