@@ -2451,8 +2451,7 @@ Public Class frmDoc
                                                 strFormat = GetDoubleFormatStr(CInteger(drVarFiled(0)("FDDigitsOfDecimal"), 0), 0)
                                             End If
                                             objSelection.ParagraphFormat.Alignment = Word.WdParagraphAlignment.wdAlignParagraphRight
-                                            Dim objValue As Double = CDouble(drDoc(strTemp), 0)
-                                            strFieldValue = objValue.ToString(strFormat)
+                                            strFieldValue = CDouble(drDoc(strTemp), 0).ToString(strFormat)
                                             If G_RegInfo.intSysDotZero = 1 Then '还原小数位数
                                                 ' With intSysDotZero = 1, a whole number drops its
                                                 ' decimals: "12.00" becomes "12", while "12.50" is
