@@ -157,19 +157,19 @@ Partial Public Class frmMain
         ' On a cancelled exit, data children of FormStyle 5 that report IsNeedClose are still
         ' closed, then the main form is kept open.
         If blnContinueClose Then
-            Dim itmMarket As FrmMdiChild
+            Dim frmChild As FrmMdiChild
             ' Each MDI child is assumed to be a FrmMdiChild; FormStyle 5 children are also cast to
             ' FrmDataChild.
-            For Each itmMarket In MdiChildren
-                Select Case itmMarket.FormStyle
+            For Each frmChild In MdiChildren
+                Select Case frmChild.FormStyle
                     Case GetMdiChildFormStyle.FrmDataChild
-                        If CType(itmMarket, FrmDataChild).IsNeedClose Then
-                            CType(itmMarket, FrmDataChild).Close()
+                        If CType(frmChild, FrmDataChild).IsNeedClose Then
+                            CType(frmChild, FrmDataChild).Close()
                         End If
                     Case 4
                 End Select
 
-            Next itmMarket
+            Next frmChild
             eventArgs.Cancel = True
         Else
             '析构当前类的对象
@@ -375,11 +375,11 @@ Partial Public Class frmMain
     Private Sub mnuNewOpen_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuNewOpen.Click
         '新建项目工程
         If G_ProjectFileName = "" Then
-            Dim itmMarket As FrmMdiChild
-            For Each itmMarket In MdiChildren
-                itmMarket.Close()
-                itmMarket = Nothing
-            Next itmMarket
+            Dim frmChild As FrmMdiChild
+            For Each frmChild In MdiChildren
+                frmChild.Close()
+                frmChild = Nothing
+            Next frmChild
         End If
         NewProject()
     End Sub
