@@ -166,7 +166,7 @@ Partial Public Class frmMain
                         If CType(frmChild, FrmDataChild).IsNeedClose Then
                             CType(frmChild, FrmDataChild).Close()
                         End If
-                    Case 4
+                    Case GetMdiChildFormStyle.frmPersonInfo
                 End Select
 
             Next frmChild
