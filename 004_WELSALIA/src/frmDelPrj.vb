@@ -306,7 +306,7 @@ CheckAgain:
                 Else
                     ' In merge mode, every selected project must share the template GUID of the
                     ' first selection. The merge builds on one template file found by that GUID.
-                    intSelIndex = CType(lsbPrjList.SelectedIndices.Item(0), Integer)
+                    intSelIndex = lsbPrjList.SelectedIndices.Item(0)
                     tplUID = CType(m_cllPrjInf.Item(intSelIndex + 1), StructProjectInfo).guidTEUID
                     For Each intSelIndex In lsbPrjList.SelectedIndices
                         If Not CType(m_cllPrjInf.Item(intSelIndex + 1), StructProjectInfo).guidTEUID.Equals(tplUID) Then
