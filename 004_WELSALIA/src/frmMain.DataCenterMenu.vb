@@ -14,7 +14,7 @@ Partial Public Class frmMain
     ''' </summary>
     Private Sub CheckPrjCoherence(ByVal strFileName As String)
         Dim blnNeedUpdate As Boolean = False
-        Dim blnDialogResult As MsgBoxResult
+        Dim msgResult As MsgBoxResult
         Dim strCurrInstitution, strCurrJuridicalPerson As String
         strCurrInstitution = RTrim(CString(G_DataSet.Tables("INF_ProjectInf").Rows(0).Item("PIInstitution"), ""))
         strCurrJuridicalPerson = RTrim(CString(G_DataSet.Tables("INF_ProjectInf").Rows(0).Item("PIJuridicalPerson"), ""))
@@ -22,8 +22,8 @@ Partial Public Class frmMain
         ' prompt. The comparison is still case-sensitive.
         If Not strCurrInstitution.Equals(RTrim(G_RegInfo.strPIInstitution)) _
             OrElse Not strCurrJuridicalPerson.Equals(RTrim(G_RegInfo.strPIJuridicalPerson)) Then
-            blnDialogResult = MsgBox(USQ_CHECKCOHERENCE_ISUPDATE_IP, MsgBoxStyle.YesNo + MsgBoxStyle.Question, MSGTITLE_ZCPG)
-            If blnDialogResult = MsgBoxResult.Yes Then
+            msgResult = MsgBox(USQ_CHECKCOHERENCE_ISUPDATE_IP, MsgBoxStyle.YesNo + MsgBoxStyle.Question, MSGTITLE_ZCPG)
+            If msgResult = MsgBoxResult.Yes Then
                 G_DataSet.Tables("INF_ProjectInf").Rows(0).Item("PIInstitution") = RTrim(G_RegInfo.strPIInstitution)
                 G_DataSet.Tables("INF_ProjectInf").Rows(0).Item("PIJuridicalPerson") = RTrim(G_RegInfo.strPIJuridicalPerson)
                 blnNeedUpdate = True
@@ -35,8 +35,8 @@ Partial Public Class frmMain
         ' The project number must equal the file base name. For example, a file named P01 with any
         ' extension yields P01. Differing only in letter case also counts as a mismatch.
         If Not Path.GetFileNameWithoutExtension(strFileName).Equals(strCurrSubjectNo) Then
-            blnDialogResult = MsgBox(USQ_CHECKCOHERENCE_ISUPDATE_PRJNO, MsgBoxStyle.YesNo + MsgBoxStyle.Question, MSGTITLE_ZCPG)
-            If blnDialogResult = MsgBoxResult.Yes Then
+            msgResult = MsgBox(USQ_CHECKCOHERENCE_ISUPDATE_PRJNO, MsgBoxStyle.YesNo + MsgBoxStyle.Question, MSGTITLE_ZCPG)
+            If msgResult = MsgBoxResult.Yes Then
                 G_DataSet.Tables("INF_ProjectInf").Rows(0).Item("PISubjectNo") = Path.GetFileNameWithoutExtension(strFileName)
                 blnNeedUpdate = True
             End If

@@ -438,7 +438,7 @@ NormExit:
     ''' so callers must check it before going on.
     ''' </summary>
     Private Sub PromptUser_ClosePrj(Optional ByRef blnIsCancel As Boolean = False, Optional ByVal blnIsOpen As Boolean = False)
-        Dim intTmp As MsgBoxResult
+        Dim msgResult As MsgBoxResult
         If G_DataSet Is Nothing OrElse G_ProjectFileName = "" Then
             Exit Sub
         End If
@@ -450,8 +450,8 @@ NormExit:
             Dim strPrjNameWithoutExt As String
             strPrjNameWithoutExt = Trim(System.IO.Path.GetFileNameWithoutExtension(G_ProjectFileName))
 
-            intTmp = MsgBox("数据已经更改！是否保存？(" + strPrjNameWithoutExt + ")", MsgBoxStyle.Question + MsgBoxStyle.YesNoCancel, MSGTITLE_ZCPG)
-            Select Case intTmp
+            msgResult = MsgBox("数据已经更改！是否保存？(" + strPrjNameWithoutExt + ")", MsgBoxStyle.Question + MsgBoxStyle.YesNoCancel, MSGTITLE_ZCPG)
+            Select Case msgResult
                 Case MsgBoxResult.Yes
 
 
