@@ -434,7 +434,7 @@ Partial Public Class frmMain
             '拷贝设置
             Runtime.InteropServices.Marshal.Copy(by, 0, cds.lpData, by.Length)
             '发送数据
-            SendMessage(hWnd, &H4A, 0, cds)
+            SendMessage(hWnd, WM_COPYDATA, 0, cds)
         Catch ex As Exception
             'Can Ignore this operation! Example:When use
             'modal dislog form when an mdi child form is loaded!
