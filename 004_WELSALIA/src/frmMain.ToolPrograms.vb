@@ -417,15 +417,13 @@ Partial Public Class frmMain
     Private Function CopyDataToWindow(ByVal hWnd As IntPtr, ByVal str As String)
         Dim ichar As Byte
         Dim cds As COPYDATASTRUCT
-        Dim tpr As IntPtr
         Dim by As Byte()
 
         '数据包数据获取，UNICODE编码效果最准！
         by = System.Text.Encoding.UTF8.GetBytes(str)
 
         '头标记设置
-        tpr = New IntPtr(1000)
-        cds.dwData = tpr
+        cds.dwData = New IntPtr(1000)
         '数据内容大小设置
         cds.cbData = Runtime.InteropServices.Marshal.SizeOf(ichar) * by.Length
         '数据指针设置
