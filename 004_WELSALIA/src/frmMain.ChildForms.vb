@@ -255,7 +255,7 @@ Partial Public Class frmMain
         Dim rowReceiptsInf As DataRow
         Dim intTemporary As Integer
         Dim frmAttach As frmAttach
-        Dim dstRefCount As DataSet
+        Dim dstDoc As DataSet
         Dim udtblIntefaceUse As DataTable
         Dim FilesID As System.Guid
         Dim TDName As String
@@ -426,13 +426,13 @@ Partial Public Class frmMain
 
                     Case 10
                         udtDoc = New DataTable
-                        dstRefCount = New DataSet
+                        dstDoc = New DataSet
                         If G_ProjectFileName <> "" Then
                             ' With a project open, documents are read from it with an empty
                             ' template id. Only a GetDocData result of 0 builds the window; any
                             ' other result opens nothing and shows no message.
-                            If GetDocData(dstRefCount, "", "1") = 0 Then
-                                newChildForm = New frmDoc(dstRefCount)
+                            If GetDocData(dstDoc, "", "1") = 0 Then
+                                newChildForm = New frmDoc(dstDoc)
                             End If
                         Else
                             ' Without a project the user picks a template. Cancelling restores the
@@ -441,8 +441,8 @@ Partial Public Class frmMain
                             If frmTplChoose.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                                 tblField = New System.Data.DataTable
                                 strTplID = frmTplChoose.GetTPLName()
-                                If GetDocData(dstRefCount, strTplID, "1") = 0 Then
-                                    newChildForm = New frmDoc(dstRefCount)
+                                If GetDocData(dstDoc, strTplID, "1") = 0 Then
+                                    newChildForm = New frmDoc(dstDoc)
                                 End If
                             Else
                                 Me.Cursor = System.Windows.Forms.Cursors.Default
