@@ -188,14 +188,14 @@ Partial Public Class frmMain
 
 #Region "系统信息导入导出"
     Private Sub cmdSysInfInOut_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdSysInfInOut.Click
-        Dim isClosed As Boolean = False
+        Dim blnCancel As Boolean = False
 
         ' The import/export window opens directly when no project is loaded. With a project, it
-        ' opens only after Yes and only if PromptUser_ClosePrj leaves isClosed False.
+        ' opens only after Yes and only if PromptUser_ClosePrj leaves blnCancel False.
         If G_ProjectFileName <> "" Then
             If MsgBox("建议关闭项目后进入系统信息导入导出，按'是'将关闭当前项目，是否继续？", MsgBoxStyle.YesNo + MsgBoxStyle.Question, MSGTITLE_ZCPG) = MsgBoxResult.Yes Then
-                PromptUser_ClosePrj(isClosed, False)
-                If isClosed Then
+                PromptUser_ClosePrj(blnCancel, False)
+                If blnCancel Then
                     Exit Sub
                 Else
                     Dim tFrom As New frmSysInExport

@@ -659,11 +659,11 @@ Partial Public Class frmMain
             Exit Sub
         End If
         If File.Exists(strFileName) Then
-            Dim currentsateisclose As Boolean = False
+            Dim blnCancel As Boolean = False
 
-            PromptUser_ClosePrj(currentsateisclose, False)
+            PromptUser_ClosePrj(blnCancel, False)
             ' If the flag comes back True, the new file is not opened.
-            If currentsateisclose Then Exit Sub
+            If blnCancel Then Exit Sub
             ' Repaints before opening so closed windows disappear first.
             Me.Invalidate()
             Me.Update()
