@@ -317,7 +317,7 @@ Partial Public Class frmMain
 
     Private Function GetDocData(ByRef dsDoc As DataSet, ByVal strPath As String, ByVal strInt As String) As Int32
         ' Builds the document data set and writes the template tables to ~Doc.tmp. Returns 0 on
-        ' success and 1 on any failure, because iTmp starts at 1 and is cleared only at the very
+        ' success and 1 on any failure, because iRet starts at 1 and is cleared only at the very
         ' end.
         Dim arrNameDat As New ArrayList   '存放表名称的动态数组
         Dim drSouce As DataRow, drTarget As DataRow, dsTemp As DataSet
@@ -325,7 +325,7 @@ Partial Public Class frmMain
         Dim fkc As ForeignKeyConstraint '外键
         Dim strErrMsg As String
         Dim i As Int32, iCurCol As Int32
-        Dim iTmp As Int32 = 1
+        Dim iRet As Int32 = 1
         Cursor = Cursors.WaitCursor
         Dim tfrmProcess As New frmConvertProcess(8)
         tfrmProcess.ConvertTitle = "正在读取文档数据..."
@@ -444,15 +444,15 @@ Partial Public Class frmMain
             End If
             tfrmProcess.ConvertTitle = "完成"
             tfrmProcess.ConvertPercent = 8
-            iTmp = 0
+            iRet = 0
             tfrmProcess.Hide()
             tfrmProcess.Close()
-            Return iTmp
+            Return iRet
         Catch ex As Exception
             tfrmProcess.Hide()
             tfrmProcess.Close()
             Cursor = Cursors.Default
-            Return iTmp
+            Return iRet
         Finally
         End Try
     End Function
