@@ -576,43 +576,43 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub RederColWidthRate(ByRef dblRate() As Double)
-        Dim intTmp() As Integer     '列宽
+        Dim intColWidth() As Integer     '列宽
         Dim intSum As Integer
         Dim intIdx As Integer
 
         ' m_Model_Type is set to 3 only in mnuBalanceSheet_Click and never reset here. Each
         ' branch's width table must have exactly as many entries as dblRate, or the loop below
-        ' runs past intTmp.
+        ' runs past intColWidth.
         If m_Model_Type = 3 Then
-            ReDim intTmp(5)
-            intTmp(0) = 2
-            intTmp(1) = 10
-            intTmp(2) = 10
-            intTmp(3) = 2
-            intTmp(4) = 10
-            intTmp(5) = 10
+            ReDim intColWidth(5)
+            intColWidth(0) = 2
+            intColWidth(1) = 10
+            intColWidth(2) = 10
+            intColWidth(3) = 2
+            intColWidth(4) = 10
+            intColWidth(5) = 10
 
         Else
-            ReDim intTmp(7)
-            intTmp(0) = 2
-            intTmp(1) = 10
-            intTmp(2) = 5
-            intTmp(3) = 5
-            intTmp(4) = 2
-            intTmp(5) = 10
-            intTmp(6) = 5
-            intTmp(7) = 5
+            ReDim intColWidth(7)
+            intColWidth(0) = 2
+            intColWidth(1) = 10
+            intColWidth(2) = 5
+            intColWidth(3) = 5
+            intColWidth(4) = 2
+            intColWidth(5) = 10
+            intColWidth(6) = 5
+            intColWidth(7) = 5
         End If
 
         ' Both layouts sum to 44, so the rates add up to 1. With three columns, 10/44 is about
         ' 0.227 and 2/44 about 0.045. With four columns, 5/44 is about 0.114.
         intSum = 0
-        For intIdx = 0 To intTmp.Length - 1
-            intSum = intSum + intTmp(intIdx)
+        For intIdx = 0 To intColWidth.Length - 1
+            intSum = intSum + intColWidth(intIdx)
         Next
 
         For intIdx = 0 To dblRate.Length - 1
-            dblRate(intIdx) = CDbl(intTmp(intIdx)) / CDbl(intSum)
+            dblRate(intIdx) = CDbl(intColWidth(intIdx)) / CDbl(intSum)
         Next
 
     End Sub
