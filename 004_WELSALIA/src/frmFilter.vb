@@ -227,14 +227,14 @@ Private Const OPERATE_NOT_NULL As Integer = 9       '非空
             drFilter = G_DataSet.Tables("INF_EvaluateInf").Rows.Find(m_TblId)
         End If
     End Sub
-    Private Function GetSQLString(ByVal strFilter As String, ByVal strValue As String) As String
+    Private Function GetSQLString(ByVal strOperator As String, ByVal strValue As String) As String
         ' Doubling single quotes keeps the value inside the quoted literal, so O'Neil becomes
         ' 'O''Neil'.
         strValue = Replace(strValue, "'", "''")
         ' Array.IndexOf matches the operator text, so each OPERATE_* value must equal that text's
         ' position in operate. Text not in the list matches no Case and the function returns
         ' Nothing, which appends nothing.
-        Select Case Array.IndexOf(operate, strFilter)
+        Select Case Array.IndexOf(operate, strOperator)
             Case OPERATE_EQUIL
                 GetSQLString = " = '" & strValue & "' "
             Case OPERATE_NOT_EQUIL
