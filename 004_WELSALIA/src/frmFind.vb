@@ -190,7 +190,7 @@ Public Class frmFind
         ' cell is replaced last and the loop ends.
         Do While intReturn <> 1
             ReplaceOneCell(RTrim(txtFind.Text))
-            If intReturn = 2 Then
+            If intReturn = RET_FAILED_USERWARNING Then
                 MsgBox(REPALCEALL_END, , Me.Text)
                 Exit Do
             End If
