@@ -710,7 +710,7 @@ CheckValid_Exit:
 
                         G_MainForm.lblStatus2.Text = "开始对老系统项目文件进行转换，请稍候..."
                         G_MainForm.lblStatus2.Refresh()
-                        G_MainForm.m_ProgressBarRaiser = 5
+                        G_MainForm.m_ProgressBarRaiser = PGBRAISER_TRANSFORMTONEWPRJ
                         Me.Cursor = Cursors.WaitCursor
                         G_MainForm.Cursor = Cursors.WaitCursor
 
@@ -765,7 +765,7 @@ CheckValid_Exit:
                             File.Delete(strBackupFileNamePath)
                             File.Move(strOldPrjFileNamePath, strBackupFileNamePath)
 
-                            G_MainForm.m_ProgressBarRaiser = 0
+                            G_MainForm.m_ProgressBarRaiser = PGBRAISER_NONE
                             Me.Cursor = Cursors.Default
                         End If
                     Else
@@ -778,7 +778,7 @@ CheckValid_Exit:
                     MsgBox(USER_INFO_TRANERROR & e2.Message & strFileNamePath, MsgBoxStyle.OKOnly, MSG_TEXTTITLE_TRAN)
                     strFileNamePath = ""
                 Finally
-                    G_MainForm.m_ProgressBarRaiser = 0
+                    G_MainForm.m_ProgressBarRaiser = PGBRAISER_NONE
                     Me.Cursor = System.Windows.Forms.Cursors.Default
                     G_MainForm.Cursor = System.Windows.Forms.Cursors.Default
                 End Try
@@ -904,7 +904,7 @@ CheckValid_Exit:
             intPrjCount = 1
             Me.Cursor = Cursors.WaitCursor
             G_MainForm.Cursor = Cursors.WaitCursor
-            G_MainForm.m_ProgressBarRaiser = 7
+            G_MainForm.m_ProgressBarRaiser = PGBRAISER_PRJMERGE
             Me.Invalidate()
             Me.Update()
             For Each iLoop In lsbPrjList.SelectedIndices

@@ -133,29 +133,29 @@ Partial Public Class frmMain
                 ' name, and 12 shows the name alone. Raiser 9 and any unlisted value leave the
                 ' previous text.
                 Select Case m_ProgressBarRaiser
-                    Case 1  '保存
+                    Case PGBRAISER_SAVE  '保存
                         lblStatus2.Text = "正在保存..." & strTblName
-                    Case 2  '新建
+                    Case PGBRAISER_NEWPRJ  '新建
                         lblStatus2.Text = "正在创建..." & strTblName
-                    Case 3  '数据导出
+                    Case PGBRAISER_TOEXCEL  '数据导出
                         lblStatus2.Text = "完成导出数据..."
-                    Case 4  '数据导入
+                    Case PGBRAISER_FROMEXCEL  '数据导入
                         lblStatus2.Text = "完成导入数据..."
-                    Case 5
+                    Case PGBRAISER_TRANSFORMTONEWPRJ
                         lblStatus2.Text = "正在进行转换..."
                         lblStatus2.Text &= strTblName
-                    Case 6
+                    Case PGBRAISER_REFRESHDATAFROMTBDSN
                         lblStatus2.Text = "正在刷新数据..." & strTblName
-                    Case 7
+                    Case PGBRAISER_PRJMERGE
                         lblStatus2.Text = "正在合并项目数据..." & strTblName
-                    Case 8 '备份 
+                    Case PGBRAISER_PRJBACKUP '备份 
                         lblStatus2.Text = "正在备份..." & strTblName
-                    Case 9
-                    Case 10 '打开数据表、模板
+                    Case PGBRAISER_CALCALL
+                    Case PGBRAISER_OPENCOSTABLE '打开数据表、模板
                         lblStatus2.Text = "正在打开表..." & strTblName
-                    Case 11
+                    Case PGBRAISER_RENDERINGPAGES
                         lblStatus2.Text = "正在生成预览报表..." & strTblName
-                    Case 12
+                    Case PGBRAISER_VIEWINGPAGE
                         lblStatus2.Text = strTblName
                 End Select
             End If
@@ -166,21 +166,21 @@ Partial Public Class frmMain
             ' Raisers 5, 7, 9, 10, 12 and unlisted values keep whatever text the last step wrote;
             ' only the listed ones get a completion message.
             Select Case m_ProgressBarRaiser
-                Case 1
+                Case PGBRAISER_SAVE
                     lblStatus2.Text = "项目保存完成！"
-                Case 2
+                Case PGBRAISER_NEWPRJ
                     lblStatus2.Text = "新建项目完成！正在更新，请稍候..."
-                Case 3
+                Case PGBRAISER_TOEXCEL
                     lblStatus2.Text = "导出数据完成！"
-                Case 4
+                Case PGBRAISER_FROMEXCEL
                     lblStatus2.Text = "导入数据完成！"
-                Case 5
-                Case 6
+                Case PGBRAISER_TRANSFORMTONEWPRJ
+                Case PGBRAISER_REFRESHDATAFROMTBDSN
                     lblStatus2.Text = "等待刷新数据完成！"
-                Case 7
-                Case 8
+                Case PGBRAISER_PRJMERGE
+                Case PGBRAISER_PRJBACKUP
                     lblStatus2.Text = "备份完成！"
-                Case 11 '生成预览报表
+                Case PGBRAISER_RENDERINGPAGES '生成预览报表
                     lblStatus2.Text = "预览报表生成完毕！"
             End Select
             psbAddData.Visible = False

@@ -422,7 +422,7 @@ Partial Public Class frmMain
                         lblStatus2.Text = "开始准备申报表文件，请稍候..." : lblStatus2.Refresh()
                         ' m_ProgressBarRaiser holds a stage value while work runs and must return
                         ' to 0 afterwards. The Finally block below does this on every path.
-                        m_ProgressBarRaiser = 3
+                        m_ProgressBarRaiser = PGBRAISER_TOEXCEL
 
                         Try
                             ' The template is taken from the working directory, not the program
@@ -463,7 +463,7 @@ Partial Public Class frmMain
             Me.Cursor = Cursors.Default
             ' Runs after success, after the early return when no project is open, and after any
             ' error.
-            m_ProgressBarRaiser = 0
+            m_ProgressBarRaiser = PGBRAISER_NONE
         End Try
 
 
@@ -516,7 +516,7 @@ Partial Public Class frmMain
                         Next
 
                         lblStatus2.Text = "开始导入申报表数据，请稍候..." : lblStatus2.Refresh()
-                        m_ProgressBarRaiser = 4
+                        m_ProgressBarRaiser = PGBRAISER_FROMEXCEL
                         Me.Cursor = Cursors.WaitCursor
                         Me.Invalidate()
                         Me.Update()
@@ -533,7 +533,7 @@ Partial Public Class frmMain
                                 ' Totals are rebuilt with CACULATE_MENTHOD_SB only after the raw
                                 ' import has been saved and accepted. The recalculated state is
                                 ' then saved and accepted in turn.
-                                m_ProgressBarRaiser = 9
+                                m_ProgressBarRaiser = PGBRAISER_CALCALL
 
                                 '--从导入后的第二步开始重新计算数据
                                 CaculateAllTable(basCalculate.CACULATE_MENTHOD_SB, "")
@@ -573,7 +573,7 @@ Partial Public Class frmMain
             ' are reset on every path.
             If Not objOpenDlg Is Nothing Then objOpenDlg.Dispose()
             Me.Cursor = Cursors.Default
-            m_ProgressBarRaiser = 0
+            m_ProgressBarRaiser = PGBRAISER_NONE
         End Try
     End Sub
 

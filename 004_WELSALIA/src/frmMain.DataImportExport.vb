@@ -80,7 +80,7 @@ Partial Public Class frmMain
 
             ' Progress values 4 and 9 are set at fixed stages. Finally always puts the value back
             ' to 0.
-            m_ProgressBarRaiser = 4
+            m_ProgressBarRaiser = PGBRAISER_FROMEXCEL
 
             ' Any mode other than 0 or 1 imports nothing, but the cleanup still runs.
             If intEvaMode = 0 Then
@@ -131,7 +131,7 @@ Partial Public Class frmMain
                             lblStatus2.Text = "数据导入完成--正在重新计算汇总数据..."
                             lblStatus2.Refresh()
 
-                            m_ProgressBarRaiser = 9
+                            m_ProgressBarRaiser = PGBRAISER_CALCALL
 
                             '明细表税金调用价税分离工具专用
                             CalcWXHImportZZLCol(arrTableName)
@@ -185,7 +185,7 @@ Partial Public Class frmMain
             End If
 
             Me.Cursor = Cursors.Default
-            m_ProgressBarRaiser = 0
+            m_ProgressBarRaiser = PGBRAISER_NONE
 
             tmpDs.Dispose()
             tmpDs = Nothing
@@ -203,7 +203,7 @@ Partial Public Class frmMain
             If Not sDlg Is Nothing Then sDlg = Nothing
             If Not arrTableName Is Nothing Then arrTableName = Nothing
             Me.Cursor = Cursors.Default
-            m_ProgressBarRaiser = 0
+            m_ProgressBarRaiser = PGBRAISER_NONE
         End Try
     End Sub
 
@@ -261,7 +261,7 @@ Partial Public Class frmMain
                 lblStatus2.Text = "财务数据导入完成--正在重新计算汇总数据..."
                 lblStatus2.Refresh()
 
-                m_ProgressBarRaiser = 9
+                m_ProgressBarRaiser = PGBRAISER_CALCALL
 
                 CaculateAllTable(CACULATE_MENTHOD_HB, "")
 
@@ -277,7 +277,7 @@ Partial Public Class frmMain
             MsgBox("财务数据导入处理失败，项目数据未保存！" & vbCrLf & ex.Message, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, MSGTITLE_ZCPG)
         Finally
             lblStatus2.ResetText()
-            m_ProgressBarRaiser = 0
+            m_ProgressBarRaiser = PGBRAISER_NONE
             Me.Cursor = Cursors.Default
         End Try
     End Sub
@@ -338,7 +338,7 @@ Partial Public Class frmMain
 
                         lblStatus2.Text = "项目合并完成--正在重新计算汇总数据..."
                         lblStatus2.Refresh()
-                        m_ProgressBarRaiser = 9
+                        m_ProgressBarRaiser = PGBRAISER_CALCALL
 
                         G_DataSet.AcceptChanges()
 
@@ -379,7 +379,7 @@ Partial Public Class frmMain
         Catch ex As Exception
             MsgBox("评估项目合并失败！" & vbCrLf & ex.Message, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, MSGTITLE_ZCPG)
         Finally
-            m_ProgressBarRaiser = 0
+            m_ProgressBarRaiser = PGBRAISER_NONE
             lblStatus2.ResetText()
             Me.Cursor = Cursors.Default
         End Try

@@ -49,7 +49,7 @@ Partial Public Class frmMain
 
         '初始化状态图像参数
 
-        m_ProgressBarRaiser = 0
+        m_ProgressBarRaiser = PGBRAISER_NONE
 
         ' 重设图标颜色
         picHide.BackColor = PanelMain.BackColor

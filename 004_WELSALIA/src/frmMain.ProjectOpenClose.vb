@@ -99,7 +99,7 @@ Partial Public Class frmMain
                         ' value skips the recalculation.
                         If strTransfedOldPrjFlag = "Need to ReCalcLastRowTotal" Then '如果是转换过来的老版本项目，需要重新计算汇总表末行和汇兑损益表中的数据
 
-                            m_ProgressBarRaiser = 9
+                            m_ProgressBarRaiser = PGBRAISER_CALCALL
                             G_DataSet.AcceptChanges()
                             CaculateAllTable(CACULATE_MENTHOD_HB, "Need to ReCalcLastRowTotal")
                             ' The recalculated totals are written back at once; a failed save
@@ -315,7 +315,7 @@ NormExit:
 
             lblStatus2.Text = "开始新建项目所需表，请稍候..."
             lblStatus2.Refresh()
-            m_ProgressBarRaiser = 2
+            m_ProgressBarRaiser = PGBRAISER_NEWPRJ
 
             Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
             strNewPrjDirectory = System.IO.Path.GetDirectoryName(strNewProject)
@@ -364,7 +364,7 @@ NormExit:
                 SetRecFileList(G_ProjectFileName)
 
                 lblStatus2.ResetText()
-                m_ProgressBarRaiser = 0
+                m_ProgressBarRaiser = PGBRAISER_NONE
             End If
 
             alTableList = Nothing
@@ -539,7 +539,7 @@ NormExit:
                 lblStatus2.Text = "保存数据中..."
                 lblStatus2.Refresh()
 
-                m_ProgressBarRaiser = 1
+                m_ProgressBarRaiser = PGBRAISER_SAVE
                 ' The first save stores the edits. The second, after CaculateAllTable, stores the
                 ' recomputed totals. AcceptChanges after each makes the saved state the new
                 ' baseline.
@@ -553,7 +553,7 @@ NormExit:
                 lblStatus2.Text = "汇总数据中..."
                 lblStatus2.Refresh()
                 ' The same value is set before every CaculateAllTable call in this file.
-                m_ProgressBarRaiser = 9
+                m_ProgressBarRaiser = PGBRAISER_CALCALL
                 CaculateAllTable(CACULATE_MENTHOD_HB, "")
 
                 If SavePrj(G_ProjectFileName, G_DataSet, Nothing) <> 0 Then
@@ -569,7 +569,7 @@ NormExit:
         Finally
 
             lblStatus2.ResetText()
-            m_ProgressBarRaiser = 0
+            m_ProgressBarRaiser = PGBRAISER_NONE
             Me.Cursor = System.Windows.Forms.Cursors.Default
         End Try
     End Sub

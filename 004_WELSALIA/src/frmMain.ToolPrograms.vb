@@ -486,7 +486,7 @@ Partial Public Class frmMain
         m_ProcTBDSNRet = 0
         Me.lblStatus2.Text = "开始刷新当前项目数据，请稍候..."
         Me.lblStatus2.Refresh()
-        m_ProgressBarRaiser = 6
+        m_ProgressBarRaiser = PGBRAISER_REFRESHDATAFROMTBDSN
         ' Clear drops the rows and Reset also drops the tables and schema, so the reload starts
         ' from an empty DataSet.
         G_DataSet.Clear()
@@ -535,7 +535,7 @@ Partial Public Class frmMain
         '设置处理中状态为完成状态
         Me.lblStatus2.Text = "刷新当前项目数据完成！"
         Me.lblStatus2.Refresh()
-        m_ProgressBarRaiser = 0
+        m_ProgressBarRaiser = PGBRAISER_NONE
     End Sub
 
     Private Sub mnuSetMdiToolVis_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSetMdiToolVis.Click
