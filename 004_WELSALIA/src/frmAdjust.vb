@@ -182,17 +182,17 @@ Public Class frmAdjust
         Me.C1Flex.Cols.Count = 8
         Me.C1Flex.Rows.Count = 1
         Me.C1Flex.Styles.Fixed.TextAlign = C1.Win.C1FlexGrid.TextAlignEnum.CenterCenter
-        SetColData(Me.C1Flex, 0, DB_FLD_NO, 30, 2, "", "", False, False, False)
-        SetColData(Me.C1Flex, 1, DB_FLD_KM, 250, 8, "", "", False, False, False)
-        SetColData(Me.C1Flex, 2, DB_FLD_ZMJZ, 100, 5, "", "", False, False, False)
+        SetColData(Me.C1Flex, 0, DB_FLD_NO, 30, CELL_NUMBER, "", "", False, False, False)
+        SetColData(Me.C1Flex, 1, DB_FLD_KM, 250, CELL_TEXTSTRING, "", "", False, False, False)
+        SetColData(Me.C1Flex, 2, DB_FLD_ZMJZ, 100, CELL_DOUBLE, "", "", False, False, False)
         Me.C1Flex.Cols(2).Format = "0.00"
-        SetColData(Me.C1Flex, 3, DB_FLD_PYXS, 60, 2, "", "", False, False, False)
-        SetColData(Me.C1Flex, 4, DB_FLD_PYTZ, 100, 5, "", "", False, False, False)
+        SetColData(Me.C1Flex, 3, DB_FLD_PYXS, 60, CELL_NUMBER, "", "", False, False, False)
+        SetColData(Me.C1Flex, 4, DB_FLD_PYTZ, 100, CELL_DOUBLE, "", "", False, False, False)
         Me.C1Flex.Cols(4).Format = "0.00"
-        SetColData(Me.C1Flex, 5, DB_FLD_PKXS, 60, 2, "", "", False, False, False)
-        SetColData(Me.C1Flex, 6, DB_FLD_PKTZ, 100, 5, "", "", False, False, False)
+        SetColData(Me.C1Flex, 5, DB_FLD_PKXS, 60, CELL_NUMBER, "", "", False, False, False)
+        SetColData(Me.C1Flex, 6, DB_FLD_PKTZ, 100, CELL_DOUBLE, "", "", False, False, False)
         Me.C1Flex.Cols(6).Format = "0.00"
-        SetColData(Me.C1Flex, 7, DB_FLD_TZHZMZ, 100, 5, "", "", False, False, False)
+        SetColData(Me.C1Flex, 7, DB_FLD_TZHZMZ, 100, CELL_DOUBLE, "", "", False, False, False)
 
         ' Each summary is built only once per form instance. Later clicks reuse the cached table,
         ' so edits to G_DataSet after the first build do not show up until the form is reopened.
@@ -317,16 +317,16 @@ continuefor1:
         Me.C1Flex.Cols.Count = 7
         Me.C1Flex.Rows.Count = 1
         Me.C1Flex.Styles.Fixed.TextAlign = C1.Win.C1FlexGrid.TextAlignEnum.CenterCenter
-        SetColData(Me.C1Flex, 0, DB_FLD_NO, 30, 2, "", "", False, False, False)
-        SetColData(Me.C1Flex, 1, DB_FLD_KM, 250, 8, "", "", False, False, False)
-        SetColData(Me.C1Flex, 2, DB_FLD_XS, 60, 2, "", "", False, False, False)
-        SetColData(Me.C1Flex, 3, DB_FLD_ZMJZ, 100, 5, "", "", False, False, False)
+        SetColData(Me.C1Flex, 0, DB_FLD_NO, 30, CELL_NUMBER, "", "", False, False, False)
+        SetColData(Me.C1Flex, 1, DB_FLD_KM, 250, CELL_TEXTSTRING, "", "", False, False, False)
+        SetColData(Me.C1Flex, 2, DB_FLD_XS, 60, CELL_NUMBER, "", "", False, False, False)
+        SetColData(Me.C1Flex, 3, DB_FLD_ZMJZ, 100, CELL_DOUBLE, "", "", False, False, False)
         Me.C1Flex.Cols(3).Format = "0.00"
-        SetColData(Me.C1Flex, 4, DB_FLD_TZZ, 100, 5, "", "", False, False, False)
+        SetColData(Me.C1Flex, 4, DB_FLD_TZZ, 100, CELL_DOUBLE, "", "", False, False, False)
         Me.C1Flex.Cols(4).Format = "0.00"
-        SetColData(Me.C1Flex, 5, DB_FLD_TZHZMZ, 100, 5, "", "", False, False, False)
+        SetColData(Me.C1Flex, 5, DB_FLD_TZHZMZ, 100, CELL_DOUBLE, "", "", False, False, False)
         Me.C1Flex.Cols(5).Format = "0.00"
-        SetColData(Me.C1Flex, 6, DB_FLD_BZ, 250, 8, "", "", False, False, False)
+        SetColData(Me.C1Flex, 6, DB_FLD_BZ, 250, CELL_TEXTSTRING, "", "", False, False, False)
 
 
         If m_Dataset.Tables.IndexOf(DB_TBL_FSWHZ) = -1 Then
@@ -469,22 +469,22 @@ continuefor1:
         Me.C1Flex.Cols.Count = 9
         Me.C1Flex.Rows.Count = 1
         Me.C1Flex.Styles.Fixed.TextAlign = C1.Win.C1FlexGrid.TextAlignEnum.CenterCenter
-        SetColData(Me.C1Flex, 0, DB_FLD_NO, 30, 2, "", "", False, False, False)
-        SetColData(Me.C1Flex, 1, DB_FLD_KM, 250, 8, "", "", False, False, False)
-        SetColData(Me.C1Flex, 2, DB_FLD_ZMJZ, 100, 5, "", "", False, False, False)
+        SetColData(Me.C1Flex, 0, DB_FLD_NO, 30, CELL_NUMBER, "", "", False, False, False)
+        SetColData(Me.C1Flex, 1, DB_FLD_KM, 250, CELL_TEXTSTRING, "", "", False, False, False)
+        SetColData(Me.C1Flex, 2, DB_FLD_ZMJZ, 100, CELL_DOUBLE, "", "", False, False, False)
         Me.C1Flex.Cols(2).Format = "0.00"
 
-        SetColData(Me.C1Flex, 3, DB_FLD_TRXS, 60, 2, "", "", False, False, False)
-        SetColData(Me.C1Flex, 4, DB_FLD_TRTZ, 100, 5, "", "", False, False, False)
+        SetColData(Me.C1Flex, 3, DB_FLD_TRXS, 60, CELL_NUMBER, "", "", False, False, False)
+        SetColData(Me.C1Flex, 4, DB_FLD_TRTZ, 100, CELL_DOUBLE, "", "", False, False, False)
         Me.C1Flex.Cols(4).Format = "0.00"
 
-        SetColData(Me.C1Flex, 5, DB_FLD_TCXS, 60, 2, "", "", False, False, False)
-        SetColData(Me.C1Flex, 6, DB_FLD_TCTZ, 100, 5, "", "", False, False, False)
+        SetColData(Me.C1Flex, 5, DB_FLD_TCXS, 60, CELL_NUMBER, "", "", False, False, False)
+        SetColData(Me.C1Flex, 6, DB_FLD_TCTZ, 100, CELL_DOUBLE, "", "", False, False, False)
         Me.C1Flex.Cols(6).Format = "0.00"
 
-        SetColData(Me.C1Flex, 7, DB_FLD_TZHZMZ, 100, 5, "", "", False, False, False)
+        SetColData(Me.C1Flex, 7, DB_FLD_TZHZMZ, 100, CELL_DOUBLE, "", "", False, False, False)
         Me.C1Flex.Cols(7).Format = "0.00"
-        SetColData(Me.C1Flex, 8, DB_FLD_BZ, 250, 8, "", "", False, False, False)
+        SetColData(Me.C1Flex, 8, DB_FLD_BZ, 250, CELL_TEXTSTRING, "", "", False, False, False)
 
         If m_Dataset.Tables.IndexOf(DB_TBL_CFLHZ) = -1 Then
             Dim dttmp As DataTable

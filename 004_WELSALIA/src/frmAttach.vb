@@ -63,10 +63,10 @@ Public Class frmAttach
             Call Initialize(cfgAttach, 1, 4, 1, 1, 30, 0)
             ' Column widths are shares of the form width: 5, 25, 15 and 54 percent. A 754-wide
             ' form gives about 38, 189, 113 and 407.
-            Call SetColData(cfgAttach, GRID_NO, "序号", m_AttitWidth * 5 / 100, 2, "", "", False, True, False)
-            Call SetColData(cfgAttach, GRID_NAME, "附件名称", m_AttitWidth * 25 / 100, 9, "", "", False, False, False)
-            Call SetColData(cfgAttach, GRID_DATE, "附件日期", m_AttitWidth * 15 / 100, 7, "", "", False, False, False)
-            Call SetColData(cfgAttach, GRID_DESCRIBE, "说明", m_AttitWidth * 54 / 100, 8, "", "", False, False, False)
+            Call SetColData(cfgAttach, GRID_NO, "序号", m_AttitWidth * 5 / 100, CELL_NUMBER, "", "", False, True, False)
+            Call SetColData(cfgAttach, GRID_NAME, "附件名称", m_AttitWidth * 25 / 100, CELL_OBJECT, "", "", False, False, False)
+            Call SetColData(cfgAttach, GRID_DATE, "附件日期", m_AttitWidth * 15 / 100, CELL_DATE, "", "", False, False, False)
+            Call SetColData(cfgAttach, GRID_DESCRIBE, "说明", m_AttitWidth * 54 / 100, CELL_TEXTSTRING, "", "", False, False, False)
 
             .Cols(GRID_NO).AllowEditing = False
             .Cols(GRID_NO).TextAlign = TextAlignEnum.CenterCenter

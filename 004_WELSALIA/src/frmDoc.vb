@@ -269,12 +269,12 @@ Public Class frmDoc
                     ' Column widths are percentages of the form width: 5 + 45 + 15 + 10 + 25 =
                     ' 100. A 1000-pixel form gives 50, 450, 150, 100 and 250. The ID column has
                     ' width 0.
-                    basFlexGird.SetColData(cfgDoc_Temp_Var, FD_ROWNO, FD_ROWNUM, CInt(m_AttitWidth * 5 / 100), 2, "", "", False, True, False)
-                    basFlexGird.SetColData(cfgDoc_Temp_Var, FD_UIDNO, FD_UID, 0, 9, "", "", False, False, False)
-                    basFlexGird.SetColData(cfgDoc_Temp_Var, FD_DOC_NAME, FD_NAME_DOC, CInt(m_AttitWidth * 45 / 100), 9, True, "", False, False, False)
-                    basFlexGird.SetColData(cfgDoc_Temp_Var, FD_DOC_TEMNAME, FD_NAME_TEM, CInt(m_AttitWidth * 15 / 100), 9, "", "", False, False, False)
-                    basFlexGird.SetColData(cfgDoc_Temp_Var, FD_DOC_DATE, FD_DATE_DOC, CInt(m_AttitWidth * 10 / 100), 7, "", "", False, False, False)
-                    basFlexGird.SetColData(cfgDoc_Temp_Var, FD_DOC_DESCRIBE, FD_DESCRIBE, CInt(m_AttitWidth * 25 / 100), 8, "", "", False, False, False)
+                    basFlexGird.SetColData(cfgDoc_Temp_Var, FD_ROWNO, FD_ROWNUM, CInt(m_AttitWidth * 5 / 100), CELL_NUMBER, "", "", False, True, False)
+                    basFlexGird.SetColData(cfgDoc_Temp_Var, FD_UIDNO, FD_UID, 0, CELL_OBJECT, "", "", False, False, False)
+                    basFlexGird.SetColData(cfgDoc_Temp_Var, FD_DOC_NAME, FD_NAME_DOC, CInt(m_AttitWidth * 45 / 100), CELL_OBJECT, True, "", False, False, False)
+                    basFlexGird.SetColData(cfgDoc_Temp_Var, FD_DOC_TEMNAME, FD_NAME_TEM, CInt(m_AttitWidth * 15 / 100), CELL_OBJECT, "", "", False, False, False)
+                    basFlexGird.SetColData(cfgDoc_Temp_Var, FD_DOC_DATE, FD_DATE_DOC, CInt(m_AttitWidth * 10 / 100), CELL_DATE, "", "", False, False, False)
+                    basFlexGird.SetColData(cfgDoc_Temp_Var, FD_DOC_DESCRIBE, FD_DESCRIBE, CInt(m_AttitWidth * 25 / 100), CELL_TEXTSTRING, "", "", False, False, False)
 
                     cfgDoc_Temp_Var.Cols(FD_ROWNO).AllowEditing = False
                     cfgDoc_Temp_Var.Cols(FD_ROWNO).TextAlign = TextAlignEnum.CenterCenter
@@ -339,12 +339,12 @@ Public Class frmDoc
                 m_AttitWidth = Me.Width
                 m_blnCell = False
                 basFlexGird.Initialize(cfgDoc_Temp_Var, 1, 6, 1, 1, 30, 0)
-                basFlexGird.SetColData(cfgDoc_Temp_Var, FD_ROWNO, FD_ROWNUM, CInt(m_AttitWidth * 5 / 100), 2, "", "", False, False, True)
-                basFlexGird.SetColData(cfgDoc_Temp_Var, FD_UIDNO, FD_UID, 0, 9, "", "", False, False, False)
-                basFlexGird.SetColData(cfgDoc_Temp_Var, FD_TEM_NAME, FD_NAME_TEM, CInt(m_AttitWidth * 25 / 100), 9, True, "", False, False, False)
-                basFlexGird.SetColData(cfgDoc_Temp_Var, FD_TEM_DATE, FD_DATE_TEM, CInt(m_AttitWidth * 15 / 100), 7, "", "", False, False, False)
-                basFlexGird.SetColData(cfgDoc_Temp_Var, FD_TEM_DESCRIBE, FD_DESCRIBE, CInt(m_AttitWidth * 54 / 100), 8, "", "", False, False, False)
-                basFlexGird.SetColData(cfgDoc_Temp_Var, FD_TEM_PRJTEMID, "PRJTEMID", 0, 9, "", "", False, False, False)
+                basFlexGird.SetColData(cfgDoc_Temp_Var, FD_ROWNO, FD_ROWNUM, CInt(m_AttitWidth * 5 / 100), CELL_NUMBER, "", "", False, False, True)
+                basFlexGird.SetColData(cfgDoc_Temp_Var, FD_UIDNO, FD_UID, 0, CELL_OBJECT, "", "", False, False, False)
+                basFlexGird.SetColData(cfgDoc_Temp_Var, FD_TEM_NAME, FD_NAME_TEM, CInt(m_AttitWidth * 25 / 100), CELL_OBJECT, True, "", False, False, False)
+                basFlexGird.SetColData(cfgDoc_Temp_Var, FD_TEM_DATE, FD_DATE_TEM, CInt(m_AttitWidth * 15 / 100), CELL_DATE, "", "", False, False, False)
+                basFlexGird.SetColData(cfgDoc_Temp_Var, FD_TEM_DESCRIBE, FD_DESCRIBE, CInt(m_AttitWidth * 54 / 100), CELL_TEXTSTRING, "", "", False, False, False)
+                basFlexGird.SetColData(cfgDoc_Temp_Var, FD_TEM_PRJTEMID, "PRJTEMID", 0, CELL_OBJECT, "", "", False, False, False)
 
                 cfgDoc_Temp_Var.Cols(FD_ROWNO).AllowEditing = False
                 cfgDoc_Temp_Var.Cols(FD_ROWNO).TextAlign = TextAlignEnum.CenterCenter
@@ -388,13 +388,13 @@ Public Class frmDoc
                 strTableName = "VAR_VarManager"
                 m_AttitWidth = Me.Width
                 basFlexGird.Initialize(cfgDoc_Temp_Var, 1, 7, 1, 1, 30, 0)
-                basFlexGird.SetColData(cfgDoc_Temp_Var, 0, FD_ROWNUM, CInt(m_AttitWidth * 5 / 100), 2, "", "", False, False, True)
-                basFlexGird.SetColData(cfgDoc_Temp_Var, 1, FD_UID, 0, 9, "", "", False, False, False)
-                basFlexGird.SetColData(cfgDoc_Temp_Var, 2, FD_NAME_VAR, CInt(m_AttitWidth * 20 / 100), 9, True, "", False, False, False)
-                basFlexGird.SetColData(cfgDoc_Temp_Var, 3, FD_DATA_VAR, CInt(m_AttitWidth * 20 / 100), 9, "", "", False, False, False)
-                basFlexGird.SetColData(cfgDoc_Temp_Var, 4, FD_DESCRIBE, CInt(m_AttitWidth * 54 / 100), 8, "", "", False, False, False)
-                basFlexGird.SetColData(cfgDoc_Temp_Var, 5, "PRJTEMID", 0, 9, "", "", False, False, False)
-                basFlexGird.SetColData(cfgDoc_Temp_Var, 6, "ROWSTATE", 0, 9, "", "", False, False, False)
+                basFlexGird.SetColData(cfgDoc_Temp_Var, 0, FD_ROWNUM, CInt(m_AttitWidth * 5 / 100), CELL_NUMBER, "", "", False, False, True)
+                basFlexGird.SetColData(cfgDoc_Temp_Var, 1, FD_UID, 0, CELL_OBJECT, "", "", False, False, False)
+                basFlexGird.SetColData(cfgDoc_Temp_Var, 2, FD_NAME_VAR, CInt(m_AttitWidth * 20 / 100), CELL_OBJECT, True, "", False, False, False)
+                basFlexGird.SetColData(cfgDoc_Temp_Var, 3, FD_DATA_VAR, CInt(m_AttitWidth * 20 / 100), CELL_OBJECT, "", "", False, False, False)
+                basFlexGird.SetColData(cfgDoc_Temp_Var, 4, FD_DESCRIBE, CInt(m_AttitWidth * 54 / 100), CELL_TEXTSTRING, "", "", False, False, False)
+                basFlexGird.SetColData(cfgDoc_Temp_Var, 5, "PRJTEMID", 0, CELL_OBJECT, "", "", False, False, False)
+                basFlexGird.SetColData(cfgDoc_Temp_Var, 6, "ROWSTATE", 0, CELL_OBJECT, "", "", False, False, False)
 
                 cfgDoc_Temp_Var.Cols(0).AllowEditing = False
                 cfgDoc_Temp_Var.Cols(0).TextAlign = TextAlignEnum.CenterCenter

@@ -323,25 +323,25 @@ Public Class frmGroupSet
         ' grid gives the name column 200 and the notes column 250. Narrower grids get fixed
         ' widths.
         If cfgFilialeList.Width > 600 Then
-            Call SetColData(cfgFilialeList, 0, GRID_FLD_LIST0, CInt(cfgFilialeList.Width * 0.05), 2, "", "", False, True, False)
-            Call SetColData(cfgFilialeList, 1, GRID_FLD_LIST1, CInt(cfgFilialeList.Width * 0.2), 3, m_FilialeList, "", False, False, False)
-            Call SetColData(cfgFilialeList, 2, GRID_FLD_LIST2, CInt(cfgFilialeList.Width * 0.1), 5, "", "", False, False, False)
-            Call SetColData(cfgFilialeList, 3, GRID_FLD_LIST3, CInt(cfgFilialeList.Width * 0.2), 5, "", "", False, False, False)
-            Call SetColData(cfgFilialeList, 4, GRID_FLD_LIST4, CInt(cfgFilialeList.Width * 0.12), 3, m_MethodList, "", False, False, False)
-            Call SetColData(cfgFilialeList, 5, GRID_FLD_LIST5, CInt(cfgFilialeList.Width * 0.08), 4, "", "", False, False, False)
-            Call SetColData(cfgFilialeList, 6, GRID_FLD_LIST6, CInt(cfgFilialeList.Width * 0.25), 8, "", "", False, False, False)
+            Call SetColData(cfgFilialeList, 0, GRID_FLD_LIST0, CInt(cfgFilialeList.Width * 0.05), CELL_NUMBER, "", "", False, True, False)
+            Call SetColData(cfgFilialeList, 1, GRID_FLD_LIST1, CInt(cfgFilialeList.Width * 0.2), CELL_COMBO, m_FilialeList, "", False, False, False)
+            Call SetColData(cfgFilialeList, 2, GRID_FLD_LIST2, CInt(cfgFilialeList.Width * 0.1), CELL_DOUBLE, "", "", False, False, False)
+            Call SetColData(cfgFilialeList, 3, GRID_FLD_LIST3, CInt(cfgFilialeList.Width * 0.2), CELL_DOUBLE, "", "", False, False, False)
+            Call SetColData(cfgFilialeList, 4, GRID_FLD_LIST4, CInt(cfgFilialeList.Width * 0.12), CELL_COMBO, m_MethodList, "", False, False, False)
+            Call SetColData(cfgFilialeList, 5, GRID_FLD_LIST5, CInt(cfgFilialeList.Width * 0.08), CELL_CHECK, "", "", False, False, False)
+            Call SetColData(cfgFilialeList, 6, GRID_FLD_LIST6, CInt(cfgFilialeList.Width * 0.25), CELL_TEXTSTRING, "", "", False, False, False)
             ' Width 0 hides column 7, the GIIndex key read by CellChanged, DelRow and
             ' FillcfgFilialeList.
-            Call SetColData(cfgFilialeList, 7, GRID_FLD_LIST0, 0, 2, "", "", False, False, False)
+            Call SetColData(cfgFilialeList, 7, GRID_FLD_LIST0, 0, CELL_NUMBER, "", "", False, False, False)
         Else
-            Call SetColData(cfgFilialeList, 0, GRID_FLD_LIST0, 30, 2, "", "", False, True, False)
-            Call SetColData(cfgFilialeList, 1, GRID_FLD_LIST1, 120, 3, m_FilialeList, "", False, False, False)
-            Call SetColData(cfgFilialeList, 2, GRID_FLD_LIST2, 60, 5, "", "", False, False, False)
-            Call SetColData(cfgFilialeList, 3, GRID_FLD_LIST3, 120, 5, "", "", False, False, False)
-            Call SetColData(cfgFilialeList, 4, GRID_FLD_LIST4, 72, 3, m_MethodList, "", False, False, False)
-            Call SetColData(cfgFilialeList, 5, GRID_FLD_LIST5, 48, 4, "", "", False, False, False)
-            Call SetColData(cfgFilialeList, 6, GRID_FLD_LIST6, 150, 8, "", "", False, False, False)
-            Call SetColData(cfgFilialeList, 7, GRID_FLD_LIST0, 0, 2, "", "", False, False, False)
+            Call SetColData(cfgFilialeList, 0, GRID_FLD_LIST0, 30, CELL_NUMBER, "", "", False, True, False)
+            Call SetColData(cfgFilialeList, 1, GRID_FLD_LIST1, 120, CELL_COMBO, m_FilialeList, "", False, False, False)
+            Call SetColData(cfgFilialeList, 2, GRID_FLD_LIST2, 60, CELL_DOUBLE, "", "", False, False, False)
+            Call SetColData(cfgFilialeList, 3, GRID_FLD_LIST3, 120, CELL_DOUBLE, "", "", False, False, False)
+            Call SetColData(cfgFilialeList, 4, GRID_FLD_LIST4, 72, CELL_COMBO, m_MethodList, "", False, False, False)
+            Call SetColData(cfgFilialeList, 5, GRID_FLD_LIST5, 48, CELL_CHECK, "", "", False, False, False)
+            Call SetColData(cfgFilialeList, 6, GRID_FLD_LIST6, 150, CELL_TEXTSTRING, "", "", False, False, False)
+            Call SetColData(cfgFilialeList, 7, GRID_FLD_LIST0, 0, CELL_NUMBER, "", "", False, False, False)
         End If
     End Sub
 
