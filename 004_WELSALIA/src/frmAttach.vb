@@ -112,14 +112,14 @@ Public Class frmAttach
 
     End Sub
     Private Sub frmAttach_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
-        Dim rngHeight As C1.Win.C1FlexGrid.CellRange
+        Dim rngSelection As C1.Win.C1FlexGrid.CellRange
 
         With cfgAttach
-            rngHeight = .Selection
+            rngSelection = .Selection
             ' Moving the selection away and back ends any cell edit in progress. Its CellChanged
             ' then reaches m_dtAttach before the save.
             .Select(0, 0, 0, 0, False)
-            .Select(rngHeight, True)
+            .Select(rngSelection, True)
         End With
         m_dtAttach.TableName = "ATT_AttachManager"
         SavePrj(G_ProjectFileName, m_dtAttach)
@@ -158,13 +158,13 @@ Public Class frmAttach
                     If odlg.ShowDialog = DialogResult.OK Then
                         strFileNamePath = odlg.FileName
                         intIndex = strFileNamePath.LastIndexOf(IO.Path.DirectorySeparatorChar)
-                        Dim iFileName As String = strFileNamePath.Substring(intIndex + 1, strFileNamePath.Length - intIndex - 1)
-                        strFileSavePath = System.IO.Path.Combine(strFileSavePath, iFileName)
+                        Dim strFileName As String = strFileNamePath.Substring(intIndex + 1, strFileNamePath.Length - intIndex - 1)
+                        strFileSavePath = System.IO.Path.Combine(strFileSavePath, strFileName)
                         If blnExit = IO.File.Exists(strFileSavePath) Then
                             IO.File.Copy(strFileNamePath, strFileSavePath)
                             With cfgAttach.Rows.Add()
                                 .Item(GRID_NO) = .Index
-                                .Item(GRID_NAME) = iFileName
+                                .Item(GRID_NAME) = strFileName
                                 .Item(GRID_DATE) = dtNow
                             End With
                         Else
@@ -178,7 +178,7 @@ Public Class frmAttach
                                 ' is added below.
                                 intIndex = cfgAttach.Rows.Count - 1
                                 While intIndex > 0
-                                    If cfgAttach.GetData(intIndex, GRID_NAME) = iFileName Then
+                                    If cfgAttach.GetData(intIndex, GRID_NAME) = strFileName Then
                                         With cfgAttach.Rows(intIndex)
                                             .Item(GRID_DATE) = dtNow
                                             blnCopy = True
@@ -190,7 +190,7 @@ Public Class frmAttach
                                 If blnCopy = False Then
                                     With cfgAttach.Rows.Add()
                                         .Item(GRID_NO) = .Index
-                                        .Item(GRID_NAME) = iFileName
+                                        .Item(GRID_NAME) = strFileName
                                         .Item(GRID_DATE) = dtNow
                                     End With
                                 End If
@@ -200,13 +200,13 @@ Public Class frmAttach
 
                 Case BTN_OPEN
                     Dim prsOpenProcess As System.Diagnostics.Process
-                    Dim objProjectInfo As System.Diagnostics.ProcessStartInfo
+                    Dim psiOpen As System.Diagnostics.ProcessStartInfo
                     ' intCount is 0 here. Row 0 is the header and -1 means nothing is selected, so
                     ' only a data row passes.
                     If cfgAttach.Row > intCount Then
                         intIndex = cfgAttach.Row
                         sFileName = cfgAttach.GetData(intIndex, GRID_NAME)
-                        objProjectInfo = New System.Diagnostics.ProcessStartInfo
+                        psiOpen = New System.Diagnostics.ProcessStartInfo
                         intIndex = cfgAttach.Rows.Count - 1
                         If blnExit <> IO.File.Exists(IO.Path.Combine(strFileSavePath, sFileName)) Then
                             While intIndex > 0
@@ -219,10 +219,10 @@ Public Class frmAttach
                                 End If
                                 intIndex -= 1
                             End While
-                            objProjectInfo.FileName = IO.Path.Combine(strFileSavePath, sFileName)
-                            objProjectInfo.UseShellExecute = True
-                            OpenWithDesktop(objProjectInfo)
-                            prsOpenProcess = System.Diagnostics.Process.Start(objProjectInfo)
+                            psiOpen.FileName = IO.Path.Combine(strFileSavePath, sFileName)
+                            psiOpen.UseShellExecute = True
+                            OpenWithDesktop(psiOpen)
+                            prsOpenProcess = System.Diagnostics.Process.Start(psiOpen)
                         Else
                             MessageBox.Show(ERROR_MESSENGE_1, MESSENGE_TITLE_ERROR, MessageBoxButtons.OK, MessageBoxIcon.Stop, MessageBoxDefaultButton.Button1)
                         End If
@@ -339,8 +339,8 @@ Public Class frmAttach
                 sFileName = cfgAttach.GetData(intIndex, intCol)
 
                 Dim prsOpenProcess As System.Diagnostics.Process
-                Dim objProjectInfo As System.Diagnostics.ProcessStartInfo
-                objProjectInfo = New System.Diagnostics.ProcessStartInfo
+                Dim psiOpen As System.Diagnostics.ProcessStartInfo
+                psiOpen = New System.Diagnostics.ProcessStartInfo
 
                 intIndex = cfgAttach.Rows.Count - 1
                 If IO.File.Exists(IO.Path.Combine(strFileSavePath, sFileName)) Then
@@ -354,10 +354,10 @@ Public Class frmAttach
                         End If
                         intIndex -= 1
                     End While
-                    objProjectInfo.FileName = IO.Path.Combine(strFileSavePath, sFileName)
-                    objProjectInfo.UseShellExecute = True
-                    OpenWithDesktop(objProjectInfo)
-                    prsOpenProcess = System.Diagnostics.Process.Start(objProjectInfo)
+                    psiOpen.FileName = IO.Path.Combine(strFileSavePath, sFileName)
+                    psiOpen.UseShellExecute = True
+                    OpenWithDesktop(psiOpen)
+                    prsOpenProcess = System.Diagnostics.Process.Start(psiOpen)
                 Else
                     dlgRslt = MessageBox.Show(ERROR_MESSENGE_1, MESSENGE_TITLE_ERROR, MessageBoxButtons.OK, MessageBoxIcon.Stop, MessageBoxDefaultButton.Button1)
                 End If
