@@ -264,12 +264,12 @@ Public Class frmCNHSetting
 
 
     End Sub
-    Private Function GetFiledName(ByVal strFileName As String) As String
+    Private Function GetFiledName(ByVal strFieldCode As String) As String
         Dim sTmpField As String
         ' Strips the first 12 and last 16 characters of the field code. A code shorter than 28
         ' characters throws here, and WriteDataToDocument then stops filling fields. For example,
         ' a 40-character code gives the 12 characters starting at index 12.
-        sTmpField = strFileName.Substring(12)
+        sTmpField = strFieldCode.Substring(12)
         GetFiledName = sTmpField.Substring(0, sTmpField.Length - 16)
     End Function
     Private Sub QuitWordApp()

@@ -2218,10 +2218,10 @@ Public Class frmDoc
     ''' shorter than 28 characters throws, which ends WriteDataToDocument; a 40-character code
     ''' leaves 12 characters.
     ''' </summary>
-    Private Function GetFiledName(ByVal strFileName As String) As String
+    Private Function GetFiledName(ByVal strFieldCode As String) As String
         '取域名
         Dim strResult As String
-        strResult = strFileName.Substring(12)
+        strResult = strFieldCode.Substring(12)
         strResult = strResult.Substring(0, strResult.Length - 16)
 
         Return strResult
