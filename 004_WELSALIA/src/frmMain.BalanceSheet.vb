@@ -58,13 +58,13 @@ Partial Public Class frmMain
 
         FieldStruct = G_DataSet.Tables("FieldInf").Select(strSubjectField)
 
-        Dim objtemp As Object
+        Dim objAnalysisUsed As Object
 
         For i = 0 To FieldStruct.Length - 1
-            objtemp = FieldStruct(i)("FDAnalysisUsed")
+            objAnalysisUsed = FieldStruct(i)("FDAnalysisUsed")
             ' The field tagged 上年数 feeds the subject-name column, 期末数 feeds 账面价值 and 调整后帐面值 feeds
             ' 调整后账面值. A role with no field leaves its name unset.
-            Select Case objtemp
+            Select Case objAnalysisUsed
                 Case AnalysisUsed.上年数
                     strBeginValue_Field = RTrim(CStr(FieldStruct(i)("FDName")))
                 Case AnalysisUsed.期末数
@@ -81,10 +81,10 @@ Partial Public Class frmMain
         FieldStruct = G_DataSet.Tables("FieldInf").Select(strSubjectField)
 
         For i = 0 To FieldStruct.Length - 1
-            objtemp = FieldStruct(i)("FDAnalysisUsed")
+            objAnalysisUsed = FieldStruct(i)("FDAnalysisUsed")
 
 
-            Select Case objtemp
+            Select Case objAnalysisUsed
 
 
                 Case AnalysisUsed.上年数
@@ -299,14 +299,14 @@ Partial Public Class frmMain
 
         FieldStruct = G_DataSet.Tables("FieldInf").Select(strSubjectField)
 
-        Dim objtemp As Object
+        Dim objAnalysisUsed As Object
         Dim strNonSubject_Field As String
         Dim strBeginValue_Field As String
         Dim strAstNonSubject_Field As String
         Dim strAstBeginValue_Field As String
         For i = 0 To FieldStruct.Length - 1
-            objtemp = FieldStruct(i)("FDAnalysisUsed")
-            Select Case objtemp
+            objAnalysisUsed = FieldStruct(i)("FDAnalysisUsed")
+            Select Case objAnalysisUsed
                 Case AnalysisUsed.上年数
                     strBeginValue_Field = RTrim(CStr(FieldStruct(i)("FDName")))
                 Case AnalysisUsed.期末数
@@ -321,10 +321,10 @@ Partial Public Class frmMain
         FieldStruct = G_DataSet.Tables("FieldInf").Select(strSubjectField)
 
         For i = 0 To FieldStruct.Length - 1
-            objtemp = FieldStruct(i)("FDAnalysisUsed")
+            objAnalysisUsed = FieldStruct(i)("FDAnalysisUsed")
 
 
-            Select Case objtemp
+            Select Case objAnalysisUsed
 
                 Case AnalysisUsed.上年数
                     strAstBeginValue_Field = RTrim(CStr(FieldStruct(i)("FDName")))
