@@ -2031,11 +2031,11 @@ Public Class frmModel
 
     '根据文件名获取字段名
     Private Function GetFiledName(ByVal strFileName As String) As String
-        ' Removes the first BTN_MODEL (12) characters and the last 16 characters of the field
+        ' Removes the first 12 characters and the last 16 characters of the field
         ' code; a 30-character code leaves the 2 characters between. A code shorter than 28
         ' characters makes Substring throw, and the catch in WriteDataToDocument then ends the
         ' whole pass.
-        GetFiledName = strFileName.Substring(BTN_MODEL)
+        GetFiledName = strFileName.Substring(12)
         GetFiledName = GetFiledName.Substring(0, GetFiledName.Length - 16)
     End Function
 
@@ -2143,22 +2143,19 @@ Public Class frmModel
                     blnWrite = False
                     strFieldName = GetFiledName(fieldShow.Code.Text)
                     i = strFieldName.IndexOf(":")
-                    ' GetFiledName leaves only the field name, so a colon at index BTN_OUTPUT
-                    ' (10) means a name such as "TableStart:X", and "TableStart:" is
-                    ' BTN_FOLDER_REPORT (11) characters long. The button constants also serve
-                    ' as string offsets here, so renumbering them changes how table regions
-                    ' are found.
-                    If i = BTN_OUTPUT Then
+                    ' GetFiledName leaves only the field name, so a colon at index 10 means a
+                    ' name such as "TableStart:X", and "TableStart:" is 11 characters long.
+                    If i = 10 Then
                         ' "TableStart:" counts only while no region is open. A second one
                         ' before TableEnd, or any other name with a colon at index 10, takes
                         ' the Else branch. That branch sets blnTblError and leaves every
                         ' remaining field of the document unfilled.
-                        If strFieldName.Substring(0, BTN_FOLDER_REPORT) = "TableStart:" AndAlso blnFirst = False Then
+                        If strFieldName.Substring(0, 11) = "TableStart:" AndAlso blnFirst = False Then
                             ' IndexOf returns -1 for an unknown table, and the "> 0" test also
                             ' passes over the first table of G_DataSet. In either case no
                             ' region opens and the field is looked up as an ordinary variable.
-                            If G_DataSet.Tables.IndexOf(strFieldName.Substring(BTN_FOLDER_REPORT, strFieldName.Length - BTN_FOLDER_REPORT)) > 0 Then
-                                dtVar = G_DataSet.Tables(strFieldName.Substring(BTN_FOLDER_REPORT, strFieldName.Length - BTN_FOLDER_REPORT))
+                            If G_DataSet.Tables.IndexOf(strFieldName.Substring(11, strFieldName.Length - 11)) > 0 Then
+                                dtVar = G_DataSet.Tables(strFieldName.Substring(11, strFieldName.Length - 11))
                                 blnFirst = True
                                 blnWrite = True
                                 fieldShow.Select()
@@ -2180,13 +2177,13 @@ Public Class frmModel
                             strTableVar = Nothing
                             Exit Sub
                         End If
-                    ElseIf i = BTN_BACKUP Then
+                    ElseIf i = 8 Then
 
                         '判断Table的结尾TableStart开头，如果结尾求先有Start开头时...
                         '否则，就作为字段变量出来了。...............
-                        If strFieldName.Substring(0, BTN_INPUT) = "TableEnd:" And blnFirst = True Then
-                            ' A colon at index BTN_BACKUP (8) with the 9-character prefix
-                            ' "TableEnd:" (BTN_INPUT) closes the region, but only if a
+                        If strFieldName.Substring(0, 9) = "TableEnd:" And blnFirst = True Then
+                            ' A colon at index 8 with the 9-character prefix "TableEnd:"
+                            ' closes the region, but only if a
                             ' TableStart opened it, and fields after it are looked up as
                             ' variables. In any other case the field is handled as plain text
                             ' replacement below.
