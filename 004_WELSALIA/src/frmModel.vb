@@ -680,7 +680,7 @@ Public Class frmModel
         Dim strFileTemplates As String
         Dim strErr As String
         Dim strFiletr, strVarName, strFourmula As String
-        Dim strDate As Date = Now.Date
+        Dim datToday As Date = Now.Date
         Dim i As Integer
         Dim guidRow As System.Guid
         Dim drVarNoID As System.Guid
@@ -848,7 +848,7 @@ Public Class frmModel
                                     guidRow = System.Guid.NewGuid
                                     relDele(FD_UIDNO) = guidRow
                                     relDele(FD_TEM_NAME) = strFileName      '模板
-                                    relDele(FD_TEM_DATE) = strDate          '日期
+                                    relDele(FD_TEM_DATE) = datToday          '日期
                                     relDele(ADD_TEM_PRJTEMID) = m_guidCondition
                                     ' A template added now is listed in strModel, so answering
                                     ' "no" at closing deletes its file again.
@@ -977,7 +977,7 @@ Public Class frmModel
                                             ' Editing stamps today's date and clears the
                                             ' description in the grid. CellChanged copies both
                                             ' into the TEM row, which marks the data as changed.
-                                            drwsDoc(FD_TEM_DATE) = strDate    'flexgrid里编辑日期
+                                            drwsDoc(FD_TEM_DATE) = datToday    'flexgrid里编辑日期
                                             drwsDoc(FD_TEM_DESCRIBE) = ""
                                             Exit While
                                         End If
@@ -1207,7 +1207,7 @@ Public Class frmModel
                                         ' The normal style marks that a report now exists.
                                         If AddValue(Path.Combine(strPath, strFileName)) = 0 Then
                                             drwsDoc = Me.cfgDoc_Temp_Var.Rows(i)
-                                            drwsDoc(FD_DOC_DATE) = strDate    'flexgrid里编辑日期
+                                            drwsDoc(FD_DOC_DATE) = datToday    'flexgrid里编辑日期
                                             drwsDoc(FD_DOC_DESCRIBE) = ""
                                             SetRowStyle(i, CELL_STYLE_NORMAL)
 
@@ -1269,7 +1269,7 @@ Public Class frmModel
                                     While intRow > 0
                                         If Me.cfgDoc_Temp_Var.GetData(intRow, 2) = strFileName Then
                                             drwsDoc = Me.cfgDoc_Temp_Var.Rows(intRow)
-                                            drwsDoc(FD_DOC_DATE) = strDate    'flexgrid里编辑日期
+                                            drwsDoc(FD_DOC_DATE) = datToday    'flexgrid里编辑日期
                                             drwsDoc(FD_DOC_DESCRIBE) = ""
                                             Exit While
                                         End If
@@ -1452,7 +1452,7 @@ Public Class frmModel
         Dim strTemp, strDouExp, strDouModel, strDoMissing As String
         Dim guidRow As System.Guid
         Dim drVarNoID As System.Guid
-        Dim strDate As Date = Now.Date
+        Dim datToday As Date = Now.Date
 
 
         Dim strFiletr, strVarName, strFourmula As String  '修改后获得的信息
