@@ -683,7 +683,7 @@ Public Class frmModel
         Dim datToday As Date = Now.Date
         Dim i As Integer
         Dim guidRow As System.Guid
-        Dim drVarNoID As System.Guid
+        Dim guidVarNoID As System.Guid
         Dim blnCreate As Boolean
 
         Dim drDel, drDoc As DataRow
@@ -1114,9 +1114,9 @@ Public Class frmModel
                                         ' A name already in use is accepted only when the row
                                         ' holding it is the one being edited, so a variable
                                         ' can keep its own name.
-                                        drVarNoID = CType(m_dsDoc.Tables("VAR_VarManager").Select(strFiletr)(0)(0), System.Guid)
+                                        guidVarNoID = CType(m_dsDoc.Tables("VAR_VarManager").Select(strFiletr)(0)(0), System.Guid)
                                         guidRow = CType(Me.cfgDoc_Temp_Var.GetData(Me.cfgDoc_Temp_Var.Row, 1), System.Guid)
-                                        If drVarNoID.Equals(guidRow) Then
+                                        If guidVarNoID.Equals(guidRow) Then
                                             If CheckFormula(strFourmula) = True Then
                                                 If Me.ChangeFormulaToDB(Me.strFormulaDB) = 0 Then
                                                     Dim drwsVar As C1.Win.C1FlexGrid.Row
@@ -1451,7 +1451,7 @@ Public Class frmModel
         Dim intCol As Integer = Me.cfgDoc_Temp_Var.Col
         Dim strTemp, strDouExp, strDouModel, strDoMissing As String
         Dim guidRow As System.Guid
-        Dim drVarNoID As System.Guid
+        Dim guidVarNoID As System.Guid
         Dim datToday As Date = Now.Date
 
 
@@ -1501,10 +1501,10 @@ Public Class frmModel
                                 End If
                             Else
                                 '双击事件中一定是要改变以前的介绍到新的表达式中
-                                drVarNoID = CType(m_dsDoc.Tables("VAR_VarManager").Select(strFiletr)(0)(0), System.Guid)
+                                guidVarNoID = CType(m_dsDoc.Tables("VAR_VarManager").Select(strFiletr)(0)(0), System.Guid)
                                 guidRow = CType(Me.cfgDoc_Temp_Var.GetData(intRow, 1), System.Guid)
                                 '---------------------------------
-                                If drVarNoID.Equals(guidRow) Then
+                                If guidVarNoID.Equals(guidRow) Then
                                     If CheckFormula(strFourmula) = True Then
                                         If Me.ChangeFormulaToDB(Me.strFormulaDB) = 0 Then
                                             Dim drwsVar As C1.Win.C1FlexGrid.Row
