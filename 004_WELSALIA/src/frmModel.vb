@@ -444,13 +444,13 @@ Public Class frmModel
         Dim chinese_tableNames As String() = {"项目编号", "项目名称", "资产占有单位", "委托方", "评估项目负责人", _
                                               "签字注册资产评估师", "评估基准日", "评估方法", "评估机构", "法定代表人"}
 
-        Dim strDateTemp As String
+        Dim strVarFilter As String
 
         'To determine whether the current project has variable defination ever:
-        strDateTemp = String.Format("{0} = '{1}' And {2} Not Is null", "PRJTEMNoID", m_dsDoc.Tables("TemplateInf").Rows(0)("TEUID"), "VARRowState")
+        strVarFilter = String.Format("{0} = '{1}' And {2} Not Is null", "PRJTEMNoID", m_dsDoc.Tables("TemplateInf").Rows(0)("TEUID"), "VARRowState")
         ' Runs only when no variable of this template set has a VARRowState, that is, before
         ' its system variables exist. They are then built once and saved to SysCommon.dat.
-        If m_dsDoc.Tables("VAR_VarManager").Select(strDateTemp).Length = 0 Then
+        If m_dsDoc.Tables("VAR_VarManager").Select(strVarFilter).Length = 0 Then
             If G_ProjectFileName <> "" Then
 
                 Dim index As Integer = 0 'use for name, chinese name
@@ -2302,7 +2302,7 @@ Public Class frmModel
     End Sub
 
     Public Sub SaveData()       '保存基础
-        Dim strDateTemp As String
+        Dim strDocTmpFile As String
         Dim tables(1) As String
 
         If G_ProjectFileName <> "" Then
@@ -2319,8 +2319,8 @@ Public Class frmModel
         If SavePrj(Directory.GetCurrentDirectory() & "\SysCommon.dat", m_dsDoc, tables) <> 0 Then
         End If
 
-        strDateTemp = IO.Path.Combine(G_RegInfo.strTemplatePath, "~Doc.tmp")        '保存文档打开记录文件
-        If SavePrjNotZip(strDateTemp, m_dsDoc.Tables("VAR_VarManager")) <> 0 Then
+        strDocTmpFile = IO.Path.Combine(G_RegInfo.strTemplatePath, "~Doc.tmp")        '保存文档打开记录文件
+        If SavePrjNotZip(strDocTmpFile, m_dsDoc.Tables("VAR_VarManager")) <> 0 Then
         End If
 
         ' AcceptChanges runs last, so HasChanges is False afterwards and closing does not ask
