@@ -1595,17 +1595,17 @@ Public Class frmModel
     Public Function GetFormulaFDUID(ByVal strTBUID As String, ByVal strFDShow As String) As String
         Dim drv As DataRowView
         Dim dvws As New DataView(Me.m_dsDoc.Tables("FieldInf"))
-        Dim strTemp As String = "ABCDEFGHIJKLMNOPQRSTUVWXYZ"
+        Dim strLetters As String = "ABCDEFGHIJKLMNOPQRSTUVWXYZ"
         Dim intIndex, i As Integer
-        Dim strTmp As String
+        Dim strChar As String
 
         intIndex = 0
         GetFormulaFDUID = ""
         For i = 0 To strFDShow.Length - 1
-            strTmp = UCase(strFDShow.Chars(i))
+            strChar = UCase(strFDShow.Chars(i))
             ' Reads the letters as a base-26 column number: "A" = 1, "Z" = 26, "AA" = 27, "DF"
             ' = 4 × 26 + 6 = 110. A character outside A to Z contributes 0 for its place.
-            intIndex = intIndex * 26 + strTemp.IndexOf(strTmp) + 1
+            intIndex = intIndex * 26 + strLetters.IndexOf(strChar) + 1
         Next
 
         dvws.RowFilter = "TBUID='" & strTBUID & "' And FDDisplayNo=" & intIndex
@@ -1784,7 +1784,7 @@ Public Class frmModel
     Public Function GetFormulaShowFD(ByVal strFDUID As String) As String
         Dim drfd As DataRow
         Dim drv As DataRowView
-        Dim strTemp As String = "ABCDEFGHIJKLMNOPQRSTUVWXYZ"
+        Dim strLetters As String = "ABCDEFGHIJKLMNOPQRSTUVWXYZ"
         Dim nIndex As Integer
         Try
 
@@ -1798,9 +1798,9 @@ Public Class frmModel
                 ' Chars throws and the result is "".
                 nIndex = CInteger(drfd("FDDisplayNo"), 0) - 1
                 If nIndex > 25 Then
-                    GetFormulaShowFD = strTemp.Chars(CInt(Fix(nIndex / 26) - 1)) & strTemp.Chars(nIndex Mod 26)
+                    GetFormulaShowFD = strLetters.Chars(CInt(Fix(nIndex / 26) - 1)) & strLetters.Chars(nIndex Mod 26)
                 Else
-                    GetFormulaShowFD = strTemp.Chars(nIndex)
+                    GetFormulaShowFD = strLetters.Chars(nIndex)
                 End If
             End If
         Catch ex As Exception
