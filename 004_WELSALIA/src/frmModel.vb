@@ -601,7 +601,7 @@ Public Class frmModel
                 ' Alerts are turned off first so that Quit does not stop on a save prompt; any
                 ' error during shutdown is ignored.
                 m_ObjWordApp.Quit()
-                access = GC.GetGeneration(CType(m_ObjWordApp, System.Object))
+                access = GC.GetGeneration(m_ObjWordApp)
                 m_ObjWordApp = Nothing
                 GC.Collect(access)
             Catch ex As Exception
