@@ -724,7 +724,7 @@ Public Class frmNewPrj
                         End If
                         G_MainForm.lblStatus2.Text = "开始对老系统项目文件进行转换，请稍候..."
                         G_MainForm.lblStatus2.Refresh()
-                        G_MainForm.m_ProgressBarRaiser = 5
+                        G_MainForm.m_ProgressBarRaiser = PGBRAISER_TRANSFORMTONEWPRJ
                         Me.Cursor = Cursors.WaitCursor
                         G_MainForm.Cursor = Cursors.WaitCursor
 
@@ -785,7 +785,7 @@ Public Class frmNewPrj
                         System.IO.File.Delete(strBackupSavePath)
                         System.IO.File.Move(strTmpFullFileName, strBackupSavePath)
 
-                        G_MainForm.m_ProgressBarRaiser = 0
+                        G_MainForm.m_ProgressBarRaiser = PGBRAISER_NONE
                         Me.Cursor = Cursors.Default
                     Else
                         strErrInfo = ""
@@ -796,7 +796,7 @@ Public Class frmNewPrj
                     FetchSelPrjName_ForOpen = ""
                     MsgBox(USER_INFO_TRANERROR & exErr.Message & strErrInfo, , MSG_TEXTTITLE_TRAN)
                 Finally
-                    G_MainForm.m_ProgressBarRaiser = 0
+                    G_MainForm.m_ProgressBarRaiser = PGBRAISER_NONE
                     Me.Cursor = Cursors.Default
                     G_MainForm.Cursor = Cursors.Default
                 End Try
@@ -936,7 +936,7 @@ Public Class frmNewPrj
             i = 1
             Me.Cursor = Cursors.WaitCursor
             G_MainForm.Cursor = Cursors.WaitCursor
-            G_MainForm.m_ProgressBarRaiser = 7
+            G_MainForm.m_ProgressBarRaiser = PGBRAISER_PRJMERGE
             Me.Invalidate()
             Me.Update()
             ' This uses the same pairing as btnOk_Click: list index n is collection item n + 1.

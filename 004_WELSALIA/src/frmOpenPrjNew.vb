@@ -666,7 +666,7 @@ Public Class frmOpenPrjNew
                             End If
                             G_MainForm.lblStatus2.Text = "开始对老系统项目文件进行转换，请稍候..."
                             G_MainForm.lblStatus2.Refresh()
-                            G_MainForm.m_ProgressBarRaiser = 5
+                            G_MainForm.m_ProgressBarRaiser = PGBRAISER_TRANSFORMTONEWPRJ
                             Me.Cursor = Cursors.WaitCursor
                             G_MainForm.Cursor = Cursors.WaitCursor
                             Project = CType(m_cllPrjInf(vntProjectName), StructProjectInfo)
@@ -722,7 +722,7 @@ Public Class frmOpenPrjNew
                             File.Delete(BAKFILEDirectory)
                             System.IO.File.Move(strExecuteFileName, BAKFILEDirectory)
 
-                            G_MainForm.m_ProgressBarRaiser = 0
+                            G_MainForm.m_ProgressBarRaiser = PGBRAISER_NONE
                             Me.Cursor = Cursors.Default
                         Else
                             strTranDirFile = ""
@@ -732,7 +732,7 @@ Public Class frmOpenPrjNew
                         FetchSelPrjName_ForOpen = ""
                         MsgBox(USER_INFO_TRANERROR & ex.Message & strTranDirFile, MsgBoxStyle.OKOnly, MSG_TEXTTITLE_TRAN)
                     Finally
-                        G_MainForm.m_ProgressBarRaiser = 0
+                        G_MainForm.m_ProgressBarRaiser = PGBRAISER_NONE
                         Me.Cursor = Cursors.Default
                         G_MainForm.Cursor = Cursors.Default
                     End Try
@@ -854,7 +854,7 @@ Public Class frmOpenPrjNew
             intToMergeCount = 1
             Me.Cursor = Cursors.WaitCursor
             G_MainForm.Cursor = Cursors.WaitCursor
-            G_MainForm.m_ProgressBarRaiser = 7
+            G_MainForm.m_ProgressBarRaiser = PGBRAISER_PRJMERGE
             Me.Invalidate()
             Me.Update()
             For Each idxItem In lsbPrjList.SelectedIndices
