@@ -554,7 +554,7 @@ Public Class frmOpenPrjNew
         achar(6) = CChar("<")
         achar(7) = CChar(">")
         achar(8) = CChar("?")
-        achar(9) = CChar(""""c)
+        achar(9) = """"c
         Dim strNewPrjShortFileName As String = RTrim(txtPrjNo.Text)
         ' Forbidden characters are checked before emptiness. RTrim removes only trailing spaces,
         ' so leading spaces stay part of the number.
