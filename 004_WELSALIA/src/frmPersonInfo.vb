@@ -47,15 +47,15 @@ Public Class frmPersonInfo
         Call basFlexGird.Initialize(cfgPerson, 30, 8, 1, 1, 30, 0)
         ' Widths are percentages of the maximized form width: 5+15+22+30+3×8 = 96%, plus 6 px on
         ' each role column. For example, a width of 1000 gives 50, 150, 220, 300, 86, 86 and 86.
-        Call basFlexGird.SetColData(cfgPerson, 0, "序号", CInt(m_InitWidth * 5 / 100), 2, "", "", False, True, True)
+        Call basFlexGird.SetColData(cfgPerson, 0, "序号", CInt(m_InitWidth * 5 / 100), CELL_NUMBER, "", "", False, True, True)
         ' The GUID column has width 0. It stays hidden but links each grid row to its data row.
-        Call basFlexGird.SetColData(cfgPerson, 1, "APIUID", 0, 9, "", "", False, False, True)
-        Call basFlexGird.SetColData(cfgPerson, 2, "人员名称", CInt(m_InitWidth * 15 / 100), 8, "", "", False, False, False)
-        Call basFlexGird.SetColData(cfgPerson, 3, "联系方式", CInt(m_InitWidth * 22 / 100), 8, "", "", False, False, False)
-        Call basFlexGird.SetColData(cfgPerson, 4, "说明", CInt(m_InitWidth * 30 / 100), 8, "", "", False, False, False)
-        Call basFlexGird.SetColData(cfgPerson, 5, "评估人员", CInt(m_InitWidth * 8 / 100) + 6, 4, "", "", False, False, False)
-        Call basFlexGird.SetColData(cfgPerson, 6, "填表人员", CInt(m_InitWidth * 8 / 100) + 6, 4, "", "", False, False, False)
-        Call basFlexGird.SetColData(cfgPerson, 7, "复核人员", CInt(m_InitWidth * 8 / 100) + 6, 4, "", "", False, False, False)
+        Call basFlexGird.SetColData(cfgPerson, 1, "APIUID", 0, CELL_OBJECT, "", "", False, False, True)
+        Call basFlexGird.SetColData(cfgPerson, 2, "人员名称", CInt(m_InitWidth * 15 / 100), CELL_TEXTSTRING, "", "", False, False, False)
+        Call basFlexGird.SetColData(cfgPerson, 3, "联系方式", CInt(m_InitWidth * 22 / 100), CELL_TEXTSTRING, "", "", False, False, False)
+        Call basFlexGird.SetColData(cfgPerson, 4, "说明", CInt(m_InitWidth * 30 / 100), CELL_TEXTSTRING, "", "", False, False, False)
+        Call basFlexGird.SetColData(cfgPerson, 5, "评估人员", CInt(m_InitWidth * 8 / 100) + 6, CELL_CHECK, "", "", False, False, False)
+        Call basFlexGird.SetColData(cfgPerson, 6, "填表人员", CInt(m_InitWidth * 8 / 100) + 6, CELL_CHECK, "", "", False, False, False)
+        Call basFlexGird.SetColData(cfgPerson, 7, "复核人员", CInt(m_InitWidth * 8 / 100) + 6, CELL_CHECK, "", "", False, False, False)
 
 
         '打开系统数据库，并读取数据，显示数据
