@@ -265,13 +265,13 @@ Public Class frmPersonInfo
                 ' (6) and 4 the reviewer column (7). For example, a value of 5 ticks columns 5 and
                 ' 7.
                 If (r.Row("APIKind") And 1) = 1 Then
-                    Me.cfgPerson.SetCellCheck(Int_Count, 5, 1)
+                    Me.cfgPerson.SetCellCheck(Int_Count, 5, CheckEnum.Checked)
                 End If
                 If (r.Row("APIKind") And 2) = 2 Then
-                    Me.cfgPerson.SetCellCheck(Int_Count, 6, 1)
+                    Me.cfgPerson.SetCellCheck(Int_Count, 6, CheckEnum.Checked)
                 End If
                 If (r.Row("APIKind") And 4) = 4 Then
-                    Me.cfgPerson.SetCellCheck(Int_Count, 7, 1)
+                    Me.cfgPerson.SetCellCheck(Int_Count, 7, CheckEnum.Checked)
                 End If
 
                 Me.cfgPerson.Item(Int_Count, 3) = Trim$(CString(r.Row("APIContact"), ""))   '联系方式
@@ -444,11 +444,10 @@ Public Class frmPersonInfo
         If cfgPerson.Item(e.Row, 1) Is Nothing Then
             '如果先按ctrl+v可能出现人员名称为空的情况，但CellChecked属性不会为空，只要将它们改为没有选中、描述置为空白。
             If Trim$(cfgPerson.Item(e.Row, 2)) = "" Then
-                ' In CheckEnum, 2 is Unchecked. The row is blanked so a partial paste does not
-                ' create a nameless person.
-                cfgPerson.SetCellCheck(e.Row, 5, 2)
-                cfgPerson.SetCellCheck(e.Row, 7, 2)
-                cfgPerson.SetCellCheck(e.Row, 6, 2)
+                ' The row is blanked so a partial paste does not create a nameless person.
+                cfgPerson.SetCellCheck(e.Row, 5, CheckEnum.Unchecked)
+                cfgPerson.SetCellCheck(e.Row, 7, CheckEnum.Unchecked)
+                cfgPerson.SetCellCheck(e.Row, 6, CheckEnum.Unchecked)
                 cfgPerson.SetData(e.Row, 3, Nothing)
                 cfgPerson.SetData(e.Row, 4, Nothing)
                 Exit Sub
@@ -457,9 +456,9 @@ Public Class frmPersonInfo
             If cfgPerson.Col = 2 Then
                 If IsPersonNameExist(Trim$(cfgPerson.Item(e.Row, 2))) = True Then
                     MsgBox(USWAR_PERNM_HAS_EXISTED, MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation, Me.Text)
-                    cfgPerson.SetCellCheck(e.Row, 5, 2)
-                    cfgPerson.SetCellCheck(e.Row, 6, 2)
-                    cfgPerson.SetCellCheck(e.Row, 7, 2)
+                    cfgPerson.SetCellCheck(e.Row, 5, CheckEnum.Unchecked)
+                    cfgPerson.SetCellCheck(e.Row, 6, CheckEnum.Unchecked)
+                    cfgPerson.SetCellCheck(e.Row, 7, CheckEnum.Unchecked)
                     cfgPerson.SetData(e.Row, 3, Nothing)
                     cfgPerson.SetData(e.Row, 4, Nothing)
                     cfgPerson.Item(e.Row, 2) = ""
@@ -500,8 +499,8 @@ Public Class frmPersonInfo
                 r.Delete()
                 cfgPerson.Item(e.Row, 0) = Nothing
                 cfgPerson.Item(e.Row, 1) = Nothing
-                cfgPerson.SetCellCheck(e.Row, 5, 2)
-                cfgPerson.SetCellCheck(e.Row, 6, 2)
+                cfgPerson.SetCellCheck(e.Row, 5, CheckEnum.Unchecked)
+                cfgPerson.SetCellCheck(e.Row, 6, CheckEnum.Unchecked)
                 cfgPerson.SetData(e.Row, 3, Nothing)
                 cfgPerson.SetData(e.Row, 4, Nothing)
             Else
