@@ -435,9 +435,9 @@ Public Class frmPersonInfo
 
     Private Sub cfgPerson_AfterEdit(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.RowColEventArgs) Handles cfgPerson.AfterEdit
 
-        Dim tmpInt As Integer
+        Dim intAPIKind As Integer
         Dim r, newr As DataRow
-        tmpInt = 0
+        intAPIKind = 0
 
         ' An empty GUID cell means this grid row has no data row yet. Any other value means the
         ' row already exists and is updated in place.
@@ -473,16 +473,16 @@ Public Class frmPersonInfo
             newr.Item("APIName") = Trim$(CString(cfgPerson.Item(e.Row, 2), ""))  '人员名称
 
             If cfgPerson.GetCellCheck(e.Row, 5) = CheckEnum.Checked Then  '评估
-                tmpInt = tmpInt Or 1
+                intAPIKind = intAPIKind Or 1
             End If
             If cfgPerson.GetCellCheck(e.Row, 6) = CheckEnum.Checked Then  '填表
-                tmpInt = tmpInt Or 2
+                intAPIKind = intAPIKind Or 2
             End If
             If cfgPerson.GetCellCheck(e.Row, 7) = CheckEnum.Checked Then  '维护
-                tmpInt = tmpInt Or 4
+                intAPIKind = intAPIKind Or 4
             End If
 
-            newr.Item("APIKind") = tmpInt   '岗位
+            newr.Item("APIKind") = intAPIKind   '岗位
             newr.Item("APIContact") = Trim$(CString(cfgPerson.Item(e.Row, 3), ""))
             newr.Item("APIDescribe") = Trim$(CString(cfgPerson.Item(e.Row, 4), ""))
 
@@ -521,16 +521,16 @@ Public Class frmPersonInfo
                 r.Item("APIName") = Trim$(cfgPerson.Item(e.Row, 2)) '人员名称
 
                 If cfgPerson.GetCellCheck(e.Row, 5) = CheckEnum.Checked Then  '评估
-                    tmpInt = tmpInt Or 1
+                    intAPIKind = intAPIKind Or 1
                 End If
                 If cfgPerson.GetCellCheck(e.Row, 6) = CheckEnum.Checked Then  '填表
-                    tmpInt = tmpInt Or 2
+                    intAPIKind = intAPIKind Or 2
                 End If
                 If cfgPerson.GetCellCheck(e.Row, 7) = CheckEnum.Checked Then  '维护
-                    tmpInt = tmpInt Or 4
+                    intAPIKind = intAPIKind Or 4
                 End If
 
-                r.Item("APIKind") = tmpInt   '岗位
+                r.Item("APIKind") = intAPIKind   '岗位
                 r.Item("APIContact") = Trim$(CString(cfgPerson.Item(e.Row, 3), ""))
                 r.Item("APIDescribe") = Trim$(CString(cfgPerson.Item(e.Row, 4), ""))
             End If
