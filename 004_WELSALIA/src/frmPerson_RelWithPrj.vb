@@ -43,11 +43,11 @@ Public Class frmPerson_RelWithPrj
     ''' while m_strPerNm1 is written only as filler. intPersonKind is the bit set tested in the
     ''' ItemCheck handlers.
     ''' </summary>
-    Public Sub New(ByVal strFilPersonName As String, ByVal strEvaPersonName As String, ByVal intPersonKind As Integer)
+    Public Sub New(ByVal strEvaPersonName As String, ByVal strFilPersonName As String, ByVal intPersonKind As Integer)
         MyBase.New()
         '该调用是 Windows 窗体设计器所必需的。
-        m_strPerNm = strFilPersonName
-        m_strPerNm1 = strEvaPersonName
+        m_strPerNm = strEvaPersonName
+        m_strPerNm1 = strFilPersonName
         m_strPerKd = intPersonKind
         InitializeComponent()
 
