@@ -6,7 +6,7 @@
 Public Class frmPerson_RelWithPrj
     Inherits System.Windows.Forms.Form
     Dim m_strPerNm, m_strPerNm1 As String
-    Dim m_strPerKd As Integer
+    Dim m_intPerKd As Integer
     ''' <summary>
     ''' The code treats this as two bits: 1 for the cost tab (index 0), 2 for the income tab (index
     ''' 1) and 3 for both. A tab switch reads it to restore ckbSelAll.
@@ -48,7 +48,7 @@ Public Class frmPerson_RelWithPrj
         '该调用是 Windows 窗体设计器所必需的。
         m_strPerNm = strEvaPersonName
         m_strPerNm1 = strFilPersonName
-        m_strPerKd = intPersonKind
+        m_intPerKd = intPersonKind
         InitializeComponent()
 
 
@@ -108,9 +108,9 @@ Public Class frmPerson_RelWithPrj
                 ' Rows.Find needs a primary key on INF_EvaluateInf. Cost rows are keyed by TBUID.
                 drEvaInf = G_DataSet.Tables("INF_EvaluateInf").Rows.Find(gidTBID)
                 If Not drEvaInf Is Nothing Then
-                    ' m_strPerKd is a bit set: 2 marks a filler and 1 an evaluator, so 3 removes
+                    ' m_intPerKd is a bit set: 2 marks a filler and 1 an evaluator, so 3 removes
                     ' the name from both lists.
-                    If (m_strPerKd And 2) = 2 Then '填表
+                    If (m_intPerKd And 2) = 2 Then '填表
                         strFillerEva = Trim(CString(drEvaInf.Item("EITableFiller"), ""))
                         strFiller = Trim(CString(drEvaInf.Item("EITableFiller"), "")).Split("、"c)
                         If strFiller.Length > 0 Then
@@ -144,7 +144,7 @@ Public Class frmPerson_RelWithPrj
                         strFiller = Nothing
                     End If
 
-                    If (m_strPerKd And 1) = 1 Then '评估
+                    If (m_intPerKd And 1) = 1 Then '评估
                         strCheck = Trim(CString(drEvaInf.Item("EIEvaluater"), ""))
                         strEvaluater = Trim(CString(drEvaInf.Item("EIEvaluater"), "")).Split("、"c)
                         If strEvaluater.Length > 0 Then
@@ -189,7 +189,7 @@ Public Class frmPerson_RelWithPrj
                 ' the same key.
                 drEvaInf = G_DataSet.Tables("INF_EvaluateInf").Rows.Find(gidTBID)
                 If Not drEvaInf Is Nothing Then
-                    If (m_strPerKd And 2) = 2 Then '填表
+                    If (m_intPerKd And 2) = 2 Then '填表
                         strFillerEva = Trim(CString(drEvaInf.Item("EITableFiller"), ""))
                         strFiller = Trim(CString(drEvaInf.Item("EITableFiller"), "")).Split("、"c)
                         If strFiller.Length > 0 Then
@@ -211,7 +211,7 @@ Public Class frmPerson_RelWithPrj
                         strFiller = Nothing
                     End If
 
-                    If (m_strPerKd And 1) = 1 Then '评估
+                    If (m_intPerKd And 1) = 1 Then '评估
                         strCheck = Trim(CString(drEvaInf.Item("EIEvaluater"), ""))
                         strEvaluater = Trim(CString(drEvaInf.Item("EIEvaluater"), "")).Split("、"c)
                         If strEvaluater.Length > 0 Then
