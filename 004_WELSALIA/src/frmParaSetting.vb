@@ -418,13 +418,13 @@ Public Class frmParaSetting
                     Case DialogResult.Yes
                         '关闭所有打开的数据表
                         Dim myForm As Form
-                        Dim Is_Form As FrmMdiChild
+                        Dim frmChild As FrmMdiChild
                         ' Data forms are closed before their tables are replaced. Every MDI child
                         ' is cast to FrmMdiChild, so any other child type throws into the Catch.
                         For Each myForm In G_MainForm.MdiChildren
-                            Is_Form = CType(myForm, FrmMdiChild)
-                            If Is_Form.FormStyle = FrmMdiChild.enumFromStyle.frmData Then
-                                Is_Form.Close()
+                            frmChild = CType(myForm, FrmMdiChild)
+                            If frmChild.FormStyle = FrmMdiChild.enumFromStyle.frmData Then
+                                frmChild.Close()
                             End If
                         Next
                         '创建收益法的数据表
