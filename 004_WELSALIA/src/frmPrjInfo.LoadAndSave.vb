@@ -137,12 +137,12 @@ Partial Public Class frmPrjInfo
     End Sub
 
     Private Sub btnOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOk.Click
-        Dim Names As String = " ,.，。/　、"
+        Dim strSeparators As String = " ,.，。/　、"
         Dim arrNames() As String
         Dim i As Long
         ' The separators include full-width comma, full stop and ideographic space. Consecutive
         ' separators give empty pieces, so "A,,B" splits into three entries.
-        arrNames = Trim(Me.txtPI_Evaluater.Text).Split(Names.ToCharArray)
+        arrNames = Trim(Me.txtPI_Evaluater.Text).Split(strSeparators.ToCharArray)
         ' Fewer than two pieces means no separator was typed at all.
         If arrNames.Length < 2 Then
             MsgBox("请至少输入 2名签字评估师，中间用' ,.，。/　、'号分隔！", MsgBoxStyle.Exclamation, Me.Text) : Me.txtPI_Evaluater.Select() : m_bClose = False
