@@ -301,16 +301,16 @@ Public Class frmManualBackUp
 
         Try
 
-            Dim strInfo As String
+            Dim strBkFile As String
             Dim dtTable As New DataTable
             Dim dvDataView As DataView
             Dim objXmlData As Object
             Dim dsTable As DataSet
 
-            strInfo = IO.Path.Combine(strBackPath, strPrj & ".zpb")
+            strBkFile = IO.Path.Combine(strBackPath, strPrj & ".zpb")
 
             '从数据文件取得数据
-            If GetOneTableData(strInfo, dtTable, strPrj) <> 0 Then
+            If GetOneTableData(strBkFile, dtTable, strPrj) <> 0 Then
                 Throw New Exception
             End If
 
