@@ -225,14 +225,14 @@ ErrHandler:
         For Each objRowView In objTblView
             Select Case m_ArrangeType
                 Case ARRANGETYPE_IN
-                    If (CInteger(objRowView("COSDataSource"), 0) And 1024) <> 0 Then
-                        If (CInteger(objRowView("COSDataSource"), 0) And 16) <> 0 Then
+                    If (CInteger(objRowView("COSDataSource"), 0) And DB_DATASOURCE_ADJUST) <> 0 Then
+                        If (CInteger(objRowView("COSDataSource"), 0) And DB_ADJUST_IN) <> 0 Then
                             ShowArrangeRecord(objRowView, intIdx, blnFlag)
                         End If
                     End If
                 Case ARRANGETYPE_OUT
-                    If (CInteger(objRowView("COSDataSource"), 0) And 1024) <> 0 Then
-                        If (CInteger(objRowView("COSDataSource"), 0) And 32) <> 0 Then
+                    If (CInteger(objRowView("COSDataSource"), 0) And DB_DATASOURCE_ADJUST) <> 0 Then
+                        If (CInteger(objRowView("COSDataSource"), 0) And DB_ADJUST_OUT) <> 0 Then
                             ShowArrangeRecord(objRowView, intIdx, blnFlag)
                         End If
                     End If
@@ -388,10 +388,10 @@ ErrHandler:
 
     ' 0.24	2001-6-24 Add For 显示调整方式
     Private Function GetAdjustType(ByVal objRowView As DataRowView) As Object
-        If (CInteger(objRowView("COSDataSource"), 0) And 1024) <> 0 Then  '是否允许调整
-            If CInteger(objRowView("COSDataSource"), 0) And 1 Then  ' 负值调整
+        If (CInteger(objRowView("COSDataSource"), 0) And DB_DATASOURCE_ADJUST) <> 0 Then  '是否允许调整
+            If CInteger(objRowView("COSDataSource"), 0) And DB_ADJUST_FZ Then  ' 负值调整
                 GetAdjustType = TEXT_ADJUST_FZ
-            ElseIf CInteger(objRowView("COSDataSource"), 0) And 2 Then  ' 重分类调整
+            ElseIf CInteger(objRowView("COSDataSource"), 0) And DB_ADJUST_CF Then  ' 重分类调整
                 GetAdjustType = TEXT_ADJUST_CF
             Else
                 GetAdjustType = Nothing
