@@ -261,16 +261,16 @@ ErrHandler:
                             .Rows.InsertNode(intidx, 0)
                             .Item(intidx, 0) = 0
                             .Item(intidx, 1) = objRowView.DataView.Table.TableName
-                            .Item(intidx, 2) = objRowView(GetFDNm(objRowView.DataView.Table.TableName, 256))
-                            .Item(intidx, 3) = objRowView(GetFDNm(objRowView.DataView.Table.TableName, 512))
+                            .Item(intidx, 2) = objRowView(GetFDNm(objRowView.DataView.Table.TableName, ANALYSIS_FD_KM))
+                            .Item(intidx, 3) = objRowView(GetFDNm(objRowView.DataView.Table.TableName, ANALYSIS_FD_ZJ))
                             .Item(intidx, 4) = ""
-                            .Item(intidx, 5) = objRowView(GetFDNm(objRowView.DataView.Table.TableName, 1024))
+                            .Item(intidx, 5) = objRowView(GetFDNm(objRowView.DataView.Table.TableName, ANALYSIS_FD_TZZJ))
                             .Item(intidx, 6) = ""
-                            .Item(intidx, 7) = objRowView(GetFDNm(objRowView.DataView.Table.TableName, 2048))
+                            .Item(intidx, 7) = objRowView(GetFDNm(objRowView.DataView.Table.TableName, ANALYSIS_FD_PJ))
                             .Item(intidx, 8) = ""
                             .Item(intidx, 9) = GetAdjustType(objRowView) ' 0.24	2001-6-24 Add For 显示调整方式
 
-                            .Item(intidx, 10) = objRowView(GetFDNm(objRowView.DataView.Table.TableName, 4097))
+                            .Item(intidx, 10) = objRowView(GetFDNm(objRowView.DataView.Table.TableName, ANALYSIS_FD_BZ))
                             ' GetBackArrangeRecord reads this back as a Guid and looks up the
                             ' backup record by it, so COSRowID must equal that record's key.
                             .Item(intidx, 11) = objRowView("COSRowID")
@@ -287,16 +287,16 @@ ErrHandler:
                             .Rows.InsertNode(intidx, 0)
                             .Item(intidx, 0) = 0
                             .Item(intidx, 1) = objRowView.DataView.Table.TableName
-                            .Item(intidx, 2) = objRowView(GetFDNm(objRowView.DataView.Table.TableName, 256))
+                            .Item(intidx, 2) = objRowView(GetFDNm(objRowView.DataView.Table.TableName, ANALYSIS_FD_KM))
 
-                            .Item(intidx, 3) = objRowView(GetFDNm(objRowView.DataView.Table.TableName, 513))
-                            .Item(intidx, 4) = objRowView(GetFDNm(objRowView.DataView.Table.TableName, 514))
-                            .Item(intidx, 5) = objRowView(GetFDNm(objRowView.DataView.Table.TableName, 1025))
-                            .Item(intidx, 6) = objRowView(GetFDNm(objRowView.DataView.Table.TableName, 1026))
-                            .Item(intidx, 7) = objRowView(GetFDNm(objRowView.DataView.Table.TableName, 2049))
-                            .Item(intidx, 8) = objRowView(GetFDNm(objRowView.DataView.Table.TableName, 2050))
+                            .Item(intidx, 3) = objRowView(GetFDNm(objRowView.DataView.Table.TableName, ANALYSIS_FD_ZY))
+                            .Item(intidx, 4) = objRowView(GetFDNm(objRowView.DataView.Table.TableName, ANALYSIS_FD_ZJZ))
+                            .Item(intidx, 5) = objRowView(GetFDNm(objRowView.DataView.Table.TableName, ANALYSIS_FD_TZZY))
+                            .Item(intidx, 6) = objRowView(GetFDNm(objRowView.DataView.Table.TableName, ANALYSIS_FD_TZZJZ))
+                            .Item(intidx, 7) = objRowView(GetFDNm(objRowView.DataView.Table.TableName, ANALYSIS_FD_PY))
+                            .Item(intidx, 8) = objRowView(GetFDNm(objRowView.DataView.Table.TableName, ANALYSIS_FD_PJZ))
                             .Item(intidx, 9) = GetAdjustType(objRowView) ' 0.24	2001-6-24 Add For 显示调整方式
-                            .Item(intidx, 10) = objRowView(GetFDNm(objRowView.DataView.Table.TableName, 4097))
+                            .Item(intidx, 10) = objRowView(GetFDNm(objRowView.DataView.Table.TableName, ANALYSIS_FD_BZ))
                             .Item(intidx, 11) = objRowView("COSRowID")
                             .Cols(11).Visible = False
                             .Item(intidx, 12) = objRowView("COSDataDescribe")
@@ -310,8 +310,8 @@ ErrHandler:
                             .Rows.InsertNode(intidx, 0)
                             .Item(intidx, 0) = 0
                             .Item(intidx, 1) = objRowView.DataView.Table.TableName
-                            .Item(intidx, 2) = objRowView(GetFDNm(objRowView.DataView.Table.TableName, 256))
-                            .Item(intidx, 3) = objRowView(GetFDNm(objRowView.DataView.Table.TableName, 512))
+                            .Item(intidx, 2) = objRowView(GetFDNm(objRowView.DataView.Table.TableName, ANALYSIS_FD_KM))
+                            .Item(intidx, 3) = objRowView(GetFDNm(objRowView.DataView.Table.TableName, ANALYSIS_FD_ZJ))
                             .Item(intidx, 4) = ""
                             .Item(intidx, 5) = ""
                             .Item(intidx, 6) = ""
@@ -319,7 +319,7 @@ ErrHandler:
                             .Item(intidx, 8) = ""
                             .Item(intidx, 9) = GetAdjustType(objRowView) ' 0.24	2001-6-24 Add For 显示调整方式
 
-                            .Item(intidx, 10) = objRowView(GetFDNm(objRowView.DataView.Table.TableName, 4097))
+                            .Item(intidx, 10) = objRowView(GetFDNm(objRowView.DataView.Table.TableName, ANALYSIS_FD_BZ))
                             .Item(intidx, 11) = objRowView("COSRowID")
                             .Cols(11).Visible = False
                             .Item(intidx, 12) = objRowView("COSDataDescribe")
@@ -331,15 +331,15 @@ ErrHandler:
                             .Rows.InsertNode(intidx, 0)
                             .Item(intidx, 0) = 0
                             .Item(intidx, 1) = objRowView.DataView.Table.TableName
-                            .Item(intidx, 2) = objRowView(GetFDNm(objRowView.DataView.Table.TableName, 256))
-                            .Item(intidx, 3) = objRowView(GetFDNm(objRowView.DataView.Table.TableName, 513))
-                            .Item(intidx, 4) = objRowView(GetFDNm(objRowView.DataView.Table.TableName, 514))
+                            .Item(intidx, 2) = objRowView(GetFDNm(objRowView.DataView.Table.TableName, ANALYSIS_FD_KM))
+                            .Item(intidx, 3) = objRowView(GetFDNm(objRowView.DataView.Table.TableName, ANALYSIS_FD_ZY))
+                            .Item(intidx, 4) = objRowView(GetFDNm(objRowView.DataView.Table.TableName, ANALYSIS_FD_ZJZ))
                             .Item(intidx, 5) = ""
                             .Item(intidx, 6) = ""
                             .Item(intidx, 7) = ""
                             .Item(intidx, 8) = ""
                             .Item(intidx, 9) = GetAdjustType(objRowView) ' 0.24	2001-6-24 Add For 显示调整方式
-                            .Item(intidx, 10) = objRowView(GetFDNm(objRowView.DataView.Table.TableName, 4097))
+                            .Item(intidx, 10) = objRowView(GetFDNm(objRowView.DataView.Table.TableName, ANALYSIS_FD_BZ))
 
                             .Item(intidx, 11) = objRowView("COSRowID")
                             .Cols(11).Visible = False
@@ -486,22 +486,22 @@ ErrHandler:
 
             intTmp = CInteger(objRowViewFD("FDAnalysisUsed"), 0)
 
-            If intTmp = 512 Then
+            If intTmp = ANALYSIS_FD_ZJ Then
                 strtmpTeStAs = Trim(CString(objRowViewFD("FDName"), ""))
-            ElseIf intTmp = 1024 Then
+            ElseIf intTmp = ANALYSIS_FD_TZZJ Then
                 strtmpTeStNet = Trim(CString(objRowViewFD("FDName"), ""))
-            ElseIf intTmp = 4097 Then
+            ElseIf intTmp = ANALYSIS_FD_BZ Then
                 strtmpTeStFD = Trim(CString(objRowViewFD("FDName"), ""))
             End If
 
         Next
 
         Select Case strReturnType
-            Case CType(512, String)
+            Case CType(ANALYSIS_FD_ZJ, String)
                 GetFDName = strtmpTeStAs
-            Case CType(1024, String)
+            Case CType(ANALYSIS_FD_TZZJ, String)
                 GetFDName = strtmpTeStNet
-            Case CType(4097, String)
+            Case CType(ANALYSIS_FD_BZ, String)
                 GetFDName = strtmpTeStFD
         End Select
 
@@ -559,7 +559,7 @@ ErrHandler:
         For Each objRowViewFD In objViewFD
             intTmp = CInteger(objRowViewFD("FDAnalysisUsed"), 0)
 
-            If intTmp = 514 Then
+            If intTmp = ANALYSIS_FD_ZJZ Then
                 CHKIsSpecialAsserts = True
             End If
 
@@ -601,27 +601,27 @@ ErrHandler:
             If bln调出资产 = True Then
                 objRowFm = G_DataSet.Tables(strFmNm).Rows.Find(guidArrange)
                 If Not objRowFm Is Nothing Then
-                    objRowFm(GetFDNm(strFmNm, 513)) = objRowArrange("账面原值")
-                    objRowFm(GetFDNm(strFmNm, 514)) = objRowArrange("账面净值")
-                    objRowFm(GetFDNm(strFmNm, 1025)) = objRowArrange("调整后账面原值") ' 0.24	2001-7-18 Add For 修正科目恢复时数据库恢复不同步的问题 
-                    objRowFm(GetFDNm(strFmNm, 1026)) = objRowArrange("调整后账面净值")
-                    objRowFm(GetFDNm(strFmNm, 2049)) = objRowArrange("评估原值")
-                    objRowFm(GetFDNm(strFmNm, 2050)) = objRowArrange("评估净值")
+                    objRowFm(GetFDNm(strFmNm, ANALYSIS_FD_ZY)) = objRowArrange("账面原值")
+                    objRowFm(GetFDNm(strFmNm, ANALYSIS_FD_ZJZ)) = objRowArrange("账面净值")
+                    objRowFm(GetFDNm(strFmNm, ANALYSIS_FD_TZZY)) = objRowArrange("调整后账面原值") ' 0.24	2001-7-18 Add For 修正科目恢复时数据库恢复不同步的问题 
+                    objRowFm(GetFDNm(strFmNm, ANALYSIS_FD_TZZJZ)) = objRowArrange("调整后账面净值")
+                    objRowFm(GetFDNm(strFmNm, ANALYSIS_FD_PY)) = objRowArrange("评估原值")
+                    objRowFm(GetFDNm(strFmNm, ANALYSIS_FD_PJZ)) = objRowArrange("评估净值")
                     ' Setting this to 0 clears every flag bit, so the restored row no longer
                     ' passes the bit 1024 test and drops out of both lists.
                     objRowFm("COSDataSource") = 0
-                    objRowFm(GetFDNm(strFmNm, 4097)) = ""
+                    objRowFm(GetFDNm(strFmNm, ANALYSIS_FD_BZ)) = ""
                 Else
                     objRowFm = G_DataSet.Tables(strFmNm).NewRow
                     objRowFm(G_DataSet.Tables(strFmNm).PrimaryKey(0)) = guidArrange
-                    objRowFm(GetFDNm(strFmNm, 256)) = C1FlexTable(intRowCnt, 2)
+                    objRowFm(GetFDNm(strFmNm, ANALYSIS_FD_KM)) = C1FlexTable(intRowCnt, 2)
 
-                    objRowFm(GetFDNm(strFmNm, 513)) = objRowArrange("账面原值")
-                    objRowFm(GetFDNm(strFmNm, 514)) = objRowArrange("账面净值")
-                    objRowFm(GetFDNm(strFmNm, 1025)) = objRowArrange("调整后账面原值") ' 0.24	2001-7-18 Add For 修正科目恢复时数据库恢复不同步的问题 
-                    objRowFm(GetFDNm(strFmNm, 1026)) = objRowArrange("调整后账面净值")
-                    objRowFm(GetFDNm(strFmNm, 2049)) = objRowArrange("评估原值")
-                    objRowFm(GetFDNm(strFmNm, 2050)) = objRowArrange("评估净值")
+                    objRowFm(GetFDNm(strFmNm, ANALYSIS_FD_ZY)) = objRowArrange("账面原值")
+                    objRowFm(GetFDNm(strFmNm, ANALYSIS_FD_ZJZ)) = objRowArrange("账面净值")
+                    objRowFm(GetFDNm(strFmNm, ANALYSIS_FD_TZZY)) = objRowArrange("调整后账面原值") ' 0.24	2001-7-18 Add For 修正科目恢复时数据库恢复不同步的问题 
+                    objRowFm(GetFDNm(strFmNm, ANALYSIS_FD_TZZJZ)) = objRowArrange("调整后账面净值")
+                    objRowFm(GetFDNm(strFmNm, ANALYSIS_FD_PY)) = objRowArrange("评估原值")
+                    objRowFm(GetFDNm(strFmNm, ANALYSIS_FD_PJZ)) = objRowArrange("评估净值")
                     objRowFm("COSDataSource") = 0
 
                     G_DataSet.Tables(strFmNm).Rows.Add(objRowFm)
@@ -629,18 +629,18 @@ ErrHandler:
             ElseIf bln调出资产 = False Then
                 objRowFm = G_DataSet.Tables(strFmNm).Rows.Find(guidArrange)
                 If Not objRowFm Is Nothing Then
-                    objRowFm(GetFDNm(strFmNm, 512)) = objRowArrange(FLEX_COLCAP_ACCOUNTVALUE) ' 0.24	2001-7-18 Modi For 修正科目恢复时数据库恢复不同步的问题 
-                    objRowFm(GetFDNm(strFmNm, 1024)) = objRowArrange("调整后账面值") ' 0.24	2001-7-18 Modi For 修正科目恢复时数据库恢复不同步的问题 
-                    objRowFm(GetFDNm(strFmNm, 2048)) = objRowArrange(FLEX_COLCAP_ASSESSVALUE) ' 0.24	2001-7-18 Modi For 修正科目恢复时数据库恢复不同步的问题 
+                    objRowFm(GetFDNm(strFmNm, ANALYSIS_FD_ZJ)) = objRowArrange(FLEX_COLCAP_ACCOUNTVALUE) ' 0.24	2001-7-18 Modi For 修正科目恢复时数据库恢复不同步的问题 
+                    objRowFm(GetFDNm(strFmNm, ANALYSIS_FD_TZZJ)) = objRowArrange("调整后账面值") ' 0.24	2001-7-18 Modi For 修正科目恢复时数据库恢复不同步的问题 
+                    objRowFm(GetFDNm(strFmNm, ANALYSIS_FD_PJ)) = objRowArrange(FLEX_COLCAP_ASSESSVALUE) ' 0.24	2001-7-18 Modi For 修正科目恢复时数据库恢复不同步的问题 
                     objRowFm("COSDataSource") = 0
-                    objRowFm(GetFDNm(strFmNm, 4097)) = ""
+                    objRowFm(GetFDNm(strFmNm, ANALYSIS_FD_BZ)) = ""
                 Else
                     objRowFm = G_DataSet.Tables(strFmNm).NewRow
                     objRowFm(G_DataSet.Tables(strFmNm).PrimaryKey(0)) = guidArrange
-                    objRowFm(GetFDNm(strFmNm, 256)) = C1FlexTable(intRowCnt, 2)
-                    objRowFm(GetFDNm(strFmNm, 512)) = objRowArrange(FLEX_COLCAP_ACCOUNTVALUE)   ' 0.24	2001-7-18 Modi For 修正科目恢复时数据库恢复不同步的问题 
-                    objRowFm(GetFDNm(strFmNm, 1024)) = objRowArrange("调整后账面值")
-                    objRowFm(GetFDNm(strFmNm, 2048)) = objRowArrange(FLEX_COLCAP_ASSESSVALUE)
+                    objRowFm(GetFDNm(strFmNm, ANALYSIS_FD_KM)) = C1FlexTable(intRowCnt, 2)
+                    objRowFm(GetFDNm(strFmNm, ANALYSIS_FD_ZJ)) = objRowArrange(FLEX_COLCAP_ACCOUNTVALUE)   ' 0.24	2001-7-18 Modi For 修正科目恢复时数据库恢复不同步的问题 
+                    objRowFm(GetFDNm(strFmNm, ANALYSIS_FD_TZZJ)) = objRowArrange("调整后账面值")
+                    objRowFm(GetFDNm(strFmNm, ANALYSIS_FD_PJ)) = objRowArrange(FLEX_COLCAP_ASSESSVALUE)
                     objRowFm("COSDataSource") = 0
                     G_DataSet.Tables(strFmNm).Rows.Add(objRowFm)
                 End If
