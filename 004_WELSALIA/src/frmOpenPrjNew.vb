@@ -637,7 +637,7 @@ Public Class frmOpenPrjNew
         Dim strFileName As String
         Dim vntProjectName As Object
         Dim nt As MsgBoxResult
-        Dim strTranDirFile As String
+        Dim strErrInfo As String
         Dim Project As StructProjectInfo
         If CString(lsbPrjList.SelectedItem, "").EndsWith(LIST_INDICATEFLAG_INVALID) Then
             MsgBox("该项目文件无法正常打开！", MsgBoxStyle.Exclamation, Me.Text)
@@ -661,7 +661,7 @@ Public Class frmOpenPrjNew
                         '' 根据用户的选择判断是否进行转换
                         If nt = MsgBoxResult.Ok Then
                             If CheckCurrentSystemExecute(True) <> 0 Then
-                                strTranDirFile = ""
+                                strErrInfo = ""
                                 Return ""
                             End If
                             G_MainForm.lblStatus2.Text = "开始对老系统项目文件进行转换，请稍候..."
@@ -681,7 +681,7 @@ Public Class frmOpenPrjNew
                                 ' existing .zpg stays untouched.
                                 nt = MsgBox(String.Format(USER_QUEST_ISCOVER, vntProjectName), MsgBoxStyle.OKCancel Or MsgBoxStyle.Question, MSG_TEXTTITLE_TRAN)
                                 If nt = MsgBoxResult.Cancel Then
-                                    strTranDirFile = ""
+                                    strErrInfo = ""
                                     Return ""
                                 End If
                             End If
@@ -689,9 +689,9 @@ Public Class frmOpenPrjNew
                             Me.Update()
 
                             ' On a failed transform any partly written .zpg is removed before
-                            ' jumping to the Catch. The Catch shows strTranDirFile after the error
+                            ' jumping to the Catch. The Catch shows strErrInfo after the error
                             ' text.
-                            If DataTransform(strTmpPrjName, vntProjectName, strTranDirFile) <> 0 Then    '^_^ transfer data
+                            If DataTransform(strTmpPrjName, vntProjectName, strErrInfo) <> 0 Then    '^_^ transfer data
                                 If File.Exists(vntProjectName) = True Then
                                     File.Delete(vntProjectName)
                                 End If
@@ -725,12 +725,12 @@ Public Class frmOpenPrjNew
                             G_MainForm.m_ProgressBarRaiser = PGBRAISER_NONE
                             Me.Cursor = Cursors.Default
                         Else
-                            strTranDirFile = ""
+                            strErrInfo = ""
                             Return ""
                         End If
                     Catch ex As Exception
                         FetchSelPrjName_ForOpen = ""
-                        MsgBox(USER_INFO_TRANERROR & ex.Message & strTranDirFile, MsgBoxStyle.OKOnly, MSG_TEXTTITLE_TRAN)
+                        MsgBox(USER_INFO_TRANERROR & ex.Message & strErrInfo, MsgBoxStyle.OKOnly, MSG_TEXTTITLE_TRAN)
                     Finally
                         G_MainForm.m_ProgressBarRaiser = PGBRAISER_NONE
                         Me.Cursor = Cursors.Default
