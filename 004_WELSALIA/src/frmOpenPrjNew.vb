@@ -636,7 +636,7 @@ Public Class frmOpenPrjNew
         Dim strTmpPrjName As String
         Dim strFileName As String
         Dim vntProjectName As Object
-        Dim nt As MsgBoxResult
+        Dim msgResult As MsgBoxResult
         Dim strErrInfo As String
         Dim Project As StructProjectInfo
         If CString(lsbPrjList.SelectedItem, "").EndsWith(LIST_INDICATEFLAG_INVALID) Then
@@ -657,9 +657,9 @@ Public Class frmOpenPrjNew
                     ' ' 如果是老模式
                     Try
                         FetchSelPrjName_ForOpen = ""
-                        nt = MsgBox(USER_INFO_TRAN, MsgBoxStyle.OKCancel Or MsgBoxStyle.Question, MSG_TEXTTITLE_TRAN)
+                        msgResult = MsgBox(USER_INFO_TRAN, MsgBoxStyle.OKCancel Or MsgBoxStyle.Question, MSG_TEXTTITLE_TRAN)
                         '' 根据用户的选择判断是否进行转换
-                        If nt = MsgBoxResult.Ok Then
+                        If msgResult = MsgBoxResult.Ok Then
                             If CheckCurrentSystemExecute(True) <> 0 Then
                                 strErrInfo = ""
                                 Return ""
@@ -679,8 +679,8 @@ Public Class frmOpenPrjNew
                             If System.IO.File.Exists(vntProjectName) = True Then
                                 ' Cancelling the overwrite prompt abandons the conversion, and the
                                 ' existing .zpg stays untouched.
-                                nt = MsgBox(String.Format(USER_QUEST_ISCOVER, vntProjectName), MsgBoxStyle.OKCancel Or MsgBoxStyle.Question, MSG_TEXTTITLE_TRAN)
-                                If nt = MsgBoxResult.Cancel Then
+                                msgResult = MsgBox(String.Format(USER_QUEST_ISCOVER, vntProjectName), MsgBoxStyle.OKCancel Or MsgBoxStyle.Question, MSG_TEXTTITLE_TRAN)
+                                If msgResult = MsgBoxResult.Cancel Then
                                     strErrInfo = ""
                                     Return ""
                                 End If
