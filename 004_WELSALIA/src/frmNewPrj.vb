@@ -629,14 +629,14 @@ Public Class frmNewPrj
         Dim aTplFiles() As String
         Dim strTplFile As String
         Dim strTempFN As String
-        Dim strTemp As String
+        Dim strFoundTpl As String
         Dim alTableName As ArrayList
         Try
             dsTempSet = New Data.DataSet
             aTplFiles = System.IO.Directory.GetFiles(G_RegInfo.strTemplatePath, "*.tpl")
             alTableName = New ArrayList
             alTableName.Add("TemplateInf")
-            strTemp = ""
+            strFoundTpl = ""
 
             For Each strTplFile In aTplFiles
                 dsTempSet.Clear()
@@ -648,17 +648,17 @@ Public Class frmNewPrj
                             ' Guid.Equals(Object) is true only for a boxed Guid of the same value,
                             ' so a TEUID that is not a Guid never matches.
                             If guidTEUID.Equals(dsTempSet.Tables("TemplateInf").Rows(0).Item("TEUID")) Then
-                                strTemp = strTempFN
+                                strFoundTpl = strTempFN
                                 Exit For
                             End If
                         End If
                     End If
                 End If
             Next
-            GetMergePrjNeedTplFile = strTemp
+            GetMergePrjNeedTplFile = strFoundTpl
         Catch ex As System.Exception
-            strTemp = ""
-            GetMergePrjNeedTplFile = strTemp
+            strFoundTpl = ""
+            GetMergePrjNeedTplFile = strFoundTpl
         Finally
             If Not (dsTempSet Is Nothing) Then
                 dsTempSet.Dispose()
