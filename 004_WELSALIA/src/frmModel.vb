@@ -1449,7 +1449,7 @@ Public Class frmModel
         Dim fsReport As System.IO.Stream = Nothing
         Dim intRow As Integer = Me.cfgDoc_Temp_Var.Row
         Dim intCol As Integer = Me.cfgDoc_Temp_Var.Col
-        Dim strTemp, strDouExp, strDouModel, strDoMissing As String
+        Dim strTemp, strDouExp, strDouModel, strErr As String
         Dim guidRow As System.Guid
         Dim guidVarNoID As System.Guid
         Dim datToday As Date = Now.Date
@@ -1540,13 +1540,13 @@ Public Class frmModel
         Catch ex As Exception
             Select Case strTableName
                 Case "TEM_TemManager"
-                    strDoMissing = "模板双击事件出错"
+                    strErr = "模板双击事件出错"
                 Case "DOC_DocManager"
-                    strDoMissing = "文档双击事件出错"
+                    strErr = "文档双击事件出错"
                 Case "VAR_VarManager"
-                    strDoMissing = "变量双击事件出错"
+                    strErr = "变量双击事件出错"
             End Select
-            MsgBox(strDoMissing & "_" & ex.Message, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, Me.Text)
+            MsgBox(strErr & "_" & ex.Message, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, Me.Text)
             Exit Sub
         Finally
             If fsReport IsNot Nothing Then
