@@ -149,58 +149,58 @@ Public Class frmPersonInfo
                                     ' 1|4, 6 = 2|4 and 7 = all three. For example, kind 5 adds the
                                     ' name to both the reviewer list and the evaluator list.
                                     ' Multiple names are joined with "、".
-                                    If CInteger(r.Item("APIKind"), 0) = 1 Then
+                                    If CInteger(r.Item("APIKind"), 0) = DB_APIKIND_TYPE_EVA Then
                                         If strgivepostnm = "" Then
                                             strgivepostnm = Trim$(r.Item("APIName"))
                                         Else
                                             strgivepostnm = strgivepostnm & "、" & Trim$(r.Item("APIName"))
                                         End If
-                                    ElseIf CInteger(r.Item("APIKind"), 0) = 2 Then
+                                    ElseIf CInteger(r.Item("APIKind"), 0) = DB_APIKIND_TYPE_FIL Then
                                         If strfillpostnm = "" Then
                                             strfillpostnm = Trim$(r.Item("APIName"))
                                         Else
                                             strfillpostnm = strfillpostnm & "、" & Trim$(r.Item("APIName"))
                                         End If
-                                    ElseIf CInteger(r.Item("APIKind"), 0) = 3 Then
+                                    ElseIf CInteger(r.Item("APIKind"), 0) = DB_APIKIND_TYPE_BOTH Then
                                         If strgivepostnm = "" Then
                                             strgivepostnm = Trim$(r.Item("APIName"))
                                         Else
                                             strgivepostnm = strgivepostnm & "、" & Trim$(r.Item("APIName"))
-                                        End If
-                                        If strfillpostnm = "" Then
-                                            strfillpostnm = Trim$(r.Item("APIName"))
-                                        Else
-                                            strfillpostnm = strfillpostnm & "、" & Trim$(r.Item("APIName"))
-                                        End If
-                                    ElseIf CInteger(r.Item("APIKind"), 0) = 4 Then
-                                        If strmaintancepostnm = "" Then
-                                            strmaintancepostnm = Trim$(r.Item("APIName"))
-                                        Else
-                                            strmaintancepostnm = strmaintancepostnm & "、" & Trim$(r.Item("APIName"))
-                                        End If
-                                    ElseIf CInteger(r.Item("APIKind"), 0) = 5 Then
-                                        If strmaintancepostnm = "" Then
-                                            strmaintancepostnm = Trim$(r.Item("APIName"))
-                                        Else
-                                            strmaintancepostnm = strmaintancepostnm & "、" & Trim$(r.Item("APIName"))
-                                        End If
-                                        If strgivepostnm = "" Then
-                                            strgivepostnm = Trim$(r.Item("APIName"))
-                                        Else
-                                            strgivepostnm = strgivepostnm & "、" & Trim$(r.Item("APIName"))
-                                        End If
-                                    ElseIf CInteger(r.Item("APIKind"), 0) = 6 Then
-                                        If strmaintancepostnm = "" Then
-                                            strmaintancepostnm = Trim$(r.Item("APIName"))
-                                        Else
-                                            strmaintancepostnm = strmaintancepostnm & "、" & Trim$(r.Item("APIName"))
                                         End If
                                         If strfillpostnm = "" Then
                                             strfillpostnm = Trim$(r.Item("APIName"))
                                         Else
                                             strfillpostnm = strfillpostnm & "、" & Trim$(r.Item("APIName"))
                                         End If
-                                    ElseIf CInteger(r.Item("APIKind"), 0) = 7 Then
+                                    ElseIf CInteger(r.Item("APIKind"), 0) = DB_APIKIND_TYPE_FUH Then
+                                        If strmaintancepostnm = "" Then
+                                            strmaintancepostnm = Trim$(r.Item("APIName"))
+                                        Else
+                                            strmaintancepostnm = strmaintancepostnm & "、" & Trim$(r.Item("APIName"))
+                                        End If
+                                    ElseIf CInteger(r.Item("APIKind"), 0) = DB_APIKIND_TYPE_BOTH2 Then
+                                        If strmaintancepostnm = "" Then
+                                            strmaintancepostnm = Trim$(r.Item("APIName"))
+                                        Else
+                                            strmaintancepostnm = strmaintancepostnm & "、" & Trim$(r.Item("APIName"))
+                                        End If
+                                        If strgivepostnm = "" Then
+                                            strgivepostnm = Trim$(r.Item("APIName"))
+                                        Else
+                                            strgivepostnm = strgivepostnm & "、" & Trim$(r.Item("APIName"))
+                                        End If
+                                    ElseIf CInteger(r.Item("APIKind"), 0) = DB_APIKIND_TYPE_BOTH3 Then
+                                        If strmaintancepostnm = "" Then
+                                            strmaintancepostnm = Trim$(r.Item("APIName"))
+                                        Else
+                                            strmaintancepostnm = strmaintancepostnm & "、" & Trim$(r.Item("APIName"))
+                                        End If
+                                        If strfillpostnm = "" Then
+                                            strfillpostnm = Trim$(r.Item("APIName"))
+                                        Else
+                                            strfillpostnm = strfillpostnm & "、" & Trim$(r.Item("APIName"))
+                                        End If
+                                    ElseIf CInteger(r.Item("APIKind"), 0) = DB_APIKIND_TYPE_ALL Then
                                         If strmaintancepostnm = "" Then
                                             strmaintancepostnm = Trim$(r.Item("APIName"))
                                         Else
@@ -264,13 +264,13 @@ Public Class frmPersonInfo
                 ' APIKind is a bit set: 1 ticks the evaluator column (5), 2 the form-filler column
                 ' (6) and 4 the reviewer column (7). For example, a value of 5 ticks columns 5 and
                 ' 7.
-                If (r.Row("APIKind") And 1) = 1 Then
+                If (r.Row("APIKind") And DB_APIKIND_TYPE_EVA) = DB_APIKIND_TYPE_EVA Then
                     Me.cfgPerson.SetCellCheck(Int_Count, 5, CheckEnum.Checked)
                 End If
-                If (r.Row("APIKind") And 2) = 2 Then
+                If (r.Row("APIKind") And DB_APIKIND_TYPE_FIL) = DB_APIKIND_TYPE_FIL Then
                     Me.cfgPerson.SetCellCheck(Int_Count, 6, CheckEnum.Checked)
                 End If
-                If (r.Row("APIKind") And 4) = 4 Then
+                If (r.Row("APIKind") And DB_APIKIND_TYPE_FUH) = DB_APIKIND_TYPE_FUH Then
                     Me.cfgPerson.SetCellCheck(Int_Count, 7, CheckEnum.Checked)
                 End If
 
@@ -473,13 +473,13 @@ Public Class frmPersonInfo
             newr.Item("APIName") = Trim$(CString(cfgPerson.Item(e.Row, 2), ""))  '人员名称
 
             If cfgPerson.GetCellCheck(e.Row, 5) = CheckEnum.Checked Then  '评估
-                intAPIKind = intAPIKind Or 1
+                intAPIKind = intAPIKind Or DB_APIKIND_TYPE_EVA
             End If
             If cfgPerson.GetCellCheck(e.Row, 6) = CheckEnum.Checked Then  '填表
-                intAPIKind = intAPIKind Or 2
+                intAPIKind = intAPIKind Or DB_APIKIND_TYPE_FIL
             End If
             If cfgPerson.GetCellCheck(e.Row, 7) = CheckEnum.Checked Then  '维护
-                intAPIKind = intAPIKind Or 4
+                intAPIKind = intAPIKind Or DB_APIKIND_TYPE_FUH
             End If
 
             newr.Item("APIKind") = intAPIKind   '岗位
@@ -521,13 +521,13 @@ Public Class frmPersonInfo
                 r.Item("APIName") = Trim$(cfgPerson.Item(e.Row, 2)) '人员名称
 
                 If cfgPerson.GetCellCheck(e.Row, 5) = CheckEnum.Checked Then  '评估
-                    intAPIKind = intAPIKind Or 1
+                    intAPIKind = intAPIKind Or DB_APIKIND_TYPE_EVA
                 End If
                 If cfgPerson.GetCellCheck(e.Row, 6) = CheckEnum.Checked Then  '填表
-                    intAPIKind = intAPIKind Or 2
+                    intAPIKind = intAPIKind Or DB_APIKIND_TYPE_FIL
                 End If
                 If cfgPerson.GetCellCheck(e.Row, 7) = CheckEnum.Checked Then  '维护
-                    intAPIKind = intAPIKind Or 4
+                    intAPIKind = intAPIKind Or DB_APIKIND_TYPE_FUH
                 End If
 
                 r.Item("APIKind") = intAPIKind   '岗位
