@@ -110,7 +110,7 @@ Public Class frmPerson_RelWithPrj
                 If Not drEvaInf Is Nothing Then
                     ' m_intPerKd is a bit set: 2 marks a filler and 1 an evaluator, so 3 removes
                     ' the name from both lists.
-                    If (m_intPerKd And 2) = 2 Then '填表
+                    If (m_intPerKd And DB_APIKIND_TYPE_FIL) = DB_APIKIND_TYPE_FIL Then '填表
                         strFillerEva = Trim(CString(drEvaInf.Item("EITableFiller"), ""))
                         strFiller = Trim(CString(drEvaInf.Item("EITableFiller"), "")).Split("、"c)
                         If strFiller.Length > 0 Then
@@ -144,7 +144,7 @@ Public Class frmPerson_RelWithPrj
                         strFiller = Nothing
                     End If
 
-                    If (m_intPerKd And 1) = 1 Then '评估
+                    If (m_intPerKd And DB_APIKIND_TYPE_EVA) = DB_APIKIND_TYPE_EVA Then '评估
                         strCheck = Trim(CString(drEvaInf.Item("EIEvaluater"), ""))
                         strEvaluater = Trim(CString(drEvaInf.Item("EIEvaluater"), "")).Split("、"c)
                         If strEvaluater.Length > 0 Then
@@ -189,7 +189,7 @@ Public Class frmPerson_RelWithPrj
                 ' the same key.
                 drEvaInf = G_DataSet.Tables("INF_EvaluateInf").Rows.Find(gidTBID)
                 If Not drEvaInf Is Nothing Then
-                    If (m_intPerKd And 2) = 2 Then '填表
+                    If (m_intPerKd And DB_APIKIND_TYPE_FIL) = DB_APIKIND_TYPE_FIL Then '填表
                         strFillerEva = Trim(CString(drEvaInf.Item("EITableFiller"), ""))
                         strFiller = Trim(CString(drEvaInf.Item("EITableFiller"), "")).Split("、"c)
                         If strFiller.Length > 0 Then
@@ -211,7 +211,7 @@ Public Class frmPerson_RelWithPrj
                         strFiller = Nothing
                     End If
 
-                    If (m_intPerKd And 1) = 1 Then '评估
+                    If (m_intPerKd And DB_APIKIND_TYPE_EVA) = DB_APIKIND_TYPE_EVA Then '评估
                         strCheck = Trim(CString(drEvaInf.Item("EIEvaluater"), ""))
                         strEvaluater = Trim(CString(drEvaInf.Item("EIEvaluater"), "")).Split("、"c)
                         If strEvaluater.Length > 0 Then
