@@ -36,7 +36,7 @@ Public Class frmPrintPageSelect
     Private m_intPages As Integer
 
     Private m_strSelectedPage As String
-    Private m_intSelectedPage As Integer
+    Private m_intSelectedPageCount As Integer
 
     Private Sub frmPrintPageSelect_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) _
         Handles MyBase.Load
@@ -118,7 +118,7 @@ Public Class frmPrintPageSelect
 
     Public ReadOnly Property SelectedPageCount() As Integer
         Get
-            Return m_intSelectedPage
+            Return m_intSelectedPageCount
         End Get
     End Property
 
@@ -140,7 +140,7 @@ Public Class frmPrintPageSelect
 
         intPages = 0
         m_strSelectedPage = ""
-        m_intSelectedPage = 0
+        m_intSelectedPageCount = 0
         bFirst = True
         For i = 1 To m_intPages
             ' Row i holds page i because row 0 is the fixed header. Pages 1, 3 and 4 ticked give
@@ -153,7 +153,7 @@ Public Class frmPrintPageSelect
                     m_strSelectedPage = m_strSelectedPage & "," & i.ToString
                 End If
 
-                m_intSelectedPage = m_intSelectedPage + 1
+                m_intSelectedPageCount = m_intSelectedPageCount + 1
             End If
         Next
 
