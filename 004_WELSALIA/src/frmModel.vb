@@ -323,7 +323,7 @@ Public Class frmModel
                 SetBtnVisible(BTN_EDIT, True)
                 SetBtnVisible(BTN_DEL, True)
                 SetBtnVisible(BTN_BACKUP, True)
-                ReNameMenuBtn("新建", 1)
+                ReNameMenuBtn("新建", BTN_ADD)
 
 
                 strTableName = "TEM_TemManager"           '存放变量名
@@ -371,7 +371,7 @@ Public Class frmModel
                 SetBtnVisible(BTN_DEL, True)
                 SetBtnVisible(BTN_INPUT, False)
                 SetBtnVisible(BTN_BACKUP, False)
-                ReNameMenuBtn("添加", 1)
+                ReNameMenuBtn("添加", BTN_ADD)
 
                 strTableName = "VAR_VarManager"           '存放变量名
                 m_AttitWidth = Me.Width          '定义flexgrid列宽
