@@ -762,7 +762,7 @@ Public Class frmNewPrj
                         End If
 
                         '如果在打开阶段进行转换，则需要将数据表标志，else 不需要重算
-                        m_strPrjTransfedFlag = "Need to ReCalcLastRowTotal"
+                        m_strPrjTransfedFlag = FLAG_OLD_PROJECT
 
                         ' This is set before the backup move. If the move throws, the catch resets
                         ' the result to "", and the converted file stays on disk but is not
@@ -810,7 +810,7 @@ Public Class frmNewPrj
                 ' When ChkDueBackUpFile returns True, the same recalculation flag is raised as
                 ' after a conversion.
                 If ChkDueBackUpFile(strFileName) Then
-                    m_strPrjTransfedFlag = "Need to ReCalcLastRowTotal"
+                    m_strPrjTransfedFlag = FLAG_OLD_PROJECT
                 End If
                 FetchSelPrjName_ForOpen = strFileName
         End Select

@@ -702,7 +702,7 @@ Public Class frmOpenPrjNew
 
                             ' Callers read this through GetTransfedOldPrjFlag to learn that totals
                             ' must be recalculated after opening.
-                            m_strPrjTransfedFlag = "Need to ReCalcLastRowTotal"
+                            m_strPrjTransfedFlag = FLAG_OLD_PROJECT
 
                             Dim BAKFILEDirectory As String
                             Dim strExecuteFileName As String
@@ -753,7 +753,7 @@ Public Class frmOpenPrjNew
                     Call AddWidthColumn(CType(m_cllPrjInf(vntProjectName), StructProjectInfo).strPrjFileName)   '^_^ up width
                     FetchSelPrjName_ForOpen = CType(m_cllPrjInf(vntProjectName), StructProjectInfo).strPrjFileName  '^_^ return file
                     If ChkDueBackUpFile(FetchSelPrjName_ForOpen) = True Then        '^_^ 查看是否是上次关闭出现错误时打开的项目文件
-                        m_strPrjTransfedFlag = "Need to ReCalcLastRowTotal"
+                        m_strPrjTransfedFlag = FLAG_OLD_PROJECT
                     End If
             End Select
         End With
