@@ -475,7 +475,7 @@ ErrHandler:
     Private Function GetFDName(ByVal guidTbl As Guid, ByVal strReturnType As String) As String
         Dim strtmpTeStCh As String, strtmpTeStPg As String, strtmpTeStNet As String, strtmpTeStAs As String
         Dim objViewFD As DataView, objRowViewFD As DataRowView
-        Dim intTmp As Integer
+        Dim intAnalysisUsed As Integer
         Dim strtmpTeStFD As String
 
         objViewFD = New DataView(G_DataSet.Tables("FieldInf"))
@@ -484,13 +484,13 @@ ErrHandler:
 
         For Each objRowViewFD In objViewFD
 
-            intTmp = CInteger(objRowViewFD("FDAnalysisUsed"), 0)
+            intAnalysisUsed = CInteger(objRowViewFD("FDAnalysisUsed"), 0)
 
-            If intTmp = ANALYSIS_FD_ZJ Then
+            If intAnalysisUsed = ANALYSIS_FD_ZJ Then
                 strtmpTeStAs = Trim(CString(objRowViewFD("FDName"), ""))
-            ElseIf intTmp = ANALYSIS_FD_TZZJ Then
+            ElseIf intAnalysisUsed = ANALYSIS_FD_TZZJ Then
                 strtmpTeStNet = Trim(CString(objRowViewFD("FDName"), ""))
-            ElseIf intTmp = ANALYSIS_FD_BZ Then
+            ElseIf intAnalysisUsed = ANALYSIS_FD_BZ Then
                 strtmpTeStFD = Trim(CString(objRowViewFD("FDName"), ""))
             End If
 
@@ -548,7 +548,7 @@ ErrHandler:
     ''' and net values, and the result selects both the display layout and the restore layout.
     ''' </summary>
     Private Function CHKIsSpecialAsserts(ByVal gTbl As System.Guid) As Boolean
-        Dim intTmp As Integer
+        Dim intAnalysisUsed As Integer
         Dim objViewFD As DataView, objRowViewFD As DataRowView
         Dim intError As Integer
 
@@ -557,9 +557,9 @@ ErrHandler:
         objViewFD.Sort = "FDDisplayNo"
 
         For Each objRowViewFD In objViewFD
-            intTmp = CInteger(objRowViewFD("FDAnalysisUsed"), 0)
+            intAnalysisUsed = CInteger(objRowViewFD("FDAnalysisUsed"), 0)
 
-            If intTmp = ANALYSIS_FD_ZJZ Then
+            If intAnalysisUsed = ANALYSIS_FD_ZJZ Then
                 CHKIsSpecialAsserts = True
             End If
 
