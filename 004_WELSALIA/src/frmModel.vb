@@ -700,8 +700,7 @@ Public Class frmModel
                     strPath = m_strTemSavePath
                     ' The sample file name follows the template set name, which must match one
                     ' of these four exactly after trimming.
-                    Dim s2 As String = Trim(G_DataSet.Tables("TemplateInf").Rows(0)("TEUName"))
-                    Select Case s2
+                    Select Case Trim(G_DataSet.Tables("TemplateInf").Rows(0)("TEUName"))
                         Case "标准会计制度"
                             strFileTemplates = "标准会计制度_报告样板.doc"
                         Case "新会计制度"
