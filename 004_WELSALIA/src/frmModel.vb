@@ -861,52 +861,52 @@ Public Class frmModel
                                     openDia.Title = "请选择需要导入的word文件"
                                     openDia.RestoreDirectory = True
                                     If (openDia.ShowDialog = DialogResult.OK) Then
-                                        Dim mystrFilename As String = openDia.FileName
-                                        If mystrFilename = "" Then
+                                        Dim strSrcFileName As String = openDia.FileName
+                                        If strSrcFileName = "" Then
                                             MsgBox("文档不存在!", MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, Me.Text)
                                             Exit Sub
                                         Else
                                             Dim missingValue As Object = System.Reflection.Missing.Value
-                                            Dim ObjWordDocument1 As Word.Document
+                                            Dim objSrcDoc As Word.Document
                                             Try
                                                 If m_ObjWordApp Is Nothing Then
                                                     m_ObjWordApp = CreateWordApp()
                                                 End If
-                                                ObjWordDocument1 = m_ObjWordApp.Documents. _
-                                                     Open(mystrFilename, missingValue, True, missingValue, _
+                                                objSrcDoc = m_ObjWordApp.Documents. _
+                                                     Open(strSrcFileName, missingValue, True, missingValue, _
                                                            missingValue, missingValue, missingValue, missingValue, missingValue, _
                                                            missingValue, missingValue, False)
                                             Catch ex As System.Runtime.InteropServices.COMException
                                                 m_ObjWordApp = Nothing
                                                 m_ObjWordApp = CreateWordApp()
 
-                                                ObjWordDocument1 = m_ObjWordApp.Documents. _
-                                                        Open(mystrFilename, missingValue, True, missingValue, _
+                                                objSrcDoc = m_ObjWordApp.Documents. _
+                                                        Open(strSrcFileName, missingValue, True, missingValue, _
                                                            missingValue, missingValue, missingValue, missingValue, missingValue, _
                                                            missingValue, missingValue, False)
 
                                             End Try
 
-                                            Dim ObjWordDocument As Word.Document
-                                            ObjWordDocument = m_ObjWordApp.Documents. _
+                                            Dim objTemDoc As Word.Document
+                                            objTemDoc = m_ObjWordApp.Documents. _
                                                             Open(doc_TemFullName, missingValue, False, missingValue, missingValue, missingValue, missingValue, _
                                                                 missingValue, missingValue, missingValue, missingValue, False)
-                                            With ObjWordDocument1.Range(ObjWordDocument1.Range.Start, ObjWordDocument1.Range.End)
+                                            With objSrcDoc.Range(objSrcDoc.Range.Start, objSrcDoc.Range.End)
                                                 .Select()
                                                 m_ObjWordApp.Selection.Copy()
                                             End With
-                                            With ObjWordDocument.Range(ObjWordDocument.Range.Start, ObjWordDocument.Range.End)
+                                            With objTemDoc.Range(objTemDoc.Range.Start, objTemDoc.Range.End)
                                                 .Select()
                                             End With
-                                            With ObjWordDocument.Range(ObjWordDocument.Range.Start, ObjWordDocument.Range.End)
+                                            With objTemDoc.Range(objTemDoc.Range.Start, objTemDoc.Range.End)
                                                 .Paste()
                                             End With
-                                            ObjWordDocument.Save()
+                                            objTemDoc.Save()
 
-                                            ObjWordDocument1.Close()
-                                            ObjWordDocument.Close()
-                                            ObjWordDocument1 = Nothing
-                                            ObjWordDocument = Nothing
+                                            objSrcDoc.Close()
+                                            objTemDoc.Close()
+                                            objSrcDoc = Nothing
+                                            objTemDoc = Nothing
                                             Result = MessageBox.Show("导入模板成功", MESSENGE_TITLE_CULE, MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)
 
                                         End If
