@@ -789,7 +789,7 @@ Public Class frmModel
                                                            missingValue, missingValue, False)
                                             End Try
 
-                                            Dim myDoc As Word.Document = m_ObjWordApp.Documents. _
+                                            Dim objTemDoc As Word.Document = m_ObjWordApp.Documents. _
                                                             Open(strFileName, missingValue, False, missingValue, missingValue, missingValue, missingValue, _
                                                                 missingValue, missingValue, missingValue, missingValue, False)
 
@@ -801,18 +801,18 @@ Public Class frmModel
                                                 .Select()
                                                 m_ObjWordApp.Selection.Copy()
                                             End With
-                                            With myDoc.Range(myDoc.Range.Start, myDoc.Range.End)
+                                            With objTemDoc.Range(objTemDoc.Range.Start, objTemDoc.Range.End)
                                                 .Select()
                                             End With
-                                            With myDoc.Range(myDoc.Range.Start, myDoc.Range.End)
+                                            With objTemDoc.Range(objTemDoc.Range.Start, objTemDoc.Range.End)
                                                 .Paste()
                                             End With
-                                            myDoc.Save()
+                                            objTemDoc.Save()
 
                                             objSrcDoc.Close()
-                                            myDoc.Close()
+                                            objTemDoc.Close()
                                             objSrcDoc = Nothing
-                                            myDoc = Nothing
+                                            objTemDoc = Nothing
                                             MsgBox("报告成功导入!", MsgBoxStyle.OkOnly + MsgBoxStyle.Information, "导入")
                                         End If
                                     End If
