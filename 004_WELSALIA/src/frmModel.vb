@@ -1077,15 +1077,15 @@ Public Class frmModel
                             End If
                         Case BTN_EDIT
 
-                            Dim OldDoc As New frmVarFormula(Me.m_dsDoc)
+                            Dim editVar As New frmVarFormula(Me.m_dsDoc)
                             If (Me.cfgDoc_Temp_Var.Row > 0) Then
-                                OldDoc.txtVarName.Text = RTrim(CType(Me.cfgDoc_Temp_Var.GetData(Me.cfgDoc_Temp_Var.Row, FD_VAR_NAME), String))
-                                OldDoc.txtFormula.Text = RTrim(CType(Me.cfgDoc_Temp_Var.GetData(Me.cfgDoc_Temp_Var.Row, FD_VAR_DATA), String))
-                                If OldDoc.ShowDialog = DialogResult.OK Then
-                                    strVarName = OldDoc.VariableName
-                                    strFourmula = OldDoc.Formula
+                                editVar.txtVarName.Text = RTrim(CType(Me.cfgDoc_Temp_Var.GetData(Me.cfgDoc_Temp_Var.Row, FD_VAR_NAME), String))
+                                editVar.txtFormula.Text = RTrim(CType(Me.cfgDoc_Temp_Var.GetData(Me.cfgDoc_Temp_Var.Row, FD_VAR_DATA), String))
+                                If editVar.ShowDialog = DialogResult.OK Then
+                                    strVarName = editVar.VariableName
+                                    strFourmula = editVar.Formula
                                     strFiletr = "VARName='" & strVarName & "' And PRJTEMNoID='" & m_guidCondition.ToString & "'"
-                                    Me.strFormulaDB = OldDoc.Formula
+                                    Me.strFormulaDB = editVar.Formula
 
                                     If m_dsDoc.Tables("VAR_VarManager").Select(strFiletr).Length = 0 Then             '判断添加的变量名是否存在
                                         If CheckFormula(strFourmula) = True Then
@@ -1466,14 +1466,14 @@ Public Class frmModel
                     ' Column 4 holds the description, which is edited in place; a double-click
                     ' on any other column opens the formula dialog.
                     If intCol <> 4 Then
-                        Dim varDoc As New frmVarFormula(m_dsDoc)
-                        varDoc.txtVarName.Text = RTrim(CType(Me.cfgDoc_Temp_Var.GetData(intRow, FD_VAR_NAME), String))
-                        varDoc.txtFormula.Text = RTrim(CType(Me.cfgDoc_Temp_Var.GetData(intRow, FD_VAR_DATA), String))
-                        If varDoc.ShowDialog = DialogResult.OK Then
-                            strVarName = varDoc.VariableName
-                            strFourmula = varDoc.Formula
+                        Dim editVar As New frmVarFormula(m_dsDoc)
+                        editVar.txtVarName.Text = RTrim(CType(Me.cfgDoc_Temp_Var.GetData(intRow, FD_VAR_NAME), String))
+                        editVar.txtFormula.Text = RTrim(CType(Me.cfgDoc_Temp_Var.GetData(intRow, FD_VAR_DATA), String))
+                        If editVar.ShowDialog = DialogResult.OK Then
+                            strVarName = editVar.VariableName
+                            strFourmula = editVar.Formula
                             strFiletr = "VARName='" & strVarName & "'AND PRJTEMNoID='" & m_guidCondition.ToString & "'"
-                            Me.strFormulaDB = varDoc.Formula
+                            Me.strFormulaDB = editVar.Formula
                             ' Same rule as the Edit button: a name already present is accepted
                             ' only for the row being edited.
                             If m_dsDoc.Tables("VAR_VarManager").Select(strFiletr).Length = 0 Then
