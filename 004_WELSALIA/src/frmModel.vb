@@ -454,16 +454,16 @@ Public Class frmModel
             If G_ProjectFileName <> "" Then
 
                 Dim index As Integer = 0 'use for name, chinese name
-                Dim row_index As Integer
+                Dim col_index As Integer
                 Dim curRow As DataRow
 
                 '1.将INF_ProjectInf表中的所有列转化为变量,并添加到Var表中：
-                For row_index = 0 To G_DataSet.Tables("INF_ProjectInf").Columns.Count - 1
+                For col_index = 0 To G_DataSet.Tables("INF_ProjectInf").Columns.Count - 1
 
                     ' VARRowState 1, 2 and 3 mark the source table: INF_ProjectInf,
                     ' INF_AssetFirmInf and INF_EvaluateInf. GetFormulaData reads values back
                     ' by that number, and VARFomula holds the source column name.
-                    Dim columnName As String = G_DataSet.Tables("INF_ProjectInf").Columns(row_index).ColumnName
+                    Dim columnName As String = G_DataSet.Tables("INF_ProjectInf").Columns(col_index).ColumnName
                     If columnName = "PIUID" Then
                         Continue For
                     ElseIf columnName = "PISubjectLock" Then
@@ -478,7 +478,7 @@ Public Class frmModel
                         curRow = Me.m_dsDoc.Tables("VAR_VarManager").NewRow
                         curRow("VARRowNoID") = System.Guid.NewGuid()
                         curRow("VARName") = "T0_" + var_tableNames(index)
-                        curRow("VARFomula") = G_DataSet.Tables("INF_ProjectInf").Columns(row_index).ColumnName
+                        curRow("VARFomula") = G_DataSet.Tables("INF_ProjectInf").Columns(col_index).ColumnName
                         curRow("TEMDescribe") = chinese_tableNames(index)
                         curRow("VARRowState") = 1
                         curRow("PRJTEMNoID") = m_dsDoc.Tables("TemplateInf").Rows(0)("TEUID")
@@ -493,8 +493,8 @@ Public Class frmModel
                 ' The last column of INF_AssetFirmInf is left out (Count - 2); the first 17
                 ' columns besides PIUID get the 17 names, the columns past them no variable.
                 Dim lastIndex As Integer = G_DataSet.Tables("INF_AssetFirmInf").Columns.Count - 2
-                For row_index = 0 To lastIndex
-                    If G_DataSet.Tables("INF_AssetFirmInf").Columns(row_index).ColumnName = "PIUID" Then
+                For col_index = 0 To lastIndex
+                    If G_DataSet.Tables("INF_AssetFirmInf").Columns(col_index).ColumnName = "PIUID" Then
                         Continue For
                     ElseIf index > UBound(var_firmNames) Then
                         Exit For
@@ -503,7 +503,7 @@ Public Class frmModel
                     curRow = Me.m_dsDoc.Tables("VAR_VarManager").NewRow
                     curRow("VARRowNoID") = System.Guid.NewGuid()
                     curRow("VARName") = "T0_" + var_firmNames(index)
-                    curRow("VARFomula") = G_DataSet.Tables("INF_AssetFirmInf").Columns(row_index).ColumnName
+                    curRow("VARFomula") = G_DataSet.Tables("INF_AssetFirmInf").Columns(col_index).ColumnName
                     curRow("TEMDescribe") = chinese_firmNames(index)
                     curRow("VARRowState") = 2
                     curRow("PRJTEMNoID") = m_dsDoc.Tables("TemplateInf").Rows(0)("TEUID")
@@ -519,15 +519,15 @@ Public Class frmModel
                 Dim lastIndexJudge As Integer = G_DataSet.Tables("INF_EvaluateInf").Columns.Count - 2
                 ' The last column of INF_EvaluateInf is left out and TBUID is skipped, leaving
                 ' two columns for the two names.
-                For row_index = 0 To lastIndexJudge
-                    each_column = G_DataSet.Tables("INF_EvaluateInf").Columns(row_index).ColumnName
+                For col_index = 0 To lastIndexJudge
+                    each_column = G_DataSet.Tables("INF_EvaluateInf").Columns(col_index).ColumnName
                     If each_column = "TBUID" Then
                         Continue For
                     Else
                         curRow = Me.m_dsDoc.Tables("VAR_VarManager").NewRow
                         curRow("VARRowNoID") = System.Guid.NewGuid()
                         curRow("VARName") = "T0_" + var_judNames(index)
-                        curRow("VARFomula") = G_DataSet.Tables("INF_EvaluateInf").Columns(row_index).ColumnName
+                        curRow("VARFomula") = G_DataSet.Tables("INF_EvaluateInf").Columns(col_index).ColumnName
                         curRow("TEMDescribe") = chinese_judNames(index)
                         curRow("VARRowState") = 3
                         curRow("PRJTEMNoID") = m_dsDoc.Tables("TemplateInf").Rows(0)("TEUID")
