@@ -2095,7 +2095,7 @@ Public Class frmModel
         Dim dtVar As DataTable
 
         Dim drs() As DataRow
-        Dim varName As System.Guid
+        Dim guidTBUID As System.Guid
         Dim strExp As String
         Dim blnWrite As Boolean
         Dim dbValue As Double
@@ -2216,14 +2216,14 @@ Public Class frmModel
                             strExp = String.Format("{0} = '{1}'", "TBUName", dtVar.TableName)
                             drs = G_DataSet.Tables("TableInf").Select(strExp)
                             If drs.Length > 0 Then
-                                varName = CType(drs(0)("TBUID"), System.Guid)
+                                guidTBUID = CType(drs(0)("TBUID"), System.Guid)
                             End If
 
                             ' Column 0 of the data table is never written because of the "> 0"
                             ' test. A column is filled only when FieldInf has a row for it
                             ' under this table.
                             If dtVar.Columns.IndexOf(strFieldName) > 0 Then
-                                strExp = String.Format("{0} = '{1}' And {2} = '{3}'", "TBUID", varName.ToString, "FDName", strFieldName)
+                                strExp = String.Format("{0} = '{1}' And {2} = '{3}'", "TBUID", guidTBUID.ToString, "FDName", strFieldName)
                                 drs = G_DataSet.Tables("FieldInf").Select(strExp)
                                 If drs.Length > 0 Then
                                     ' Values go out in COSRowNo order, not in the order of the
