@@ -2099,7 +2099,7 @@ Public Class frmModel
         Dim strExp As String
         Dim blnWrite As Boolean
         Dim dbValue As Double
-        Dim shtStyle As Word.Selection
+        Dim objSel As Word.Selection
 
         '获取是字体是否需要变色------------------------------
         Dim wdColor As Integer
@@ -2158,17 +2158,17 @@ Public Class frmModel
                                 blnFirst = True
                                 blnWrite = True
                                 fieldShow.Select()
-                                shtStyle = m_ObjWordApp.Selection
-                                shtStyle.Text = ""
+                                objSel = m_ObjWordApp.Selection
+                                objSel.Text = ""
 
                                 ' Grows the Word table to one row per data row plus one. With
                                 ' 5 data rows and a 2-row table, num = 5 - 2 + 1 = 4 rows are
                                 ' inserted, giving 6. When the table is already large enough,
                                 ' nothing is inserted and no rows are removed.
-                                Dim num As Integer = dtVar.Rows.Count - shtStyle.Tables.Item(1).Rows.Count + 1
+                                Dim num As Integer = dtVar.Rows.Count - objSel.Tables.Item(1).Rows.Count + 1
 
                                 If num > 0 Then
-                                    shtStyle.InsertRowsBelow(num)
+                                    objSel.InsertRowsBelow(num)
                                 End If
                             End If
                         Else
@@ -2189,8 +2189,8 @@ Public Class frmModel
                             blnFirst = False
                             blnWrite = True
                             fieldShow.Select()
-                            shtStyle = m_ObjWordApp.Selection
-                            shtStyle.Text = ""
+                            objSel = m_ObjWordApp.Selection
+                            objSel.Text = ""
                         End If
                     End If
 
@@ -2204,14 +2204,14 @@ Public Class frmModel
                             End If
 
                             fieldShow.Select()
-                            shtStyle = m_ObjWordApp.Selection
+                            objSel = m_ObjWordApp.Selection
                             ' The field's own cell is the first target, and each data row
                             ' writes one row further down in the same column. A field inside a
                             ' region must therefore sit in a table cell, on the first data
                             ' row.
-                            Dim rowIndex As Integer = shtStyle.Cells.Item(1).RowIndex
-                            Dim colIndex As Integer = shtStyle.Cells.Item(1).ColumnIndex
-                            shtStyle.Text = ""
+                            Dim rowIndex As Integer = objSel.Cells.Item(1).RowIndex
+                            Dim colIndex As Integer = objSel.Cells.Item(1).ColumnIndex
+                            objSel.Text = ""
 
                             strExp = String.Format("{0} = '{1}'", "TBUName", dtVar.TableName)
                             drs = G_DataSet.Tables("TableInf").Select(strExp)
@@ -2230,10 +2230,10 @@ Public Class frmModel
                                     ' DataTable.
                                     dvws.Sort = "COSRowNo"
                                     For Each drv In dvws
-                                        shtStyle.Tables.Item(1).Cell(rowIndex, colIndex).Select()
-                                        shtStyle.Delete()
+                                        objSel.Tables.Item(1).Cell(rowIndex, colIndex).Select()
+                                        objSel.Delete()
                                         If dtVar.Columns(strFieldName).DataType Is GetType(System.String) Then
-                                            shtStyle.ParagraphFormat.Alignment = Word.WdParagraphAlignment.wdAlignParagraphLeft
+                                            objSel.ParagraphFormat.Alignment = Word.WdParagraphAlignment.wdAlignParagraphLeft
                                             strField = CString(drv(strFieldName), "")
                                         ElseIf dtVar.Columns(strFieldName).DataType Is GetType(System.Double) Then
                                             strValue = "#.##"
@@ -2242,7 +2242,7 @@ Public Class frmModel
                                             Else
                                                 strValue = GetDoubleFormatStr(CInteger(drs(0)("FDDigitsOfDecimal"), 0), 0)
                                             End If
-                                            shtStyle.ParagraphFormat.Alignment = Word.WdParagraphAlignment.wdAlignParagraphRight
+                                            objSel.ParagraphFormat.Alignment = Word.WdParagraphAlignment.wdAlignParagraphRight
                                             dbValue = CDouble(drv(strFieldName), 0)
                                             strField = dbValue.ToString(strValue)
 
@@ -2266,8 +2266,8 @@ Public Class frmModel
 
                                         ' Values inside a table region are always black; plain
                                         ' merge fields below get red or the configured colour.
-                                        shtStyle.Font.Color = Word.WdColor.wdColorBlack
-                                        shtStyle.TypeText(strField)
+                                        objSel.Font.Color = Word.WdColor.wdColorBlack
+                                        objSel.TypeText(strField)
                                         rowIndex = rowIndex + 1
                                     Next
 
@@ -2280,14 +2280,14 @@ Public Class frmModel
                             drs = m_dsDoc.Tables("VAR_VarManager").Select(strExp)
                             If drs.Length > 0 Then
                                 fieldShow.Select()
-                                shtStyle = m_ObjWordApp.Selection
-                                shtStyle.Text = GetFormulaData(drs(0))
+                                objSel = m_ObjWordApp.Selection
+                                objSel.Text = GetFormulaData(drs(0))
                                 ' A wdColor of 0 means no colour is set, or reading it failed,
                                 ' and replaced text turns red.
                                 If wdColor = 0 Then
-                                    shtStyle.Font.Color = Word.WdColor.wdColorRed
+                                    objSel.Font.Color = Word.WdColor.wdColorRed
                                 Else
-                                    shtStyle.Font.Color = CType(Val(strColor), Word.WdColor)
+                                    objSel.Font.Color = CType(Val(strColor), Word.WdColor)
                                 End If
 
                             End If
