@@ -2124,7 +2124,7 @@ Public Class frmModel
         '-------------------------------------------------------
 
         Dim fieldShow As Word.Field
-        Dim strFieldTable, strField, strValue, strShapeName, strFieldName As String
+        Dim strFieldTable, strField, strFormat, strShapeName, strFieldName As String
 
         Try
             '字段开头，结尾
@@ -2236,15 +2236,15 @@ Public Class frmModel
                                             objSel.ParagraphFormat.Alignment = Word.WdParagraphAlignment.wdAlignParagraphLeft
                                             strField = CString(drv(strFieldName), "")
                                         ElseIf dtVar.Columns(strFieldName).DataType Is GetType(System.Double) Then
-                                            strValue = "#.##"
+                                            strFormat = "#.##"
                                             If G_RegInfo.intSysDataGroup = 0 Then
-                                                strValue = GetDoubleFormatStr(CInteger(drs(0)("FDDigitsOfDecimal"), 0), 1)
+                                                strFormat = GetDoubleFormatStr(CInteger(drs(0)("FDDigitsOfDecimal"), 0), 1)
                                             Else
-                                                strValue = GetDoubleFormatStr(CInteger(drs(0)("FDDigitsOfDecimal"), 0), 0)
+                                                strFormat = GetDoubleFormatStr(CInteger(drs(0)("FDDigitsOfDecimal"), 0), 0)
                                             End If
                                             objSel.ParagraphFormat.Alignment = Word.WdParagraphAlignment.wdAlignParagraphRight
                                             dbValue = CDouble(drv(strFieldName), 0)
-                                            strField = dbValue.ToString(strValue)
+                                            strField = dbValue.ToString(strFormat)
 
                                             ' With intSysDotZero = 1 a whole value loses its
                                             ' decimals: "12.00" becomes "12", while "12.50"
