@@ -1832,7 +1832,7 @@ Public Class frmModel
         Dim listVariable As System.Collections.ArrayList
         Dim parser As New ExpressionParser.Expression.ExpressionParser
         Dim i, nIndex As Integer
-        Dim strOld, strValue, strFormula, strVariable, strTable, strField As String
+        Dim strOld, strValue, strFormula, strVariable, strFDUID, strROUID As String
         Dim drTable, drs() As DataRow
         Dim item As Object
 
@@ -1853,18 +1853,18 @@ Public Class frmModel
                         '取字段UID--------------------
                         nIndex = strOld.IndexOf("!")
                         If nIndex > 0 Then
-                            strTable = strOld.Substring(0, nIndex)
-                            strField = Mid(strOld, nIndex + 2)
+                            strFDUID = strOld.Substring(0, nIndex)
+                            strROUID = Mid(strOld, nIndex + 2)
 
                             ReDim Preserve strVar(intCount)
                             strVar(intCount) = RTrim(CType(drVarRow(i)("VARName"), String))
                             intCount = intCount + 1
                         Else
-                            strTable = strOld
-                            strField = Nothing
+                            strFDUID = strOld
+                            strROUID = Nothing
                         End If
 
-                        Call GetValue(strTable, strField, drVarRow(i))
+                        Call GetValue(strFDUID, strROUID, drVarRow(i))
                     End If
                 Else
                     ReDim Preserve strVar(intCount)
@@ -2332,7 +2332,7 @@ Public Class frmModel
         Dim listVariable As System.Collections.ArrayList
         Dim parser As New ExpressionParser.Expression.ExpressionParser
         Dim nIndex As Integer
-        Dim strOld, strValue, strFormula, strVariable, strTable, strField As String
+        Dim strOld, strValue, strFormula, strVariable, strFDUID, strROUID As String
         Dim drTable, drs() As DataRow
         Dim item As Object
 
@@ -2353,16 +2353,16 @@ Public Class frmModel
                     '取字段UID--------------------
                     nIndex = strOld.IndexOf("!")
                     ' After conversion, the part before "!" is a field UID and the part after
-                    ' is a row UID, despite the names strTable and strField.
+                    ' is a row UID.
                     If nIndex > 0 Then
-                        strTable = strOld.Substring(0, nIndex)
-                        strField = Mid(strOld, nIndex + 2)
+                        strFDUID = strOld.Substring(0, nIndex)
+                        strROUID = Mid(strOld, nIndex + 2)
                     Else
-                        strTable = strOld
-                        strField = Nothing
+                        strFDUID = strOld
+                        strROUID = Nothing
                     End If
 
-                    GetFormulaData = GetValue(strTable, strField, drVarRow)
+                    GetFormulaData = GetValue(strFDUID, strROUID, drVarRow)
                 End If
             Else
                 ' Plain text with a VARRowState is a column name read from the first row of
