@@ -920,7 +920,7 @@ Public Class frmTrial_Market
                 ' below.
                 If DropTablesInPrj(G_ProjectFileName, arlTableNames) = 0 Then
                     ' 找到平衡行，按照修改后的数据表列数均分该数据
-                    drObjectElements = m_dsSJ_PrjInf.Tables("SJ_" & strMOName).Select("SJCal_RowType=" & CInt(5))
+                    drObjectElements = m_dsSJ_PrjInf.Tables("SJ_" & strMOName).Select("SJCal_RowType=" & DB_SJCALROWTYPE_BALANCE)
                     ' 一定找到，Count必定等于1
                     If drObjectElements.Length = 1 Then
                         For intCurrCalRowsNum = 5 To m_dsSJ_PrjInf.Tables("SJ_" & strMOName).Columns.Count - 1
@@ -1014,13 +1014,13 @@ Public Class frmTrial_Market
                     strMEUID = GetGuidString(CType(drMapEle.Row.Item("MEUID"), System.Guid))
                     ' Each element has exactly one type-3 row, so its presence means the element's
                     ' rows already exist.
-                    drExistedSJCalDatas = m_dsSJ_PrjInf.Tables("SJ_" & strMOName).Select("SJCal_MEUID='" & strMEUID & "' AND SJCal_RowType=" & CInt(3))
+                    drExistedSJCalDatas = m_dsSJ_PrjInf.Tables("SJ_" & strMOName).Select("SJCal_MEUID='" & strMEUID & "' AND SJCal_RowType=" & DB_SJCALROWTYPE_LOCKELEADJ)
                     If drExistedSJCalDatas.Length > 0 Then
                         ' 找到已经存在，数据不操作
                     Else
                         ' 查看评估预测计算表中是否存在原来的平衡行，如果存在，则先不删除，
                         ' 暂存序号，待重新计算表之后的行序号生成完成之后，将平衡行拷贝到最后
-                        drMOElements = m_dsSJ_PrjInf.Tables("SJ_" & strMOName).Select("SJCal_RowType=" & CInt(5))
+                        drMOElements = m_dsSJ_PrjInf.Tables("SJ_" & strMOName).Select("SJCal_RowType=" & DB_SJCALROWTYPE_BALANCE)
                         ' 一定找到，Count必定等于1
                         If drMOElements.Length = 1 Then
                             ' New rows are inserted where the weight row stands. For example, with
@@ -1037,7 +1037,7 @@ Public Class frmTrial_Market
                             If strMEName <> "" Then
                                 drCurr = m_dsSJ_PrjInf.Tables("SJ_" & strMOName).NewRow()
                                 drCurr.Item("SJCal_RowUID") = System.Guid.NewGuid()
-                                drCurr.Item("SJCal_RowType") = 3     ' value of 3 指特性因素
+                                drCurr.Item("SJCal_RowType") = DB_SJCALROWTYPE_LOCKELEADJ     ' value of 3 指特性因素
                                 drCurr.Item("SJCal_MEUID") = drMapEle.Row.Item("MEUID")
                                 drCurr.Item("SJCal_RowNo") = intCurrCalRowsNum
                                 drCurr.Item(strMOName) = strMEName
@@ -1050,7 +1050,7 @@ Public Class frmTrial_Market
                             For Each drMapSubEle In dvSubElement
                                 drCurr = m_dsSJ_PrjInf.Tables("SJ_" & strMOName).NewRow()
                                 drCurr.Item("SJCal_RowUID") = System.Guid.NewGuid()
-                                drCurr.Item("SJCal_RowType") = 4     ' value of 4 指因素具体内容
+                                drCurr.Item("SJCal_RowType") = DB_SJCALROWTYPE_SUBELEADJ     ' value of 4 指因素具体内容
                                 drCurr.Item("SJCal_MEUID") = drMapEle.Row.Item("MEUID")
                                 drCurr.Item("SJCal_RowNo") = intCurrCalRowsNum
                                 drCurr.Item(strMOName) = Trim(CString(drMapSubEle.Row.Item("MSEName"), ""))
@@ -1073,7 +1073,7 @@ Public Class frmTrial_Market
                 dvSJCalData = New DataView(m_dsSJ_PrjInf.Tables("SJ_" & strMOName))
                 ' The removal pass runs after insertion, so it sees the final numbering.
                 ' DelCalDataEle shifts later rows up.
-                dvSJCalData.RowFilter = "SJCal_RowType=" & CInt(3)
+                dvSJCalData.RowFilter = "SJCal_RowType=" & DB_SJCALROWTYPE_LOCKELEADJ
                 dvSJCalData.Sort = "SJCal_RowNo"
                 For Each drMapEle In dvSJCalData
                     Dim drr As DataRow()
@@ -1286,18 +1286,18 @@ Public Class frmTrial_Market
                 For intColumnIND = 5 To intCalDataColsCnt - 1
                     strCurrCalDataCol = Trim(m_dsSJ_PrjInf.Tables("SJ_" & strMOName).Columns(intColumnIND).ColumnName)
                     Select Case CInteger(drvData.Row.Item("SJCal_RowType"), 0)
-                        Case 1
+                        Case DB_SJCALROWTYPE_FIXROWPRICE
                             objCellStyle = ctsFixedRowPrice
-                        Case 2
+                        Case DB_SJCALROWTYPE_FIXROWADJ
                             objCellStyle = ctsAdjustRowPercent
-                        Case 3
+                        Case DB_SJCALROWTYPE_LOCKELEADJ
                             objCellStyle = ctsAdjustElement
                             ' Factor rows are computed by AdjLockElement and are locked against
                             ' direct edits.
                             Me.cfgSJ_CalcData.Rows(intCurrCol).AllowEditing = False
-                        Case 4
+                        Case DB_SJCALROWTYPE_SUBELEADJ
                             objCellStyle = ctsSubElement
-                        Case 5
+                        Case DB_SJCALROWTYPE_BALANCE
                             objCellStyle = ctsBalanceRow
                     End Select
                     ' The head name cell always uses the locked style.
@@ -1305,7 +1305,7 @@ Public Class frmTrial_Market
                     Me.cfgSJ_CalcData.SetCellStyle(intCurrCol, intColumnIND, objCellStyle)
                     If IsDBNull(drvData.Row.Item(strCurrCalDataCol)) Then
                         ' After Clear, a null weight cell is already empty and needs no write.
-                        If CInteger(drvData.Row.Item("SJCal_RowType"), 0) = 5 Then
+                        If CInteger(drvData.Row.Item("SJCal_RowType"), 0) = DB_SJCALROWTYPE_BALANCE Then
                         Else
                             Me.cfgSJ_CalcData(intCurrCol, intColumnIND) = Nothing
                         End If
@@ -1407,7 +1407,7 @@ Public Class frmTrial_Market
                 ' 2、更新值
                 If e.Col > FLEXGRID_COLUMN_SJCAL_HEADNAME Then
                     varCurrVal = Me.cfgSJ_CalcData.Item(e.Row, e.Col)
-                    If intCurrRowType = 2 Or intCurrRowType = 4 Then
+                    If intCurrRowType = DB_SJCALROWTYPE_FIXROWADJ Or intCurrRowType = DB_SJCALROWTYPE_SUBELEADJ Then
                         ' 如果是因素调节行或因素具体内容行，如果改变的内容过大，则调整
                         varCurrVal = CInteger(Me.cfgSJ_CalcData.Item(e.Row, e.Col), 0)
                         ' 如果当前值大于999，则设置为999
@@ -1426,12 +1426,12 @@ Public Class frmTrial_Market
                             Me.cfgSJ_CalcData.Item(e.Row, e.Col) = Nothing
                             varCurrVal = DBNull.Value
                         End If
-                        If intCurrRowType = 4 Then
+                        If intCurrRowType = DB_SJCALROWTYPE_SUBELEADJ Then
                             ' Each item edit recomputes its factor row total, which feeds the
                             ' division in BeginEvaluateCalc.
                             AdjLockElement(CInteger(varCurrVal, 0), e.Row, e.Col)
                         End If
-                    ElseIf intCurrRowType = 5 Then
+                    ElseIf intCurrRowType = DB_SJCALROWTYPE_BALANCE Then
                         ' 如果是平衡行，则考察总额是否会超过1
                         varCurrVal = CDouble(Me.cfgSJ_CalcData.Item(e.Row, e.Col), 0)
                         ' 如果值大于1，则设置为1
@@ -1465,7 +1465,7 @@ Public Class frmTrial_Market
                 ' Restore cell change cause to "Natural"
                 m_intCellChangeCause = 0
             Case 3      ' 直接删除条目
-                If intCurrRowType = 4 Then
+                If intCurrRowType = DB_SJCALROWTYPE_SUBELEADJ Then
                     Call AdjLockElement(0, e.Row, e.Col)
                 End If
                 Call StoreFlexGridEdit(e.Row, e.Col, DBNull.Value)
@@ -1558,7 +1558,7 @@ Public Class frmTrial_Market
         If e.KeyCode = Keys.Delete Then
             If Me.cfgSJ_CalcData.Row > 0 And Me.cfgSJ_CalcData.Col > FLEXGRID_COLUMN_SJCAL_HEADNAME Then
                 ' Factor (type 3) rows are derived totals and are not cleared by Delete.
-                If CInteger(Me.cfgSJ_CalcData.Item(Me.cfgSJ_CalcData.Row, FLEXGRID_COLUMN_SJCAL_ROWTYPE), 0) <> 3 Then
+                If CInteger(Me.cfgSJ_CalcData.Item(Me.cfgSJ_CalcData.Row, FLEXGRID_COLUMN_SJCAL_ROWTYPE), 0) <> DB_SJCALROWTYPE_LOCKELEADJ Then
 
                     For intRowCursor = Me.cfgSJ_CalcData.Row To Me.cfgSJ_CalcData.RowSel
                         For intColCursor = Me.cfgSJ_CalcData.Col To Me.cfgSJ_CalcData.ColSel
@@ -1598,13 +1598,13 @@ Public Class frmTrial_Market
         For intLoopRowNum = intRowNum To 1 Step -1
 
             ' 第一次找到特性锁定行，添加其行数据并退出
-            If CInteger(Me.cfgSJ_CalcData.Item(intLoopRowNum, FLEXGRID_COLUMN_SJCAL_ROWTYPE), 0) = 3 Then
+            If CInteger(Me.cfgSJ_CalcData.Item(intLoopRowNum, FLEXGRID_COLUMN_SJCAL_ROWTYPE), 0) = DB_SJCALROWTYPE_LOCKELEADJ Then
 
                 ' 计算特性锁定行的值
                 intLockEleAdjTemp = 100
                 ' 从本行开始向下寻找所有的特性具体内容行，并更改值
                 For intSubRowNum = intLoopRowNum + 1 To Me.cfgSJ_CalcData.Rows.Count - 2
-                    If CInteger(Me.cfgSJ_CalcData.Item(intSubRowNum, FLEXGRID_COLUMN_SJCAL_ROWTYPE), 0) = 4 Then
+                    If CInteger(Me.cfgSJ_CalcData.Item(intSubRowNum, FLEXGRID_COLUMN_SJCAL_ROWTYPE), 0) = DB_SJCALROWTYPE_SUBELEADJ Then
                         intLockEleAdjTemp = intLockEleAdjTemp + CInteger(Me.cfgSJ_CalcData.Item(intSubRowNum, intColNum), 0)
                     Else
                         ' 如果不是，代表已经到本锁定因素的最后一个特性内容行了
@@ -1656,13 +1656,13 @@ Public Class frmTrial_Market
             ' 操作序号列
             ' RESET
             dblCurrentElementValue = 0
-            dvCalTable.RowFilter = "SJCal_RowType=" & CStr(1)
+            dvCalTable.RowFilter = "SJCal_RowType=" & DB_SJCALROWTYPE_FIXROWPRICE
             ' A column without a price contributes 0, whatever its other rows hold.
             If CDouble(dvCalTable(0).Row(strCurrCalDataCol), 0) = 0 Then
             Else
                 dblCurrentElementValue = CDouble(dvCalTable(0).Row(strCurrCalDataCol), 0)
             End If
-            dvCalTable.RowFilter = "SJCal_RowType=" & CStr(2)
+            dvCalTable.RowFilter = "SJCal_RowType=" & DB_SJCALROWTYPE_FIXROWADJ
             For Each drCurrMOptrVal In dvCalTable
                 ' An empty or zero adjustment is skipped, so it acts as 100.
                 If CInteger(drCurrMOptrVal.Row(strCurrCalDataCol), 0) = 0 Then
@@ -1671,7 +1671,7 @@ Public Class frmTrial_Market
                 End If
             Next
 
-            dvCalTable.RowFilter = "SJCal_RowType=" & CStr(3)
+            dvCalTable.RowFilter = "SJCal_RowType=" & DB_SJCALROWTYPE_LOCKELEADJ
             For Each drCurrMOptrVal In dvCalTable
                 ' An empty or zero factor total is also skipped. A non-zero one divides the price,
                 ' so 102 multiplies it by 100/102.
@@ -1680,7 +1680,7 @@ Public Class frmTrial_Market
                     dblCurrentElementValue = dblCurrentElementValue * (100 / CDouble(drCurrMOptrVal.Row(strCurrCalDataCol), 0))
                 End If
             Next
-            dvCalTable.RowFilter = "SJCal_RowType=" & CStr(5)
+            dvCalTable.RowFilter = "SJCal_RowType=" & DB_SJCALROWTYPE_BALANCE
             ' Unlike the other rows, the weight is not skipped: a column whose weight reads 0 adds
             ' nothing.
             dblCurrentElementValue = dblCurrentElementValue * CDouble(dvCalTable(0).Row(strCurrCalDataCol), 0)
