@@ -768,7 +768,7 @@ Public Class frmTMar_AddObjGuide
         '写入市价法评估计算表的第一行
         SJDtRow = m_dsSJ_ObjTables.Tables("SJ_" & strObjName).NewRow
         SJDtRow("SJCal_RowUID") = System.Guid.NewGuid()
-        SJDtRow("SJCal_RowType") = 1
+        SJDtRow("SJCal_RowType") = DB_SJCALROWTYPE_FIXROWPRICE
         SJDtRow("SJCal_RowNo") = intRowIndex
         SJDtRow(strObjName) = "交易价格"
         m_dsSJ_ObjTables.Tables("SJ_" & strObjName).Rows.Add(SJDtRow)
@@ -776,7 +776,7 @@ Public Class frmTMar_AddObjGuide
         intRowIndex = 2
         SJDtRow = m_dsSJ_ObjTables.Tables("SJ_" & strObjName).NewRow
         SJDtRow("SJCal_RowUID") = System.Guid.NewGuid()
-        SJDtRow("SJCal_RowType") = 2
+        SJDtRow("SJCal_RowType") = DB_SJCALROWTYPE_FIXROWADJ
         SJDtRow("SJCal_RowNo") = intRowIndex
         SJDtRow(strObjName) = "交易情况修正"
         m_dsSJ_ObjTables.Tables("SJ_" & strObjName).Rows.Add(SJDtRow)
@@ -785,7 +785,7 @@ Public Class frmTMar_AddObjGuide
         intRowIndex = 3
         SJDtRow = m_dsSJ_ObjTables.Tables("SJ_" & strObjName).NewRow
         SJDtRow("SJCal_RowUID") = System.Guid.NewGuid()
-        SJDtRow("SJCal_RowType") = 2
+        SJDtRow("SJCal_RowType") = DB_SJCALROWTYPE_FIXROWADJ
         SJDtRow("SJCal_RowNo") = intRowIndex
         SJDtRow(strObjName) = "交易时间修正"
         m_dsSJ_ObjTables.Tables("SJ_" & strObjName).Rows.Add(SJDtRow)
@@ -809,7 +809,7 @@ Public Class frmTMar_AddObjGuide
             If strElementName <> "" Then
                 SJDtRow = m_dsSJ_ObjTables.Tables("SJ_" & strObjName).NewRow
                 SJDtRow("SJCal_RowUID") = System.Guid.NewGuid()
-                SJDtRow("SJCal_RowType") = 3
+                SJDtRow("SJCal_RowType") = DB_SJCALROWTYPE_LOCKELEADJ
                 SJDtRow("SJCal_MEUID") = ObjElementsRowView.Row("MEUID")
                 SJDtRow("SJCal_RowNo") = intRowIndex
                 SJDtRow(strObjName) = strElementName
@@ -821,7 +821,7 @@ Public Class frmTMar_AddObjGuide
             For Each SubElementRowView In dvSubElements
                 SJDtSubRow = m_dsSJ_ObjTables.Tables("SJ_" & strObjName).NewRow
                 SJDtSubRow("SJCal_RowUID") = System.Guid.NewGuid()
-                SJDtSubRow("SJCal_RowType") = 4
+                SJDtSubRow("SJCal_RowType") = DB_SJCALROWTYPE_SUBELEADJ
                 SJDtSubRow("SJCal_MEUID") = ObjElementsRowView.Row("MEUID")
                 SJDtSubRow("SJCal_RowNo") = intRowIndex
                 SJDtSubRow(strObjName) = Trim(CString(SubElementRowView.Row("MSEName"), ""))
@@ -833,7 +833,7 @@ Public Class frmTMar_AddObjGuide
         '写入权重相关
         SJDtRow = m_dsSJ_ObjTables.Tables("SJ_" & strObjName).NewRow
         SJDtRow("SJCal_RowUID") = System.Guid.NewGuid()
-        SJDtRow("SJCal_RowType") = 5
+        SJDtRow("SJCal_RowType") = DB_SJCALROWTYPE_BALANCE
         SJDtRow("SJCal_RowNo") = intRowIndex
         SJDtRow(strObjName) = "权重"
         ' Example: three references give 8 columns, so each weight is 1/(8-5), about 0.3333.
