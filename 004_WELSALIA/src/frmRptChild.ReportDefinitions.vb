@@ -31,10 +31,10 @@ Partial Public Class frmRptChild
         Dim strGrpTxt As String             '分组ID
         Dim strRptGrpFld As String          '分组名称
         Dim strSingleRecrd As String        '分组域标识
-        Dim dblCalTmp1 As Double            '分组域左边位置
-        Dim dblCalTmp2 As Double            '分组域宽度
-        Dim dblColWidth As Double           '列标题顶部位置
-        Dim dblChnk As Double               '列标题高度
+        Dim dblGroupLeft As Double          '分组域左边位置
+        Dim dblGroupWidth As Double         '分组域宽度
+        Dim dblColTop As Double             '列标题顶部位置
+        Dim dblColHeight As Double          '列标题高度
         Dim InsCol As Integer
         Dim intStart As Integer
         Dim blnIsRela As Boolean            '是否含有关系行
@@ -656,12 +656,12 @@ Partial Public Class frmRptChild
                         ' Ungrouped columns get a caption two bands high (bands 7-8). Grouped ones
                         ' get a one-band caption on band 8, under the group band on band 7.
                         If (IsDBNull(drv("FDPrintGroupID"))) Then
-                            dblColWidth = m_DetailHeight * 7
-                            dblChnk = m_DetailHeight * 2
+                            dblColTop = m_DetailHeight * 7
+                            dblColHeight = m_DetailHeight * 2
                             ' An ungrouped column ends any open group, so the pending group band
                             ' is emitted before this column.
                             If Not strGrpTxt = "" Then                                              '是否有分组
-                                fldTmp = rptSection.Fields.Add(strSingleRecrd, strRptGrpFld, dblCalTmp1, m_DetailHeight * 7, dblCalTmp2, m_DetailHeight)
+                                fldTmp = rptSection.Fields.Add(strSingleRecrd, strRptGrpFld, dblGroupLeft, m_DetailHeight * 7, dblGroupWidth, m_DetailHeight)
                                 fldTmp.Calculated = False
                                 fldTmp.Align = FieldAlignEnum.CenterMiddle
                                 fldTmp.BorderStyle = BorderStyleEnum.Solid
@@ -669,7 +669,7 @@ Partial Public Class frmRptChild
                                 fldTmp.LineWidth = 10
 
                                 strGrpTxt = ""
-                                dblCalTmp2 = 0
+                                dblGroupWidth = 0
                             End If
                         Else
                             '如果有分组
@@ -679,14 +679,14 @@ Partial Public Class frmRptChild
                                 ' Group field names include the column position, so two bands with
                                 ' the same group name do not collide.
                                 strSingleRecrd = "Grp" & strRptGrpFld & (intRowIdx - 1)
-                                dblCalTmp1 = InsCol
-                                dblCalTmp2 = dblCalTmp2 + intStart
+                                dblGroupLeft = InsCol
+                                dblGroupWidth = dblGroupWidth + intStart
                             ElseIf strGrpTxt.Equals(GetGuidString(CType(drv("FDPrintGroupID"), Guid))) Then      '分组ID是否发生变化
-                                dblCalTmp2 = dblCalTmp2 + intStart
+                                dblGroupWidth = dblGroupWidth + intStart
                             Else
                                 ' The group ID changed: emit the band for the previous run and
                                 ' start a new run at this column.
-                                fldTmp = rptSection.Fields.Add(strSingleRecrd, strRptGrpFld, dblCalTmp1, m_DetailHeight * 7, dblCalTmp2, m_DetailHeight)
+                                fldTmp = rptSection.Fields.Add(strSingleRecrd, strRptGrpFld, dblGroupLeft, m_DetailHeight * 7, dblGroupWidth, m_DetailHeight)
                                 fldTmp.Calculated = False
                                 fldTmp.Align = FieldAlignEnum.CenterMiddle
                                 fldTmp.BorderStyle = BorderStyleEnum.Solid
@@ -696,16 +696,16 @@ Partial Public Class frmRptChild
                                 strGrpTxt = drv("FDPrintGroupID").ToString
                                 strRptGrpFld = CString(G_DataSet.Tables("PrintGroupInf").Rows.Find(GetGUIDByStr(strGrpTxt))("PGIFDGroupName"), "")
                                 strSingleRecrd = "Grp" & strRptGrpFld & (intRowIdx - 1)
-                                dblCalTmp2 = 0
-                                dblCalTmp1 = InsCol
-                                dblCalTmp2 = dblCalTmp2 + intStart
+                                dblGroupWidth = 0
+                                dblGroupLeft = InsCol
+                                dblGroupWidth = dblGroupWidth + intStart
                             End If
 
-                            dblColWidth = m_DetailHeight * 8
-                            dblChnk = m_DetailHeight
+                            dblColTop = m_DetailHeight * 8
+                            dblColHeight = m_DetailHeight
                         End If
 
-                        fldTmp = rptSection.Fields.Add(strRptIdent, strRptText, InsCol, dblColWidth, intStart, dblChnk)
+                        fldTmp = rptSection.Fields.Add(strRptIdent, strRptText, InsCol, dblColTop, intStart, dblColHeight)
                         fldTmp.Calculated = False
                         fldTmp.Align = FieldAlignEnum.CenterMiddle
                         fldTmp.Width = intStart
@@ -716,7 +716,7 @@ Partial Public Class frmRptChild
 
                     ' Emits the band of a group that runs through the last column.
                     If Not strGrpTxt = "" Then                                              '是否有分组
-                        fldTmp = rptSection.Fields.Add(strSingleRecrd, strRptGrpFld, dblCalTmp1, m_DetailHeight * 7, dblCalTmp2, m_DetailHeight)
+                        fldTmp = rptSection.Fields.Add(strSingleRecrd, strRptGrpFld, dblGroupLeft, m_DetailHeight * 7, dblGroupWidth, m_DetailHeight)
                         fldTmp.Calculated = False
                         fldTmp.Align = FieldAlignEnum.CenterMiddle
                         fldTmp.BorderStyle = BorderStyleEnum.Solid
@@ -724,7 +724,7 @@ Partial Public Class frmRptChild
                         fldTmp.LineWidth = 10
 
                         strGrpTxt = ""
-                        dblCalTmp2 = 0
+                        dblGroupWidth = 0
                     End If
                 Else
                     For Each drv In dv
