@@ -54,8 +54,8 @@ Partial Public Class frmRptChild
         Dim intColNum As Integer
 
         Dim strFormat As String
-        Dim strTmp1 As String
-        Dim strTmp2 As String
+        Dim strPageText As String
+        Dim strPageScript As String
         Dim intu As Integer
         Dim i As Integer
         Dim dblValues() As Double
@@ -521,32 +521,32 @@ Partial Public Class frmRptChild
                 If m_blnCustomKMPageNum = True Then     '自定义科目明细表页码
                     If G_RegInfo.intSysPageFormat = 1 Then
                         strRptText = ""
-                        strTmp1 = "第 " & m_intSelectPrintPage(0) & " 页"
+                        strPageText = "第 " & m_intSelectPrintPage(0) & " 页"
                         ' Builds a script that maps each printed page to the real page number
                         ' chosen for printing. With selected pages {3, 5, 6}, printed page 2 shows
                         ' "第 5 页".
-                        strTmp2 = "if page =1 then " & vbCrLf & "fldhdr5.text = """ & strTmp1 & """" & vbCrLf
+                        strPageScript = "if page =1 then " & vbCrLf & "fldhdr5.text = """ & strPageText & """" & vbCrLf
                         For intu = 1 To m_intSelectPrintPage.Length - 1
-                            strTmp1 = "第 " & m_intSelectPrintPage(intu) & " 页"
-                            strTmp2 = strTmp2 & "elseif page = " & intu + 1 & " then " & vbCrLf & " fldhdr5.text = """ & strTmp1 & """" & vbCrLf
+                            strPageText = "第 " & m_intSelectPrintPage(intu) & " 页"
+                            strPageScript = strPageScript & "elseif page = " & intu + 1 & " then " & vbCrLf & " fldhdr5.text = """ & strPageText & """" & vbCrLf
                         Next
-                        strTmp2 = strTmp2 & "end if "
+                        strPageScript = strPageScript & "end if "
                     ElseIf G_RegInfo.intSysPageFormat = 2 Then
                         strRptText = ""
                         ' Same mapping with the full page count m_intPageAll in front, as in "共 12
                         ' 页第 5 页".
-                        strTmp1 = "共 " & m_intPageAll & " 页第 " & m_intSelectPrintPage(0) & " 页"
-                        strTmp2 = "if page =1 then " & vbCrLf & "fldhdr5.text = """ & strTmp1 & """" & vbCrLf
+                        strPageText = "共 " & m_intPageAll & " 页第 " & m_intSelectPrintPage(0) & " 页"
+                        strPageScript = "if page =1 then " & vbCrLf & "fldhdr5.text = """ & strPageText & """" & vbCrLf
                         For intu = 1 To m_intSelectPrintPage.Length - 1
-                            strTmp1 = "共 " & m_intPageAll & " 页第 " & m_intSelectPrintPage(intu) & " 页"
-                            strTmp2 = strTmp2 & "elseif page = " & intu + 1 & " then " & vbCrLf & " fldhdr5.text = """ & strTmp1 & """" & vbCrLf
+                            strPageText = "共 " & m_intPageAll & " 页第 " & m_intSelectPrintPage(intu) & " 页"
+                            strPageScript = strPageScript & "elseif page = " & intu + 1 & " then " & vbCrLf & " fldhdr5.text = """ & strPageText & """" & vbCrLf
                         Next
-                        strTmp2 = strTmp2 & "end if "
+                        strPageScript = strPageScript & "end if "
                     End If
                     ' The mapping script is attached only for m_TBType 0 or a print task;
                     ' otherwise the field prints the empty text set above.
                     If (m_TBType = 0) OrElse (m_blnPrintTask = True) Then
-                        rptSection.OnPrint = strTmp2
+                        rptSection.OnPrint = strPageScript
                     End If
                 ElseIf m_blnCustomKMPageNum = False Then '正常页码打印
                     If G_RegInfo.intSysPageFormat = 1 Then
