@@ -19,7 +19,7 @@ Partial Public Class frmRptChild
         Dim dtePrtTmp As Date               '暂时保存日期
         Dim intIndex As Integer             '数据行序号
         Dim intRowIdx As Integer            '列序号
-        Dim intCol As Integer               '打印列宽度合计
+        Dim intPrintWidthTotal As Integer   '打印列宽度合计
         Dim intColCount As Integer          '列数
         Dim intFixRowCount As Integer       '固定行数
         Dim fldTmp As C1.Win.C1Report.Field      '临时域
@@ -47,7 +47,7 @@ Partial Public Class frmRptChild
         Dim drv As DataRowView
         Dim drvFix As DataRowView
         Dim intFixRowHeight As Integer
-        Dim intRowWidth As Integer
+        Dim intPrintWidth As Integer
         Dim intFieldIdx As Integer
         Dim intPageLeft As Integer
         Dim intPageStartNo As Integer
@@ -122,18 +122,18 @@ Partial Public Class frmRptChild
                 If (dv.Count <= 0) Then
                     Exit Sub
                 Else
-                    ' intCol is the total that every type 1 column width is divided by, so it must
-                    ' cover every field that gets a column below; print widths of 1 or less add
-                    ' nothing.
-                    intCol = PPV_NO_COL_WIDTH
+                    ' intPrintWidthTotal is the total that every type 1 column width is divided by, so
+                    ' it must cover every field that gets a column below; print widths of 1 or less
+                    ' add nothing.
+                    intPrintWidthTotal = PPV_NO_COL_WIDTH
                     For Each drv In dv
                         If (drv("FDDisplayWidthPrint") <= 1) Then
-                            intRowWidth = 0
+                            intPrintWidth = 0
                         Else
-                            intRowWidth = drv("FDDisplayWidthPrint")
+                            intPrintWidth = drv("FDDisplayWidthPrint")
                         End If
 
-                        intCol = intCol + intRowWidth
+                        intPrintWidthTotal = intPrintWidthTotal + intPrintWidth
                     Next
                 End If
             ElseIf (m_ReportType = 2) Then
@@ -602,8 +602,8 @@ Partial Public Class frmRptChild
             InsCol = 0
 
             If (m_ReportType = 1) Then
-                ' The serial column takes 30 parts of the same intCol total as the data columns.
-                intStart = CInteger(PPV_NO_COL_WIDTH / intCol * Me.c1rMainReport.Layout.Width, 0)
+                ' The serial column takes 30 parts of the same intPrintWidthTotal as the data columns.
+                intStart = CInteger(PPV_NO_COL_WIDTH / intPrintWidthTotal * Me.c1rMainReport.Layout.Width, 0)
             ElseIf (m_ReportType = 2) Then
                 intStart = PPV_SJF_NO_COL_WIDTH
             ElseIf m_ReportType = 3 Then
@@ -636,15 +636,15 @@ Partial Public Class frmRptChild
                         ' column.
                         InsCol = InsCol + intStart
                         If (drv("FDDisplayWidthPrint") <= 1) Then
-                            intRowWidth = 0
+                            intPrintWidth = 0
                         Else
-                            intRowWidth = drv("FDDisplayWidthPrint")
+                            intPrintWidth = drv("FDDisplayWidthPrint")
                         End If
 
-                        ' Widths are shares of intCol: if intCol totals 600 and a field's print
+                        ' Widths are shares of intPrintWidthTotal: if it totals 600 and a field's print
                         ' width is 150, the column gets a quarter of Layout.Width. Print widths of
                         ' 1 or less count as 0 and give a zero-width column.
-                        intStart = CInteger(intRowWidth / intCol * Me.c1rMainReport.Layout.Width, 0)
+                        intStart = CInteger(intPrintWidth / intPrintWidthTotal * Me.c1rMainReport.Layout.Width, 0)
 
                         strRptIdent = "FldCol" & intRowIdx
                         strRptText = RTrim(CString(drv("FDPrintName"), ""))
@@ -731,12 +731,12 @@ Partial Public Class frmRptChild
                         intRowIdx = intRowIdx + 1
                         InsCol = InsCol + intStart
                         If (drv("FDDisplayWidthPrint") <= 1) Then
-                            intRowWidth = 0
+                            intPrintWidth = 0
                         Else
-                            intRowWidth = drv("FDDisplayWidthPrint")
+                            intPrintWidth = drv("FDDisplayWidthPrint")
                         End If
 
-                        intStart = CInteger(intRowWidth / intCol * Me.c1rMainReport.Layout.Width, 0)
+                        intStart = CInteger(intPrintWidth / intPrintWidthTotal * Me.c1rMainReport.Layout.Width, 0)
 
                         strRptIdent = "FldCol" & intRowIdx
                         strRptText = RTrim(CStr(drv("FDName")))
@@ -860,15 +860,15 @@ Partial Public Class frmRptChild
                                 intRowIdx = intRowIdx + 1
                                 InsCol = InsCol + intStart
                                 If (drv("FDDisplayWidthPrint") <= 1) Then
-                                    intRowWidth = 0
+                                    intPrintWidth = 0
                                 Else
-                                    intRowWidth = drv("FDDisplayWidthPrint")
+                                    intPrintWidth = drv("FDDisplayWidthPrint")
                                 End If
                                 ' The column with FDDisplayNo 1 is widened by the serial-number
                                 ' column width, because the leading "本页小计" field has width 0.
                                 ' Together they fill the serial column plus that first data
                                 ' column, labelled "小  计".
-                                intStart = CInteger(PPV_NO_COL_WIDTH / intCol * Me.c1rMainReport.Layout.Width, 0) + CInteger(intRowWidth / intCol * Me.c1rMainReport.Layout.Width, 0)
+                                intStart = CInteger(PPV_NO_COL_WIDTH / intPrintWidthTotal * Me.c1rMainReport.Layout.Width, 0) + CInteger(intPrintWidth / intPrintWidthTotal * Me.c1rMainReport.Layout.Width, 0)
 
                                 strRptIdent = "FldPageTotal" & intRowIdx
                                 strRptText = "小  计"
@@ -883,11 +883,11 @@ Partial Public Class frmRptChild
                                 intRowIdx = intRowIdx + 1
                                 InsCol = InsCol + intStart
                                 If (drv("FDDisplayWidthPrint") <= 1) Then
-                                    intRowWidth = 0
+                                    intPrintWidth = 0
                                 Else
-                                    intRowWidth = drv("FDDisplayWidthPrint")
+                                    intPrintWidth = drv("FDDisplayWidthPrint")
                                 End If
-                                intStart = CInteger(intRowWidth / intCol * Me.c1rMainReport.Layout.Width, 0)
+                                intStart = CInteger(intPrintWidth / intPrintWidthTotal * Me.c1rMainReport.Layout.Width, 0)
 
                                 strRptIdent = "FldPageTotal" & intRowIdx
                                 If (m_blnIsPrintEmptyTbl = False) Then
@@ -995,11 +995,11 @@ Partial Public Class frmRptChild
                                 intRowIdx = intRowIdx + 1
                                 InsCol = InsCol + intStart
                                 If (drv("FDDisplayWidthPrint") <= 1) Then
-                                    intRowWidth = 0
+                                    intPrintWidth = 0
                                 Else
-                                    intRowWidth = drv("FDDisplayWidthPrint")
+                                    intPrintWidth = drv("FDDisplayWidthPrint")
                                 End If
-                                intStart = CInteger(intRowWidth / intCol * Me.c1rMainReport.Layout.Width, 0) + CInteger(PPV_NO_COL_WIDTH / intCol * Me.c1rMainReport.Layout.Width, 0)
+                                intStart = CInteger(intPrintWidth / intPrintWidthTotal * Me.c1rMainReport.Layout.Width, 0) + CInteger(PPV_NO_COL_WIDTH / intPrintWidthTotal * Me.c1rMainReport.Layout.Width, 0)
                                 strRptIdent = "FldTotal" & intRowIdx
                                 strTotalHide = strTotalHide & vbCrLf & strRptIdent & ".Visible = False"
                                 strTotalShow = strTotalShow & vbCrLf & strRptIdent & ".Visible = True"
@@ -1015,11 +1015,11 @@ Partial Public Class frmRptChild
                                 intRowIdx = intRowIdx + 1
                                 InsCol = InsCol + intStart
                                 If (drv("FDDisplayWidthPrint") <= 1) Then
-                                    intRowWidth = 0
+                                    intPrintWidth = 0
                                 Else
-                                    intRowWidth = drv("FDDisplayWidthPrint")
+                                    intPrintWidth = drv("FDDisplayWidthPrint")
                                 End If
-                                intStart = CInteger(intRowWidth / intCol * Me.c1rMainReport.Layout.Width, 0)
+                                intStart = CInteger(intPrintWidth / intPrintWidthTotal * Me.c1rMainReport.Layout.Width, 0)
                                 strRptIdent = "FldTotal" & intRowIdx
                                 strTotalHide = strTotalHide & vbCrLf & strRptIdent & ".Visible = False"
                                 strTotalShow = strTotalShow & vbCrLf & strRptIdent & ".Visible = True"
@@ -1556,7 +1556,7 @@ Partial Public Class frmRptChild
             If m_ReportType = 1 Then
                 ' Same serial column width as in the header, so detail cells line up under the
                 ' captions.
-                intStart = CInteger(PPV_NO_COL_WIDTH / intCol * Me.c1rMainReport.Layout.Width, 0)
+                intStart = CInteger(PPV_NO_COL_WIDTH / intPrintWidthTotal * Me.c1rMainReport.Layout.Width, 0)
                 strRptText = "[Index]"
             ElseIf m_ReportType = 2 Then
                 intStart = PPV_SJF_NO_COL_WIDTH
@@ -1590,11 +1590,11 @@ Partial Public Class frmRptChild
                     intRowIdx = intRowIdx + 1
                     InsCol = InsCol + intStart
                     If (drv("FDDisplayWidthPrint") <= 1) Then
-                        intRowWidth = 0
+                        intPrintWidth = 0
                     Else
-                        intRowWidth = drv("FDDisplayWidthPrint")
+                        intPrintWidth = drv("FDDisplayWidthPrint")
                     End If
-                    intStart = CInteger(intRowWidth / intCol * Me.c1rMainReport.Layout.Width, 0)
+                    intStart = CInteger(intPrintWidth / intPrintWidthTotal * Me.c1rMainReport.Layout.Width, 0)
                     ' Bound by FDName, so each field name must match a column of the bound view.
                     strRptIdent = "FldDetailCol" & intRowIdx
                     strRptText = "[" & Trim(CStr(drv("FDName"))) & "]"
