@@ -1046,7 +1046,7 @@ Public Class frmReceiptsEdit
     Private Sub ShowDataView()
         Dim rowInfo, rowFormula As DataRow
         Dim rowInfos() As DataRow
-        Dim tableName As Guid
+        Dim tableGuid As Guid
         Dim strFilter As String
         Dim formulaName As Object
 
@@ -1056,8 +1056,8 @@ Public Class frmReceiptsEdit
         cfgStruct.Rows.Count - 1, FLEXGRID_SIX_CELL)
 
         '获取当前选中的表名称
-        tableName = cfgTableName.Item(cfgTableName.Row, FLEXGRID_ONE_CELL)
-        strFilter = String.Format("{0} = '{1}'", "RSUID", tableName)
+        tableGuid = cfgTableName.Item(cfgTableName.Row, FLEXGRID_ONE_CELL)
+        strFilter = String.Format("{0} = '{1}'", "RSUID", tableGuid)
 
         rowInfos = m_ReceiptsDataSet.Tables("Receipts_RowInf").Select(strFilter, "RWNo")
 
@@ -1252,14 +1252,14 @@ Public Class frmReceiptsEdit
     Private Sub ClickButton()
         Dim rowFormular As DataRow
         Dim rowInfo As DataRow
-        Dim tableGuid As Guid
+        Dim rowGuid As Guid
         Dim arrFormularRows() As DataRow
         Dim strSearch As String
 
         If cfgStruct.Col = FLEXGRID_TWO_CELL Then
             ' This holds the structure row's RWUID.
-            tableGuid = cfgStruct.Item(cfgStruct.Row, FLEXGRID_ONE_CELL)
-            rowInfo = m_ReceiptsDataSet.Tables("Receipts_RowInf").Rows.Find(tableGuid)
+            rowGuid = cfgStruct.Item(cfgStruct.Row, FLEXGRID_ONE_CELL)
+            rowInfo = m_ReceiptsDataSet.Tables("Receipts_RowInf").Rows.Find(rowGuid)
             If Not rowInfo Is Nothing Then
                 Dim frmRowInf As New frmRowInf(cfgTableName.Item(cfgTableName.Row, FLEXGRID_THREE_CELL), RTrim(cfgStruct.Item(cfgStruct.Row, FLEXGRID_TWO_CELL)), CInteger(rowInfo("RWAfterPoint"), 0), CInteger(rowInfo("RWSpecialRow"), 0), CInteger(rowInfo("RWIsAddChildRow"), 0))
                 If frmRowInf.ShowDialog() = DialogResult.OK Then
@@ -1275,8 +1275,8 @@ Public Class frmReceiptsEdit
 
         If cfgStruct.Col = FLEXGRID_FOUR_CELL Then
             Dim strFormula, strExcelFormula As String
-            tableGuid = cfgStruct.Item(cfgStruct.Row, FLEXGRID_ONE_CELL)
-            strSearch = String.Format("{0} = '{1}' And {2} = {3}", "RWUID", tableGuid, "RTCol", cfgStruct.Col)
+            rowGuid = cfgStruct.Item(cfgStruct.Row, FLEXGRID_ONE_CELL)
+            strSearch = String.Format("{0} = '{1}' And {2} = {3}", "RWUID", rowGuid, "RTCol", cfgStruct.Col)
             arrFormularRows = m_ReceiptsDataSet.Tables("Receipts_RelationInf").Select(strSearch)
             If arrFormularRows.Length > 0 Then
                 Dim frmFormularEdit As New frmFormula(m_ReceiptsDataSet, arrFormularRows(0)("RSUID"), cfgStruct.Item(cfgStruct.Row, cfgStruct.Col), arrFormularRows(0)("RTUID"))
