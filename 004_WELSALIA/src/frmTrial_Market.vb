@@ -1782,12 +1782,12 @@ Public Class frmTrial_Market
     ''' -------------------------------------------------
     Private Function AddSJCalTable(ByRef dsSJ As DataSet, ByVal strTblName As String) As Integer
         Dim blnFound As Boolean
-        Dim drCalData As DataTable                 ' 评估计算数据表
+        Dim dtCalData As DataTable                 ' 评估计算数据表
         ' ---------------------END OF DECLEAR----------------------
         blnFound = False
         ' 市场法数据表填充
-        For Each drCalData In dsSJ.Tables
-            If drCalData.TableName = strTblName Then
+        For Each dtCalData In dsSJ.Tables
+            If dtCalData.TableName = strTblName Then
                 blnFound = True
                 Exit For
             End If
@@ -1799,7 +1799,7 @@ Public Class frmTrial_Market
             If GetOneTableData(G_ProjectFileName, dsSJ, strTblName) = 1 Then Return (1)
 
         End If
-        drCalData = Nothing
+        dtCalData = Nothing
         Return (0)
     End Function
 
