@@ -838,12 +838,12 @@ Public Class frmTMar_AddObjGuide
         SJDtRow(strObjName) = "权重"
         ' Example: three references give 8 columns, so each weight is 1/(8-5), about 0.3333.
         intColIndex = m_dsSJ_ObjTables.Tables("SJ_" & strObjName).Columns.Count
-        Dim iTemp As Double
+        Dim dblWeight As Double
         For intInitCount = 5 To intColIndex - 1
-            iTemp = 0.0#
+            dblWeight = 0.0#
             ' With no reference column the range 5 To 4 is empty, so nothing divides by zero.
-            iTemp = 1 / (intColIndex - 5)
-            SJDtRow.Item(intInitCount) = iTemp
+            dblWeight = 1 / (intColIndex - 5)
+            SJDtRow.Item(intInitCount) = dblWeight
         Next intInitCount
         m_dsSJ_ObjTables.Tables("SJ_" & strObjName).Rows.Add(SJDtRow)
 
