@@ -41,22 +41,22 @@ Partial Public Class frmRptChild
         ' (*ReGetForecastYears)
         '  3.重新获取数据 basGlobalVar.GM_ReGetData...需重新获取数据 Dataset->DataView
         '*********************总额的子计数*********************************
-        Dim dsTableInf As DataView          '表结构信息
+        Dim dvTableInf As DataView          '表结构信息
         Dim drTableData As DataRow
         Dim dwTableData As DataView
         Dim drvTableData As DataRowView
         Dim TBUID As System.Guid
         Dim inti As Integer
         Dim intj As Integer
-        Dim intSumValues As Double
+        Dim dblSumValues As Double
         Dim intSubTotal As Integer
         Dim strTemp As String
         '取得表结构信息里记录集,查找表格的ID
-        dsTableInf = New DataView(G_DataSet.Tables("TableInf"))
+        dvTableInf = New DataView(G_DataSet.Tables("TableInf"))
         strTemp = "TBUName = '" & m_TBName & "'"
-        dsTableInf.RowFilter = strTemp
+        dvTableInf.RowFilter = strTemp
         ' If several TableInf rows share the name, the last one wins.
-        For Each drvTableData In dsTableInf
+        For Each drvTableData In dvTableInf
             TBUID = drvTableData("TBUID")
         Next
         '在字段信息记录集中查找表格字段信息,赋值给全局变量TableFieldinf
@@ -92,11 +92,11 @@ Partial Public Class frmRptChild
                         ' change later sums.
                         drTableData("COSSubTotal") = -1
                         For intj = 0 To dvTBField.Count - 1
-                            intSumValues = 0
+                            dblSumValues = 0
                             For Each drvTableData In dwTableData
                                 ' DBNull cells are skipped, which counts them as 0.
                                 If drvTableData(Trim(dvTBField(intj)("FDName"))) IsNot DBNull.Value Then
-                                    intSumValues = intSumValues + drvTableData(Trim(dvTBField(intj)("FDName")))
+                                    dblSumValues = dblSumValues + drvTableData(Trim(dvTBField(intj)("FDName")))
                                 End If
                                 ' The subtotal row takes the COSRowNo of the group's last row (the
                                 ' view is sorted by COSRowNo), so it sorts next to its group. Any
@@ -104,7 +104,7 @@ Partial Public Class frmRptChild
                                 ' that row.
                                 drTableData("COSRowNo") = drvTableData("COSRowNo")
                             Next
-                            drTableData(Trim(dvTBField(intj)("FDName"))) = intSumValues
+                            drTableData(Trim(dvTBField(intj)("FDName"))) = dblSumValues
                         Next
                         m_DataSetUsed.Tables(m_TBName).Rows.Add(drTableData)
                     End If
@@ -291,7 +291,7 @@ Partial Public Class frmRptChild
         Dim strFdName As String
         Dim strFdFormula As String
         Dim strD As String
-        Dim strFDUID As Guid
+        Dim guidFDUID As Guid
         Dim strExcepetion As String
 
         '
@@ -310,13 +310,13 @@ Partial Public Class frmRptChild
                 ' Only the first field with FDAnalysisUsed 4099 is used; each table carries at
                 ' most one formula cell.
                 If drReg(iTemp)("FDAnalysisUsed") = 4099 Then
-                    strFDUID = drReg(iTemp)("FDUID")
+                    guidFDUID = drReg(iTemp)("FDUID")
                     Exit For
                 End If
             Next
 
             drReg = G_DataSet.Tables("RelationInf").Select("TBUID= '" & m_ALLTBUID(intTableCurrent).ToString & " '" & _
-                                                           "and FDUID= '" & strFDUID.ToString & "'")
+                                                           "and FDUID= '" & guidFDUID.ToString & "'")
             ' The formula is used only when exactly one relation row matches. Otherwise the result
             ' stays Nothing.
             If drReg.Length = 1 Then
