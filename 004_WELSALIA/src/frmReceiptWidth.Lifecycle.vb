@@ -227,9 +227,9 @@ Partial Public Class frmReceiptWidth
     End Sub
 
     Private Sub FrmDataChild_Deactivate(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Deactivate
-        Dim TotalCosData As MsgBoxResult
+        Dim msgResult As MsgBoxResult
         '失去焦点时需要保存并且\审核\锁定状态
-        PromptSaveCosData(TotalCosData, 1)
+        PromptSaveCosData(msgResult, 1)
     End Sub
 
     Private Sub frmChild_Resize(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Resize
@@ -297,7 +297,7 @@ Partial Public Class frmReceiptWidth
 
     Private Sub frmChild_Closing(ByVal eventSender As System.Object, ByVal eventArgs As System.ComponentModel.CancelEventArgs) Handles Me.Closing
 
-        Dim TotalCosData As MsgBoxResult
+        Dim msgResult As MsgBoxResult
 
         ''-----MODIEND 处理第一行不能操作的问题
         Dim C1 As CellRange
@@ -319,10 +319,10 @@ Partial Public Class frmReceiptWidth
                 End If
             End If
         End If
-        PromptSaveCosData(TotalCosData, 0)
+        PromptSaveCosData(msgResult, 0)
         ' Yes closes normally, No forces the close through m_blnMustClose, and Cancel keeps the
         ' window open.
-        Select Case TotalCosData
+        Select Case msgResult
             Case MsgBoxResult.Yes
             Case MsgBoxResult.No
                 m_blnMustClose = True
