@@ -270,12 +270,10 @@ Partial Public Class frmRptChild
             For i = 1 To m_CollectPrtTbl.Count
                 Dim objTbl As New basGlobalVar.StructPrintTable
                 objTbl = m_CollectPrtTbl.Item(i)
-                Dim index As Integer = objTbl.iIndex
-                Dim strObjGuid As System.Guid = objTbl.TblUID
                 Dim strPgSet As String = objTbl.objString
                 ' The key is the table Guid, so two selected entries with the same TblUID make
                 ' Collection.Add throw an ArgumentException.
-                m_CllPrintTblsInfo.Add(strPgSet, strObjGuid.ToString(), Nothing, Nothing) '添加主键
+                m_CllPrintTblsInfo.Add(strPgSet, objTbl.TblUID.ToString(), Nothing, Nothing) '添加主键
             Next
         End If
 
