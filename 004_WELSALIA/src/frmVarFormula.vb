@@ -86,10 +86,10 @@ Public Class frmVarFormula
 
         Dim objDataRowView1 As DataRowView
         Dim objDataView As New DataView(dtTBSource)
-        Dim strTBUID As System.Guid
+        Dim guidTBUID As System.Guid
         objDataView.Sort = "TBLevelPosition"
-        strTBUID = objDataRowView("TBUID")
-        objDataView.RowFilter = "TBUIDUpLevel='" & strTBUID.ToString & "'"
+        guidTBUID = objDataRowView("TBUID")
+        objDataView.RowFilter = "TBUIDUpLevel='" & guidTBUID.ToString & "'"
 
         For Each objDataRowView1 In objDataView
             Me.cmbTB.Items.Add(RTrim(CString(objDataRowView1("TBUName"), "")))
