@@ -7,14 +7,14 @@ Public Class frmResourse
         ' 一般知识：局部变量声明
         Dim isExist As Boolean
         Dim id() As Guid
-        Dim m As Guid
+        Dim guidPrjTem As Guid
         Dim i As Integer
         Dim j As Integer
         Me.Dock = System.Windows.Forms.DockStyle.Fill
         ' The template list is synced only when PRJ_TemInf reads back 0; the save below runs
         ' either way.
         If basDBInOut.GetOneTableData(System.IO.Directory.GetCurrentDirectory() & "\SysCommon.dat", dtPrjTem, "PRJ_TemInf") = 0 Then
-            Dim StrURl As String
+            Dim strFilter As String
             Dim drTem As DataRow
             Dim dtTem As DataTable
             ' A three-letter pattern such as *.tpl also matches longer extensions that start with
@@ -37,8 +37,8 @@ Public Class frmResourse
                         dtPrjTem.Rows.Add(drTem)
                     Else
                         ' Templates already listed by PRJTEMID are not added again.
-                        StrURl = "PRJTEMID='" & id(i).ToString & "'"
-                        If dtPrjTem.Select(StrURl).Length = 0 Then
+                        strFilter = "PRJTEMID='" & id(i).ToString & "'"
+                        If dtPrjTem.Select(strFilter).Length = 0 Then
                             drTem = dtPrjTem.NewRow
                             drTem.Item("PRJTEMTemName") = arrPath(i).Substring(G_RegInfo.strTemplatePath.Length + 1, arrPath(i).Length - G_RegInfo.strTemplatePath.Length - 5)
                             drTem.Item("PRJTEMID") = id(i)
@@ -54,8 +54,8 @@ Public Class frmResourse
                 For j = 0 To dtPrjTem.Rows.Count - 1
                     isExist = False
                     For i = 0 To arrPath.Length - 1
-                        m = dtPrjTem.Rows(j).Item("PRJTEMID")
-                        If RTrim(m.ToString()) = RTrim(id(i).ToString()) Then
+                        guidPrjTem = dtPrjTem.Rows(j).Item("PRJTEMID")
+                        If RTrim(guidPrjTem.ToString()) = RTrim(id(i).ToString()) Then
                             isExist = True
                             Exit For
                         End If
