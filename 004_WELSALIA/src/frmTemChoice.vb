@@ -20,11 +20,11 @@ Partial Public Class frmTemChoice
         Dim i As Integer = 0
         Dim newObj() As Object
         ' Takes TEUID from the first TemplateInf row; this throws if that table has no rows.
-        Dim NewGUID As Guid = CType(G_DataSet.Tables("TemplateInf").Rows(0)("TEUID"), System.Guid)
+        Dim guidTEUID As Guid = CType(G_DataSet.Tables("TemplateInf").Rows(0)("TEUID"), System.Guid)
         If GetOneTableData(Environment.CurrentDirectory & "\SysCommon.dat", tblInf, "TEM_TemManager") = 0 Then
             DV = New DataView(tblInf)
             ' Only templates whose PRJTEMNoID matches the current set's TEUID are listed.
-            Dim DataStr As String = "PRJTEMNoID='" & NewGUID.ToString & "'"
+            Dim DataStr As String = "PRJTEMNoID='" & guidTEUID.ToString & "'"
             DV.RowFilter = DataStr
             ' newObj stays Nothing when no row matches, so AddRange is only reached when at least
             ' one row was copied.
