@@ -637,7 +637,7 @@ Public Class frmUnionPrj
     End Function
 
     Private Function FetchSelPrjName_ForOpen() As String
-        Dim objTmpStructure As Object
+        Dim objPrjKey As Object
         Dim strTargetPrjName As String
         Dim strErrInf As String
 
@@ -647,12 +647,12 @@ Public Class frmUnionPrj
         End If
         '
         If CString(lsbPrjList.SelectedItem, "").EndsWith(LIST_INDICATEFLAG_OLDVER) Then
-            objTmpStructure = CString(lsbPrjList.SelectedItem, "").Replace(LIST_INDICATEFLAG_OLDVER, ".mdb")
+            objPrjKey = CString(lsbPrjList.SelectedItem, "").Replace(LIST_INDICATEFLAG_OLDVER, ".mdb")
         Else
-            objTmpStructure = CString(lsbPrjList.SelectedItem, "") & ".zpg"
+            objPrjKey = CString(lsbPrjList.SelectedItem, "") & ".zpg"
         End If
         '
-        Dim objTmpPrjInf As StructProjectInfo = CType(m_cllPrjInf.Item(objTmpStructure), StructProjectInfo)
+        Dim objTmpPrjInf As StructProjectInfo = CType(m_cllPrjInf.Item(objPrjKey), StructProjectInfo)
         '
         Select Case objTmpPrjInf.intPrjVersion
             Case 1 '只处理老版本数据(.mdb)
@@ -676,7 +676,7 @@ Public Class frmUnionPrj
                         G_MainForm.m_ProgressBarRaiser = 5
                         Me.Cursor = Cursors.WaitCursor : G_MainForm.Cursor = Cursors.WaitCursor
                         '
-                        objTmpPrjInf = CType(m_cllPrjInf.Item(objTmpStructure), StructProjectInfo)
+                        objTmpPrjInf = CType(m_cllPrjInf.Item(objPrjKey), StructProjectInfo)
                         strOldPrjFileName = objTmpPrjInf.strPrjFileName
                         strTranedFileName = IO.Path.GetFileNameWithoutExtension(strOldPrjFileName)
                         strTranedFileName = IO.Path.Combine(G_RegInfo.strSysDataPath, strTranedFileName)
@@ -745,7 +745,7 @@ Public Class frmUnionPrj
                     G_MainForm.Cursor = Cursors.Default
                 End Try
             Case 2
-                objTmpPrjInf = CType(m_cllPrjInf.Item(objTmpStructure), StructProjectInfo)
+                objTmpPrjInf = CType(m_cllPrjInf.Item(objPrjKey), StructProjectInfo)
                 strTargetPrjName = objTmpPrjInf.strPrjFileName
                 If ChkDueBackUpFile(strTargetPrjName) = True Then m_strPrjTransfedFlag = "Need to ReCalcLastRowTotal"
         End Select
