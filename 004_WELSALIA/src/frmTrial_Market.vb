@@ -549,8 +549,8 @@ Public Class frmTrial_Market
         ' Two extra rows: row 0 is a hidden header and row 1 is the "all species" entry.
         Call Initialize(Me.cfgSJ_SpeciesList, dvSpecies.Count + 2, 2, 1, 1, 0, 0)
         If Not blnIsRefresh Then
-            Call SetColData(Me.cfgSJ_SpeciesList, FLEXGRID_COLUMN_MSUID, "MSUID", 0, 9, "", "", False, False, False)
-            Call SetColData(Me.cfgSJ_SpeciesList, FLEXGRID_COLUMN_MSNAME, "特性名", 100, 8, "", "", False, False, False)
+            Call SetColData(Me.cfgSJ_SpeciesList, FLEXGRID_COLUMN_MSUID, "MSUID", 0, CELL_OBJECT, "", "", False, False, False)
+            Call SetColData(Me.cfgSJ_SpeciesList, FLEXGRID_COLUMN_MSNAME, "特性名", 100, CELL_TEXTSTRING, "", "", False, False, False)
             Me.cfgSJ_SpeciesList.Rows(0).Height = 0
         End If
         ' Clears content from row 1 down, keeping the header settings.
@@ -728,13 +728,13 @@ Public Class frmTrial_Market
 
         If Not blnIsRefresh Then
             Call Initialize(Me.cfgSJ_ObjectsList, 1, 7, 1, 2, 30, 0)
-            Call SetColData(Me.cfgSJ_ObjectsList, FLEXGRID_COLUMN_MOUID, "MOUID", 0, 9, "", "", False, False, False)
-            Call SetColData(Me.cfgSJ_ObjectsList, FLEXGRID_COLUMN_MOROWNO, "序号", 30, 2, "", "", False, False, False)
-            Call SetColData(Me.cfgSJ_ObjectsList, FLEXGRID_COLUMN_MONAME, "评估名称", 100, 8, "", "", False, False, True)
-            Call SetColData(Me.cfgSJ_ObjectsList, FLEXGRID_COLUMN_MODESCRIBE, "评估对象说明", 230, 8, "", "", False, False, True)
-            Call SetColData(Me.cfgSJ_ObjectsList, FLEXGRID_COLUMN_MOUNITPRICE, "评估单价", 110, 5, "2", "", False, False, True)
-            Call SetColData(Me.cfgSJ_ObjectsList, FLEXGRID_COLUMN_MOACCOUNT, "评估数量（面积）", 110, 5, "1", "", False, False, True)
-            Call SetColData(Me.cfgSJ_ObjectsList, FLEXGRID_COLUMN_MOEVAPRICE, "评估价值", 110, 5, "2", "", False, False, True)
+            Call SetColData(Me.cfgSJ_ObjectsList, FLEXGRID_COLUMN_MOUID, "MOUID", 0, CELL_OBJECT, "", "", False, False, False)
+            Call SetColData(Me.cfgSJ_ObjectsList, FLEXGRID_COLUMN_MOROWNO, "序号", 30, CELL_NUMBER, "", "", False, False, False)
+            Call SetColData(Me.cfgSJ_ObjectsList, FLEXGRID_COLUMN_MONAME, "评估名称", 100, CELL_TEXTSTRING, "", "", False, False, True)
+            Call SetColData(Me.cfgSJ_ObjectsList, FLEXGRID_COLUMN_MODESCRIBE, "评估对象说明", 230, CELL_TEXTSTRING, "", "", False, False, True)
+            Call SetColData(Me.cfgSJ_ObjectsList, FLEXGRID_COLUMN_MOUNITPRICE, "评估单价", 110, CELL_DOUBLE, "2", "", False, False, True)
+            Call SetColData(Me.cfgSJ_ObjectsList, FLEXGRID_COLUMN_MOACCOUNT, "评估数量（面积）", 110, CELL_DOUBLE, "1", "", False, False, True)
+            Call SetColData(Me.cfgSJ_ObjectsList, FLEXGRID_COLUMN_MOEVAPRICE, "评估价值", 110, CELL_DOUBLE, "2", "", False, False, True)
 
             ' 如果是分组数据则保留一位小数
             strFormat = "#.##"
@@ -1263,16 +1263,16 @@ Public Class frmTrial_Market
             ' One extra row for the header, so data row n in RowNo order sits at grid row n, which
             ' is what StoreFlexGridEdit relies on.
             Call Initialize(Me.cfgSJ_CalcData, intCalDataRowsCnt + 1, intCalDataColsCnt, 1, 4, 30, 0)
-            Call SetColData(Me.cfgSJ_CalcData, FLEXGRID_COLUMN_SJCAL_ROWUID, "SJCal_RowUID", 0, 9, "", "", False, False, False)         ' 评估计算行标识
-            Call SetColData(Me.cfgSJ_CalcData, FLEXGRID_COLUMN_SJCAL_ROWTYPE, "SJCal_RowType", 0, 2, "", "", False, False, False)       ' 因素种类标识
-            Call SetColData(Me.cfgSJ_CalcData, FLEXGRID_COLUMN_SJCAL_MEUID, "SJCal_MEUID", 0, 9, "", "", False, False, False)           ' 因素标识
-            Call SetColData(Me.cfgSJ_CalcData, FLEXGRID_COLUMN_SJCAL_ROWNO, "序号", 30, 2, "", "", False, False, False)                 ' 评估计算行序号
-            Call SetColData(Me.cfgSJ_CalcData, FLEXGRID_COLUMN_SJCAL_HEADNAME, "项目", 150, 8, "", "", False, False, True)
+            Call SetColData(Me.cfgSJ_CalcData, FLEXGRID_COLUMN_SJCAL_ROWUID, "SJCal_RowUID", 0, CELL_OBJECT, "", "", False, False, False)         ' 评估计算行标识
+            Call SetColData(Me.cfgSJ_CalcData, FLEXGRID_COLUMN_SJCAL_ROWTYPE, "SJCal_RowType", 0, CELL_NUMBER, "", "", False, False, False)       ' 因素种类标识
+            Call SetColData(Me.cfgSJ_CalcData, FLEXGRID_COLUMN_SJCAL_MEUID, "SJCal_MEUID", 0, CELL_OBJECT, "", "", False, False, False)           ' 因素标识
+            Call SetColData(Me.cfgSJ_CalcData, FLEXGRID_COLUMN_SJCAL_ROWNO, "序号", 30, CELL_NUMBER, "", "", False, False, False)                 ' 评估计算行序号
+            Call SetColData(Me.cfgSJ_CalcData, FLEXGRID_COLUMN_SJCAL_HEADNAME, "项目", 150, CELL_TEXTSTRING, "", "", False, False, True)
             ' Grid column index equals data column index. Columns 0–4 are fixed and each column
             ' from 5 on is one reference.
             For intColumnIND = 5 To intCalDataColsCnt - 1
                 strCurrCalDataCol = Trim(m_dsSJ_PrjInf.Tables("SJ_" & strMOName).Columns(intColumnIND).ColumnName)
-                Call SetColData(Me.cfgSJ_CalcData, intColumnIND, strCurrCalDataCol, 120, 1, "", "", False, False, False)
+                Call SetColData(Me.cfgSJ_CalcData, intColumnIND, strCurrCalDataCol, 120, CELL_NOTHING, "", "", False, False, False)
             Next
 
             intCurrCol = 1
