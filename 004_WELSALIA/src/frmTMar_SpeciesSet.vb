@@ -150,12 +150,12 @@ Public Class frmTMar_SpeciesSet
             Initialize(cfgSJ_SpeciesList, iNum + 1, 6, 1, 1, 0, 0)
         End If
         If blnIsReLoadHead Then
-            SetColData(cfgSJ_SpeciesList, FLEXGRID_COLUMN_MSROWNO, "序号", 30, 2, "", "", False, False, True)
-            SetColData(cfgSJ_SpeciesList, FLEXGRID_COLUMN_MSUID, "MSUID", 0, 9, "", "", False, True, True)
-            SetColData(cfgSJ_SpeciesList, FLEXGRID_COLUMN_MSNAME, "特性名称", 60, 8, "", "", False, False, False)
-            SetColData(cfgSJ_SpeciesList, FLEXGRID_COLUMN_MSDESCRIBE, "特性描述", 150, 8, "", "", False, False, False)
-            SetColData(cfgSJ_SpeciesList, FLEXGRID_COLUMN_MSUSEELESTR, "关联因素", 100, 8, "", "", False, False, True)
-            SetColData(cfgSJ_SpeciesList, FLEXGRID_COLUMN_MSISAREASTATE, "属于房地产", 70, 4, "", "", False, False, False)
+            SetColData(cfgSJ_SpeciesList, FLEXGRID_COLUMN_MSROWNO, "序号", 30, CELL_NUMBER, "", "", False, False, True)
+            SetColData(cfgSJ_SpeciesList, FLEXGRID_COLUMN_MSUID, "MSUID", 0, CELL_OBJECT, "", "", False, True, True)
+            SetColData(cfgSJ_SpeciesList, FLEXGRID_COLUMN_MSNAME, "特性名称", 60, CELL_TEXTSTRING, "", "", False, False, False)
+            SetColData(cfgSJ_SpeciesList, FLEXGRID_COLUMN_MSDESCRIBE, "特性描述", 150, CELL_TEXTSTRING, "", "", False, False, False)
+            SetColData(cfgSJ_SpeciesList, FLEXGRID_COLUMN_MSUSEELESTR, "关联因素", 100, CELL_TEXTSTRING, "", "", False, False, True)
+            SetColData(cfgSJ_SpeciesList, FLEXGRID_COLUMN_MSISAREASTATE, "属于房地产", 70, CELL_CHECK, "", "", False, False, False)
         End If
         Dim i As Integer = 1
         ' Deleted rows are skipped and i counts only visible rows, so grid row i lines up with the
