@@ -967,10 +967,10 @@ Public Class frmReceiptsEdit
 
     Private Sub LoadFlexGrid()
         Initialize(cfgTableName, FLEXGRID_MAX_ROWS, 4, 1, 1, 0, 0)
-        SetColData(cfgTableName, FLEXGRID_ZERO_CELL, CELL_FIELD_NO, 30, 2, "", "", False, True, False)
-        SetColData(cfgTableName, FLEXGRID_ONE_CELL, "", 0, 9, "", "", False, False, False)
-        SetColData(cfgTableName, FLEXGRID_TWO_CELL, CELL_FIELD_NAME, 180, 8, "", "", False, False, False)
-        SetColData(cfgTableName, FLEXGRID_THREE_CELL, CELL_FIELD_TYPE, 80, 3, "明细表|直接计算表|汇总计算表", "", False, False, False)
+        SetColData(cfgTableName, FLEXGRID_ZERO_CELL, CELL_FIELD_NO, 30, CELL_NUMBER, "", "", False, True, False)
+        SetColData(cfgTableName, FLEXGRID_ONE_CELL, "", 0, CELL_OBJECT, "", "", False, False, False)
+        SetColData(cfgTableName, FLEXGRID_TWO_CELL, CELL_FIELD_NAME, 180, CELL_TEXTSTRING, "", "", False, False, False)
+        SetColData(cfgTableName, FLEXGRID_THREE_CELL, CELL_FIELD_TYPE, 80, CELL_COMBO, "明细表|直接计算表|汇总计算表", "", False, False, False)
 
         ShowTblView()
 
@@ -979,13 +979,13 @@ Public Class frmReceiptsEdit
         ' cfgTableName_SelChange.
         m_CauseChange = CHANGED_CAUSE_LOADDATA
         Initialize(cfgStruct, FLEXGRID_MAX_ROWS, 7, 1, 1, 0, 0)
-        SetColData(cfgStruct, FLEXGRID_ZERO_CELL, CELL_FIELD_NO, 30, 2, "", "", False, True, False)
-        SetColData(cfgStruct, FLEXGRID_ONE_CELL, "", 0, 9, "", "", False, False, False)
-        SetColData(cfgStruct, FLEXGRID_TWO_CELL, "项目(A)", 150, 8, "", "", False, False, False)
-        SetColData(cfgStruct, FLEXGRID_THREE_CELL, "各年相等参数设置", 0, 2, "", "", False, False, True)
-        SetColData(cfgStruct, FLEXGRID_FOUR_CELL, "第N年(B)", 150, 8, "", "", False, False, False)
-        SetColData(cfgStruct, FLEXGRID_FIVE_CELL, "以后年度", 0, 2, "", "", False, False, True)
-        SetColData(cfgStruct, FLEXGRID_SIX_CELL, "", 0, 2, "", "", False, False, True)
+        SetColData(cfgStruct, FLEXGRID_ZERO_CELL, CELL_FIELD_NO, 30, CELL_NUMBER, "", "", False, True, False)
+        SetColData(cfgStruct, FLEXGRID_ONE_CELL, "", 0, CELL_OBJECT, "", "", False, False, False)
+        SetColData(cfgStruct, FLEXGRID_TWO_CELL, "项目(A)", 150, CELL_TEXTSTRING, "", "", False, False, False)
+        SetColData(cfgStruct, FLEXGRID_THREE_CELL, "各年相等参数设置", 0, CELL_NUMBER, "", "", False, False, True)
+        SetColData(cfgStruct, FLEXGRID_FOUR_CELL, "第N年(B)", 150, CELL_TEXTSTRING, "", "", False, False, False)
+        SetColData(cfgStruct, FLEXGRID_FIVE_CELL, "以后年度", 0, CELL_NUMBER, "", "", False, False, True)
+        SetColData(cfgStruct, FLEXGRID_SIX_CELL, "", 0, CELL_NUMBER, "", "", False, False, True)
         m_CauseChange = CHANGED_CAUSE_EDITDATA
     End Sub
 
