@@ -393,7 +393,7 @@ Partial Public Class frmReceiptWidth
                 ' up.
                 For i = 3 To cols - 1
                     '//设置具体的列
-                    SetColData(cfgDataTotal, i, "", 150, 2, "", "", False, False, False)
+                    SetColData(cfgDataTotal, i, "", 150, CELL_NUMBER, "", "", False, False, False)
                     cfgDataTotal.Cols(i).Style.Format = "0.00"
                 Next
             End If
