@@ -210,7 +210,7 @@ Partial Public Class frmReceiptWidth
                 End If
             End If
 
-            frmSelect = New frmTableSelect(2, iTargetAdjustType, 0)
+            frmSelect = New frmTableSelect(FORM_TBL_SELECT_SINGLE, iTargetAdjustType, 0)
 
             If frmSelect.ShowDialog() = DialogResult.OK Then
 

@@ -70,24 +70,24 @@ Partial Public Class frmTableSelect
         C1FlexTable.SelectionMode = SelectionModeEnum.Row
 
         Select Case m_intTytle
-            Case 1
+            Case FORM_TBL_SELECT_MUL
                 C1FlexTable.Cols(0).Width = CHECK_BOX_LENGTH
                 btnSelectAll.Visible = True
                 BtnSelectNone.Visible = True
                 BtnSelectDate.Visible = True
                 Call ShowTBView()
-            Case 2
+            Case FORM_TBL_SELECT_SINGLE
                 ' Single-pick mode hides the tick column, so only the current row matters.
                 C1FlexTable.Cols(0).Width = 0
                 btnSelectAll.Visible = False
                 BtnSelectNone.Visible = False
                 Call ShowTBView()
-            Case 3
+            Case FORM_TBL_SELECT_FROM_XLSTABLES
                 ' Mode 3 keeps the designer width of column 0.
                 Call ShowTblFromExcel()
                 btnSelectAll.Visible = True
                 BtnSelectNone.Visible = True
-            Case 4
+            Case FORM_TBL_SELECT_SHANGBAO
                 C1FlexTable.Cols(0).Width = CHECK_BOX_LENGTH
                 btnSelectAll.Visible = True
                 BtnSelectNone.Visible = True
@@ -103,7 +103,7 @@ Partial Public Class frmTableSelect
         Dim objTmpDataSet As New DataSet()
         Try
             Select Case m_intTytle
-                Case 4
+                Case FORM_TBL_SELECT_SHANGBAO
                     For intRow = 1 To C1FlexTable.Rows.Count - 1
                         ' Unset tick cells are Nothing and read as False here.
                         If C1FlexTable(intRow, 0) Then
@@ -150,7 +150,7 @@ Partial Public Class frmTableSelect
                         End If
                         Cursor = Cursors.Default
                     End With
-                Case 1
+                Case FORM_TBL_SELECT_MUL
                     For intRow = 1 To C1FlexTable.Rows.Count - 1
                         If C1FlexTable(intRow, 0) Then
                             arrTable.Add(Trim(C1FlexTable(intRow, 1)))
@@ -203,10 +203,10 @@ Partial Public Class frmTableSelect
                             MsgBox("请选择至少一张表进行导出！", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, Text)
                         End If
                     End With
-                Case 2
+                Case FORM_TBL_SELECT_SINGLE
                     ' Single-pick mode takes the current row. A null name cell gives "".
                     m_strTableName = RTrim(CString(C1FlexTable(C1FlexTable.Row, 1), ""))
-                Case 3
+                Case FORM_TBL_SELECT_FROM_XLSTABLES
                     ' The list is the caller's own ArrayList, so clearing and refilling it is how
                     ' the picks are returned.
                     m_arrTableList.Clear()
