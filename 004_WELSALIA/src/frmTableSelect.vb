@@ -177,13 +177,13 @@ Partial Public Class frmTableSelect
                                     Throw New Exception()
                                 End Try
 
-                                If m_intEvaMode = 0 Then
+                                If m_intEvaMode = EVALUATE_MODE_COSTS Then
                                     If ToExcelFile(.FileName, G_DataSet, arrTable, 0) = 0 Then
                                         MsgBox("成本法明细表数据导出成功！", MsgBoxStyle.Information + MsgBoxStyle.OkOnly, Text)
                                     Else
                                         MsgBox("成本法明细表数据导出发生错误！", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, Text)
                                     End If
-                                ElseIf m_intEvaMode = 1 Then
+                                ElseIf m_intEvaMode = EVALUATE_MODE_PROCEEDS Then
                                     If ToExcelFile_Income(.FileName, arrTable) = 0 Then
                                         MsgBox("收益法数据导出成功！", MsgBoxStyle.Information + MsgBoxStyle.OkOnly, Text)
                                     Else
@@ -234,7 +234,7 @@ Partial Public Class frmTableSelect
         ' at the bottom.
         C1FlexTable.Rows.Count = m_arrTableList.Count + 1
 
-        If m_intEvaMode = 0 Then
+        If m_intEvaMode = EVALUATE_MODE_COSTS Then
             For Each strTableName In m_arrTableList
                 Rows = G_DataSet.Tables("TableInf").Select("TBUName='" & Trim(strTableName) & "'")
                 If Rows.Length = 1 Then
@@ -248,7 +248,7 @@ Partial Public Class frmTableSelect
                     End With
                 End If
             Next
-        ElseIf m_intEvaMode = 1 Then
+        ElseIf m_intEvaMode = EVALUATE_MODE_PROCEEDS Then
             For Each strTableName In m_arrTableList
                 Rows = G_DataSet.Tables("Receipts_Inf").Select(String.Format("{0}='{1}'", "RSName", Trim(strTableName)))
                 If Rows.Length = 1 Then
@@ -271,7 +271,7 @@ Partial Public Class frmTableSelect
         Dim intTmp As Integer
 
         If G_DataSet Is Nothing Then Exit Sub
-        If m_intEvaMode = 0 Then
+        If m_intEvaMode = EVALUATE_MODE_COSTS Then
             intIdx = 1
 
             dvTemp = New DataView(G_DataSet.Tables("TableInf"))
@@ -289,7 +289,7 @@ Partial Public Class frmTableSelect
                 End If
             Next
 
-        ElseIf m_intEvaMode = 4 Then
+        ElseIf m_intEvaMode = EVALUATE_MODE_SHANGBAO Then
             intIdx = 1
 
             dvTemp = New DataView(G_DataSet.Tables("TableInf"))
@@ -320,7 +320,7 @@ Partial Public Class frmTableSelect
             ' Level-0 rows are inserted unticked above, so this ticks every row after loading.
             Call RowSelect(True)
 
-        ElseIf m_intEvaMode = 1 Then
+        ElseIf m_intEvaMode = EVALUATE_MODE_PROCEEDS Then
             dvTemp = New DataView(G_DataSet.Tables("Receipts_Inf"))
             ' Only receipts of RSType 1 or 3 are listed, sorted by type and then number.
             dvTemp.RowFilter = String.Format("{0}='{1}' or {0}='{2}'", "RSType", 1, 3)
@@ -363,7 +363,7 @@ Partial Public Class frmTableSelect
         Dim intTmp As Integer
         If objDataRowView Is Nothing Then Exit Sub
         ' Only tables with TBType above 0 are listed, except in mode 4, which lists every type.
-        If CInteger(objDataRowView("TBType"), 0) > 0 Or m_intEvaMode = 4 Then
+        If CInteger(objDataRowView("TBType"), 0) > 0 Or m_intEvaMode = EVALUATE_MODE_SHANGBAO Then
             If m_intAdjust > 0 Then
                 If CInteger(objDataRowView("TBAdjustType"), 0) <> m_intAdjust Then
                     Exit Sub
