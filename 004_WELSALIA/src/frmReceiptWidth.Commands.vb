@@ -247,7 +247,7 @@ Partial Public Class frmReceiptWidth
 
         Dim objForm As frmFilter
 
-        objForm = New frmFilter(m_TBUID, 1)
+        objForm = New frmFilter(m_TBUID, EVALUATE_MODE_PROCEEDS)
 
         If objForm.ShowDialog = DialogResult.OK Then
             m_strFilter = objForm.Filter
@@ -266,7 +266,7 @@ Partial Public Class frmReceiptWidth
     '排序
     Private Sub DataSort()
         Dim objForm As frmSort
-        objForm = New frmSort(m_TBUID, 1)
+        objForm = New frmSort(m_TBUID, EVALUATE_MODE_PROCEEDS)
         If objForm.ShowDialog = DialogResult.OK Then
             m_strSort = objForm.Sort
             If m_strSort <> "" Then

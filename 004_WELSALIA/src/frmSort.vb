@@ -49,7 +49,7 @@ Public Class frmSort
     Private Sub InitForm()
         Dim drvFieldInf As DataRowView
         Dim dvFieldInf As DataView
-        If m_intEvaluateMode = 0 Then
+        If m_intEvaluateMode = EVALUATE_MODE_COSTS Then
             dvFieldInf = New DataView(G_DataSet.Tables("FieldInf"))
             With dvFieldInf
                 Dim strFilter As String = "TBUID='" & GetGuidString(m_TblId) & "'"
@@ -66,7 +66,7 @@ Public Class frmSort
             cmbSort1.Items.Add(STR_SORT_DG)
             cmbSort2.Items.Add(STR_SORT_DG)
             cmbSort3.Items.Add(STR_SORT_DG)
-        ElseIf m_intEvaluateMode = 1 Then
+        ElseIf m_intEvaluateMode = EVALUATE_MODE_PROCEEDS Then
             Dim i As Integer
             Dim intForecastYears As Integer
             Dim strName As String
