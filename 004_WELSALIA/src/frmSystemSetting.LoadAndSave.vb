@@ -360,7 +360,7 @@ Partial Public Class frmSystemSetting
     End Sub
 
     Private Sub SysSetSave_Click()
-        Dim lngDalpha As Integer, j As Integer
+        Dim intDroppedRecords As Integer, intNewBackupRecords As Integer
         Dim intTmpSysBackupRecords As Integer
         Dim objReg As New clsRegistry
         ' The old count is taken before anything changes, so it can be compared with the new
@@ -439,18 +439,18 @@ Partial Public Class frmSystemSetting
         End If
 
         If rdbBakRec_5.Checked Then
-            j = 5
+            intNewBackupRecords = 5
         ElseIf rdbBakRec_10.Checked Then
-            j = 10
+            intNewBackupRecords = 10
         Else
-            j = 20
+            intNewBackupRecords = 20
         End If
 
-        lngDalpha = DiffBKRecords(intTmpSysBackupRecords, j)
+        intDroppedRecords = DiffBKRecords(intTmpSysBackupRecords, intNewBackupRecords)
 
-        If lngDalpha > 0 Then
+        If intDroppedRecords > 0 Then
             If MsgBox("目前的设定值小于原先备份记录数" & vbCr & "部分记录可能丢失，是否继续？", vbYesNo, "警告") = vbYes Then
-                DelDiffRecord(lngDalpha)
+                DelDiffRecord(intDroppedRecords)
             Else
                 MsgBox("设定值未修改！", vbOKOnly, "提示")
                 ' Leaving here keeps the old backup count, and skips the backup flags, timer and
