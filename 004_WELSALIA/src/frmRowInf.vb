@@ -36,7 +36,7 @@ Public Class frmRowInf
             Case TABLE_TYPE_MXB
                 ' Detail tables store the fixed row as code 8 but list it at index 1; btnOK_Click
                 ' maps it back to 8.
-                If m_intSpecialRow = 8 Then m_intSpecialRow = 1
+                If m_intSpecialRow = SPECIAL_ROWS_GDH Then m_intSpecialRow = 1
 
                 cmbSpecialRow.Items.Clear()
                 cmbSpecialRow.Items.Add("")
@@ -86,7 +86,7 @@ Public Class frmRowInf
         m_intDotAfter = intDotAfter
         m_intSpecialRow = cmbSpecialRow.SelectedIndex
         If m_strTableType = TABLE_TYPE_MXB Then
-            If m_intSpecialRow = 1 Then m_intSpecialRow = 8
+            If m_intSpecialRow = 1 Then m_intSpecialRow = SPECIAL_ROWS_GDH
         End If
         ' CInt(True) is -1, so a checked box is stored as -1, not 1.
         m_intIsAddChildRow = CInt(ckbIsAddChildRow.Checked)
