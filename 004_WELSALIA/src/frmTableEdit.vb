@@ -204,7 +204,7 @@ Public Class frmTableEdit
 
     Private Sub UserCtrlDatacbf_TreeNodeSelect(ByVal Tag As Object) Handles UserCtrlDatacbf.TreeNodeSelect
         Dim drSearch As DataRow
-        Dim strTitle As String = Tag.ToString
+        Dim strTBUID As String = Tag.ToString
         Dim drSerchTmp() As DataRow
         Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
         Dim ParentMdiChid As frmMain = Me.ParentForm
@@ -214,7 +214,7 @@ Public Class frmTableEdit
 
         ' In this handler the node Tag is the TBUID. OPEN_SELECT_TABLES reads the TBUID from grid
         ' column 1 instead. Column 2 supplies the table code in both.
-        drSerchTmp = G_DataSet.Tables("TableInf").Select("TBUID='" + strTitle.ToString + "'  ", "TBUID")
+        drSerchTmp = G_DataSet.Tables("TableInf").Select("TBUID='" + strTBUID.ToString + "'  ", "TBUID")
         If drSerchTmp.Length > 0 Then
             drSearch = drSerchTmp(0)
         End If
@@ -229,7 +229,7 @@ Public Class frmTableEdit
 
         ' The structure designer is started only in form style 98.
         If Me.m_intFormStyle = FORM_TABLE_EDIT Then
-            ParentMdiChid.StartProcTblDesignEX(strTitle, strTableCode)
+            ParentMdiChid.StartProcTblDesignEX(strTBUID, strTableCode)
         End If
 
         Me.Cursor = System.Windows.Forms.Cursors.Default
@@ -257,12 +257,12 @@ Public Class frmTableEdit
                 Dim ParentMdiChid As frmMain = Me.ParentForm
 
                 Dim intRowSel As Integer = Me.UserCtrlDatacbf.c1FlexData.Row
-                Dim strTitle As String = Me.UserCtrlDatacbf.c1FlexData(intRowSel, 1).ToString
+                Dim strTBUID As String = Me.UserCtrlDatacbf.c1FlexData(intRowSel, 1).ToString
                 Dim strTableCode As String = Me.UserCtrlDatacbf.c1FlexData(intRowSel, 2).ToString.Trim
 
                 Dim drSerchTmp() As DataRow
                 Dim drSearch As DataRow
-                drSerchTmp = G_DataSet.Tables("TableInf").Select("TBUID='" + strTitle.ToString + "'  ", "TBUID")
+                drSerchTmp = G_DataSet.Tables("TableInf").Select("TBUID='" + strTBUID.ToString + "'  ", "TBUID")
                 If drSerchTmp.Length > 0 Then
                     drSearch = drSerchTmp(0)
                 End If
@@ -273,7 +273,7 @@ Public Class frmTableEdit
                 End If
 
                 If Me.m_intFormStyle = FORM_TABLE_EDIT Then
-                    ParentMdiChid.StartProcTblDesignEX(strTitle, strTableCode)
+                    ParentMdiChid.StartProcTblDesignEX(strTBUID, strTableCode)
                 End If
 
                 Me.Cursor = System.Windows.Forms.Cursors.Default
@@ -285,10 +285,10 @@ Public Class frmTableEdit
                 Dim strTitle As String
 
                 Dim intRowSel As Integer = Me.UserCtrlDatacbf.c1FlexData.Row
-                Dim strTableCode As String = Me.UserCtrlDatacbf.c1FlexData(intRowSel, 1).ToString
+                Dim strTBUID As String = Me.UserCtrlDatacbf.c1FlexData(intRowSel, 1).ToString
 
-                drSearch = G_DataSet.Tables("FieldInf").Select("TBUID='" + strTableCode.ToString + "'  ", "TBUID")
-                drDefault = G_DataSet_Default.Tables("FieldInf").Select("TBUID='" + strTableCode.ToString + "'  ", "TBUID")
+                drSearch = G_DataSet.Tables("FieldInf").Select("TBUID='" + strTBUID.ToString + "'  ", "TBUID")
+                drDefault = G_DataSet_Default.Tables("FieldInf").Select("TBUID='" + strTBUID.ToString + "'  ", "TBUID")
 
                 blnCheaked = CheakTableEdit(drSearch, drDefault)
                 If Not blnCheaked Then
@@ -313,17 +313,17 @@ Public Class frmTableEdit
                         ' The selected grid row is read again after the dialog closes. All work
                         ' below uses this value.
                         intRowSel = Me.UserCtrlDatacbf.c1FlexData.Row
-                        strTableCode = Me.UserCtrlDatacbf.c1FlexData(intRowSel, 1).ToString
+                        strTBUID = Me.UserCtrlDatacbf.c1FlexData(intRowSel, 1).ToString
 
                         Dim drSearch2() As DataRow
                         Dim drDeletRows() As DataRow
 
-                        drSearch = G_DataSet.Tables("FieldInf").Select("TBUID='" + strTableCode.ToString + "'  ", "TBUID")
+                        drSearch = G_DataSet.Tables("FieldInf").Select("TBUID='" + strTBUID.ToString + "'  ", "TBUID")
                         For Each drTmp In drSearch
                             drTmp.Delete()
                         Next
 
-                        drDefault = G_DataSet_Default.Tables("FieldInf").Select("TBUID='" + strTableCode.ToString + "'  ", "TBUID")
+                        drDefault = G_DataSet_Default.Tables("FieldInf").Select("TBUID='" + strTBUID.ToString + "'  ", "TBUID")
                         For Each drTmp In drDefault
                             drTmp2 = G_DataSet.Tables("FieldInf").NewRow
                             For intI = 0 To G_DataSet.Tables("FieldInf").Columns.Count - 1
@@ -334,7 +334,7 @@ Public Class frmTableEdit
 
                         Dim DataBase As New clsAccessDB
 
-                        drSearch = G_DataSet.Tables("TableInf").Select("TBUID='" + strTableCode.ToString + "'  ")
+                        drSearch = G_DataSet.Tables("TableInf").Select("TBUID='" + strTBUID.ToString + "'  ")
                         Dim strTitleTmp As String
                         If drSearch.Length = 1 Then
                             drTmp = drSearch(0)
@@ -369,12 +369,12 @@ Public Class frmTableEdit
                         ' not send them again.
                         G_DataSet.AcceptChanges()
 
-                        drSearch = G_DataSet.Tables("RelationInf").Select("TBUID='" + strTableCode.ToString + "'  ")
+                        drSearch = G_DataSet.Tables("RelationInf").Select("TBUID='" + strTBUID.ToString + "'  ")
                         For Each drTmp In drSearch
                             drTmp.Delete()
                         Next
 
-                        drSearch2 = G_DataSet_Default.Tables("RelationInf").Select("TBUID='" + strTableCode.ToString + "'  ")
+                        drSearch2 = G_DataSet_Default.Tables("RelationInf").Select("TBUID='" + strTBUID.ToString + "'  ")
 
                         For Each drTmp In drSearch2
                             drTmp2 = G_DataSet.Tables("RelationInf").NewRow
@@ -433,14 +433,14 @@ Public Class frmTableEdit
                 Dim ParentMdiChid As frmMain = Me.ParentForm
                 Dim intRowSel As Integer = Me.UserCtrlDatacbf.c1FlexData().Row
 
-                Dim strTableCode As String = Me.UserCtrlDatacbf.c1FlexData(intRowSel, 1).ToString
+                Dim strTBUID As String = Me.UserCtrlDatacbf.c1FlexData(intRowSel, 1).ToString
                 Dim strTblName As String = Me.UserCtrlDatacbf.c1FlexData(intRowSel, 2).ToString.Trim
 
                 Dim strDropDownTxt = Me.UserCtrlDatacbf.c1FlexData(intRowSel, 3).ToString.Trim
 
                 Dim drSerchTmp() As DataRow
                 Dim drSearch As DataRow
-                drSerchTmp = G_DataSet.Tables("TableInf").Select("TBUID='" + strTableCode.ToString + "'  ")
+                drSerchTmp = G_DataSet.Tables("TableInf").Select("TBUID='" + strTBUID.ToString + "'  ")
                 If drSerchTmp.Length > 0 Then
                     drSearch = drSerchTmp(0)
                 End If
