@@ -62,7 +62,7 @@ Partial Public Class frmRptChild
             Dim c1ds As C1.Win.C1Report.DataSource
 
             Select Case intClick
-                Case 1  '缩放按钮
+                Case BAR1_BTN_ZOOM  '缩放按钮
                     pos.X = GetBtnsWidth(intClick)
                     pos.Y = GetBtnsY()
                     C1ZoomMenu.ShowContextMenu(Me, pos)
@@ -78,7 +78,7 @@ Partial Public Class frmRptChild
                     If ppv.Zoom > PPV_ZOOM_MIN Then
                         ppv.Zoom = ppv.Zoom - PPV_ZOOM_SCOPE
                     End If
-                Case 4  '上一页
+                Case BAR1_BTN_PREVIOUS_PAGE  '上一页
                     Me.Cursor = Cursors.WaitCursor
                     If (m_ReportType = 1 OrElse m_ReportType = 3) AndAlso Not m_CllPrintTblsInfo Is Nothing Then
 
@@ -194,7 +194,7 @@ Partial Public Class frmRptChild
                     End If
                     Me.Cursor = Cursors.Default
 
-                Case 5  '下一页
+                Case BAR1_BTN_NEXT_PAGE  '下一页
                     Me.Cursor = Cursors.WaitCursor
 
                     If (m_ReportType = 1 OrElse m_ReportType = 3) AndAlso Not m_CllPrintTblsInfo Is Nothing Then
@@ -294,7 +294,7 @@ Partial Public Class frmRptChild
                     End If
                     Me.Cursor = Cursors.Default
 
-                Case 11 ' 按原始宽度显示
+                Case BAR2_BTN_ROWDEFAULT ' 按原始宽度显示
                     ' This resets the print width of every field of the current table to its
                     ' default. If saving returns nonzero, the exception skips AcceptChanges and
                     ' the refresh, so the rows stay modified in G_DataSet.
@@ -311,9 +311,9 @@ Partial Public Class frmRptChild
                     ' edits.
                     G_DataSet.AcceptChanges()
                     WidthRefresh()
-                Case 10 ' 刷新
+                Case BAR1_BTN_REFERLSH ' 刷新
                     WidthRefresh()
-                Case 9  ' 编辑
+                Case BAR2_BTN_ROW  ' 编辑
                     Me.Cursor = Cursors.WaitCursor
 
                     Select Case m_ReportType
@@ -333,7 +333,7 @@ Partial Public Class frmRptChild
 
                     End Select
 
-                Case 6  '页面设置
+                Case BAR2_BTN_SETTING  '页面设置
                     '新一种不利用WMI的调用打印设置的方法
                     pageset = New System.Windows.Forms.PageSetupDialog()
                     ' Only margins can be changed. The dialog works on the report document, and on
@@ -357,7 +357,7 @@ Partial Public Class frmRptChild
                     End If
 
 
-                Case 7  '打印按钮
+                Case BAR2_BTN_PRINT  '打印按钮
 
                     PrintDlg = New PrintDialog
                     ' Printing is refused while a preview render is running. The Finally block

@@ -642,7 +642,7 @@ Partial Public Class frmRptChild
 
 
     Private Sub frmRptChild_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
-        If m_intBtnClick = 9 Then
+        If m_intBtnClick = BAR2_BTN_ROW Then
             WidthRefresh()
         End If
 

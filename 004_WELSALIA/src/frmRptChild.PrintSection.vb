@@ -548,18 +548,18 @@ Partial Public Class frmRptChild
         ' The toolbar buttons are added only on the first call, while the layout below is
         ' recalculated on every call.
         If blnInitialize = True Then
-            AddMenuBtn("缩放▼", True, 1)
+            AddMenuBtn("缩放▼", True, BAR1_BTN_ZOOM)
             AddMenuBtn("放大", True, 2)
             AddMenuBtn("缩小", True, 3)
-            AddMenuBtn("前一页", True, 4)
-            AddMenuBtn("后一页", True, 5)
-            AddMenuBtn("刷新", True, 10)
-            AddMenuBtn("打印", False, 7)
-            AddMenuBtn("页面设置", False, 6)
+            AddMenuBtn("前一页", True, BAR1_BTN_PREVIOUS_PAGE)
+            AddMenuBtn("后一页", True, BAR1_BTN_NEXT_PAGE)
+            AddMenuBtn("刷新", True, BAR1_BTN_REFERLSH)
+            AddMenuBtn("打印", False, BAR2_BTN_PRINT)
+            AddMenuBtn("页面设置", False, BAR2_BTN_SETTING)
 
             ' The column width buttons exist only for single-record tables.
             If m_ReportType = 1 Then             '单记录表
-                AddMenuBtn("列宽调整", False, 9)
+                AddMenuBtn("列宽调整", False, BAR2_BTN_ROW)
                 AddMenuBtn("默认列宽", False, BAR2_BTN_ROWDEFAULT)
             End If
 
