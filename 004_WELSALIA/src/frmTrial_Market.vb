@@ -898,7 +898,7 @@ Public Class frmTrial_Market
         Dim frmTAddObjGuide As frmTMar_AddObjGuide
         Dim strMOName As String
         Dim arlTableNames(0) As String
-        Dim drObjectElements As DataRow()
+        Dim drBalanceRows As DataRow()
         Dim dtCopy As DataTable
         Dim intCurrCalRowsNum As Integer
         ' ---------------------END OF DECLEAR----------------------
@@ -920,13 +920,13 @@ Public Class frmTrial_Market
                 ' below.
                 If DropTablesInPrj(G_ProjectFileName, arlTableNames) = 0 Then
                     ' 找到平衡行，按照修改后的数据表列数均分该数据
-                    drObjectElements = m_dsSJ_PrjInf.Tables("SJ_" & strMOName).Select("SJCal_RowType=" & DB_SJCALROWTYPE_BALANCE)
+                    drBalanceRows = m_dsSJ_PrjInf.Tables("SJ_" & strMOName).Select("SJCal_RowType=" & DB_SJCALROWTYPE_BALANCE)
                     ' 一定找到，Count必定等于1
-                    If drObjectElements.Length = 1 Then
+                    If drBalanceRows.Length = 1 Then
                         For intCurrCalRowsNum = 5 To m_dsSJ_PrjInf.Tables("SJ_" & strMOName).Columns.Count - 1
                             ' Resets all weights to equal shares after the references change. For
                             ' example, 4 reference columns give 0.25 each.
-                            drObjectElements(0).Item(intCurrCalRowsNum) = CDbl(1 / (m_dsSJ_PrjInf.Tables("SJ_" & strMOName).Columns.Count - 5))
+                            drBalanceRows(0).Item(intCurrCalRowsNum) = CDbl(1 / (m_dsSJ_PrjInf.Tables("SJ_" & strMOName).Columns.Count - 5))
                         Next
                     End If
 
@@ -1126,7 +1126,7 @@ Public Class frmTrial_Market
     Private Sub DelCalDataEle(ByVal intRowNum As Integer, ByVal strCalDataTblName As String)
         Dim dvSJCal As DataView
         Dim drCurr As DataRowView
-        Dim uidCurrMEName As Guid
+        Dim uidCurrMEUID As Guid
         Dim intCurrRowSubtraction As Integer
         intCurrRowSubtraction = 0
         dvSJCal = New DataView(m_dsSJ_PrjInf.Tables("SJ_" & strCalDataTblName))
@@ -1135,9 +1135,9 @@ Public Class frmTrial_Market
         dvSJCal.Sort = "SJCal_RowNo"
         If dvSJCal.Count > 0 Then
             ' The first row at or after intRowNum identifies the element whose rows are removed.
-            uidCurrMEName = CType(dvSJCal.Item(0).Row.Item("SJCal_MEUID"), System.Guid)
+            uidCurrMEUID = CType(dvSJCal.Item(0).Row.Item("SJCal_MEUID"), System.Guid)
             For Each drCurr In dvSJCal
-                If uidCurrMEName.Equals(drCurr.Row.Item("SJCal_MEUID")) Then
+                If uidCurrMEUID.Equals(drCurr.Row.Item("SJCal_MEUID")) Then
                     drCurr.Row.Delete()
                     intCurrRowSubtraction = intCurrRowSubtraction + 1
                 Else
