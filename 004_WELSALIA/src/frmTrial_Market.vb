@@ -926,7 +926,7 @@ Public Class frmTrial_Market
                         For intCurrCalRowsNum = 5 To m_dsSJ_PrjInf.Tables("SJ_" & strMOName).Columns.Count - 1
                             ' Resets all weights to equal shares after the references change. For
                             ' example, 4 reference columns give 0.25 each.
-                            drBalanceRows(0).Item(intCurrCalRowsNum) = CDbl(1 / (m_dsSJ_PrjInf.Tables("SJ_" & strMOName).Columns.Count - 5))
+                            drBalanceRows(0).Item(intCurrCalRowsNum) = 1 / (m_dsSJ_PrjInf.Tables("SJ_" & strMOName).Columns.Count - 5)
                         Next
                     End If
 
