@@ -493,7 +493,7 @@ Partial Public Class frmReceiptWidth
             For i = 1 To intForecastYearCount
                 dblSum = 0
                 For Each dataRowTmp In rowsChild
-                    dblSum = CDbl(dblSum) + CDouble(dataRowTmp("第" & CStr(i) & "年"), 0.0)
+                    dblSum = dblSum + CDouble(dataRowTmp("第" & CStr(i) & "年"), 0.0)
                 Next
                 rowUpLevel("第" & CStr(i) & "年") = dblSum
             Next
