@@ -83,7 +83,7 @@ Public Class frmTMar_ElementsSet
     Private Sub btnAddRoot_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAddRoot.Click
         Dim dr_Element As DataRow
         Dim tn_RootNode As TreeNode
-        Dim guidTheRegionID As Guid
+        Dim guidTheElementID As Guid
 
         ' A taken default name only advances the counter and adds nothing. If "因素1" exists, the
         ' first click moves to 2 and a second click is needed to add "因素2".
@@ -94,14 +94,14 @@ Public Class frmTMar_ElementsSet
             trvElementsList.SelectedNode = tn_RootNode
             m_intRootCnt = m_intRootCnt + 1
             dr_Element = m_dsSJ_Elements.Tables("MAR_Elements").NewRow()
-            guidTheRegionID = Guid.NewGuid()
-            dr_Element("MEUID") = guidTheRegionID
+            guidTheElementID = Guid.NewGuid()
+            dr_Element("MEUID") = guidTheElementID
             dr_Element("MEName") = Trim(tn_RootNode.Text)
             dr_Element("MEDescribe") = ""
             dr_Element("MSECount") = 0
             m_dsSJ_Elements.Tables("MAR_Elements").Rows.Add(dr_Element)
             dr_Element = Nothing
-            tn_RootNode.Tag = guidTheRegionID
+            tn_RootNode.Tag = guidTheElementID
         End If
     End Sub
 
