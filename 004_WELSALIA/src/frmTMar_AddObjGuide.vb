@@ -614,28 +614,28 @@ Public Class frmTMar_AddObjGuide
 #Region "GuideStep4-参照物的设置"
     '单击添加按钮，添加一个自定义参照物
     Private Sub btnAddRef_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAddRef.Click
-        Dim Node1 As TreeNode
-        Dim Node2 As TreeNode
+        Dim nodeNew As TreeNode
+        Dim nodeRefer As TreeNode
 
         m_intReferCnt = m_intReferCnt + 1
         ' Advances even when the name is rejected below, so the next click proposes the following
         ' number.
         m_intCalCnt = m_intCalCnt + 1
 
-        Node1 = New TreeNode("自定义参照物" & m_intCalCnt)
+        nodeNew = New TreeNode("自定义参照物" & m_intCalCnt)
 
         '防止添加重复的名称
-        For Each Node2 In trvUseRefers.Nodes
-            If Trim(Node2.Text).Equals(Node1.Text) Then
+        For Each nodeRefer In trvUseRefers.Nodes
+            If Trim(nodeRefer.Text).Equals(nodeNew.Text) Then
                 ' Undoes the count so it still equals the node count.
                 m_intReferCnt = m_intReferCnt - 1
                 Exit Sub
             End If
         Next
 
-        trvUseRefers.Nodes.Add(Node1)
+        trvUseRefers.Nodes.Add(nodeNew)
         '使其处于编辑状态，可以输入自定义参照物名
-        Node1.BeginEdit()
+        nodeNew.BeginEdit()
     End Sub
 
     '移除选中的参照物,简单的删除节点,因为节点中包含了序号
@@ -1075,7 +1075,7 @@ Public Class frmTMar_AddObjGuide
         Dim objRow As DataRow
         Dim strElements_Buffer As String
         Dim nodeElementNode As TreeNode
-        Dim intTemp As Integer
+        Dim intPosition As Integer
 
         objDataView = New DataView(m_dsSJ_SysTables.Tables("MAR_Species_Elements"))
         objDataView.RowFilter = "MSUID='" & GetGuidString(m_SpeciesGuid) & "'"
@@ -1087,16 +1087,16 @@ Public Class frmTMar_AddObjGuide
         End If
 
         strElements_Buffer = ""
-        intTemp = 1
+        intPosition = 1
         For Each nodeElementNode In trvUseElements.Nodes
             objRow = m_dsSJ_SysTables.Tables("MAR_Species_Elements").NewRow()
             objRow("MSUID") = m_SpeciesGuid
             objRow("MEUID") = nodeElementNode.Tag
-            objRow("MEPosition") = intTemp
+            objRow("MEPosition") = intPosition
             m_dsSJ_SysTables.Tables("MAR_Species_Elements").Rows.Add(objRow)
             strElements_Buffer = strElements_Buffer & Trim(nodeElementNode.Text) & "、"
             objRow = Nothing
-            intTemp = intTemp + 1
+            intPosition = intPosition + 1
         Next
 
         '将因素字符串存入MAR_Species中MSUseEleStr字段
