@@ -71,7 +71,7 @@ Partial Public Class frmReceiptWidth
         ' Only the GUID value is quoted in the filter, giving RSUID='<guid>' AND RTFormulaArea = 1
         ' And RTFormulaUse = 1.
         R.RowFilter = String.Format("{0}='{1}' AND {2} = {3} And {4} = {5}", _
-        "RSUID", m_TBUID.ToString, "RTFormulaArea", 1, "RTFormulaUse", 1)
+        "RSUID", m_TBUID.ToString, "RTFormulaArea", EnumTFormulaArea.FOMULA_AREA_ROW, "RTFormulaUse", EnumTFormulaUse.FORMULA_COMPUTE)
         For Each rV In R
             RTUID = rV.Row("RTUID")
             FDRows = G_ReFormular.Select(String.Format("{0} = '{1}'", "RTUID", RTUID))
