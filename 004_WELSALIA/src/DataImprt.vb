@@ -9,7 +9,7 @@ Module DataImprt
         Dim MyExcel As Excel.Application = Nothing
         Dim MyWb As Workbook = Nothing
         Dim MyWbs As Workbooks = Nothing
-        Dim TBSelect As New frmTableSelect(2, 0, 0)
+        Dim TBSelect As New frmTableSelect(FORM_TBL_SELECT_SINGLE, EVALUATE_MODE_COSTS, 0)
         Dim OFD2 As New OpenFileDialog()
         Dim strFn As String, TBName As String
         Try

@@ -193,7 +193,7 @@ Partial Public Class FrmReceiptData
 
             End If
 
-            frmSelect = New frmTableSelect(2, r, 0)
+            frmSelect = New frmTableSelect(FORM_TBL_SELECT_SINGLE, r, 0)
 
             If frmSelect.ShowDialog() = Windows.Forms.DialogResult.OK Then
 

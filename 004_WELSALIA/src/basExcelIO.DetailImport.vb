@@ -132,7 +132,7 @@ Partial Module basExcelIO
                     Next
 
                     '选择
-                    frmSelectTable = New frmTableSelect(3, alsStr, 0)
+                    frmSelectTable = New frmTableSelect(FORM_TBL_SELECT_FROM_XLSTABLES, alsStr, EVALUATE_MODE_COSTS)
                     If frmSelectTable.ShowDialog() = DialogResult.OK Then       '用户按下OK
                         G_MainForm.Cursor = Cursors.WaitCursor
                         G_MainForm.Invalidate()

@@ -124,7 +124,7 @@ Partial Friend Module basExcelIO
                     End If
                 Next
                 '选择单元对话框
-                frmSelectTable = New frmTableSelect(3, arrRSNames, 1)
+                frmSelectTable = New frmTableSelect(FORM_TBL_SELECT_FROM_XLSTABLES, arrRSNames, EVALUATE_MODE_PROCEEDS)
                 If frmSelectTable.ShowDialog = Windows.Forms.DialogResult.OK Then
                     G_MainForm.Cursor = Cursors.WaitCursor
                     G_MainForm.Invalidate()

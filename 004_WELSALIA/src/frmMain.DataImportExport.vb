@@ -233,11 +233,11 @@ Partial Public Class frmMain
         Dim frmTmp As frmTableSelect
 
         If intEvaMode = 0 Then
-            frmTmp = New frmTableSelect(1, 0, 0)
+            frmTmp = New frmTableSelect(FORM_TBL_SELECT_MUL, EVALUATE_MODE_COSTS, 0)
         ElseIf intEvaMode = 1 Then
-            frmTmp = New frmTableSelect(1, 1, 0)
+            frmTmp = New frmTableSelect(FORM_TBL_SELECT_MUL, EVALUATE_MODE_PROCEEDS, 0)
         ElseIf intEvaMode = 4 Then
-            frmTmp = New frmTableSelect(4, 4, 0)
+            frmTmp = New frmTableSelect(FORM_TBL_SELECT_SHANGBAO, EVALUATE_MODE_SHANGBAO, 0)
         End If
 
         frmTmp.ShowDialog()
