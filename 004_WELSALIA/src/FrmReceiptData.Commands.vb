@@ -235,7 +235,7 @@ Partial Public Class FrmReceiptData
     End Sub
     Private Sub Filter()
         Dim dlgTemp As frmFilter
-        dlgTemp = New frmFilter(m_TBUID, 1)
+        dlgTemp = New frmFilter(m_TBUID, EVALUATE_MODE_PROCEEDS)
 
         Dim result As Integer
         result = dlgTemp.ShowDialog()
@@ -260,7 +260,7 @@ Partial Public Class FrmReceiptData
     Private Sub DataSort()
 
         Dim dlgTemp As frmSort
-        dlgTemp = New frmSort(m_TBUID, 1)
+        dlgTemp = New frmSort(m_TBUID, EVALUATE_MODE_PROCEEDS)
         Dim result As Integer
         result = dlgTemp.ShowDialog()
         If (result = DialogResult.OK) Then

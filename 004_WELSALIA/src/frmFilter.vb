@@ -81,7 +81,7 @@ Private Const OPERATE_NOT_NULL As Integer = 9       '非空
         Me.cmbCondition.SelectedIndex = 0
         Me.FlexFilter.Cols(COL_FILTER_SIGN).ComboList = strValue
 
-        If m_intEvaluateMode = 0 Then
+        If m_intEvaluateMode = EVALUATE_MODE_COSTS Then
             '-----筛选的字段是从配置表中获取的，只有在填报过程中才有必要
             Dim drTmp As DataRowView
             Dim tmp As DataView
@@ -94,7 +94,7 @@ Private Const OPERATE_NOT_NULL As Integer = 9       '非空
                 Me.cmbCol.Items.Add(RTrim(CString(drTmp("FDName"), "")))
                 strValue &= RTrim(CString(drTmp("FDName"), "")) & "|"
             Next
-        ElseIf m_intEvaluateMode = 1 Then
+        ElseIf m_intEvaluateMode = EVALUATE_MODE_PROCEEDS Then
             Dim intLoop As Integer
             Dim intCount As Integer
             Dim strTmp As String
