@@ -635,11 +635,11 @@ Module basCommon
     ''' 写出调试信息到文件
     ''' </summary>
     ''' <param name="strMsg">调试文字信息</param>
-    ''' <param name="intMenthod">调试级别</param>
+    ''' <param name="enumKind">调试级别</param>
     ''' <returns>0:没有异常。
     ''' -1:使用过程中出现异常。</returns>
     ''' <remarks></remarks>
-    Public Function WriteDebugInformation(ByVal strMsg As String, ByVal intMenthod As enumDebugInfo) As Integer
+    Public Function WriteDebugInformation(ByVal strMsg As String, ByVal enumKind As enumDebugInfo) As Integer
         Dim strFileName As String
         Dim strDate As String = (Format(Date.Today, "yyyy-MM-dd"))
         Dim sw As IO.StreamWriter
@@ -647,7 +647,7 @@ Module basCommon
         Dim intReturn As Integer
 
         Try
-            Select Case intMenthod
+            Select Case enumKind
                 Case enumDebugInfo.DebugError
                     strFileName = DEBUG_PATH & strDate & STR_DEBUG_ERROR & DEBUG_NAME
                 Case enumDebugInfo.DebugInformation
