@@ -294,7 +294,7 @@ Module basDataTransform
             G_MainForm.lblStatus2.Refresh()
 
 
-            G_MainForm.m_ProgressBarRaiser = 1
+            G_MainForm.m_ProgressBarRaiser = PGBRAISER_SAVE
             If basDBInOut.SavePrj(strNewFileName, dsNewData, Nothing) Then Throw New Exception()
             dsNewData.AcceptChanges()
 

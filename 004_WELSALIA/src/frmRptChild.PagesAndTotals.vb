@@ -655,7 +655,7 @@ Partial Public Class frmRptChild
 
     Private Sub c1rMainReport_EndReport(ByVal sender As Object, ByVal e As System.EventArgs) Handles c1rMainReport.EndReport
         m_blnPPVISRendering = False
-        G_MainForm.m_ProgressBarRaiser = 0
+        G_MainForm.m_ProgressBarRaiser = PGBRAISER_NONE
     End Sub
 
     Private Sub c1rMainReport_StartReport(ByVal sender As Object, ByVal e As System.EventArgs) Handles c1rMainReport.StartReport
@@ -665,7 +665,7 @@ Partial Public Class frmRptChild
         Dim iCurTblBeginPage As Integer
 
         m_blnPPVISRendering = True
-        G_MainForm.m_ProgressBarRaiser = 11
+        G_MainForm.m_ProgressBarRaiser = PGBRAISER_RENDERINGPAGES
         ' During background printing, the status label update below is skipped.
         If m_blnPrintTask = True Then           '标志后台打印,避免报表渲染事件中的主控件访问   ***20080313
             Exit Sub

@@ -512,7 +512,7 @@ Partial Public Class frmRptChild
     Private Sub frmRptChild_Deactivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Deactivate
         ' When the window loses focus, the shared progress counter and status text on the main
         ' form are reset.
-        G_MainForm.m_ProgressBarRaiser = 0
+        G_MainForm.m_ProgressBarRaiser = PGBRAISER_NONE
         G_MainForm.lblStatus2.ResetText()
     End Sub
     '—————————————————————————————————————————————————————-

@@ -673,7 +673,7 @@ Public Class frmUnionPrj
                         End If
 
                         G_MainForm.lblStatus2.Text = "开始对老系统项目文件进行转换，请稍候..." : G_MainForm.lblStatus2.Refresh()
-                        G_MainForm.m_ProgressBarRaiser = 5
+                        G_MainForm.m_ProgressBarRaiser = PGBRAISER_TRANSFORMTONEWPRJ
                         Me.Cursor = Cursors.WaitCursor : G_MainForm.Cursor = Cursors.WaitCursor
                         '
                         objTmpPrjInf = CType(m_cllPrjInf.Item(objPrjKey), StructProjectInfo)
@@ -727,7 +727,7 @@ Public Class frmUnionPrj
                             IO.File.Move(strTmpPath, strBakPath)
                         End If
 
-                        G_MainForm.m_ProgressBarRaiser = 0
+                        G_MainForm.m_ProgressBarRaiser = PGBRAISER_NONE
                         Me.Cursor = Cursors.Default
                     Else
                         strErrInf = ""
@@ -740,7 +740,7 @@ Public Class frmUnionPrj
                     strTargetPrjName = ""
                     MsgBox(USER_INFO_TRANERROR & ex.Message & strErrInf, , MSG_TEXTTITLE_TRAN)
                 Finally
-                    G_MainForm.m_ProgressBarRaiser = 0
+                    G_MainForm.m_ProgressBarRaiser = PGBRAISER_NONE
                     Me.Cursor = Cursors.Default
                     G_MainForm.Cursor = Cursors.Default
                 End Try
@@ -849,7 +849,7 @@ Public Class frmUnionPrj
 
             Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
             G_MainForm.Cursor = System.Windows.Forms.Cursors.WaitCursor
-            G_MainForm.m_ProgressBarRaiser = 7
+            G_MainForm.m_ProgressBarRaiser = PGBRAISER_PRJMERGE
             Me.Invalidate()
             Me.Update()
 
