@@ -631,7 +631,7 @@ Module basCalculate
         Next
 
         '3.计算主表的合计行和合计列
-        If strAftOldPrjTransFlag <> "Need to ReCalcLastRowTotal" Then
+        If strAftOldPrjTransFlag <> FLAG_OLD_PROJECT Then
             ' Only the first level-0 table with an upper-level UID is calculated, then only the
             ' first one without.
             dvTableInf.RowFilter = "TBUIDUpLevel<>'' And TBLevel=0"

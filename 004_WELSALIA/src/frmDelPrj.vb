@@ -745,7 +745,7 @@ CheckValid_Exit:
                             '更新相关信息
 
                             '处理备份数据库 临时处理
-                            m_strPrjTransfedFlag = "Need to ReCalcLastRowTotal"
+                            m_strPrjTransfedFlag = FLAG_OLD_PROJECT
                             FetchSelPrjName_ForOpen = strFileNamePath
 
                             '删除数据库
@@ -787,7 +787,7 @@ CheckValid_Exit:
                 objCurPrjInf = CType(m_cllPrjInf.Item(strFileName), StructProjectInfo)
                 strFileNamePath = objCurPrjInf.strPrjFileName
                 If ChkDueBackUpFile(strFileNamePath) Then
-                    m_strPrjTransfedFlag = "Need to ReCalcLastRowTotal"
+                    m_strPrjTransfedFlag = FLAG_OLD_PROJECT
                 End If
         End Select
 

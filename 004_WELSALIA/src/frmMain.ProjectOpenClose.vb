@@ -97,11 +97,11 @@ Partial Public Class frmMain
                     Else
                         ' Exact, case-sensitive match with the caller's marker string; any other
                         ' value skips the recalculation.
-                        If strTransfedOldPrjFlag = "Need to ReCalcLastRowTotal" Then '如果是转换过来的老版本项目，需要重新计算汇总表末行和汇兑损益表中的数据
+                        If strTransfedOldPrjFlag = FLAG_OLD_PROJECT Then '如果是转换过来的老版本项目，需要重新计算汇总表末行和汇兑损益表中的数据
 
                             m_ProgressBarRaiser = PGBRAISER_CALCALL
                             G_DataSet.AcceptChanges()
-                            CaculateAllTable(CACULATE_MENTHOD_HB, "Need to ReCalcLastRowTotal")
+                            CaculateAllTable(CACULATE_MENTHOD_HB, FLAG_OLD_PROJECT)
                             ' The recalculated totals are written back at once; a failed save
                             ' throws into the Catch and the project is not opened.
                             If SavePrj(strOpenedProjectName, G_DataSet, Nothing) <> 0 Then

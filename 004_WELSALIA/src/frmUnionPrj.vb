@@ -710,7 +710,7 @@ Public Class frmUnionPrj
                         Else
                             ' Both a conversion and a True result from ChkDueBackUpFile set this
                             ' flag, which the caller reads through GetTransfedOldPrjFlag.
-                            m_strPrjTransfedFlag = "Need to ReCalcLastRowTotal"
+                            m_strPrjTransfedFlag = FLAG_OLD_PROJECT
                             '1.将原老版数据库文件移动到BackupDB目录中，并覆盖相同名称的数据库
                             FetchSelPrjName_ForOpen = strTargetPrjName
                             '
@@ -747,7 +747,7 @@ Public Class frmUnionPrj
             Case 2
                 objTmpPrjInf = CType(m_cllPrjInf.Item(objPrjKey), StructProjectInfo)
                 strTargetPrjName = objTmpPrjInf.strPrjFileName
-                If ChkDueBackUpFile(strTargetPrjName) = True Then m_strPrjTransfedFlag = "Need to ReCalcLastRowTotal"
+                If ChkDueBackUpFile(strTargetPrjName) = True Then m_strPrjTransfedFlag = FLAG_OLD_PROJECT
         End Select
 
 
