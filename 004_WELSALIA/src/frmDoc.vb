@@ -333,7 +333,7 @@ Public Class frmDoc
                 SetBtnVisible(BTN_INPUT, True)
                 SetBtnVisible(BTN_BACKUP, True)
 
-                ReNameMenuBtn("新建", 1)
+                ReNameMenuBtn("新建", BTN_ADD)
 
                 strTableName = "TEM_TemManager"
                 m_AttitWidth = Me.Width
@@ -383,7 +383,7 @@ Public Class frmDoc
                 SetBtnVisible(BTN_INPUT, False)
                 SetBtnVisible(BTN_BACKUP, False)
 
-                ReNameMenuBtn("添加", 1)
+                ReNameMenuBtn("添加", BTN_ADD)
 
                 strTableName = "VAR_VarManager"
                 m_AttitWidth = Me.Width
