@@ -2029,12 +2029,12 @@ Public Class frmModel
     End Function
 
     '根据文件名获取字段名
-    Private Function GetFiledName(ByVal strFileName As String) As String
+    Private Function GetFiledName(ByVal strFieldCode As String) As String
         ' Removes the first 12 characters and the last 16 characters of the field
         ' code; a 30-character code leaves the 2 characters between. A code shorter than 28
         ' characters makes Substring throw, and the catch in WriteDataToDocument then ends the
         ' whole pass.
-        GetFiledName = strFileName.Substring(12)
+        GetFiledName = strFieldCode.Substring(12)
         GetFiledName = GetFiledName.Substring(0, GetFiledName.Length - 16)
     End Function
 
