@@ -60,8 +60,8 @@ Partial Public Class FrmExceltoAccess
             ' One grid row per field plus the fixed header row. For example, 12 fields give 13
             ' rows.
             Call basFlexGird.Initialize(C1FlexGrid1, (m_dtTemp.Columns.Count + 1), 2, 0, 0, 0, 0)
-            Call SetColData(C1FlexGrid1, FLEX_ACCESS_COL, String.Format(FLEX_COL0_CPTN, m_strSelectedTbl), CType(Width / 2 + 50, Int32), 8, "", "", False, False, False)
-            Call SetColData(C1FlexGrid1, FLEX_EXCEL_COL, FLEX_COL1_CPTN, CType(Width / 2 - 40, Int32), 3, "", "", False, False, False)
+            Call SetColData(C1FlexGrid1, FLEX_ACCESS_COL, String.Format(FLEX_COL0_CPTN, m_strSelectedTbl), CType(Width / 2 + 50, Int32), CELL_TEXTSTRING, "", "", False, False, False)
+            Call SetColData(C1FlexGrid1, FLEX_EXCEL_COL, FLEX_COL1_CPTN, CType(Width / 2 - 40, Int32), CELL_COMBO, "", "", False, False, False)
 			C1FlexGrid1.Rows.Fixed = 1 '设置
 			C1FlexGrid1.Cols.Fixed = 1
 			C1FlexGrid1.Rows(0).TextAlign = TextAlignEnum.CenterCenter

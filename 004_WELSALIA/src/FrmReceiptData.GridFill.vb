@@ -395,10 +395,10 @@ Partial Public Class FrmReceiptData
             vstyHeader = cfgTableData.Styles.Add("FirstRow")
             vstyHeader.TextAlign = TextAlignEnum.CenterCenter
 
-            SetColData(cfgTableData, 0, FLEX_HEAD_NO, 30, 2, "", "", False, True, True)
+            SetColData(cfgTableData, 0, FLEX_HEAD_NO, 30, CELL_NUMBER, "", "", False, True, True)
             ' Column 1 has zero width and carries the row GUID used to locate the data row.
-            SetColData(cfgTableData, 1, "RWUID", 0, 9, "", "", False, False, False)
-            SetColData(cfgTableData, 2, "项目", 150, 8, "", "", False, False, False)
+            SetColData(cfgTableData, 1, "RWUID", 0, CELL_OBJECT, "", "", False, False, False)
+            SetColData(cfgTableData, 2, "项目", 150, CELL_TEXTSTRING, "", "", False, False, False)
 
             cfgTableData.Rows(0).Style = vstyHeader
             cfgTableData.Cols(0).Style = vstyHeader
@@ -421,7 +421,7 @@ Partial Public Class FrmReceiptData
                 cfgTableData.AllowMerging = AllowMergingEnum.Free
                 '数据部分(直接变现价值不能输入)
                 For lngInCnt = 3 To lngCols - 2
-                    SetColData(cfgTableData, lngInCnt, G_DataSet.Tables(m_RecTBName).Columns(lngInCnt).ColumnName, 150, 5, "", "", False, False, False)
+                    SetColData(cfgTableData, lngInCnt, G_DataSet.Tables(m_RecTBName).Columns(lngInCnt).ColumnName, 150, CELL_DOUBLE, "", "", False, False, False)
                     '??第4个所得税等可以输入
                     '?基础数据的固定蓝色部分固定宽度,无法更改
                     If G_DataSet.Tables(m_RecTBName).Columns(lngInCnt).ColumnName = "期末残余价值" Then
@@ -431,12 +431,12 @@ Partial Public Class FrmReceiptData
                 Next
 
                 ''设定自增量不显示
-                SetColData(cfgTableData, lngCols - 1, G_DataSet.Tables(m_RecTBName).Columns(lngCols - 1).ColumnName, 0, 9, "", "", False, False, False)
+                SetColData(cfgTableData, lngCols - 1, G_DataSet.Tables(m_RecTBName).Columns(lngCols - 1).ColumnName, 0, CELL_OBJECT, "", "", False, False, False)
                 cfgTableData.Cols(lngCols - 1).Visible = False
             Else
                 '数据部分
                 For lngInCnt = 3 To lngCols - 1
-                    SetColData(cfgTableData, lngInCnt, G_DataSet.Tables(m_RecTBName).Columns(lngInCnt).ColumnName, 150, 5, "", "", False, False, False)
+                    SetColData(cfgTableData, lngInCnt, G_DataSet.Tables(m_RecTBName).Columns(lngInCnt).ColumnName, 150, CELL_DOUBLE, "", "", False, False, False)
                     Select Case m_intTblType
                         '附表一数据显示
                         Case 1
@@ -456,9 +456,9 @@ Partial Public Class FrmReceiptData
                 ' The total grid gets no fixed header row but the same column layout, so its
                 ' columns line up under the data grid.
                 Initialize(cfgDataTotal, 1, lngCols, 0, 1, 0, 0)
-                SetColData(cfgDataTotal, 0, "", 30, 2, "", "", False, True, True)
-                SetColData(cfgDataTotal, 1, "", 0, 9, "", "", False, False, False)
-                SetColData(cfgDataTotal, 2, "", 150, 8, "", "", False, False, False)
+                SetColData(cfgDataTotal, 0, "", 30, CELL_NUMBER, "", "", False, True, True)
+                SetColData(cfgDataTotal, 1, "", 0, CELL_OBJECT, "", "", False, False, False)
+                SetColData(cfgDataTotal, 2, "", 150, CELL_TEXTSTRING, "", "", False, False, False)
 
                 cfgDataTotal.Cols(0).Style = vstyHeader
                 '冻结列
@@ -467,7 +467,7 @@ Partial Public Class FrmReceiptData
                 cfgDataTotal.Cols(2).AllowEditing = False
 
                 For lngInCnt = 3 To lngCols - 1
-                    SetColData(cfgDataTotal, lngInCnt, "", 150, 2, "", "", False, False, False)
+                    SetColData(cfgDataTotal, lngInCnt, "", 150, CELL_NUMBER, "", "", False, False, False)
                     cfgDataTotal.Cols(lngInCnt).Style.Format = "0.00"
                 Next
             End If

@@ -51,10 +51,10 @@ Public Class FrmRenewAutoBackPrj
             End If
             'C1FGAutoBkPrjInfo
             basFlexGird.Initialize(C1FGAutoBkPrjInfo, dvAutoBack.Count + 1, 4, 1, 0, 0, 0)
-            basFlexGird.SetColData(C1FGAutoBkPrjInfo, 0, FG_COL0_GUID, 0.1, 9, "", "", False, False, False)
-            basFlexGird.SetColData(C1FGAutoBkPrjInfo, 1, FG_COL1_INDEX, 30, 2, "", "", False, True, False)
-            basFlexGird.SetColData(C1FGAutoBkPrjInfo, 2, FG_COL2_TIME, 100, 8, "", "", False, False, False)
-            basFlexGird.SetColData(C1FGAutoBkPrjInfo, 3, FG_COL3_DESCRIP, 80, 8, "", "", False, False, False)
+            basFlexGird.SetColData(C1FGAutoBkPrjInfo, 0, FG_COL0_GUID, 0.1, CELL_OBJECT, "", "", False, False, False)
+            basFlexGird.SetColData(C1FGAutoBkPrjInfo, 1, FG_COL1_INDEX, 30, CELL_NUMBER, "", "", False, True, False)
+            basFlexGird.SetColData(C1FGAutoBkPrjInfo, 2, FG_COL2_TIME, 100, CELL_TEXTSTRING, "", "", False, False, False)
+            basFlexGird.SetColData(C1FGAutoBkPrjInfo, 3, FG_COL3_DESCRIP, 80, CELL_TEXTSTRING, "", "", False, False, False)
 
 
             ' Leaves only the header row; DisplayRecord resizes the grid for the selected project.
