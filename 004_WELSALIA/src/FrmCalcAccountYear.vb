@@ -4,7 +4,7 @@ Public Class FrmCalcAccountYear
     Private m_TBUID As Guid
 
 #Region "Form 生成代码"
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub FrmCalcAccountYear_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim iTmp As Integer
         For iTmp = 1 To 7
             C1CalcZL.Rows(iTmp).Item(0) = iTmp

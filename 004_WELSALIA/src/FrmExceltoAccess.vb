@@ -47,7 +47,7 @@ Partial Public Class FrmExceltoAccess
 		m_arrColName_XLS = New ArrayList
 	End Sub
 
-	Private Sub Form1_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
+	Private Sub FrmExceltoAccess_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
 		Try
 			' A table missing from G_DataSet is sent to the catch, which disables the import
 			' button.

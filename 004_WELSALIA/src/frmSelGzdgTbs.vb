@@ -79,7 +79,7 @@ Public Class frmSelGzdgTbs
     End Property
 
 
-    Private Sub frmSelDeclareTbs_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
+    Private Sub frmSelGzdgTbs_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
     End Sub
 
     ''' <summary>

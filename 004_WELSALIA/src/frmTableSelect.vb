@@ -61,7 +61,7 @@ Partial Public Class frmTableSelect
     ''' <summary>
     ''' 窗体载入时动态设置CheckBox列的宽度
     ''' </summary>
-    Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmTableSelect_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         m_bClose = True
         ' Keeps only the fixed header row. Each mode rebuilds the body from scratch.
         C1FlexTable.Rows.Count = 1

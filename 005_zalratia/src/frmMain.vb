@@ -60,7 +60,7 @@ Public Class frmMain
     Private p_strErrorMessage As String
     Private p_strDatabaseName As String
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim dsTmp As DataSet = New DataSet
 
 
