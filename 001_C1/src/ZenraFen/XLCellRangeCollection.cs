@@ -253,9 +253,8 @@ namespace C1.ZenraFen
         {
             get
             {
-                // A range that spans only one row or one column counts as empty, not only a 1x1
-                // range.
-                return (RowCount <= 1 || ColumnCount <= 1);
+                // Only a 1x1 range is empty; one that spans several rows or columns is not.
+                return (RowCount <= 1 && ColumnCount <= 1);
             }
         }
 

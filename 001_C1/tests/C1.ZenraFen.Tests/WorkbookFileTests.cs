@@ -71,6 +71,23 @@ namespace C1.ZenraFen.Tests
 		}
 
 		[Fact]
+		public void HorizontalMergeIsNotEmptyAndSurvivesSaveAndLoad()
+		{
+			string file = Path.Combine(_dir, "merge.xls");
+			C1XLBook book = new C1XLBook();
+			book.Sheets[0][0, 0].Value = "title";
+			book.Sheets[0].MergedCells.Add(0, 0, 1, 3);
+			book.Save(file);
+
+			C1XLBook back = new C1XLBook();
+			back.Load(file);
+			XLCellRange rng = back.Sheets[0].MergedCells[0];
+			Assert.Equal(new[] { 0, 0, 0, 2 }, new[] { rng.RowFrom, rng.RowTo, rng.ColumnFrom, rng.ColumnTo });
+			Assert.False(rng.IsEmpty);
+			Assert.True(new XLCellRange().IsEmpty);
+		}
+
+		[Fact]
 		public void LoadRejectsFilesThatAreNotExcelWorkbooks()
 		{
 			// not a compound file at all
