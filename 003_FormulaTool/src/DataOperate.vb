@@ -146,12 +146,12 @@ Module DataOperate
             .Rows.Fixed = iFixRow
 
             '设置抬头高度
-            If dHeadColHeight <> 0 And iFixCol <> 0 Then
+            If dHeadColHeight <> 0 And iFixRow <> 0 Then
                 .Rows(0).Height = dHeadColHeight
             End If
 
             '设置抬头宽度
-            If dHeadColHeight <> 0 And iFixRow <> 0 Then
+            If lHeadRowWidth <> 0 And iFixCol <> 0 Then
                 .Cols(0).Width = lHeadRowWidth
             End If
 

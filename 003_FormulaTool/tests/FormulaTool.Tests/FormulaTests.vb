@@ -152,6 +152,17 @@ Public Class FormulaTests
     End Sub
 
     <Fact>
+    Public Sub Initialize_SetsHeaderHeightAndWidthOnlyWhenGiven()
+        Dim g As New C1.Win.C1FlexGrid.C1FlexGrid
+        DataOperate.Initialize(g, 10, 3, 1, 1, 30)
+        Assert.Equal(g.Cols.DefaultSize, g.Cols(0).Width)
+        DataOperate.Initialize(g, 10, 3, 0, 1, 0, 50)
+        Assert.Equal(50, g.Cols(0).Width)
+        DataOperate.Initialize(g, 10, 3, 1, 0, 40)
+        Assert.Equal(40, g.Rows(0).Height)
+    End Sub
+
+    <Fact>
     Public Sub Insert_PutsTheNewEntryAboveAndRenumbers()
         Dim f = StartWithOutline()
         Command(f, "cmdInsert_Click", 2)
