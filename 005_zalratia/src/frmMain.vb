@@ -484,7 +484,7 @@ Public Class frmMain
                     rowFind.Item(iGridCol - 1) = CString(aryFields(iGridCol - 1), "")
                 ElseIf m_grdtbl.Columns(iGridCol - 1).DataType.Name = iNT Then
                     Me.C1FlexGrid1.Rows(Me.C1FlexGrid1.Row).Item(iGridCol) = CInteger(aryFields(iGridCol - 1), 0)
-                    rowFind.Item(iGridCol - 1) = CString(aryFields(iGridCol - 1), "")
+                    rowFind.Item(iGridCol - 1) = CInteger(aryFields(iGridCol - 1), 0)
                 ElseIf m_grdtbl.Columns(iGridCol - 1).DataType Is GetType(Double) Then
                     Me.C1FlexGrid1.Rows(Me.C1FlexGrid1.Row).Item(iGridCol) = Val(aryFields(iGridCol - 1))
                     rowFind.Item(iGridCol - 1) = Val(aryFields(iGridCol - 1))

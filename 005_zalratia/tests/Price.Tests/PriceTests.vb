@@ -133,6 +133,26 @@ Public Class PriceTests
     End Sub
 
     <Fact>
+    Public Sub Edit_WithABlankIntegerField_StoresZeroInTheGridAndTheRecord()
+        ' A database whose 入库时间 is an integer column.
+        Dim ds As New DataSet
+        AddBasicTables(ds)
+        ds.Tables(0).Columns(strData).MaxLength = -1
+        ds.Tables(0).Columns(strData).DataType = GetType(Integer)
+        Assert.Equal(RET_SUCCESS, New clsAccessDB(strDeviceInfoDB).CreateTable(ds))
+        Dim f = Start()
+        FillRecord("01", "0101", "水泵", "X-1", "", "10", "", "", "", "", "", "", "", "2019")
+        Press(f, "添加")
+        FillRecord(Nothing, Nothing, "风机", Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, "")
+        Press(f, "编辑")
+        Assert.Equal(0, f.C1FlexGrid1(1, 14))
+        Press(f, "保存")
+        f.Close()
+        Dim g = Start().C1FlexGrid1
+        Assert.Equal({"风机", "0"}, {CStr(g(1, 3)), CStr(g(1, 14))})
+    End Sub
+
+    <Fact>
     Public Sub Delete_RemovesTheSelectedRowsAndRenumbers()
         Dim f = Start()
         AddRecord(f, "甲", "1")
