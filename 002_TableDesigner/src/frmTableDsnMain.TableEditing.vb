@@ -130,6 +130,7 @@ Partial Public Class frmTableDsnMain
     Private Sub EditTBData(ByVal bInsert As Boolean)
         Dim dlgTbInfo As frmTBInfo = New frmTBInfo
         Dim strOldTBUID As String
+        Dim bShifted As Boolean
 
         Try
             strOldTBUID = CString(c1fgTblView.GetData(c1fgTblView.Row, 1), "")
@@ -149,6 +150,7 @@ Partial Public Class frmTableDsnMain
                     ' the current row's slot, and the current row and the siblings after it move
                     ' down one.
                     Call RowsLeverPositionChange(c1fgTblView.Row, True)
+                    bShifted = True
                     dlgTbInfo.SetPosition = GetLeverPosition(c1fgTblView.Rows(c1fgTblView.Row).Node.Level, dlgTbInfo.UpGradeTBUID, c1fgTblView.Row)
                 Else
                     dlgTbInfo.SelTBUID = strOldTBUID
@@ -171,6 +173,11 @@ Partial Public Class frmTableDsnMain
         Catch exp As Exception
             MsgBox(exp.Message, MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation, exp.Source)
         Finally
+            ' An insert that ends without OK (Cancel or an exception) added no table, so the
+            ' siblings shifted for it move back.
+            If bShifted And dlgTbInfo.DialogResult <> Windows.Forms.DialogResult.OK Then
+                Call RowsLeverPositionChange(c1fgTblView.Row, False)
+            End If
             ' Disposed in Finally, so the dialog is released on success, on exception and on Exit
             ' Sub.
             dlgTbInfo.Dispose()

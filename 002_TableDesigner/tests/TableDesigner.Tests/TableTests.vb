@@ -49,6 +49,19 @@ Public Class TableTests
     End Sub
 
     <Fact>
+    Public Sub CancelledInsertLeavesTheSiblingPositions()
+        d.NewTemplate("T1")
+        d.InsertTable(3, "A")
+        d.InsertTable(4, "B")
+        d.SelectTable(3)
+        d.Answer(Of frmTBInfo)(Sub(f) f.btnCancel.PerformClick())
+        d.Run("cmdNewTbl_Click")
+
+        Assert.Equal({"表1", "表2", "A", "B"}, d.TableNames())
+        Assert.Equal({0, 1}, {"A", "B"}.Select(Function(n) CInt(d.Table(n)("TBLevelPosition"))))
+    End Sub
+
+    <Fact>
     Public Sub DeleteTableTakesItsSubtree()
         d.NewTemplate("T1")
         d.InsertTable(3, "A")
