@@ -77,6 +77,17 @@ Public Class TableTests
     End Sub
 
     <Fact>
+    Public Sub EnteringARowOfAnUnknownTableClearsTheStatusName()
+        d.NewTemplate("T1")
+        d.InsertTable(3, "A")
+        d.SelectTable(3)
+        d.Main.c1fgTblView(3, 1) = Guid.NewGuid().ToString()
+        d.Run("c1fgTblView_EnterCell", d.Main.c1fgTblView, EventArgs.Empty)
+
+        Assert.Equal("", d.Main.StatusBarPanelTBName.Text)
+    End Sub
+
+    <Fact>
     Public Sub InGridEditsRenameAndRetypeATable()
         d.NewTemplate("T1")
         d.InsertTable(3, "A")
