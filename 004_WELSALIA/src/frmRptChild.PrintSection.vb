@@ -42,16 +42,21 @@ Partial Public Class frmRptChild
 							' for this row in RWAfterPoint.
 							If CInteger(lFld.Tag, 0) = 1 Then lFld.Format = lStrValueFormat
 							' Special row type 7 merges the row. The third field is widened to
-							' cover the other fields, so with 6 fields it becomes 4 widths wide.
-							' Every field after it is blanked and drawn without a border.
+							' cover the other fields, so with 6 fields it becomes 4 widths of the
+							' second field wide. Every field after it is blanked and drawn without a
+							' border. The fields are shared by all rows, so other rows get the one
+							' width and the borders back.
 							If lRowInf("RWSpecialRow") = 7 Then
 								If icount = 3 Then
-									lFld.Width = lFld.Width * (c1rMainReport.Sections.Detail.Fields.Count - 2)
+									lFld.Width = c1rMainReport.Sections.Detail.Fields(1).Width * (c1rMainReport.Sections.Detail.Fields.Count - 2)
 								ElseIf icount > 3 Then
 									lFld.BorderStyle = C1.Win.C1Report.BorderStyleEnum.Transparent
 									lFld.Format = ""
 									lFld.Value = ""
 								End If
+							ElseIf icount >= 3 Then
+								lFld.Width = c1rMainReport.Sections.Detail.Fields(1).Width
+								lFld.BorderStyle = C1.Win.C1Report.BorderStyleEnum.Solid
 							End If
 						Next
 					End If

@@ -224,6 +224,27 @@ Public Class PreviewTests
     End Sub
 
     <Fact>
+    Public Sub MergedRowsPrintOneWideCellAndTheRowsAfterThemKeepTheirCells()
+        ' 收入 and 成本 of 收益录入表 are merged rows (special row type 7), 利润 is not.
+        Dim rs As Object = G_DataSet.Tables("Receipts_Inf").Select("RSName='收益录入表'")(0)("RSUID")
+        Dim rowInf As DataRow() = G_DataSet.Tables("Receipts_RowInf").Select("RSUID='" & rs.ToString() & "'", "RWNo")
+        rowInf(0)("RWSpecialRow") = 7
+        rowInf(1)("RWSpecialRow") = 7
+        Dim frm As frmRptChild = Preview(OpenReportCentre(3), "收益录入表")
+        Dim fields As Fields = frm.c1rMainReport.Sections.Detail.Fields
+        Dim printed As New List(Of String)
+        AddHandler frm.c1rMainReport.PrintSection, Sub(s, e)
+                                                       If e.Section = SectionTypeEnum.Detail Then printed.Add(fields(1).Value & ":" & Math.Round(fields(2).Width / fields(1).Width) & ":" & fields(3).BorderStyle.ToString())
+                                                   End Sub
+        RenderPages(frm.c1rMainReport)
+
+        ' The merged cell spans the third field and the ones after it, however often the report was
+        ' printed before; the other rows keep one width and their borders. (收入's child rows print as 收入.)
+        Dim n As Integer = fields.Count - 2
+        Assert.Equal({"收入:" & n & ":Transparent", "成本:" & n & ":Transparent", "利润:1:Solid"}, printed.Where(Function(p) Not p.StartsWith("新增子项目")).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub SubtotalAndTotalOfACostTableAreTheSumsOfItsRows()
         For Each v As Double In {100, 250.5}
             Dim dr As DataRow = G_DataSet.Tables("表3").NewRow()
