@@ -83,12 +83,15 @@ Partial Public Class FrmReceiptData
                         iPidy = CInteger(brAssets.Item("FDDisplayNo"), 0) + 1
                     Case 1025
                         STRPjboutpz = Trim(CString(brAssets.Item("FDName"), "")) '调整后账面原值
+                        INTPjslo = CInteger(brAssets.Item("FDDisplayNo"), 0) + 1
                     Case 1026
                         STRPjbmzz = Trim(CString(brAssets.Item("FDName"), "")) '调整后账面净值
+                        INTPjbmhy = CInteger(brAssets.Item("FDDisplayNo"), 0) + 1
                     Case 2049
                         STRPjbmhy = Trim(CString(brAssets.Item("FDName"), "")) '评估原值
                     Case 2050
                         STRPjbout = Trim(CString(brAssets.Item("FDName"), "")) '评估净值
+                        k = CInteger(brAssets.Item("FDDisplayNo"), 0) + 1
                     Case 4097
                         iPgep = CInteger(brAssets.Item("FDDisplayNo"), 0) + 1
                 End Select
