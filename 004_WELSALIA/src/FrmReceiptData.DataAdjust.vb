@@ -425,14 +425,22 @@ Partial Public Class FrmReceiptData
 
                                     ' When both schedules use the split layout, the original-value
                                     ' columns are set to 0. Both net columns take the source book
-                                    ' net value as it is.
+                                    ' net value, negated for command 8 as in the other branches.
                                     drRow(STRPjbzzpz) = 0
                                     drRow(STRPjsBjYzAsserts) = 0
                                     drRow(STRPjsBjJz) = 0
-                                    drRow(STRPjsANyz) = drCur.Item(STRPjsBjYz)
+                                    If intAdjust = 8 Then
+                                        drRow(STRPjsANyz) = -drCur.Item(STRPjsBjYz)
+                                    Else
+                                        drRow(STRPjsANyz) = drCur.Item(STRPjsBjYz)
+                                    End If
                                     drRow(STRPjsANyzAsserts) = 0
 
-                                    drRow(STRPjsANpz) = drCur.Item(STRPjsBjYz)
+                                    If intAdjust = 8 Then
+                                        drRow(STRPjsANpz) = -drCur.Item(STRPjsBjYz)
+                                    Else
+                                        drRow(STRPjsANpz) = drCur.Item(STRPjsBjYz)
+                                    End If
 
                                     If STRPjsGrep <> "" Then
                                         drRow(STRPjsGrep) = GetAdjustStr(m_TBUID.ToString, DB_ADJUST_IN)
@@ -519,8 +527,8 @@ Partial Public Class FrmReceiptData
                                     drRow(STRPjbzzpz) = 0
                                     drRow(STRPjsBjYzAsserts) = 0
                                     drRow(STRPjsBjJz) = 0
-                                    ' The adjusted net value is negated only for command 8. The
-                                    ' appraised net value below is always copied as it is.
+                                    ' The adjusted and the appraised net value are negated for
+                                    ' command 8.
                                     If intAdjust = 8 Then
                                         drRow(STRPjsANyz) = -drCur.Item(STRPJsvalue)
                                     ElseIf intAdjust = 4 Then
@@ -528,7 +536,11 @@ Partial Public Class FrmReceiptData
                                     End If
                                     drRow(STRPjsANyzAsserts) = 0
 
-                                    drRow(STRPjsANpz) = drCur.Item(STRPJsvalue)
+                                    If intAdjust = 8 Then
+                                        drRow(STRPjsANpz) = -drCur.Item(STRPJsvalue)
+                                    ElseIf intAdjust = 4 Then
+                                        drRow(STRPjsANpz) = drCur.Item(STRPJsvalue)
+                                    End If
 
                                     If STRPjsGrep <> "" Then
                                         drRow(STRPjsGrep) = GetAdjustStr(m_TBUID.ToString, DB_ADJUST_IN)
