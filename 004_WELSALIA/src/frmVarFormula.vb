@@ -171,6 +171,7 @@ Public Class frmVarFormula
     Private Sub cmdAddFD_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAddFD.Click
         ' The reference is built as [table!columnrow], e.g. "[T!AB3]". m_strFD is indexed by
         ' cmbFD.SelectedIndex, so both lists must stay in the same order.
+        If Me.cmbFD.SelectedIndex < 0 Then Exit Sub
         AddToFormula("[" & Me.cmbTB.Text & "!" & GetFormulaShowFD(m_strFD(Me.cmbFD.SelectedIndex)) & RTrim(Me.txtRow.Text) & "]")
     End Sub
 

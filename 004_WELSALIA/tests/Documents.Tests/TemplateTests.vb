@@ -124,6 +124,30 @@ Public Class TemplateTests
         Assert.Empty(ReadTable("VAR_VarManager", Path.Combine(DataDir, "SysCommon.dat")).Select("VARName='ZCZJ'"))
     End Sub
     <Fact>
+    Public Sub AddingAFieldOfATableWithoutFieldsAddsNothing()
+        Dim f As frmModel = OpenModel()
+        CallPrivate(f, "frmDoc_Button_Click", BTN_VARIABLE)
+        ' A table of the template that has no fields yet.
+        Dim tables As DataTable = CType(Member(f, "m_dsDoc"), DataSet).Tables("TableInf")
+        Dim tb As DataRow = tables.NewRow()
+        tb.ItemArray = tables.Select("TBLevel=0")(0).ItemArray
+        tb("TBUID") = Guid.NewGuid()
+        tb("TBUName") = "空表"
+        tables.Rows.Add(tb)
+        Dim strFormula As String = Nothing
+        WhenShown(Of frmVarFormula)(
+            Sub(d)
+                d.cmbTB.SelectedIndex = d.cmbTB.Items.IndexOf("空表")
+                d.txtFormula.Text = "=1"
+                CallPrivate(d, "cmdAddFD_Click", d.cmdAddFD, EventArgs.Empty)
+                strFormula = d.txtFormula.Text
+                d.DialogResult = DialogResult.Cancel
+            End Sub)
+        CallPrivate(f, "frmDoc_Button_Click", BTN_ADD)
+        Assert.Equal(Of String)({}, Boxes)
+        Assert.Equal("=1", strFormula)
+    End Sub
+    <Fact>
     Public Sub DescriptionTypedForASystemVariableIsSaved()
         Dim f As frmModel = OpenModel()
         CallPrivate(f, "frmDoc_Button_Click", BTN_VARIABLE)
