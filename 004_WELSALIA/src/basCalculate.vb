@@ -436,7 +436,7 @@ Module basCalculate
                 rowRelation!REFormula = strCaculate
 
                 '计算出格式化了的值
-                dValue = 0.0#
+                dValue = CDouble(objRet, 0)
                 rowField = G_DataSet.Tables("FieldInf").Rows.Find(rowRelation("FDUID"))
                 If CInteger(rowField("FDType"), 0) = 5 Then
                     ' Only FDType 5 results pass through the decimal format before being stored.

@@ -22,6 +22,20 @@ Public Class CalculationTests
     End Sub
 
     <Fact>
+    Public Sub ChangedCellRecomputesTheFormulaOfAnIntegerField()
+        Dim tbuid As Guid
+        TotalFormula(tbuid)
+        Dim fd As DataRow = G_DataSet.Tables("FieldInf").Select("TBUID='" & tbuid.ToString & "' AND FDName='账面价值'")(0)
+        fd("FDType") = DB_FDTYPE_INT
+        Dim t2 As DataTable = G_DataSet.Tables("表2")
+        t2.Select("COSRowNo=1")(0)("账面价值") = 300
+        t2.Select("COSRowNo=2")(0)("账面价值") = 1000
+
+        CheckCellData(CType(fd("FDUID"), Guid), 1, tbuid, New Collection, G_DataSet)
+        Assert.Equal(1300.0, CDbl(t2.Select("COSRowNo=3")(0)("账面价值")))
+    End Sub
+
+    <Fact>
     Public Sub BrokenFormulasGiveNothing()
         Dim tbuid As Guid
         Dim f As String = TotalFormula(tbuid)
