@@ -816,7 +816,7 @@ Optional ByVal intCol As Integer = 0) As Integer
                     ' varCol receives operand values in F_RENo order, so reordering this sort
                     ' changes which value each formula operand gets.
                     DaKuFormula = G_ReFormular.Select(strProjectID, "F_RENo")
-                    intRow = 1
+                    intRow = 1 : intYear = CInteger(G_DataSet.Tables("Receipts_CS").Rows(0).Item("CSForecastYearCount"), 0)
                     ' RTFormulaArea 1 limits the formula to the single year column intCol.
                     ' Otherwise years 1 through CSForecastYearCount are all recomputed.
                     If rowRelation.Item("RTFormulaArea") = 1 Then

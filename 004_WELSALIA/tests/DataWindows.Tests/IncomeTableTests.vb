@@ -220,6 +220,37 @@ Public Class IncomeTableTests
         Assert.Equal({DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value}, {Cell(frm, 1, "第1年"), Cell(frm, 1, "第2年"), Cell(frm, 2, "第1年"), Cell(frm, 2, "第2年")})
     End Sub
 
+    ''' <summary>
+    ''' basCalculate.ReGatherCalculate given 收益录入表's one-year formula of 利润 and then a formula of
+    ''' every year, 营业利润 = [营业收入!4]-[营业成本!4] of 收益预测表.
+    ''' </summary>
+    <Fact>
+    Public Sub FormulaOfEveryYearAfterAOneYearFormulaFillsEveryYear()
+        Dim rsuid As Object = G_DataSet.Tables("Receipts_Inf").Select("RSName='收益预测表'")(0)("RSUID")
+        Dim rows As DataRow() = G_DataSet.Tables("Receipts_RowInf").Select("RSUID='" & rsuid.ToString & "'", "RWNo")
+        Dim rt As DataRow = G_DataSet.Tables("Receipts_RelationInf").NewRow()
+        rt("RTUID") = Guid.NewGuid()
+        rt("RSUID") = rsuid
+        rt("RWUID") = rows(2)("RWUID")
+        rt("RTCol") = 4
+        rt("RTFormula") = "[" & rows(0)("RWUID").ToString & "!4]-[" & rows(1)("RWUID").ToString & "!4]"
+        rt("RTFormulaUse") = 1
+        rt("RTFormulaArea") = 0
+        G_DataSet.Tables("Receipts_RelationInf").Rows.Add(rt)
+        CreateReFormularIndexTable(G_DataSet)
+        Dim t As DataTable = G_DataSet.Tables("收益预测表")
+        For i As Integer = 1 To 5
+            t.Rows.Find(rows(0)("RWUID"))("第" & i & "年") = 100.0 * i
+            t.Rows.Find(rows(1)("RWUID"))("第" & i & "年") = 30.0 * i
+        Next
+        Dim formulas As New Collection
+        formulas.Add(G_DataSet.Tables("Receipts_RelationInf").Select("RTFormulaUse=1 AND RTFormulaArea=1")(0)("RTUID"))
+        formulas.Add(rt("RTUID"))
+
+        ReGatherCalculate(formulas, G_DataSet, 2)
+        Assert.Equal({70.0, 140.0, 210.0, 280.0, 350.0}, Enumerable.Range(1, 5).Select(Function(i) CDouble(t.Rows.Find(rows(2)("RWUID"))("第" & i & "年"))).ToArray())
+    End Sub
+
     ''' <summary>为空 keeps the rows whose cell holds no value, on a year column of numbers too.</summary>
     <Fact>
     Public Sub EmptyFilterShowsTheRowsWithoutAValue()
