@@ -55,8 +55,8 @@ Partial Public Class FrmReceiptData
     Public Sub SaveData(Optional ByVal blnIsSaveAllTables As Boolean = False)
         Me.Cursor = Cursors.WaitCursor
         Try
-            ' Exit Sub inside Try still runs Finally, so undo history is cleared and the status
-            ' reset even when nothing is saved.
+            ' Exit Sub inside Try still runs Finally, so the status is reset even when nothing is
+            ' saved.
             If CheckCurrentSystemExecute(True) Then
                 Exit Sub
             End If
@@ -67,9 +67,9 @@ Partial Public Class FrmReceiptData
                 SetFDDisplayChanges()
             End If
             If Not blnIsSaveAllTables Then
-                ' SavePrj returning True is treated as failure; the throw lands in the empty
-                ' Catch, so AcceptChanges, the table swap and the recalculation are skipped and
-                ' the changes stay pending.
+                ' SavePrj returning True is treated as failure; the throw lands in the Catch,
+                ' which tells the user, so AcceptChanges, the table swap and the recalculation
+                ' are skipped and the changes stay pending.
                 If SavePrj(G_ProjectFileName, m_dtTable) Then
                     Throw New Exception
                 End If
@@ -99,11 +99,13 @@ Partial Public Class FrmReceiptData
 
                 G_DataSet.AcceptChanges()
             End If
+            ' The undo history is emptied only once the save has succeeded.
+            ClearUndoRedoAfterSave()
 
         Catch ex As Exception
+            MsgBox("保存数据失败！", MsgBoxStyle.Exclamation, m_RecTBName)
         Finally
             ' Runs on success, failure and early exit alike.
-            ClearUndoRedoAfterSave()
             G_MainForm.lblStatus2.Text = ""
             G_MainForm.lblStatus2.Refresh()
             Me.Cursor = Cursors.Default

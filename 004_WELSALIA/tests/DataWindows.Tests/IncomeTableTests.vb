@@ -206,6 +206,17 @@ Public Class IncomeTableTests
     End Sub
 
     <Fact>
+    Public Sub RefusedSaveKeepsTheUndoHistory()
+        Dim frm As FrmReceiptData = OpenIncomeTable()
+        Type(frm.cfgTableData, 1, 3, "1200")
+
+        frm.SaveData()
+        Assert.Equal({MSG_DEMO_VERSION}, Boxes.ToArray())
+        Run(frm.C1cmdUndo)
+        Assert.Equal(DBNull.Value, Cell(frm, 1, "第1年"))
+    End Sub
+
+    <Fact>
     Public Sub DeleteClearsASelectionMadeUpwardAndLeftward()
         Dim frm As FrmReceiptData = OpenIncomeTable()
         Dim g As C1FlexGrid = frm.cfgTableData
