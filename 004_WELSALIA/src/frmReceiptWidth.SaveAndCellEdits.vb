@@ -47,7 +47,7 @@ Partial Public Class frmReceiptWidth
             ' G_DataSet.
             If blnIsSaveAllTables = False Then
                 ' Each table is accepted only after SavePrj returns 0. Any other result jumps past
-                ' the remaining steps.
+                ' the remaining steps to the Catch, which tells the user.
                 If (SavePrj(G_ProjectFileName, m_dtTable) <> 0) Then Throw New Exception
                 m_dtTable.AcceptChanges()
                 If (SavePrj(G_ProjectFileName, G_DataSet.Tables("INF_EvaluateInf")) <> 0) Then Throw New Exception
@@ -65,10 +65,11 @@ Partial Public Class frmReceiptWidth
                 If (SavePrj(G_ProjectFileName, G_DataSet, Nothing) <> 0) Then Throw New Exception
                 G_DataSet.AcceptChanges()
             End If
-        Catch ex As Exception
-        Finally
-            ' Runs whether or not the save succeeded, so the undo history is always emptied.
+            ' The undo history is emptied only once the save has succeeded.
             ClearUndoRedoAfterSave()
+        Catch ex As Exception
+            MsgBox("保存数据失败！", MsgBoxStyle.Exclamation, m_RecTBName)
+        Finally
             G_MainForm.lblStatus2.Text = ""
             G_MainForm.lblStatus2.Refresh()
             Me.Cursor = System.Windows.Forms.Cursors.Default

@@ -147,6 +147,19 @@ Public Class IncomeChildItemTests
         Assert.Equal(RowOf(g, "收入") + 1, RowOf(g, "新增子项目1"))
     End Sub
 
+    <Fact>
+    Public Sub WidthWindowsRefusedSaveKeepsTheUndoHistory()
+        Main.CreateChildWidthForm(14, TableId(), 0, 0, 0, False, False, True)
+        Dim frm As frmReceiptWidth = Main.MdiChildren.OfType(Of frmReceiptWidth)().Single()
+        Dim g As C1FlexGrid = frm.cfgTableData
+        Type(g, RowOf(g, "成本"), 4, "30")
+
+        frm.SaveData()
+        Assert.Equal({MSG_DEMO_VERSION}, Boxes.ToArray())
+        Run(frm.C1cmdUndo)
+        Assert.Null(g(RowOf(g, "成本"), 4))
+    End Sub
+
     ''' <summary>What CellChanged runs after a year cell of 成本 is edited.</summary>
     Private Shared Sub Recalculate(ByVal frm As FrmReceiptData)
         frm.Autocaculate(CType(frm.cfgTableData(RowOf(frm.cfgTableData, "成本"), 1), Guid), 4, frm.cfgTableData)
