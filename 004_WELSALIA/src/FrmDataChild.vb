@@ -158,7 +158,10 @@ Public Class FrmDataChild
     Public Sub SaveData(Optional ByVal blnIsSaveAllTables As Boolean = False)
         If CheckCurrentSystemExecute(True) Then Exit Sub
         If Not blnIsSaveAllTables Then
-            If SavePrj(G_ProjectFileName, m_dtTable) Then Exit Sub
+            If SavePrj(G_ProjectFileName, m_dtTable) Then
+                MsgBox("保存数据失败！", MsgBoxStyle.Exclamation, Me.Text)
+                Exit Sub
+            End If
             m_dtTable.AcceptChanges()
         End If
         ' The window's own table goes into G_DataSet, so 全部保存's save and recalculation reach its rows.
@@ -170,7 +173,7 @@ Public Class FrmDataChild
         G_MainForm.lblStatus2.Text = "汇总数据中..."
         G_MainForm.lblStatus2.Refresh()
         CaculateAllTable(CACULATE_MENTHOD_HB)
-        If SavePrj(G_ProjectFileName, G_DataSet) = 0 Then G_DataSet.AcceptChanges()
+        If SavePrj(G_ProjectFileName, G_DataSet) = 0 Then G_DataSet.AcceptChanges() Else MsgBox("保存数据失败！", MsgBoxStyle.Exclamation, Me.Text)
         G_MainForm.lblStatus2.Text = ""
         Me.Cursor = Cursors.Default
     End Sub
