@@ -45,6 +45,8 @@ Public Class ToolsTests
         Main.StartProcTblDesignEX("{0A}", "订单")
         Assert.True(WaitFor(Function() Boxes.Count > 0))
         Assert.Null(Member(Main, "m_ProcessTBDSN"))
+        Assert.True(Main.Enabled)
+        Assert.Equal(FormWindowState.Normal, Main.WindowState)
     End Sub
 
     <Fact>
