@@ -453,9 +453,9 @@ Public Class frmParaSetting
                 End Select
             End If
             If Not G_DataSet.Tables("Receipts_CS").GetChanges Is Nothing Then
-                ' Only a 0 result leads to AcceptChanges and the table rebuild. On any other
-                ' result the row keeps its pending changes and the rebuilt tables are discarded,
-                ' although the data forms are already closed.
+                ' Only a 0 result leads to AcceptChanges and the table rebuild. Any other result
+                ' is a failed save, handled in the Catch below, although the data forms are
+                ' already closed.
                 If SavePrj(G_ProjectFileName, G_DataSet.Tables("Receipts_CS")) = 0 Then
                     G_DataSet.Tables("Receipts_CS").AcceptChanges()     '接受DATASET的修改
 
@@ -488,12 +488,17 @@ Public Class frmParaSetting
                             oTable = Nothing
                         End If
                     End If
+                Else
+                    Throw New Exception("保存数据失败！")
                 End If
             End If
 
         Catch ex As Exception
-            ' Errors are only logged. m_intClose stays 2, so the dialog still closes.
+            ' The edits are taken back and the dialog stays open, as after a refused entry.
             WriteDebugInformation("函数SaveData出错！" & ex.Message.ToString, enumDebugInfo.DebugError)
+            G_DataSet.Tables("Receipts_CS").RejectChanges()
+            MessageBox.Show("保存数据失败！", Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            m_intClose = 1
         Finally
             If Not oRow Is Nothing Then oRow = Nothing
             ' The rebuild DataSet is disposed on every path, including after an error.
