@@ -483,7 +483,7 @@ Partial Public Class frmReceiptWidth
                 ' column intCol over all of its children.
                 For i = 1 To Me.cfgTableData.Rows.Count - 1
                     If guidParent.Equals(cfgTableData(i, Me.cfgTableData.Cols.Count - 1)) Then
-                        dblSum = dblSum + cfgTableData(i, intCol)
+                        dblSum = dblSum + CDouble(cfgTableData(i, intCol), 0)
                     End If
                     If intParentRow = 0 Then
                         If guidParent.Equals(cfgTableData(i, 1)) Then
