@@ -682,9 +682,8 @@ Public Class clsAccessDB
                                     ' 通常在处理错误行的需要，记录事件
                                     Debug.WriteLine("Update 数据过程中有冲突！ " & dtrModifiedRow.RowError & "错误行目前状态：" & CInt(dtrModifiedRow.RowState))
                                     Debug.Flush()
-                                    ' Row errors are logged and cleared and do not change the
-                                    ' return value, so a conflict on some rows still returns
-                                    ' success.
+                                    ' A row that failed makes the call return RET_FAILED_USERWARNING.
+                                    p_strErrorMessage = dtrModifiedRow.RowError & vbCrLf & p_strErrorMessage
                                     dtrModifiedRow.ClearErrors()
                                 End If
                             Next

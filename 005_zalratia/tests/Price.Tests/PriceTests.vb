@@ -133,6 +133,23 @@ Public Class PriceTests
     End Sub
 
     <Fact>
+    Public Sub Save_OfARecordAnotherWindowDeleted_SaysItFailed()
+        ' Two windows on one file: the first deletes the record, the second then edits it.
+        Dim f = Start()
+        AddRecord(f, "水泵", "10")
+        Press(f, "保存")
+        Dim g = Start()
+        f.C1FlexGrid1.Select(1, 1)
+        Press(f, "删除")
+        Press(f, "保存")
+        FillRecord(Nothing, Nothing, "风机")
+        Press(g, "编辑")
+        Answer(DialogResult.OK)
+        Press(g, "保存")
+        Assert.Equal({"保存记录失败！"}, m_messages)
+    End Sub
+
+    <Fact>
     Public Sub Edit_WithABlankIntegerField_StoresZeroInTheGridAndTheRecord()
         ' A database whose 入库时间 is an integer column.
         Dim ds As New DataSet
