@@ -656,8 +656,9 @@ Public Class clsAccessDB
 					strSelSQL = GetSelectSQL(cnnDatabase, dtModifiedTbl)
 					If strSelSQL <> "" Then
 						custDA = New OleDbDataAdapter(strSelSQL, cnnDatabase)
-						' Rows that fail get a RowError and Update goes on with the rest. A
-						' RET_SUCCESS return therefore does not prove every row was written.
+						' Rows that fail get a RowError and Update goes on with the rest. Each
+						' RowError then goes into the error message, so a failed row returns
+						' RET_FAILED_USERWARNING.
 						custDA.ContinueUpdateOnError = True
 						custCB = New OleDbCommandBuilder()
 						' Brackets quote the generated names, so column names with spaces or
@@ -675,6 +676,9 @@ Public Class clsAccessDB
 						' GetChanges returns Nothing when no row was added, modified or deleted.
 						If Not dtChangedDataTable Is Nothing Then
 							custDA.Update(dtChangedDataTable)
+							For Each drErrorRow As DataRow In dtChangedDataTable.GetErrors()
+								strErrorMessage = drErrorRow.RowError & vbCrLf & strErrorMessage
+							Next
 							dtChangedDataTable.Dispose()
 						End If
 

@@ -44,6 +44,22 @@ Public Class ProjectTests
     End Sub
 
     <Fact>
+    Public Sub SavingALogRecordTheFileRefusesReportsFailure()
+        Using d As New Designer(m_Project)
+            d.InsertTable(3, "新表")
+            d.BoxAnswer = DialogResult.Yes
+            d.Main.Close()
+        End Using
+        ' A record under a TMPID the log already holds cannot be written.
+        Dim log As DataTable = ModifiedLog()
+        Dim dup As DataTable = log.Clone()
+        dup.TableName = TABLENM_TEMP
+        dup.ImportRow(log.Rows(0))
+        dup.Rows(0).SetAdded()
+        Assert.NotEqual(0, SaveTable(m_Project, dup))
+    End Sub
+
+    <Fact>
     Public Sub ClosingWithoutChangesReturnsZero()
         Using d As New Designer(m_Project)
             d.Main.Close()
