@@ -2,8 +2,9 @@ Option Strict Off
 Option Explicit On 
 Module basDBInOut
     ''' <summary>
-    ''' Writes dsDBInfo into a working file derived from strEnCryptFileName. Returns RET_FAILED when
-    ''' a step reports failure and RET_ERROR when an exception is thrown.
+    ''' Writes dsDBInfo into a working file derived from strEnCryptFileName and copies that over
+    ''' strEnCryptFileName. Returns RET_FAILED when a step reports failure and RET_ERROR when an
+    ''' exception is thrown.
     ''' </summary>
     Function NewDB(ByVal strEnCryptFileName As String, ByVal dsDBInfo As DataSet, Optional ByVal blnIsNewDataBase As Boolean = False) As Integer
 
@@ -44,6 +45,7 @@ Module basDBInOut
                 Return RET_FAILED
             End If
 
+            System.IO.File.Copy(strDBName, strEnCryptFileName, True)
             Return RET_SUCCESS
 
         Catch ex As Exception

@@ -99,6 +99,21 @@ Public Class PriceTests
     End Sub
 
     <Fact>
+    Public Sub NewDB_LeavesTheNewDatabaseWithItsRecordsInItsFile()
+        Dim ds As New DataSet
+        AddBasicTables(ds)
+        Dim row As DataRow = ds.Tables(0).NewRow()
+        row(strPrductNm) = "水泵"
+        row(strNo) = Guid.NewGuid()
+        ds.Tables(0).Rows.Add(row)
+        Dim strFile As String = Path.Combine(m_strDir, "新库.mdb")
+        Assert.Equal(RET_SUCCESS, NewDB(strFile, ds, True))
+        Dim dt As New DataTable
+        Assert.Equal(RET_SUCCESS, New clsAccessDB With {.DBName = strFile}.GetData("SELECT * FROM [" & TABLE_NAME & "]", dt, True))
+        Assert.Equal({"水泵"}, dt.Select().Select(Function(r) CStr(r(strPrductNm))))
+    End Sub
+
+    <Fact>
     Public Sub Add_SaveAndRestart_KeepsEveryFieldWithThePrice()
         Dim f = Start()
         AddRecord(f, "水泵", "1250.5", "上海泵厂")
