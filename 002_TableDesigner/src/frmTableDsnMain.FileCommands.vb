@@ -459,9 +459,11 @@ Partial Public Class frmTableDsnMain
                     End If
                 End If
             End If
+            If ret <> 0 Then MsgBox("保存数据失败！", MsgBoxStyle.Exclamation, Me.Text)
             ' The table view is redrawn even when SaveToDB returned an error.
             Call ShowTBView()
         Catch ex As System.IO.IOException
+            MsgBox("保存数据失败！", MsgBoxStyle.Exclamation, Me.Text)
         Finally
             Me.Cursor = System.Windows.Forms.Cursors.Default
         End Try
@@ -516,6 +518,7 @@ Partial Public Class frmTableDsnMain
                 ' A failed copy ends Save As here without calling SaveToDB, and m_strTMPFileName
                 ' still names the old file.
                 Me.Cursor = System.Windows.Forms.Cursors.Default
+                MsgBox("保存数据失败！", MsgBoxStyle.Exclamation, Me.Text)
                 Exit Sub
             End Try
             '另存，就是改变模版名称而已，模版内容不变
@@ -524,6 +527,8 @@ Partial Public Class frmTableDsnMain
                 m_dataSet.AcceptChanges()
                 m_strTMPFileName = strNewFileFullPath
                 Call SetRecFileList(m_strTMPFileName)
+            Else
+                MsgBox("保存数据失败！", MsgBoxStyle.Exclamation, Me.Text)
             End If
             '将当前编辑的模版另存为一个新的模版
         End If

@@ -70,6 +70,46 @@ Public Class FileTests
     End Sub
 
     <Fact>
+    Public Sub SaveThatCannotWriteTheFileSaysSo()
+        ' A new template while the template folder is missing.
+        G_RegInfo.strTplSavePath = d.Folder & "\gone"
+        d.NewTemplate("T1")
+        d.Run("cmdFileSave_Click")
+        ' The open template's file is gone (deleted from another window) when it is saved.
+        G_RegInfo.strTplSavePath = d.Folder
+        d.Run("cmdFileSave_Click")
+        d.InsertTable(3, "A")
+        IO.File.Delete(Tpl("T1"))
+        d.Run("cmdFileSave_Click")
+
+        Assert.Equal({"保存数据失败！", "保存数据失败！"}, d.Boxes)
+        Assert.True(m_dataSet.HasChanges())
+    End Sub
+
+    <Fact>
+    Public Sub SaveAsThatCannotWriteTheFileSaysSo()
+        ' A never saved template into a missing template folder, then a saved one whose file is gone.
+        G_RegInfo.strTplSavePath = d.Folder & "\gone"
+        d.NewTemplate("T1")
+        d.Answer(Of frmSaveAs)(Sub(f)
+                                   f.txtNewTENM.Text = "T2"
+                                   f.btnOk.PerformClick()
+                               End Sub)
+        d.Run("cmdFileSaveAs_Click")
+        G_RegInfo.strTplSavePath = d.Folder
+        d.Run("cmdFileSave_Click")
+        IO.File.Delete(Tpl("T2"))
+        d.Answer(Of frmSaveAs)(Sub(f)
+                                   f.txtNewTENM.Text = "T3"
+                                   f.btnOk.PerformClick()
+                               End Sub)
+        d.Run("cmdFileSaveAs_Click")
+
+        Assert.Equal({"保存数据失败！", "保存数据失败！"}, d.Boxes)
+        Assert.False(IO.File.Exists(Tpl("T3")))
+    End Sub
+
+    <Fact>
     Public Sub DeletingTheOpenTemplateRemovesItsFileAndClearsTheEditor()
         d.NewTemplate("T1")
         d.Run("cmdFileSave_Click")
