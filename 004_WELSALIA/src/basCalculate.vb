@@ -130,11 +130,13 @@ Module basCalculate
                     intCurRow = 0
                 Else
                     ' A field of the table being calculated, with no row given, is read from the
-                    ' caller's current row.
+                    ' caller's current row; "" when no single row matches it (row 0).
                     If gTBUID.CompareTo(rowField("TBUID")) = 0 Then
                         rowSelect = dsCaculate.Tables(strTblName).Select("COSRowNo=" & intCurRow)
                         If rowSelect.Length = 1 Then
                             objVariable.Add(RTrim(CString(((rowSelect(0))(strFDName)), "")))
+                        Else
+                            objVariable.Add("")
                         End If
                     Else
                         strRowData = ""

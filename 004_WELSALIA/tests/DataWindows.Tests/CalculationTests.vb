@@ -21,6 +21,22 @@ Public Class CalculationTests
         Assert.Equal(1300.0, CDbl(CaculateFormula(TotalFormula(tbuid), tbuid, 3, G_DataSet)))
     End Sub
 
+    ''' <summary>The first cell of 表2's total formula ([账面价值!货币资金]) and its field without a row ([账面价值]).</summary>
+    Private Function CellAndField(ByRef tbuid As Guid) As String()
+        Dim cell As String = TotalFormula(tbuid).Substring(1).Split("+"c)(0)
+        Return {cell, cell.Split("!"c)(0) & "]"}
+    End Function
+
+    <Fact>
+    Public Sub FieldWithoutARowCountsAsNothingWhereNoRowIsCurrent()
+        G_DataSet.Tables("表2").Select("COSRowNo=1")(0)("账面价值") = 300
+        Dim tbuid As Guid
+        Dim refs As String() = CellAndField(tbuid)
+
+        ' Row 0, as GatherCaculate calculates a formula of a fixed row.
+        Assert.Equal(300.0, CDbl(CaculateFormula("=" & refs(1) & "+" & refs(0), tbuid, 0, G_DataSet)))
+    End Sub
+
     <Fact>
     Public Sub ChangedCellRecomputesTheFormulaOfAnIntegerField()
         Dim tbuid As Guid
