@@ -47,6 +47,8 @@ Module basCalculate
         Dim strFieldID As String
         Dim strRowID As String
         Dim strRowData As String
+        ' The caller's row, kept for same-table operands after intCurRow has been set to 0.
+        Dim intCallerRow As Integer = intCurRow
 
         objValue = Nothing
 
@@ -132,7 +134,7 @@ Module basCalculate
                     ' A field of the table being calculated, with no row given, is read from the
                     ' caller's current row; "" when no single row matches it (row 0).
                     If gTBUID.CompareTo(rowField("TBUID")) = 0 Then
-                        rowSelect = dsCaculate.Tables(strTblName).Select("COSRowNo=" & intCurRow)
+                        rowSelect = dsCaculate.Tables(strTblName).Select("COSRowNo=" & intCallerRow)
                         If rowSelect.Length = 1 Then
                             objVariable.Add(RTrim(CString(((rowSelect(0))(strFDName)), "")))
                         Else

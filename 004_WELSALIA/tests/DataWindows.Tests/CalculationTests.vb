@@ -38,6 +38,17 @@ Public Class CalculationTests
     End Sub
 
     <Fact>
+    Public Sub FieldWithoutARowAfterAFixedCellIsReadFromTheCurrentRow()
+        Dim t2 As DataTable = G_DataSet.Tables("表2")
+        t2.Select("COSRowNo=1")(0)("账面价值") = 300
+        t2.Select("COSRowNo=2")(0)("账面价值") = 1000
+        Dim tbuid As Guid
+        Dim refs As String() = CellAndField(tbuid)
+
+        Assert.Equal(1300.0, CDbl(CaculateFormula("=" & refs(0) & "+" & refs(1), tbuid, 2, G_DataSet)))
+    End Sub
+
+    <Fact>
     Public Sub ChangedCellRecomputesTheFormulaOfAnIntegerField()
         Dim tbuid As Guid
         TotalFormula(tbuid)
