@@ -898,9 +898,9 @@ Module basDBio
             .Columns.Add("FDUID", GetType(System.Guid))
             .Columns.Add("REUID", GetType(System.Guid))
             ' Valid formulas are stored in the id form, where each cell reference carries two GUID
-            ' strings, so the 256-character limit is reached after only a few references.
-            ' Assigning a longer value throws.
-            rcNew = .Columns.Add("REFormula", GetType(System.String)) : rcNew.MaxLength = 256
+            ' strings (75 characters). Past 255 clsAccessDB writes the column as TEXT, which holds
+            ' any length (the Jet stand-in reads it back with this MaxLength).
+            rcNew = .Columns.Add("REFormula", GetType(System.String)) : rcNew.MaxLength = Integer.MaxValue
             .Columns.Add("RERowState", GetType(System.Int16))
 
             .Columns.Add("REFormulaState", GetType(System.Int16))
