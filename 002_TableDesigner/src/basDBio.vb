@@ -1216,9 +1216,9 @@ Module basDBio
 		dtRelation.Columns.Add("REUID", GetType(System.Guid))
 		' 公式的文本描述
 		columnInf = dtRelation.Columns.Add("REFormula", GetType(System.String))
-		' A stored cell reference is "[" + 36 + "!" + 36 + "]", which is 75 characters. So
-		' =[..]+[..]+[..] is 228 characters, and a fourth cell reference goes past 256 and throws.
-		columnInf.MaxLength = 256
+		' A stored cell reference is "[" + 36 + "!" + 36 + "]", which is 75 characters. Past 255
+		' clsAccessDB writes the column as TEXT, which holds any length.
+		columnInf.MaxLength = Integer.MaxValue
 		' 此记录的行的增减记录处理标识
 		dtRelation.Columns.Add("RERowState", GetType(Short))
 		dtRelation.Columns.Add("REFormulaState", GetType(Short))

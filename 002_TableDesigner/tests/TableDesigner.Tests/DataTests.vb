@@ -52,6 +52,15 @@ Public Class DataTests
     End Sub
 
     <Fact>
+    Public Sub FormulaOfFourCellsIsStored()
+        Enter(1, 2, "100")
+        Enter(2, 4, "=[B1]+[B1]+[B1]*[B1]")
+
+        Assert.Equal("", StatusAt(2, 4))
+        Assert.Contains(Relations(), Function(r) CStr(r("REFormula")).Length > 256)
+    End Sub
+
+    <Fact>
     Public Sub FormulaOnADeletedFieldIsDroppedOnTheRecheck()
         Enter(1, 4, "=[C1]*2")
         Enter(2, 4, "=[B1]")
