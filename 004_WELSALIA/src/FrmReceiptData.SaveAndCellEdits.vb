@@ -611,7 +611,7 @@ Partial Public Class FrmReceiptData
                     If DID.Equals(cfgTableData(i, cfgTableData.Cols.Count - 1)) Then
                         ' Sums this column over every row sharing the DID, the edited row
                         ' included.
-                        dblResult += cfgTableData(i, intCol)
+                        dblResult += CDouble(cfgTableData(i, intCol), 0)
                     End If
                     If intFirstChildRowNum = 0 Then
                         If DID.Equals(cfgTableData(i, 1)) Then
