@@ -48,8 +48,8 @@ Partial Public Class frmReceiptWidth
 
 
             If m_intTblType <> TBLTYPE_SYBSJLR Then
-                ' Other sheet types only grow the grid here and never shrink it, so rows from an
-                ' earlier fill stay.
+                ' Other sheet types only grow the grid here. InitTblHead has set it back to the
+                ' header row before each fill, so no rows of an earlier fill stay.
                 If cfgTableData.Rows.Count - 1 < dvTable.Count Then
                     cfgTableData.Rows.Count = dvTable.Count + 1
                 End If
