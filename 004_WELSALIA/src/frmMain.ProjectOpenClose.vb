@@ -349,19 +349,21 @@ NormExit:
 
                     dsNewPrj.AcceptChanges()
                     G_ProjectFileName = strNewProject
+
+                    G_DataSet = New DataSet
+                    ' DataSet.Copy gives G_DataSet its own tables, so dsNewPrj can be disposed below.
+                    G_DataSet = dsNewPrj.Copy()
+
+                    GetDefaultDataSet(G_PrjUsedTemplate)
+                    CreateFormularIndexTable(G_DataSet)
+                    CreateReFormularIndexTable(G_DataSet)
+
+                    Me.Text = Me.Text + G_ProjectFileName
+
+                    SetRecFileList(G_ProjectFileName)
+                Else
+                    MsgBox("保存数据失败！", MsgBoxStyle.Exclamation, MSGTITLE_ZCPG)
                 End If
-
-                G_DataSet = New DataSet
-                ' DataSet.Copy gives G_DataSet its own tables, so dsNewPrj can be disposed below.
-                G_DataSet = dsNewPrj.Copy()
-
-                GetDefaultDataSet(G_PrjUsedTemplate)
-                CreateFormularIndexTable(G_DataSet)
-                CreateReFormularIndexTable(G_DataSet)
-
-                Me.Text = Me.Text + G_ProjectFileName
-
-                SetRecFileList(G_ProjectFileName)
 
                 lblStatus2.ResetText()
                 m_ProgressBarRaiser = PGBRAISER_NONE

@@ -42,6 +42,30 @@ Public Class ProjectJobsTests
         Assert.Equal(written, File.GetLastWriteTimeUtc(DataFile("J10A")))
     End Sub
 
+    <Fact>
+    Public Sub NewProjectThatCannotBeWrittenIsNotOpened()
+        NewProject("J10B", "乙公司评估")
+        WhenShown(Of frmNewPrj)(Sub(f)
+                                    f.txtPrjNo.Text = "J10A"
+                                    f.btnOk.PerformClick()
+                                End Sub)
+        WhenShown(Of frmOpenTPL)(Sub(f) CType(f.Controls.Find("btnOk", True)(0), Button).PerformClick())
+        WhenShown(Of frmPrjInfo)(Sub(f)
+                                     f.txtPI_SubjectName.Text = "甲公司评估"
+                                     f.txtPI_Evaluater.Text = "张三,李四"
+                                     f.btnOk.PerformClick()
+                                 End Sub)
+        ' Another program holds the file EncryptFile backs the project file up to: writing fails.
+        Using held As New FileStream(DataFile("J10A") & ".bk", FileMode.Create, FileAccess.Write, FileShare.None)
+            Main.mnuNewOpen.PerformClick()
+        End Using
+
+        Assert.Equal("", G_ProjectFileName)
+        Assert.Equal(DataFile("J10B"), G_RegInfo.strRecentFileList1)
+        Assert.Null(G_DataSet)
+        Assert.Equal({"保存数据失败！"}, Boxes.ToArray())
+    End Sub
+
     ''' <summary>打开项目 as a user picks the project from the list of the data folder.</summary>
     Private Sub OpenProject(ByVal strNo As String)
         WhenShown(Of frmOpenPrjNew)(Sub(f)
