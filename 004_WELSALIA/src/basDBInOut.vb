@@ -32,7 +32,10 @@ Module basDBInOut
             End If
             '创建表 
             If objAccessDB.CreateTableEx(dtDBInfo, strCmd) <> 0 Then
-
+                If File.Exists(strUnCryptFileName) Then
+                    File.Delete(strUnCryptFileName)
+                End If
+                Return 1
             End If
 
             '把数据库文件加密 

@@ -359,7 +359,9 @@ Public Class frmTableEdit
                         ' The create command is built from the default table, so the stored table
                         ' takes the default structure, not the old one.
                         Dim strsql = DataBase.GetSqlCrateCmd(G_DataSet_Default.Tables(strTitleTmp))
-                        SteTableDefault(G_ProjectFileName, G_DataSet.Tables(strTitleTmp), strsql, strTitleTmp, False)
+                        If SteTableDefault(G_ProjectFileName, G_DataSet.Tables(strTitleTmp), strsql, strTitleTmp, False) <> 0 Then
+                            Throw New System.Exception
+                        End If
 
                         If SavePrj(G_ProjectFileName, G_DataSet, Nothing) <> 0 Then
                             Throw New System.Exception

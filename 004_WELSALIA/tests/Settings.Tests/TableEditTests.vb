@@ -89,6 +89,14 @@ Public Class TableEditTests
     End Sub
 
     <Fact>
+    Public Sub RestoreWhoseCreateFailsReportsItAndKeepsTheOldTable()
+        Dim name As String = CStr(G_DataSet.Tables("TableInf").Select("TBType<>0")(0)("TBUName")).Trim()
+        Dim cols As Integer = ReadTable(name).Columns.Count
+        Assert.NotEqual(0, SteTableDefault(m_Prj, G_DataSet.Tables(name), "CREATE TABLE [" & name & "] (", name, False))
+        Assert.Equal(cols, ReadTable(name).Columns.Count)
+    End Sub
+
+    <Fact>
     Public Sub SummaryTablesCannotBeRenamed()
         Dim row As Integer
         Dim f As frmTableEdit = OpenTableEdit(row)
