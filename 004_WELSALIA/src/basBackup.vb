@@ -61,7 +61,7 @@ Module basBackup
     ''' up.
     ''' </summary>
     Private m_iMaxRecords As Integer = G_RegInfo.intSysBackupRecords
-    '自动备份时的当前下标
+    '手动备份时的当前下标
     Private m_IHandleIndex As Integer
 
 
@@ -141,8 +141,8 @@ Module basBackup
             drNew("BKMarkDescribe") = ""
             drNew("BKTYPE") = BackupKind
             ' Branches on the module field m_BackupKind, not on the BackupKind parameter.
-            ' BackUpMain passes the field, so the two agree there. Timed and manual rows get no
-            ' BKIndex in this method.
+            ' BackUpMain passes the field, so the two agree there. Timed rows get no BKIndex in
+            ' this method.
             Select Case m_BackupKind
                 Case DUE_TIME_BKUP
                 Case AUTO_BKUP
@@ -176,6 +176,10 @@ Module basBackup
                         drNew("BKIndex") = dvBKUPDAT.Count + 1
                     End If
                 Case HANDED_BKUP
+                    ' A manual backup takes this project's next index above 20 (21 for the first),
+                    ' and BackupAttchFiles gives its file rows the same m_IHandleIndex.
+                    m_IHandleIndex = CInteger(m_BKUPDatTbl.Compute("Max(BKIndex)", "BKIndex> 20 and BKPrjNo=" & "'" & Replace(strPrjFileName, "'", "''") & "'"), 20) + 1
+                    drNew("BKIndex") = m_IHandleIndex
             End Select
             m_BKUPDatTbl.Rows.Add(drNew)
         Catch exc As Exception
