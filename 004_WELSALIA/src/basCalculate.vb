@@ -329,6 +329,10 @@ Module basCalculate
                                     rowSelect(strFDName) = System.DBNull.Value
                                     bDataChanged = True
                                 End If
+                                ' The dependents of each changed row are checked at that row.
+                                If bGather = True OrElse bOneTabelGather = True Then
+                                    CheckCellData(row("FDUID"), CInteger(rowSelect("COSRowNo"), 0), rowSource("TBUID"), CollectTemp, dsCaculate, bOneTabelGather)
+                                End If
                             End If
                         Next
                     Else
@@ -368,7 +372,8 @@ Module basCalculate
                             CType(form, FrmDataChild).Reload = True
                         End If
 
-                        If bGather = True OrElse bOneTabelGather = True Then
+                        ' Type 3 formulas checked each changed row in their loop above.
+                        If (bGather = True OrElse bOneTabelGather = True) AndAlso CInteger(rowRelation("REFormulaType"), 0) <> 3 Then
                             ' bOneTabelGather True keeps propagation inside this table, because
                             ' CheckCellData then does not queue cross-table formulas.
                             CheckCellData(row("FDUID"), intRowNo, rowSource("TBUID"), CollectTemp, dsCaculate, bOneTabelGather)

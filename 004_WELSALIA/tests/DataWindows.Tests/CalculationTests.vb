@@ -62,6 +62,37 @@ Public Class CalculationTests
         Assert.Equal(1300.0, CDbl(t2.Select("COSRowNo=3")(0)("账面价值")))
     End Sub
 
+    ''' <summary>A column formula (type 3) gathered after a formula of row 2: the rows it changed have their dependents recomputed, row 2 not.</summary>
+    <Fact>
+    Public Sub ColumnFormulaRecomputesTheDependentsOfTheRowsItChanged()
+        Dim tbuid As Guid
+        TotalFormula(tbuid)
+        Dim fd As Func(Of String, Object) = Function(name) G_DataSet.Tables("FieldInf").Select("TBUID='" & tbuid.ToString & "' AND FDName='" & name & "'")(0)("FDUID")
+        Dim ro2 As Object = G_DataSet.Tables("RowInf").Select("TBUID='" & tbuid.ToString & "' AND RORowNo=2")(0)("ROUID")
+        Dim t2 As DataTable = G_DataSet.Tables("表2")
+        Dim r1 As DataRow = t2.Select("COSRowNo=1")(0)
+        Dim r2 As DataRow = t2.Select("COSRowNo=2")(0)
+        r1("账面价值") = 100 : r1("调整后账面值") = 40 : r1("评估价值") = DBNull.Value : r1("增值额") = DBNull.Value
+        r2("账面价值") = 500 : r2("调整后账面值") = 30 : r2("评估价值") = 80 : r2("增值额") = 7
+        ' First in the list: row 2's 增值额 (=评估价值-调整后账面值), kept as it stands, as it is not empty.
+        Dim reRow2 As DataRow = G_DataSet.Tables("RelationInf").Select("FDUID='" & fd("增值额").ToString & "' AND ROUID='" & ro2.ToString & "'")(0)
+        reRow2("RECalcNull") = 1
+        ' Then 评估价值 = 账面价值 as a column formula, filling the empty cells (row 1, not row 2).
+        Dim reColumn As DataRow = G_DataSet.Tables("RelationInf").NewRow()
+        reColumn("REUID") = Guid.NewGuid() : reColumn("TBUID") = tbuid : reColumn("FDUID") = fd("评估价值")
+        reColumn("REFormula") = "=[" & fd("账面价值").ToString & "]" : reColumn("REFormulaType") = 3 : reColumn("RECalcNull") = 1
+        G_DataSet.Tables("RelationInf").Rows.Add(reColumn)
+
+        Dim coll As New Collection
+        coll.Add(reRow2("REUID"))
+        coll.Add(reColumn("REUID"))
+        GatherCaculate(coll, G_DataSet, True, False)
+
+        Assert.Equal(Of Object)(100.0, r1("评估价值"))
+        Assert.Equal(Of Object)(60.0, r1("增值额"))
+        Assert.Equal(Of Object)(7.0, r2("增值额"))
+    End Sub
+
     <Fact>
     Public Sub BrokenFormulasGiveNothing()
         Dim tbuid As Guid
