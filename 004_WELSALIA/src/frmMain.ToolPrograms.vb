@@ -108,9 +108,9 @@ Partial Public Class frmMain
         Dim strPricePath As String
         Try
             Me.Cursor = Cursors.WaitCursor
-            ' The path is resolved against the current working directory, not the program's
-            ' folder.
-            strPricePath = System.IO.Path.Combine(Environment.CurrentDirectory, "Price.exe")
+            ' The path is resolved against the program's folder, where the build puts the tools;
+            ' a file dialog may have moved the working directory.
+            strPricePath = System.IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Price.exe")
             ' Platform 2 keeps one Process object in m_ProcessPrice. While it exists, a click only
             ' brings the tool to the front. The Exited handler clears the field, which is why
             ' EnableRaisingEvents is set.
@@ -164,7 +164,7 @@ Partial Public Class frmMain
         Dim strFormularPath As String
         Try
             Me.Cursor = Cursors.WaitCursor
-            strFormularPath = System.IO.Path.Combine(Environment.CurrentDirectory, "FormulaTool.exe")
+            strFormularPath = System.IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "FormulaTool.exe")
             If (intOSVerPlatForm = 2) Then
                 'professional os's accessible
                 If (m_ProcessFormular Is Nothing) Then
@@ -269,7 +269,7 @@ Partial Public Class frmMain
     Private Sub StartProcTblDesign()
         Dim strTBDSNPath As String, eArgExp As ArgumentException, eFNFE2 As IO.FileNotFoundException, eWin32Exp As System.ComponentModel.Win32Exception, exp As Exception
         Try
-            strTBDSNPath = System.IO.Path.Combine(Environment.CurrentDirectory, "TableDesigner.exe")
+            strTBDSNPath = System.IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "TableDesigner.exe")
             If m_ProcessTBDSN Is Nothing Then
                 m_ProcessTBDSN = New Process
                 m_ProcessTBDSN.EnableRaisingEvents = True
@@ -342,7 +342,7 @@ Partial Public Class frmMain
         '当前进程启动参数数值化
         Dim strTBDSNPath As String
         Try
-            strTBDSNPath = System.IO.Path.Combine(Environment.CurrentDirectory, "TableDesigner.exe")
+            strTBDSNPath = System.IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "TableDesigner.exe")
             If m_ProcessTBDSN Is Nothing Then
                 m_ProcessTBDSN = New Process
                 m_ProcessTBDSN.EnableRaisingEvents = True

@@ -20,6 +20,7 @@ Public MustInherit Class ProjectFixture
     Private Shared ReadOnly s_Temp As String = Path.GetTempPath()
     Private WithEvents m_BoxCloser As New Timer With {.Interval = 50}
     Private ReadOnly m_Dialogs As New List(Of KeyValuePair(Of Type, Action(Of Form)))
+    Private ReadOnly m_Beside As New List(Of String)
 
     Protected Sub New(Optional ByVal blnOpenProject As Boolean = True)
         Dim dir As String = Path.GetDirectoryName(GetType(ProjectFixture).Assembly.Location)
@@ -187,6 +188,15 @@ Public MustInherit Class ProjectFixture
         Process.Start("chmod", "+x """ & file & """").WaitForExit()
     End Sub
 
+    ''' <summary>A helper script (Helper) moved beside WELSALIA.exe, where the build puts the tools.</summary>
+    Protected Sub Beside(ByVal name As String, ByVal exitCode As Integer)
+        Helper(name, exitCode)
+        Dim file As String = Path.Combine(Path.GetDirectoryName(GetType(frmMain).Assembly.Location), name)
+        IO.File.Delete(file)
+        IO.File.Move(Path.Combine(DataDir, name), file)
+        m_Beside.Add(file)
+    End Sub
+
     Protected Function ArgsOf(ByVal name As String) As String()
         Dim file As String = Path.Combine(DataDir, name & ".args")
         Assert.True(WaitFor(Function() IO.File.Exists(file) AndAlso New FileInfo(file).Length > 0), name & " was not started")
@@ -234,6 +244,9 @@ Public MustInherit Class ProjectFixture
         G_DataSet = Nothing
         Main.Dispose()
         m_BoxCloser.Stop()
+        For Each file As String In m_Beside
+            IO.File.Delete(file)
+        Next
         ' Connections the program leaves to the finalizer let go of the files before the next test.
         GC.Collect()
         GC.WaitForPendingFinalizers()

@@ -11,7 +11,7 @@ Public Class TableEditTests
     Private ReadOnly m_Prj As String = G_ProjectFileName
 
     Public Sub New()
-        Helper("TableDesigner.exe", 1)
+        Beside("TableDesigner.exe", 1)
     End Sub
 
     Private Function OpenTableEdit(ByRef row As Integer) As frmTableEdit

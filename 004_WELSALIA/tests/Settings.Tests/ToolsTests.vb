@@ -1,7 +1,7 @@
 ''' <summary>
-''' 工具 (tools): the helper programs are started from the working directory. Each test works in
-''' a folder of its own holding small scripts under the helpers' names, which write their
-''' arguments down and end with a chosen exit code.
+''' 工具 (tools): the helper programs are started from the program's folder. Each test puts
+''' small scripts under the helpers' names beside WELSALIA.exe, which write their arguments down
+''' (in the test's own folder) and end with a chosen exit code.
 ''' </summary>
 Public Class ToolsTests
     Inherits ProjectFixture
@@ -12,7 +12,7 @@ Public Class ToolsTests
 
     <Fact>
     Public Sub TableDesignerGetsTheProjectAndTheTableAndExitCodeOneAsksForAReload()
-        Helper("TableDesigner.exe", 1)
+        Beside("TableDesigner.exe", 1)
         G_ProjectFileName = Path.Combine(DataDir, "my prj.zpg")
 
         Main.StartProcTblDesignEX("{0A}", "订单")
@@ -26,7 +26,7 @@ Public Class ToolsTests
 
     <Fact>
     Public Sub TableDesignerExitCodeElevenOnlyEnablesTheWindowAgain()
-        Helper("TableDesigner.exe", 11)
+        Beside("TableDesigner.exe", 11)
         G_ProjectFileName = Path.Combine(DataDir, "a.zpg")
 
         CallPrivate(Main, "StartProcTblDesign")
@@ -50,9 +50,9 @@ Public Class ToolsTests
     End Sub
 
     <Fact>
-    Public Sub FormulaToolAndPriceStartFromTheWorkingDirectory()
-        Helper("FormulaTool.exe", 0)
-        Helper("Price.exe", 0)
+    Public Sub FormulaToolAndPriceStartBesideTheProgram()
+        Beside("FormulaTool.exe", 0)
+        Beside("Price.exe", 0)
         CallPrivate(Main, "StartFormular", 2)
         CallPrivate(Main, "StartProcPrice", 2)
         Assert.Empty(ArgsOf("FormulaTool.exe").Where(Function(a) a <> ""))
