@@ -104,6 +104,14 @@ Public MustInherit Class ProjectFixture
 
     ''' <summary>新建项目 as a user answers its three dialogs: number, template, project information.</summary>
     Protected Sub NewProject(ByVal strNo As String, ByVal strName As String)
+        AnswerNewProject(strNo, strName)
+        Main.mnuNewOpen.PerformClick()
+        Application.DoEvents()
+        Assert.Equal(DataFile(strNo), G_ProjectFileName)
+    End Sub
+
+    ''' <summary>The answers a user gives the dialogs of 新建项目: number, template, project information.</summary>
+    Protected Sub AnswerNewProject(ByVal strNo As String, ByVal strName As String)
         WhenShown(Of frmNewPrj)(Sub(f)
                                     ' A user can type the number only into an enabled box.
                                     If f.txtPrjNo.Enabled Then f.txtPrjNo.Text = strNo
@@ -115,9 +123,6 @@ Public MustInherit Class ProjectFixture
                                      f.txtPI_Evaluater.Text = "张三,李四"
                                      f.btnOk.PerformClick()
                                  End Sub)
-        Main.mnuNewOpen.PerformClick()
-        Application.DoEvents()
-        Assert.Equal(DataFile(strNo), G_ProjectFileName)
     End Sub
 
     ''' <summary>Presses a button of a child window's toolbar (FrmMdiChild.AddMenuBtn).</summary>

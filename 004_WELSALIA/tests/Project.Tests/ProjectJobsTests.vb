@@ -45,16 +45,7 @@ Public Class ProjectJobsTests
     <Fact>
     Public Sub NewProjectThatCannotBeWrittenIsNotOpened()
         NewProject("J10B", "乙公司评估")
-        WhenShown(Of frmNewPrj)(Sub(f)
-                                    f.txtPrjNo.Text = "J10A"
-                                    f.btnOk.PerformClick()
-                                End Sub)
-        WhenShown(Of frmOpenTPL)(Sub(f) CType(f.Controls.Find("btnOk", True)(0), Button).PerformClick())
-        WhenShown(Of frmPrjInfo)(Sub(f)
-                                     f.txtPI_SubjectName.Text = "甲公司评估"
-                                     f.txtPI_Evaluater.Text = "张三,李四"
-                                     f.btnOk.PerformClick()
-                                 End Sub)
+        AnswerNewProject("J10A", "甲公司评估")
         ' Another program holds the file EncryptFile backs the project file up to: writing fails.
         Using held As New FileStream(DataFile("J10A") & ".bk", FileMode.Create, FileAccess.Write, FileShare.None)
             Main.mnuNewOpen.PerformClick()
